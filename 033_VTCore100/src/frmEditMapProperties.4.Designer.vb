@@ -1,0 +1,4 @@
+Partial Class frmEditMapProperties
+    Inherits DravoNo.frmBase
+
+End Class
