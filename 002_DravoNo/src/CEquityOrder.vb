@@ -1,0 +1,3 @@
+<System.Runtime.InteropServices.Guid(CEquityOrder_GUID)> _
+Public Class CEquityOrder
+End Class

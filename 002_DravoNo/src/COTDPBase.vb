@@ -1,0 +1,3 @@
+Public MustInherit Class COTDPBase
+    Inherits CNSDPBase
+End Class

@@ -1,0 +1,3 @@
+<System.Runtime.InteropServices.Guid(CPNFColumn_GUID)> _
+Public Class CPNFColumn
+End Class

@@ -1,0 +1,3 @@
+Public MustInherit Class CPlottableBase
+    Implements INSPlottable
+End Class

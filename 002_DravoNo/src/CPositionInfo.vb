@@ -1,0 +1,2 @@
+Public Class CPositionInfo
+End Class

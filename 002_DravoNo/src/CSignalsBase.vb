@@ -1,0 +1,3 @@
+Public MustInherit Class CSignalsBase
+    Inherits CPlottableBase
+End Class

@@ -1,0 +1,3 @@
+Public MustInherit Class CStopBase
+    Inherits CPlottableBase
+End Class

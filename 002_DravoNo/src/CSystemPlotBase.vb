@@ -1,0 +1,3 @@
+Public MustInherit Class CSystemPlotBase
+    Inherits CPlottableBase
+End Class

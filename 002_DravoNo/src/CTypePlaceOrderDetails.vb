@@ -1,0 +1,2 @@
+Public Class CTypePlaceOrderDetails
+End Class

@@ -1,0 +1,5 @@
+Imports System.Runtime.InteropServices
+
+<Guid(INSMouseFormGUID)> _
+Public Interface INSMouseForm
+End Interface

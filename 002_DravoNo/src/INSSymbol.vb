@@ -1,0 +1,4 @@
+Imports System.Runtime.InteropServices
+
+Public Interface INSSymbol
+End Interface

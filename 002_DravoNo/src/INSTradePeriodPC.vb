@@ -1,0 +1,5 @@
+Imports System.Runtime.InteropServices
+
+<Guid(INSTradePeriodPCGUID)> _
+Public Interface INSTradePeriodPC
+End Interface

@@ -1,0 +1,5 @@
+Imports System.Runtime.InteropServices
+
+<Guid(INSVoteLineGUID)> _
+Public Interface INSVoteLine
+End Interface

@@ -1,0 +1,5 @@
+Imports System.Runtime.InteropServices
+
+<Guid(IOTDPMgrGUID)> _
+Public Interface IOTDPMgr
+End Interface

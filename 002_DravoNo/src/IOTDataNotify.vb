@@ -1,0 +1,5 @@
+Imports System.Runtime.InteropServices
+
+<Guid(IOTDataNotifyGUID)> _
+Public Interface IOTDataNotify
+End Interface

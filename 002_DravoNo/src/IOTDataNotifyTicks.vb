@@ -1,0 +1,5 @@
+Imports System.Runtime.InteropServices
+
+<Guid(IOTDataNotifyTicksGUID)> _
+Public Interface IOTDataNotifyTicks
+End Interface

@@ -1,0 +1,5 @@
+Imports System.Runtime.InteropServices
+
+<Guid(IOTPictureGUID)> _
+Public Interface IOTPicture
+End Interface

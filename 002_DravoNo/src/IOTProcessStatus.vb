@@ -1,0 +1,7 @@
+Imports System.Runtime.InteropServices
+
+<Guid(IOTProcessStatusGUID)> _
+Public Interface IOTProcessStatus
+    Property ProcessMajor() As String
+    ReadOnly Property ProcessIsCancelable() As Boolean
+End Interface

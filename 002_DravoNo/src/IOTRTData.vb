@@ -1,0 +1,5 @@
+Imports System.Runtime.InteropServices
+
+<Guid(IOTRTDataGUID)> _
+Public Interface IOTRTData
+End Interface

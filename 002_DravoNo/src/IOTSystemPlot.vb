@@ -1,0 +1,4 @@
+Imports System.Runtime.InteropServices
+
+Public Interface IOTSystemPlot
+End Interface

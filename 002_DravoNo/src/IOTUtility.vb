@@ -1,0 +1,5 @@
+Imports System.Runtime.InteropServices
+
+<Guid(IOTUtility_GUID)> _
+Public Interface IOTUtility
+End Interface

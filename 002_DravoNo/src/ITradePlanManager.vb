@@ -1,0 +1,5 @@
+Imports System.Runtime.InteropServices
+
+<Guid(ITradePlanManager_GUID)> _
+Public Interface ITradePlanManager
+End Interface

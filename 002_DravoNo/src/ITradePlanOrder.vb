@@ -1,0 +1,5 @@
+Imports System.Runtime.InteropServices
+
+<Guid(ITradePlanOrder_GUID)> _
+Public Interface ITradePlanOrder
+End Interface
