@@ -16,7 +16,7 @@ Imports DravoNo
         Try
             ' Always True.
             DummyProcSoThisClassCanBeRegisteredAsCOM = True
-        Catch exc As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+        Catch exc As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeExceptionInfo)
             modOTError.LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
     End Function

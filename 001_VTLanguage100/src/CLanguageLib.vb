@@ -20,7 +20,7 @@ Public Class CLanguageLib
         Try
             ' Keeps a reference to the caller's list, not a copy.
             mcolIndicators = colIndicators
-        Catch exc As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+        Catch exc As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeExceptionInfo)
             modOTError.LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
     End Sub

@@ -11,7 +11,7 @@ Partial Public Module _modIndicators
   <COTLanguageFunctions(), CProperty("VHF", "VTIndi100.CVerticalHorizontalFilter", "Indicator", "", "", "C", CProperty.enuLongsShorts.Shorts)> _
   Public Function VerticalHorizontalFilter(ByVal afData() As Single, ByVal nPeriods As Integer) As Single()
     ' FilterNativeException fills this in the When filter, before the stack unwinds.
-    ' Marshal.GetExceptionPointers describes the current exception only while the filter runs, so
+    ' DravoNo.modOTError.GetExceptionPointers describes the current exception only while the filter runs, so
     ' this capture cannot move into the Catch body.
     Dim sStack As String = String.Empty
     Try
@@ -38,7 +38,7 @@ Partial Public Module _modIndicators
       End If
       '--- Clean (Remove Phantom of the Opera)
       VerticalHorizontalFilter = afVHF
-    Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers, sStack)
+    Catch ex As System.Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
       ' Only exceptions the filter accepts reach this handler; any others pass on to the script
       ' caller. After logging, the function returns Nothing, not a zero-filled array, because the
       ' result was never assigned.
@@ -55,7 +55,7 @@ Partial Public Module _modIndicators
       ' Feeds the current symbol's series in the same order as the attribute's O,H,L,C list. Keep
       ' the two in step if either changes.
       VolatilityBreakout = VolatilityBreakout(SymbolData.ArrOpen, SymbolData.ArrHigh, SymbolData.ArrLow, SymbolData.ArrClose, nPeriods1, nPeriods2)
-    Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers, sStack)
+    Catch ex As System.Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
       LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
     End Try
   End Function
@@ -85,7 +85,7 @@ Partial Public Module _modIndicators
       End If
       '--- Clean (Remove Phantom of the Opera)
       VolatilityBreakout = afVTY_BREAK
-    Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers, sStack)
+    Catch ex As System.Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
       LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
     End Try
   End Function
@@ -97,7 +97,7 @@ Partial Public Module _modIndicators
       ' The wrapper's fPercent is passed in as the array overload's fRange argument. It is the
       ' same value under a different name.
       VolatilityBreakoutLower = VolatilityBreakoutLower(SymbolData.ArrHigh, SymbolData.ArrLow, SymbolData.ArrClose, nPeriods, fPercent)
-    Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers, sStack)
+    Catch ex As System.Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
       LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
     End Try
   End Function
@@ -131,7 +131,7 @@ Partial Public Module _modIndicators
       End If
       '--- Clean (Remove Phantom of the Opera)
       VolatilityBreakoutLower = afVTYB_LOWER
-    Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers, sStack)
+    Catch ex As System.Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
       LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
     End Try
   End Function
@@ -141,7 +141,7 @@ Partial Public Module _modIndicators
     Dim sStack As String = String.Empty
     Try
       VolatilityBreakoutUpper = VolatilityBreakoutUpper(SymbolData.ArrHigh, SymbolData.ArrLow, SymbolData.ArrClose, nPeriods, fRange)
-    Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers, sStack)
+    Catch ex As System.Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
       LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
     End Try
   End Function
@@ -175,7 +175,7 @@ Partial Public Module _modIndicators
       End If
       '--- Clean (Remove Phantom of the Opera)
       VolatilityBreakoutUpper = afVTYB_UPPER
-    Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers, sStack)
+    Catch ex As System.Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
       LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
     End Try
   End Function
@@ -185,7 +185,7 @@ Partial Public Module _modIndicators
     Dim sStack As String = String.Empty
     Try
       VolatilityPriceRatio = VolatilityPriceRatio(SymbolData.ArrHigh, SymbolData.ArrLow, SymbolData.ArrClose, nPeriods1, nPeriods2)
-    Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers, sStack)
+    Catch ex As System.Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
       LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
     End Try
   End Function
@@ -213,7 +213,7 @@ Partial Public Module _modIndicators
       End If
       '--- Clean (Remove Phantom of the Opera)
       VolatilityPriceRatio = afVTY_PRICE
-    Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers, sStack)
+    Catch ex As System.Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
       LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
     End Try
   End Function
@@ -223,7 +223,7 @@ Partial Public Module _modIndicators
     Dim sStack As String = String.Empty
     Try
       VolatilityRatio = VolatilityRatio(SymbolData.ArrHigh, SymbolData.ArrLow, SymbolData.ArrClose, nPeriods)
-    Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers, sStack)
+    Catch ex As System.Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
       LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
     End Try
   End Function
@@ -251,7 +251,7 @@ Partial Public Module _modIndicators
       End If
       '--- Clean (Remove Phantom of the Opera)
       VolatilityRatio = afVTY_RATIO
-    Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers, sStack)
+    Catch ex As System.Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
       LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
     End Try
   End Function
@@ -264,7 +264,7 @@ Partial Public Module _modIndicators
       ' must have at least as many bars as the opens.
       VolumeAccumulation = VolumeAccumulation(SymbolData.ArrOpen, SymbolData.ArrHigh, _
                                               SymbolData.ArrLow, SymbolData.ArrClose, SymbolData.ArrVolume, nPeriods)
-    Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers, sStack)
+    Catch ex As System.Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
       LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
     End Try
   End Function
@@ -298,7 +298,7 @@ Partial Public Module _modIndicators
       End If
       '--- Clean (Remove Phantom of the Opera)
       VolumeAccumulation = afVACC
-    Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers, sStack)
+    Catch ex As System.Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
       LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
     End Try
   End Function
@@ -310,7 +310,7 @@ Partial Public Module _modIndicators
       ' The two periods are passed through in the order the script gives them, with no check on
       ' their values.
       VolumeOscillator = VolumeOscillator(SymbolData.ArrVolume, nPeriods1, nPeriods2)
-    Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers, sStack)
+    Catch ex As System.Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
       LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
     End Try
   End Function
@@ -337,7 +337,7 @@ Partial Public Module _modIndicators
       End If
       '--- Clean (Remove Phantom of the Opera)
       VolumeOscillator = afVOSC
-    Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers, sStack)
+    Catch ex As System.Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
       LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
     End Try
   End Function
@@ -348,7 +348,7 @@ Partial Public Module _modIndicators
     Try
       ' Closes set the bar count, so volume must have at least as many bars as the closes.
       VolumePriceTrend = VolumePriceTrend(SymbolData.ArrClose, SymbolData.ArrVolume, nPeriods)
-    Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers, sStack)
+    Catch ex As System.Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
       LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
     End Try
   End Function
@@ -375,7 +375,7 @@ Partial Public Module _modIndicators
       End If
       '--- Clean (Remove Phantom of the Opera)
       VolumePriceTrend = afVPTR
-    Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers, sStack)
+    Catch ex As System.Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
       LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
     End Try
   End Function
@@ -385,7 +385,7 @@ Partial Public Module _modIndicators
     Dim sStack As String = String.Empty
     Try
       WeightedClose = WeightedClose(SymbolData.ArrHigh, SymbolData.ArrLow, SymbolData.ArrClose)
-    Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers, sStack)
+    Catch ex As System.Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
       LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
     End Try
   End Function
@@ -412,7 +412,7 @@ Partial Public Module _modIndicators
       End If
       '--- Clean (Remove Phantom of the Opera)
       WeightedClose = afWCLOSE
-    Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers, sStack)
+    Catch ex As System.Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
       LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
     End Try
   End Function
@@ -426,7 +426,7 @@ Partial Public Module _modIndicators
     Dim sStack As String = String.Empty
     Try
       WildersVolatility = WildersVolatility(SymbolData.ArrHigh, SymbolData.ArrLow, SymbolData.ArrClose, nPeriods)
-    Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers, sStack)
+    Catch ex As System.Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
       LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
     End Try
   End Function
@@ -454,7 +454,7 @@ Partial Public Module _modIndicators
       End If
       '--- Clean (Remove Phantom of the Opera)
       WildersVolatility = afATR
-    Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers, sStack)
+    Catch ex As System.Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
       LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
     End Try
   End Function

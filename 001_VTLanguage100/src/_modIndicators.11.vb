@@ -25,9 +25,9 @@ Partial Public Module _modIndicators
         Try
             Return WilliamsPercentR(SymbolData.ArrHigh, SymbolData.ArrLow, SymbolData.ArrClose, nPeriods)
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, strStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strStack)
 
-            ' The filter runs before the stack unwinds, which is why Marshal.GetExceptionPointers
+            ' The filter runs before the stack unwinds, which is why DravoNo.modOTError.GetExceptionPointers
             ' still describes the faulting exception at that point. Only exceptions the filter
             ' accepts are logged here. Any other exception propagates to the script caller
             ' unlogged.
@@ -67,7 +67,7 @@ Partial Public Module _modIndicators
                 Return afOutput
             End If
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, strStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strStack)
 
             ' This function and the ones below have no Return after the Try. After a logged
             ' exception they end with their default value, Nothing.
@@ -89,7 +89,7 @@ Partial Public Module _modIndicators
             afData = Maximum(SymbolData.ArrClose, nDaysBack)
             Return afData
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, strStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strStack)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strStack, False)
 
@@ -116,7 +116,7 @@ Partial Public Module _modIndicators
             End If
             Return afOutput
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, strStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strStack)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strStack, False)
 
@@ -135,7 +135,7 @@ Partial Public Module _modIndicators
             afData = Minimum(SymbolData.ArrClose, nDaysBack)
             Return afData
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, strStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strStack)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strStack, False)
 
@@ -163,7 +163,7 @@ Partial Public Module _modIndicators
             End If
             Return afOutput
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, strStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strStack)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strStack, False)
 
@@ -180,7 +180,7 @@ Partial Public Module _modIndicators
             afData = Average(SymbolData.ArrClose, nDaysBack)
             Return afData
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, strStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strStack)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strStack, False)
 
@@ -197,7 +197,7 @@ Partial Public Module _modIndicators
             Dim afResult() As Single = MovingAverageSimple(afData, nDaysBack)
             Return afResult
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, strStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strStack)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strStack, False)
 
@@ -226,7 +226,7 @@ Partial Public Module _modIndicators
 
             Return afFiltered
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, strStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strStack)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strStack, False)
 
@@ -263,7 +263,7 @@ Partial Public Module _modIndicators
 
             Return afFiltered
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, strStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strStack)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strStack, False)
 
@@ -292,7 +292,7 @@ Partial Public Module _modIndicators
 
             Return afFiltered
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, strStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strStack)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strStack, False)
 
@@ -328,7 +328,7 @@ Partial Public Module _modIndicators
             End If
             Return afResult
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, strStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strStack)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strStack, False)
 
@@ -356,7 +356,7 @@ Partial Public Module _modIndicators
             End If
             Return afResult
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, strStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strStack)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strStack, False)
 
@@ -386,7 +386,7 @@ Partial Public Module _modIndicators
             End If
             Return afResult
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, strStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strStack)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strStack, False)
 
@@ -416,7 +416,7 @@ Partial Public Module _modIndicators
             End If
             Return afResult
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, strStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strStack)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strStack, False)
 
@@ -448,7 +448,7 @@ Partial Public Module _modIndicators
             End If
             Return afResult
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, strStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strStack)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strStack, False)
 
@@ -480,7 +480,7 @@ Partial Public Module _modIndicators
             End If
             Return afResult
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, strStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strStack)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strStack, False)
 
@@ -518,7 +518,7 @@ Partial Public Module _modIndicators
             End If
             Return afResult
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, strStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strStack)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strStack, False)
 
@@ -546,7 +546,7 @@ Partial Public Module _modIndicators
             End If
             Return afResult
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, strStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strStack)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strStack, False)
 

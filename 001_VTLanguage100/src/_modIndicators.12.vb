@@ -51,8 +51,8 @@ Partial Public Module _modIndicators
 
             Return afMcClellanOscillator
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNative)
-            ' The filter runs before the stack unwinds, so Marshal.GetExceptionPointers still
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNative)
+            ' The filter runs before the stack unwinds, so DravoNo.modOTError.GetExceptionPointers still
             ' returns this exception's pointers at that point. When the filter returns False, the
             ' exception passes to the caller unlogged. Err.Number and Err.Description are filled
             ' from ex when the Catch is entered. After logging, the function ends without a Return
@@ -86,7 +86,7 @@ Partial Public Module _modIndicators
 
             Return afMcClellanSummationIndex
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNative)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNative)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sNative)
 
         End Try
@@ -131,7 +131,7 @@ Partial Public Module _modIndicators
 
             Return afPutCallRatioEquitiesSMA
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNative)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNative)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sNative)
 
         End Try
@@ -168,7 +168,7 @@ Partial Public Module _modIndicators
 
             Return afPutCallRatioIndexesSMA
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNative)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNative)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sNative)
 
         End Try
@@ -205,7 +205,7 @@ Partial Public Module _modIndicators
 
             Return afPutCallRatioTotalSMA
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNative)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNative)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sNative)
 
         End Try
@@ -237,7 +237,7 @@ Partial Public Module _modIndicators
 
             Return afVolatilityIndex
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNative)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNative)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sNative)
 
         End Try
@@ -278,7 +278,7 @@ Partial Public Module _modIndicators
 
             Return afResult
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNative)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNative)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sNative)
 
         End Try
@@ -305,7 +305,7 @@ Partial Public Module _modIndicators
 
             Return afResult
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNative)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNative)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sNative)
 
         End Try
@@ -332,7 +332,7 @@ Partial Public Module _modIndicators
 
             Return afResult
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNative)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNative)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sNative)
 
         End Try
@@ -360,7 +360,7 @@ Partial Public Module _modIndicators
 
             Return afResult
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNative)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNative)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sNative)
 
         End Try
@@ -392,7 +392,7 @@ Partial Public Module _modIndicators
 
             Return afResult
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNative)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNative)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sNative)
 
         End Try
@@ -418,7 +418,7 @@ Partial Public Module _modIndicators
 
             Return afResult
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNative)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNative)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sNative)
 
         End Try
@@ -444,7 +444,7 @@ Partial Public Module _modIndicators
 
             Return afResult
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNative)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNative)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sNative)
 
         End Try
@@ -463,7 +463,7 @@ Partial Public Module _modIndicators
             ' call resolve to the other CumulativeSum overload, not to this function again.
             CumulativeSum = CumulativeSum(SymbolData.ArrClose())
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNative)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNative)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sNative)
 
         End Try
@@ -493,7 +493,7 @@ Partial Public Module _modIndicators
 
             Return afCumulativeSum
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNative)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNative)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sNative)
 
         End Try
@@ -520,7 +520,7 @@ Partial Public Module _modIndicators
 
             Return afResult
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNative)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNative)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sNative)
 
         End Try
@@ -547,7 +547,7 @@ Partial Public Module _modIndicators
 
             Return afResult
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNative)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNative)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sNative)
 
         End Try
@@ -577,7 +577,7 @@ Partial Public Module _modIndicators
 
             Return anResult
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNative)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNative)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sNative)
 
         End Try
@@ -603,7 +603,7 @@ Partial Public Module _modIndicators
 
             Return afResult
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNative)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNative)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sNative)
 
         End Try
@@ -629,7 +629,7 @@ Partial Public Module _modIndicators
 
             Return afResult
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNative)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNative)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sNative)
 
         End Try

@@ -21,7 +21,7 @@ Partial Public Module _modIndicators
         Try
             '   Execute
             Return MidPoint(SymbolData.ArrClose, nPeriods)
-        Catch e As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, strNativeStack)
+        Catch e As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strNativeStack)
             LogError(e, Err.Number, Err.Description, e.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strNativeStack, False)
         End Try
     End Function
@@ -56,7 +56,7 @@ Partial Public Module _modIndicators
             End If
             '   Set return value
             Return afNew
-        Catch e As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, strNativeStack)
+        Catch e As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strNativeStack)
             LogError(e, Err.Number, Err.Description, e.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strNativeStack, False)
         End Try
     End Function
@@ -75,7 +75,7 @@ Partial Public Module _modIndicators
         Try
             '   Execute
             Return Mode(SymbolData.ArrClose, nPeriods, nType)
-        Catch e As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, strNativeStack)
+        Catch e As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strNativeStack)
             LogError(e, Err.Number, Err.Description, e.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strNativeStack, False)
         End Try
     End Function
@@ -99,7 +99,7 @@ Partial Public Module _modIndicators
             End If
             '   Set return value
             Return afNew
-        Catch e As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, strNativeStack)
+        Catch e As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strNativeStack)
             LogError(e, Err.Number, Err.Description, e.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strNativeStack, False)
         End Try
     End Function
@@ -131,7 +131,7 @@ Partial Public Module _modIndicators
             End If
             '   Set return value
             Return afNew
-        Catch e As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, strNativeStack)
+        Catch e As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strNativeStack)
             LogError(e, Err.Number, Err.Description, e.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strNativeStack, False)
         End Try
     End Function
@@ -159,7 +159,7 @@ Partial Public Module _modIndicators
             End If
             '   Set return value
             Return afNew
-        Catch e As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, strNativeStack)
+        Catch e As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strNativeStack)
             LogError(e, Err.Number, Err.Description, e.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strNativeStack, False)
         End Try
     End Function
@@ -188,7 +188,7 @@ Partial Public Module _modIndicators
             End If
             '   Set return value
             Return afNew
-        Catch e As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, strNativeStack)
+        Catch e As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strNativeStack)
             LogError(e, Err.Number, Err.Description, e.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strNativeStack, False)
         End Try
     End Function
@@ -215,7 +215,7 @@ Partial Public Module _modIndicators
             End If
             '   Set return value
             Return afNew
-        Catch e As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, strNativeStack)
+        Catch e As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strNativeStack)
             LogError(e, Err.Number, Err.Description, e.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strNativeStack, False)
         End Try
     End Function
@@ -244,7 +244,7 @@ Partial Public Module _modIndicators
             End If
             '   Set return value
             Return afNew
-        Catch e As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, strNativeStack)
+        Catch e As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strNativeStack)
             LogError(e, Err.Number, Err.Description, e.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strNativeStack, False)
         End Try
     End Function
@@ -262,7 +262,7 @@ Partial Public Module _modIndicators
         Try
             '   Execute
             Return Summation(SymbolData.ArrClose, nPeriods)
-        Catch e As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, strNativeStack)
+        Catch e As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strNativeStack)
             LogError(e, Err.Number, Err.Description, e.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strNativeStack, False)
         End Try
     End Function
@@ -287,7 +287,7 @@ Partial Public Module _modIndicators
             End If
             '   Set return value
             Return afNew
-        Catch e As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, strNativeStack)
+        Catch e As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strNativeStack)
             LogError(e, Err.Number, Err.Description, e.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strNativeStack, False)
         End Try
     End Function
@@ -315,7 +315,7 @@ Partial Public Module _modIndicators
             End If
             '   Set return value
             Return afNew
-        Catch e As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, strNativeStack)
+        Catch e As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strNativeStack)
             LogError(e, Err.Number, Err.Description, e.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strNativeStack, False)
         End Try
     End Function
@@ -342,7 +342,7 @@ Partial Public Module _modIndicators
             End If
             '   Set return value
             Return afNew
-        Catch e As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, strNativeStack)
+        Catch e As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strNativeStack)
             LogError(e, Err.Number, Err.Description, e.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strNativeStack, False)
         End Try
     End Function
@@ -367,7 +367,7 @@ Partial Public Module _modIndicators
             ' the plug-in is looked up by. The Integer argument is widened to Single in the
             ' parameter array. Whole numbers up to 16,777,216 convert exactly.
             Return PluginData("TB Indicator", True, New Single() {nPeriod})
-        Catch e As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, strNativeStack)
+        Catch e As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strNativeStack)
             LogError(e, Err.Number, Err.Description, e.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strNativeStack, False)
         End Try
     End Function
@@ -383,7 +383,7 @@ Partial Public Module _modIndicators
             ' Parameters go to the plug-in by position, so the array must keep the order the
             ' plug-in expects: point first, then price type.
             Return PluginData("Price Retracement", True, New Single() {nPoint, nPriceType})
-        Catch e As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, strNativeStack)
+        Catch e As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strNativeStack)
             LogError(e, Err.Number, Err.Description, e.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strNativeStack, False)
         End Try
     End Function
@@ -396,7 +396,7 @@ Partial Public Module _modIndicators
             ' Term comes before point here, which is the reverse of the order in the function
             ' name's sibling PriceRetracement's arguments.
             Return PluginData("Retracement", True, New Single() {nTerm, nPoint})
-        Catch e As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, strNativeStack)
+        Catch e As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strNativeStack)
             LogError(e, Err.Number, Err.Description, e.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strNativeStack, False)
         End Try
     End Function
@@ -413,7 +413,7 @@ Partial Public Module _modIndicators
             ' fTILevel is already a Single and passes through without conversion. The three
             ' periods are widened from Integer.
             Return PluginData("Tradability Index Filter", True, New Single() {nLookbackPeriod, nShortPeriod, nLongPeriod, fTILevel})
-        Catch e As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, strNativeStack)
+        Catch e As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strNativeStack)
             LogError(e, Err.Number, Err.Description, e.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strNativeStack, False)
         End Try
     End Function
@@ -428,7 +428,7 @@ Partial Public Module _modIndicators
         Try
             ' Six values in this order: four ROC periods, then two SMA periods.
             Return PluginData("Know Sure Thing", True, New Single() {nROCPeriod1, nROCPeriod2, nROCPeriod3, nROCPeriod4, nSMAPeriod1, nSMAPeriod2})
-        Catch e As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, strNativeStack)
+        Catch e As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strNativeStack)
             LogError(e, Err.Number, Err.Description, e.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strNativeStack, False)
         End Try
     End Function
@@ -440,7 +440,7 @@ Partial Public Module _modIndicators
         Try
             ' Same first six values as KST, with the two histogram periods appended at the end.
             Return PluginData("Know Sure Thing Histogram", True, New Single() {nROCPeriod1, nROCPeriod2, nROCPeriod3, nROCPeriod4, nSMAPeriod1, nSMAPeriod2, nHistPeriod1, nHistPeriod2})
-        Catch e As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, strNativeStack)
+        Catch e As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strNativeStack)
             LogError(e, Err.Number, Err.Description, e.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strNativeStack, False)
         End Try
     End Function
@@ -455,7 +455,7 @@ Partial Public Module _modIndicators
         Try
             ' An empty array is sent, so the plug-in runs with no script-supplied parameters.
             Return PluginData("GAMS Oscillator", True, New Single() {})
-        Catch e As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, strNativeStack)
+        Catch e As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strNativeStack)
             LogError(e, Err.Number, Err.Description, e.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strNativeStack, False)
         End Try
     End Function
@@ -466,7 +466,7 @@ Partial Public Module _modIndicators
         Dim strNativeStack As String = String.Empty
         Try
             Return PluginData("GA Separation", True, New Single() {nPeriod1, nPeriod2, nPeriod3})
-        Catch e As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, strNativeStack)
+        Catch e As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strNativeStack)
             LogError(e, Err.Number, Err.Description, e.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strNativeStack, False)
         End Try
     End Function
@@ -481,7 +481,7 @@ Partial Public Module _modIndicators
         Dim strNativeStack As String = String.Empty
         Try
             Return PluginData("GMMAD Indicator", True, New Single() {})
-        Catch e As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, strNativeStack)
+        Catch e As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strNativeStack)
             LogError(e, Err.Number, Err.Description, e.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strNativeStack, False)
         End Try
     End Function
@@ -496,7 +496,7 @@ Partial Public Module _modIndicators
             ' Swapping this Boolean with the one in GMMADivergence_Upper would swap the two
             ' returned series.
             Return PluginData("GMMAD Indicator", False, New Single() {})
-        Catch e As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, strNativeStack)
+        Catch e As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strNativeStack)
             LogError(e, Err.Number, Err.Description, e.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strNativeStack, False)
         End Try
     End Function

@@ -25,7 +25,7 @@ Partial Public Module _modIndicators
             Dim strIndi As String = "GMMA Oscillator"
             Dim adOsc() As Single = PluginData(strIndi, True, nPeriod)
             Return adOsc
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             ' The When filter runs before the stack unwinds, while GetExceptionPointers still
             ' describes the faulting context. Only exceptions it accepts reach this logging; all
             ' others propagate to the caller. After logging, control leaves the Try without a
@@ -42,7 +42,7 @@ Partial Public Module _modIndicators
         Try
             Dim adOsc() As Single = PluginData("GMMA", True)
             Return adOsc
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
     End Function
@@ -56,7 +56,7 @@ Partial Public Module _modIndicators
             Dim strIndi As String = "Darvas Box Nirvana"
             Dim adDBox() As Single = PluginData(strIndi, True, fWarningLinePercent)
             Return adDBox
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
     End Function
@@ -70,7 +70,7 @@ Partial Public Module _modIndicators
             Dim strIndi As String = "Darvas Box Classic"
             Dim adDBox() As Single = PluginData(strIndi, True, fWarningLinePercent)
             Return adDBox
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
     End Function
@@ -86,7 +86,7 @@ Partial Public Module _modIndicators
             Dim strIndi As String = "Darvas Box Classic Support\Resistance"
             Dim adDBox() As Single = PluginData(strIndi, True, fWarningLinePercent)
             Return adDBox
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
     End Function
@@ -102,7 +102,7 @@ Partial Public Module _modIndicators
             ' as the second PluginData argument.
             Dim adDBoxR() As Single = PluginData(strIndi, False, fWarningLinePercent)
             Return adDBoxR
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
     End Function
@@ -116,7 +116,7 @@ Partial Public Module _modIndicators
             Dim strIndi As String = "Darvas Box Classic Support"
             Dim adDBoxS() As Single = PluginData(strIndi, False, fWarningLinePercent)
             Return adDBoxS
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
     End Function
@@ -130,7 +130,7 @@ Partial Public Module _modIndicators
             Dim strIndi As String = "FVE Oscillator"
             Dim adFVEOsc() As Single = PluginData(strIndi, False, nPeriods)
             Return adFVEOsc
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
     End Function
@@ -144,7 +144,7 @@ Partial Public Module _modIndicators
             Dim strIndi As String = "Woodies CCI"
             Dim adWCCI() As Single = PluginData(strIndi, False, nCCIPeriods, nTrendPeriods, nLSMAPeriods, nTCCIPeriods)
             Return adWCCI
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
     End Function
@@ -163,7 +163,7 @@ Partial Public Module _modIndicators
             ' in the functions above.
             Dim afFLOOR_PIV() As Single = IndicatorData(strIndi, False, nLevel, -1)
             Return afFLOOR_PIV
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
     End Function
@@ -179,7 +179,7 @@ Partial Public Module _modIndicators
             Dim strIndi As String = "VTIndi100.CFloorPivotDaily"
             Dim afFLOOR_PIV() As Single = IndicatorData(strIndi, False, nLevel, -1)
             Return afFLOOR_PIV
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
     End Function
@@ -194,7 +194,7 @@ Partial Public Module _modIndicators
             ' Assigning to the function name sets the return value, so this returns whatever that
             ' overload returns.
             CamPivot = CamPivot(nLevel, False, False)
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
     End Function
@@ -209,7 +209,7 @@ Partial Public Module _modIndicators
             ' CInt(True) is -1 in VB. The flags reach the plug-in as -1 or 0, not 1 or 0.
             Dim adData() As Single = PluginData("CamPivot", False, nLevel, CInt(bShowCurrent), CInt(bShowFirstSecond))
             Return adData
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
     End Function
@@ -226,7 +226,7 @@ Partial Public Module _modIndicators
             ' plug-in.
             Dim adProfit() As Single = PluginData(strIndi, False, nEntryPeriods, nExitPeriods, fStopLevel, nATRPeriods)
             Return adProfit
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
     End Function
@@ -240,7 +240,7 @@ Partial Public Module _modIndicators
             Dim strIndi As String = "Turtle Trade Short Indicator"
             Dim adProfit() As Single = PluginData(strIndi, False, nEntryPeriods, nExitPeriods, fStopLevel, nATRPeriods)
             Return adProfit
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
     End Function
@@ -256,7 +256,7 @@ Partial Public Module _modIndicators
             ' The name alone selects the plug-in inside PluginDataSeasonality.
             Dim adyData() As Single = PluginDataSeasonality("Seasonality Direction", nYearStart, nYearEnd, bMarketRelative, sRefSymbol)
             Return adyData
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
     End Function
@@ -270,7 +270,7 @@ Partial Public Module _modIndicators
         Try
             Dim adyData() As Single = PluginDataSeasonality("Seasonality Monthly", nYearStart, nYearEnd, bMarketRelative, sRefSymbol)
             Return adyData
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
     End Function
@@ -284,7 +284,7 @@ Partial Public Module _modIndicators
         Try
             Dim adyData() As Single = PluginDataSeasonality("Seasonality Quarterly", nYearStart, nYearEnd, bMarketRelative, sRefSymbol)
             Return adyData
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
     End Function
@@ -298,7 +298,7 @@ Partial Public Module _modIndicators
         Try
             Dim adyData() As Single = PluginDataSeasonality("Seasonality", nYearStart, nYearEnd, bMarketRelative, sRefSymbol)
             Return adyData
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
     End Function
@@ -313,7 +313,7 @@ Partial Public Module _modIndicators
             ' or reference symbol. Years follow the period count in the parameter list.
             Dim adyData() As Single = PluginData("Seasonal Correlation", True, nPeriods, nYearStart, nYearEnd)
             Return adyData
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
     End Function
@@ -396,7 +396,7 @@ Partial Public Module _modIndicators
             Dim adyData() As Single = PluginDataSeasonalityTwo("Seasonality Direction 2", nSeasonality, _
                         nSeasonalLookback, bMarketRelative, sRefSymbol)
             Return adyData
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
     End Function
@@ -414,7 +414,7 @@ Partial Public Module _modIndicators
                                                     nSeasonality, _
                                                     nSeasonalLookback, bMarketRelative, sRefSymbol)
             Return adyData
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
     End Function
@@ -435,7 +435,7 @@ Partial Public Module _modIndicators
                                                     nSeasonality, _
                                                     nSeasonalLookback, bMarketRelative, sRefSymbol)
             Return adyData
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
     End Function

@@ -17,12 +17,12 @@ Partial Public Module _modIndicators
     Public Function SeasonalityCorrelationTwo(ByVal nSeasonality As enuSeasonalityFloatingPeriod, ByVal nSeasonalLookback As Integer, ByVal nCorrelationPeriods As Integer) As Single()
         Dim ret() As Single
         Dim sNativeStack As String = String.Empty
-        ' The Catch uses a When filter because Marshal.GetExceptionPointers describes the current
+        ' The Catch uses a When filter because DravoNo.modOTError.GetExceptionPointers describes the current
         ' exception only while the filter runs, before the stack unwinds. Exceptions the filter
         ' rejects are not caught here and go on to the script caller.
         Try
             ret = PluginDataSeasonalCorrelationTwo("Seasonal Correlation 2", nSeasonality, nSeasonalLookback, nCorrelationPeriods)
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             ' Err.Number and Err.Description reflect ex here, since entering a Catch sets the VB
             ' Err object. The native stack text was filled in by the filter.
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStack, False)
@@ -124,7 +124,7 @@ Partial Public Module _modIndicators
             ' The array order is the plugin's parameter order. nUnit converts from the enum to
             ' Single.
             ret = PluginData("Developing Value Line", True, New Single() {fSize, nUnit, nLookbackEOD, nLookbackRT})
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStack, False)
         End Try
 
@@ -141,7 +141,7 @@ Partial Public Module _modIndicators
             ' The trailing 1 is a fixed last parameter that scripts cannot set. The Developing
             ' functions pass four values without it.
             ret = PluginData("Value Line", True, New Single() {fSize, nUnit, nLookbackEOD, nLookbackRT, 1})
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStack, False)
         End Try
 
@@ -160,7 +160,7 @@ Partial Public Module _modIndicators
         Dim sNativeStack As String = String.Empty
         Try
             ret = PluginData("Developing Money Zone", True, New Single() {fSize, nUnit, nLookbackEOD, nLookbackRT})
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStack, False)
         End Try
 
@@ -175,7 +175,7 @@ Partial Public Module _modIndicators
             ' False selects the other band of the same plugin. The settings are identical to the
             ' Upper call.
             ret = PluginData("Developing Money Zone", False, New Single() {fSize, nUnit, nLookbackEOD, nLookbackRT})
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStack, False)
         End Try
 
@@ -192,7 +192,7 @@ Partial Public Module _modIndicators
         Dim sNativeStack As String = String.Empty
         Try
             ret = PluginData("Money Zone", True, New Single() {fSize, nUnit, nLookbackEOD, nLookbackRT, 1})
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStack, False)
         End Try
 
@@ -205,7 +205,7 @@ Partial Public Module _modIndicators
         Dim sNativeStack As String = String.Empty
         Try
             ret = PluginData("Money Zone", False, New Single() {fSize, nUnit, nLookbackEOD, nLookbackRT, 1})
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStack, False)
         End Try
 
@@ -222,7 +222,7 @@ Partial Public Module _modIndicators
         Dim sNativeStack As String = String.Empty
         Try
             ret = PluginData("Developing Volume At Price", True, New Single() {fSize, nUnit, nLookbackEOD, nLookbackRT})
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStack, False)
         End Try
 
@@ -237,7 +237,7 @@ Partial Public Module _modIndicators
         Dim sNativeStack As String = String.Empty
         Try
             ret = PluginData("Volume At Price", True, New Single() {fSize, nUnit, nLookbackEOD, nLookbackRT, 1})
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStack, False)
         End Try
 
@@ -251,7 +251,7 @@ Partial Public Module _modIndicators
         Dim sNativeStack As String = String.Empty
         Try
             ret = PluginData("Developing Value Line", True, New Single() {fSize, nUnit, nLookbackEOD, nLookbackRT})
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStack, False)
         End Try
 
@@ -266,7 +266,7 @@ Partial Public Module _modIndicators
             ' nBoundary sits before the fixed trailing 1, so index 4 carries the boundary and
             ' index 5 the 1, six values in all.
             ret = PluginData("Value Line", True, New Single() {fSize, nUnit, nLookbackEOD, nLookbackRT, nBoundary, 1})
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStack, False)
         End Try
 
@@ -282,7 +282,7 @@ Partial Public Module _modIndicators
         Dim sNativeStack As String = String.Empty
         Try
             ret = PluginData("Developing Money Zone", True, New Single() {fSize, nUnit, nLookbackEOD, nLookbackRT})
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStack, False)
         End Try
 
@@ -295,7 +295,7 @@ Partial Public Module _modIndicators
         Dim sNativeStack As String = String.Empty
         Try
             ret = PluginData("Developing Money Zone", False, New Single() {fSize, nUnit, nLookbackEOD, nLookbackRT})
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStack, False)
         End Try
 
@@ -312,7 +312,7 @@ Partial Public Module _modIndicators
         Try
             ' This uses the same six-value layout as ValueLine2, with nBoundary at index 4.
             ret = PluginData("Money Zone", True, New Single() {fSize, nUnit, nLookbackEOD, nLookbackRT, nBoundary, 1})
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStack, False)
         End Try
 
@@ -325,7 +325,7 @@ Partial Public Module _modIndicators
         Dim sNativeStack As String = String.Empty
         Try
             ret = PluginData("Money Zone", False, New Single() {fSize, nUnit, nLookbackEOD, nLookbackRT, nBoundary, 1})
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStack, False)
         End Try
 
@@ -340,7 +340,7 @@ Partial Public Module _modIndicators
         Dim sNativeStack As String = String.Empty
         Try
             ret = PluginData("Developing Volume At Price", True, New Single() {fSize, nUnit, nLookbackEOD, nLookbackRT})
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStack, False)
         End Try
 
@@ -355,7 +355,7 @@ Partial Public Module _modIndicators
         Dim sNativeStack As String = String.Empty
         Try
             ret = PluginData("Volume At Price", True, New Single() {fSize, nUnit, nLookbackEOD, nLookbackRT, nBoundary, 1})
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStack, False)
         End Try
 
@@ -374,7 +374,7 @@ Partial Public Module _modIndicators
             ' The integer settings convert to Single exactly only up to 16,777,216 (2^24). Larger
             ' lookbacks or counts would arrive rounded.
             ret = PluginData("Value Line Confluence", True, New Single() {fSize, nUnit, nLookbackEOD, nLookbackRT, nBoundary, nATRPeriods, nConfluenceLookback, fConfluenceBuffer, nMinConfluence, nLevelDuration})
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStack, False)
         End Try
 

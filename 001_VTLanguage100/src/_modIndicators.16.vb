@@ -22,8 +22,8 @@ Partial Public Module _modIndicators
 			' the same ten settings in the same order, so the Upper and Lower calls must be
 			' changed together.
 			Return PluginData("Value Line Confluence", False, fSize, nUnit, nLookbackEOD, nLookbackRT, nBoundary, nATRPeriods, nConfluenceLookback, fConfluenceBuffer, nMinConfluence, nLevelDuration)
-		Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
-			' The When filter runs before the stack unwinds, so Marshal.GetExceptionPointers is
+		Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
+			' The When filter runs before the stack unwinds, so DravoNo.modOTError.GetExceptionPointers is
 			' read while the failing frames still exist. Exceptions the filter rejects are not
 			' caught here and pass on to the caller. Entering a VB Catch loads the Err object from
 			' ex, so Err.Number and Err.Description describe this same exception. After logging,
@@ -41,7 +41,7 @@ Partial Public Module _modIndicators
 		Dim sNativeInfo As String = String.Empty
 		Try
 			Return PluginData("Volume at Price Confluence", True, fSize, nUnit, nLookbackEOD, nLookbackRT, nBoundary, nATRPeriods, nConfluenceLookback, fConfluenceBuffer, nMinConfluence, nLevelDuration)
-		Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+		Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
 			DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
 		End Try
 	End Function
@@ -51,7 +51,7 @@ Partial Public Module _modIndicators
 		Dim sNativeInfo As String = String.Empty
 		Try
 			Return PluginData("Volume at Price Confluence", False, fSize, nUnit, nLookbackEOD, nLookbackRT, nBoundary, nATRPeriods, nConfluenceLookback, fConfluenceBuffer, nMinConfluence, nLevelDuration)
-		Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+		Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
 			DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
 		End Try
 	End Function
@@ -65,7 +65,7 @@ Partial Public Module _modIndicators
 		Dim sNativeInfo As String = String.Empty
 		Try
 			Return PluginData("VWAP", True, nBoundary, 1)
-		Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+		Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
 			DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
 		End Try
 	End Function
@@ -80,7 +80,7 @@ Partial Public Module _modIndicators
 		Dim sNativeInfo As String = String.Empty
 		Try
 			Return PluginData("VWAP", True, nBoundary, nBoundaryPeriods)
-		Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+		Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
 			DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
 		End Try
 	End Function
@@ -94,7 +94,7 @@ Partial Public Module _modIndicators
 			' for VWAPLowPivot) is the only thing that separates the three pivot functions on the
 			' shared "VWAP Pivots" plug-in. The trailing 5 is the same in all six pivot calls.
 			Return PluginData("VWAP Pivots", True, nBoundary, 1, nMethod, nPeriods, 1, 1, 5)
-		Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+		Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
 			DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
 		End Try
 	End Function
@@ -107,7 +107,7 @@ Partial Public Module _modIndicators
 			' The argument positions must match the short overload: nBoundary, nBoundaryPeriods,
 			' nMethod, nPeriods, fDeviationFactor, then the fixed 1 and 5.
 			Return PluginData("VWAP Pivots", True, nBoundary, nBoundaryPeriods, nMethod, nPeriods, fDeviationFactor, 1, 5)
-		Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+		Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
 			DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
 		End Try
 	End Function
@@ -118,7 +118,7 @@ Partial Public Module _modIndicators
 		Try
 			' This call is the same as VWAPPivot except for the sixth value, 3.
 			Return PluginData("VWAP Pivots", True, nBoundary, 1, nMethod, nPeriods, 1, 3, 5)
-		Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+		Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
 			DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
 		End Try
 	End Function
@@ -129,7 +129,7 @@ Partial Public Module _modIndicators
 		Dim sNativeInfo As String = String.Empty
 		Try
 			Return PluginData("VWAP Pivots", True, nBoundary, nBoundaryPeriods, nMethod, nPeriods, fDeviationFactor, 3, 5)
-		Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+		Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
 			DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
 		End Try
 	End Function
@@ -140,7 +140,7 @@ Partial Public Module _modIndicators
 		Try
 			' This call is the same as VWAPPivot except for the sixth value, 2.
 			Return PluginData("VWAP Pivots", True, nBoundary, 1, nMethod, nPeriods, 1, 2, 5)
-		Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+		Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
 			DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
 		End Try
 	End Function
@@ -151,7 +151,7 @@ Partial Public Module _modIndicators
 		Dim sNativeInfo As String = String.Empty
 		Try
 			Return PluginData("VWAP Pivots", True, nBoundary, nBoundaryPeriods, nMethod, nPeriods, fDeviationFactor, 2, 5)
-		Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+		Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
 			DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
 		End Try
 	End Function
@@ -163,7 +163,7 @@ Partial Public Module _modIndicators
 			' As in the pivot short forms, nBoundaryPeriods and fDeviationFactor are fixed at 1,
 			' and nBand always goes last.
 			Return PluginData("VWAP Bands", True, nBoundary, 1, nMethod, nPeriods, 1, nBand)
-		Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+		Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
 			DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
 		End Try
 	End Function
@@ -174,7 +174,7 @@ Partial Public Module _modIndicators
 		Dim sNativeInfo As String = String.Empty
 		Try
 			Return PluginData("VWAP Bands", True, nBoundary, nBoundaryPeriods, nMethod, nPeriods, fDeviationFactor, nBand)
-		Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+		Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
 			DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
 		End Try
 	End Function
@@ -187,7 +187,7 @@ Partial Public Module _modIndicators
 			' This call differs from VWAPLowBand only in the Boolean, which is False here and True
 			' there. Both call the "VWAP Bands" plug-in with the same arguments in the same order.
 			Return PluginData("VWAP Bands", False, nBoundary, 1, nMethod, nPeriods, 1, nBand)
-		Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+		Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
 			DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
 		End Try
 	End Function
@@ -200,7 +200,7 @@ Partial Public Module _modIndicators
 			' Apart from the Boolean, the positions must stay the same as in the six-argument
 			' VWAPLowBand.
 			Return PluginData("VWAP Bands", False, nBoundary, nBoundaryPeriods, nMethod, nPeriods, fDeviationFactor, nBand)
-		Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+		Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
 			DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
 		End Try
 	End Function
@@ -212,7 +212,7 @@ Partial Public Module _modIndicators
 			' nType is passed through unchanged and the trailing -1 is fixed. The upper and lower
 			' envelopes differ only in the Boolean.
 			Return PluginData("Shifted Moving Average Envelope", True, nPeriods, fShift, fOffset, nInterpolationBars, nType, -1)
-		Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+		Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
 			DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
 		End Try
 	End Function
@@ -222,7 +222,7 @@ Partial Public Module _modIndicators
 		Dim sNativeInfo As String = String.Empty
 		Try
 			Return PluginData("Shifted Moving Average Envelope", False, nPeriods, fShift, fOffset, nInterpolationBars, nType, -1)
-		Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+		Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
 			DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
 		End Try
 	End Function
@@ -234,7 +234,7 @@ Partial Public Module _modIndicators
 			' This indicator takes no settings, so Nothing follows the flag in place of any
 			' values.
 			Return PluginData("Market Timing Indicator", True, Nothing)
-		Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+		Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
 			DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
 		End Try
 	End Function
@@ -246,7 +246,7 @@ Partial Public Module _modIndicators
 			' The five settings are passed in the same order as in HigherLow_Short. Only the
 			' Boolean differs, and it is True for the long signal.
 			Return PluginData("Higher Low Indicator", True, fSensitivity, nATRPeriods, fAnchor, nLookback, fMinimumHump)
-		Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+		Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
 			DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
 		End Try
 	End Function
@@ -256,7 +256,7 @@ Partial Public Module _modIndicators
 		Dim sNativeInfo As String = String.Empty
 		Try
 			Return PluginData("Higher Low Indicator", False, fSensitivity, nATRPeriods, fAnchor, nLookback, fMinimumHump)
-		Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+		Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
 			DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
 		End Try
 	End Function
@@ -268,7 +268,7 @@ Partial Public Module _modIndicators
 			' nPeriods is the only setting and the flag is always False. A zero or negative period
 			' is not rejected here.
 			Return PluginData("R2V Ratio", False, nPeriods)
-		Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+		Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
 			DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
 		End Try
 	End Function

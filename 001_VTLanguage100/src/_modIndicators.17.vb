@@ -43,7 +43,7 @@ Partial Public Module _modIndicators
         ' handed to the filter, and the Catch body appends it to the logged stack text.
         Dim sException As String = ""
         ' The When filter runs before the stack unwinds. That is the only point at which
-        ' Marshal.GetExceptionPointers still describes the faulting exception, so moving that call
+        ' DravoNo.modOTError.GetExceptionPointers still describes the faulting exception, so moving that call
         ' into the Catch body would lose it. If FilterNativeException returns False, the exception
         ' is not caught here and goes on to the caller unlogged.
         Try
@@ -54,7 +54,7 @@ Partial Public Module _modIndicators
             ' holds whole numbers exactly only up to 16,777,216.
             Return PluginData("WaveTrader Last High", True, New Single() {fSensitivity, nATRPeriods, nCount})
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sException)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sException)
             ' VB fills Err from the exception on entering a Catch, so Err.Number and
             ' Err.Description describe ex here. After logging, control falls out of the Function
             ' with no Return, so the caller gets Nothing rather than an array and has to allow for
@@ -75,7 +75,7 @@ Partial Public Module _modIndicators
             ' Same three values in the same order as WT_LH; only the plugin name differs.
             Return PluginData("WaveTrader Last Low", True, New Single() {fSensitivity, nATRPeriods, nCount})
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sException)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sException)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sException, False)
         End Try
 
@@ -91,7 +91,7 @@ Partial Public Module _modIndicators
             ' sensitivity stays first, as in WT_LH and WT_LL.
             Return PluginData("WaveTrader ZigZag", True, New Single() {fSensitivity, nATRPeriods})
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sException)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sException)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sException, False)
         End Try
 
@@ -108,7 +108,7 @@ Partial Public Module _modIndicators
             ' Single.
             Return PluginData("Volume Flow Oscillator", True, New Single() {nPeriods, _
                                                                             nSmoothing})
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sException)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sException)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sException, False)
         End Try
 
@@ -128,7 +128,7 @@ Partial Public Module _modIndicators
                                                                            nSmoothing, _
                                                                            fBandwidth, _
                                                                            0})
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sException)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sException)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sException, False)
         End Try
 
@@ -143,7 +143,7 @@ Partial Public Module _modIndicators
             ' The plugin gets a one-element array holding only the period count.
             Return PluginData("Volume Weighted Moving Average", True, New Single() {nPeriods})
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sException)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sException)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sException, False)
         End Try
 
@@ -160,7 +160,7 @@ Partial Public Module _modIndicators
             ' in this order exactly as the formula supplied them.
             Return PluginData("Volume Weighted MACD", True, New Single() {nShortPeriods, _
                                                                           nLongPeriods})
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sException)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sException)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sException, False)
         End Try
 
@@ -176,7 +176,7 @@ Partial Public Module _modIndicators
             ' two are set separately, so renaming one does not rename the other.
             Return PluginData("Guppy CBL", True, New Single() {nCount})
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sException)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sException)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sException, False)
         End Try
 
@@ -198,7 +198,7 @@ Partial Public Module _modIndicators
                                                                   nStrike, _
                                                                   nExpiration, _
                                                                   nRoll})
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sException)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sException)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sException, False)
         End Try
 
@@ -213,7 +213,7 @@ Partial Public Module _modIndicators
             ' The day count is the only value passed. Its sign and range are not checked here.
             Return PluginData("Theoretical Put", True, New Single() {nDaysToExpiration})
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sException)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sException)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sException, False)
         End Try
 
@@ -228,7 +228,7 @@ Partial Public Module _modIndicators
             ' Same single-value layout as TheoreticalPut; only the plugin name differs.
             Return PluginData("Theoretical Call", True, New Single() {nDaysToExpiration})
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sException)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sException)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sException, False)
         End Try
 
@@ -248,7 +248,7 @@ Partial Public Module _modIndicators
                                                                nStrike, _
                                                                nExpiration, _
                                                                nRoll})
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sException)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sException)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sException, False)
         End Try
 
@@ -265,7 +265,7 @@ Partial Public Module _modIndicators
             ' option-data functions below follow the same form.
             Return PluginData("Implied Volatility", True)
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sException)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sException)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sException, False)
         End Try
 
@@ -279,7 +279,7 @@ Partial Public Module _modIndicators
         Try
             Return PluginData("Historical Volatility", True)
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sException)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sException)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sException, False)
         End Try
 
@@ -293,7 +293,7 @@ Partial Public Module _modIndicators
         Try
             Return PluginData("Call Volume", True)
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sException)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sException)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sException, False)
         End Try
 
@@ -307,7 +307,7 @@ Partial Public Module _modIndicators
         Try
             Return PluginData("Put Volume", True)
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sException)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sException)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sException, False)
         End Try
 
@@ -320,7 +320,7 @@ Partial Public Module _modIndicators
         Dim sException As String = ""
         Try
             Return PluginData("Call Open Interest", True)
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sException)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sException)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sException, False)
         End Try
 
@@ -334,7 +334,7 @@ Partial Public Module _modIndicators
         Try
             Return PluginData("Put Open Interest", True)
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sException)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sException)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sException, False)
         End Try
 
@@ -347,7 +347,7 @@ Partial Public Module _modIndicators
         Dim sException As String = ""
         Try
             Return PluginData("Put Call Ratio", True)
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sException)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sException)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sException, False)
         End Try
 
@@ -365,7 +365,7 @@ Partial Public Module _modIndicators
             Return PluginData("Adaptive ADX", True, New Single() {nMinPeriods, _
                                                                   nMaxPeriods})
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sException)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sException)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sException, False)
         End Try
 
@@ -384,7 +384,7 @@ Partial Public Module _modIndicators
             Return PluginData("Adaptive Bollinger Bands", True, New Single() {nMinPeriods, _
                                                                               nMaxPeriods, _
                                                                               fDeviation})
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sException)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sException)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sException, False)
         End Try
 
@@ -403,7 +403,7 @@ Partial Public Module _modIndicators
             Return PluginData("Adaptive Bollinger Bands", False, New Single() {nMinPeriods, _
                                                                                nMaxPeriods, _
                                                                                fDeviation})
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sException)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sException)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sException, False)
         End Try
 
@@ -419,7 +419,7 @@ Partial Public Module _modIndicators
             ' Same two leading values as AADX, with the same lack of checks on their order.
             Return PluginData("Adaptive CCI", True, New Single() {nMinPeriods, _
                                                                   nMaxPeriods})
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sException)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sException)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sException, False)
         End Try
 
@@ -435,7 +435,7 @@ Partial Public Module _modIndicators
             ' Same two leading values as AADX and ACCI.
             Return PluginData("Adaptive RSI", True, New Single() {nMinPeriods, _
                                                                   nMaxPeriods})
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sException)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sException)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sException, False)
         End Try
 
@@ -460,7 +460,7 @@ Partial Public Module _modIndicators
                                                                  nMaxPeriods, _
                                                                  fTrendLevel, _
                                                                  nSmoothing})
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sException)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sException)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sException, False)
         End Try
 

@@ -22,10 +22,10 @@ Partial Public Module _modIndicators
             ' would reach the plugin as 16,777,216.
             Return PluginData("Spectrum", True, {CSng(nPeriods), CSng(nMaxCycles)})
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, strErrorPointer)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strErrorPointer)
 
             ' Reached only when FilterNativeException returns True. The When filter runs before
-            ' the stack unwinds, which is why Marshal.GetExceptionPointers can still see the
+            ' the stack unwinds, which is why DravoNo.modOTError.GetExceptionPointers can still see the
             ' exception record. Any exception the filter rejects passes on to the caller. After
             ' logging, control falls off End Function, so the caller gets Nothing rather than an
             ' array.
@@ -48,7 +48,7 @@ Partial Public Module _modIndicators
 
             Return PluginData("MFLO", True, {CSng(nPeriods)})
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, strErrorPointer)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strErrorPointer)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strErrorPointer, False)
 
@@ -68,7 +68,7 @@ Partial Public Module _modIndicators
             ' fDivisor is already Single and is passed through unchanged, after the period count.
             Return PluginData("SRBreak", True, {CSng(nPeriods), fDivisor})
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, strErrorPointer)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strErrorPointer)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strErrorPointer, False)
 
@@ -92,7 +92,7 @@ Partial Public Module _modIndicators
             ' either overload's defaults means keeping the two in step.
             Return PluginData("SRBreak", True, {CSng(nPeriods), 4})
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, strErrorPointer)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strErrorPointer)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strErrorPointer, False)
 
@@ -110,7 +110,7 @@ Partial Public Module _modIndicators
             ' With no inputs, an empty array literal is passed, not Nothing.
             Return PluginData("Gap Distance", False, {})
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, strErrorPointer)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strErrorPointer)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strErrorPointer, False)
 
@@ -127,7 +127,7 @@ Partial Public Module _modIndicators
 
             Return PluginData("Gap Size", False, {})
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, strErrorPointer)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strErrorPointer)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strErrorPointer, False)
 
@@ -146,7 +146,7 @@ Partial Public Module _modIndicators
             ' such as 50 or 0.5, reaches the plugin exactly as written.
             Return PluginData("Gap Fill Level", False, {fPartialPercentage})
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, strErrorPointer)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strErrorPointer)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strErrorPointer, False)
 
@@ -165,7 +165,7 @@ Partial Public Module _modIndicators
             ' 30.0. They are neither combined into one time nor range-checked here.
             Return PluginData("Open Range Lower", False, {CSng(nAfterHour), CSng(nAfterMin)})
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, strErrorPointer)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strErrorPointer)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strErrorPointer, False)
 
@@ -182,7 +182,7 @@ Partial Public Module _modIndicators
 
             Return PluginData("Open Range Upper", False, {CSng(nAfterHour), CSng(nAfterMin)})
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, strErrorPointer)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strErrorPointer)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strErrorPointer, False)
 
@@ -205,7 +205,7 @@ Partial Public Module _modIndicators
 
             Return PluginData("Intrinsic Trend Line", True, {fMajorPivotSense, 0, 0})
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, strErrorPointer)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strErrorPointer)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strErrorPointer, False)
 
@@ -224,7 +224,7 @@ Partial Public Module _modIndicators
             ' Of the three trend-line functions, this is the only one passing False as the flag.
             Return PluginData("Intrinsic Trend Line", False, {fMajorPivotSense, fBandwidth, 0})
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, strErrorPointer)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strErrorPointer)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strErrorPointer, False)
 
@@ -242,7 +242,7 @@ Partial Public Module _modIndicators
 
             Return PluginData("Intrinsic Trend Line", True, {fMajorPivotSense, fBandwidth, 0})
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, strErrorPointer)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strErrorPointer)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strErrorPointer, False)
 
@@ -259,7 +259,7 @@ Partial Public Module _modIndicators
 
             Return PluginData("Intrinsic Trend Length", True, {fMajorPivotSense})
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, strErrorPointer)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strErrorPointer)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strErrorPointer, False)
 
@@ -277,7 +277,7 @@ Partial Public Module _modIndicators
 
             Return PluginData("Intrinsic Trend Smoothness", True, {fMajorPivotSense})
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, strErrorPointer)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strErrorPointer)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strErrorPointer, False)
 
@@ -299,7 +299,7 @@ Partial Public Module _modIndicators
             ' the same 16,777,216 exactness limit.
             Return PluginData("Intrinsic Trend Quality", True, {fMajorPivotSense, fBandwidth, nPeriods})
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, strErrorPointer)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strErrorPointer)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strErrorPointer, False)
 
@@ -318,7 +318,7 @@ Partial Public Module _modIndicators
             ' As with IT_QUALITY, the Integer period count widens to Single inside the array.
             Return PluginData("Intrinsic Trend Slope", True, {fMajorPivotSense, nPeriods})
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, strErrorPointer)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strErrorPointer)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strErrorPointer, False)
 
@@ -336,7 +336,7 @@ Partial Public Module _modIndicators
 
             Return PluginData("Intrinsic Trend Strength", True, {fMajorPivotSense, nPeriods})
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, strErrorPointer)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strErrorPointer)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strErrorPointer, False)
 
@@ -353,7 +353,7 @@ Partial Public Module _modIndicators
 
             Return PluginData("Ichi Conversion Line", True, {CSng(nPeriods)})
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, strErrorPointer)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strErrorPointer)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strErrorPointer, False)
 
@@ -370,7 +370,7 @@ Partial Public Module _modIndicators
 
             Return PluginData("Ichi Base Line", True, {CSng(nPeriods)})
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, strErrorPointer)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strErrorPointer)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strErrorPointer, False)
 
@@ -392,7 +392,7 @@ Partial Public Module _modIndicators
 
             Return PluginData("Ichi Cloud", True, {CSng(nConversionPeriods), CSng(nBasePeriods), CSng(nSpanBPeriods), CSng(nLeadShift)})
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, strErrorPointer)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strErrorPointer)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strErrorPointer, False)
 
@@ -411,7 +411,7 @@ Partial Public Module _modIndicators
             ' must be made in both functions.
             Return PluginData("Ichi Cloud", False, {CSng(nConversionPeriods), CSng(nBasePeriods), CSng(nSpanBPeriods), CSng(nLeadShift)})
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, strErrorPointer)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strErrorPointer)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strErrorPointer, False)
 
@@ -430,7 +430,7 @@ Partial Public Module _modIndicators
             ' 10) reaches the plugin as 30, 10.
             Return PluginData("Focused CCI", True, {CSng(nMinPeriods), CSng(nMaxPeriods)})
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, strErrorPointer)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strErrorPointer)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strErrorPointer, False)
 
@@ -448,7 +448,7 @@ Partial Public Module _modIndicators
             ' Same argument order and lack of min/max checking as FCCI.
             Return PluginData("Focused RSI", True, {CSng(nMinPeriods), CSng(nMaxPeriods)})
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, strErrorPointer)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strErrorPointer)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strErrorPointer, False)
 
@@ -465,7 +465,7 @@ Partial Public Module _modIndicators
 
             Return PluginData("OptiSmooth Filter", True, {CSng(nPeriods)})
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, strErrorPointer)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, strErrorPointer)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strErrorPointer, False)
 

@@ -20,11 +20,11 @@ Partial Public Module _modIndicators
 
         Try
             ' Any exception from PluginData is tested by the When filter before the stack unwinds,
-            ' which is why Marshal.GetExceptionPointers can still read the native exception there.
+            ' which is why DravoNo.modOTError.GetExceptionPointers can still read the native exception there.
             ' A caught exception leaves SmoothD as Nothing, not a zero-filled array.
             SmoothD = PluginData("SmoothD", True, New Single() {nShortPeriods, nMaxPeriods, nTriggerPeriods})
         Catch ex As Exception When _
-            modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sMSG)
+            modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sMSG)
 
             'NOTE: we want to log all native exceptions to help verify which exceptions occur most frequently and warrant support effort
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sMSG, False)
@@ -43,7 +43,7 @@ Partial Public Module _modIndicators
         Try
             RSS = PluginDataRS1("RS1 Smooth Strength", nPeriods, nSmoothingPeriods, nUnits, sRefSymbol)
         Catch ex As Exception When _
-            modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sMSG)
+            modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sMSG)
 
             'NOTE: we want to log all native exceptions to help verify which exceptions occur most frequently and warrant support effort
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sMSG, False)
@@ -102,7 +102,7 @@ Partial Public Module _modIndicators
             ' to Single.
             MF = PluginData("Money Flow", True, New Single() {nPeriods})
         Catch ex As Exception When _
-            modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sMSG)
+            modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sMSG)
 
             'NOTE: we want to log all native exceptions to help verify which exceptions occur most frequently and warrant support effort
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sMSG, False)
@@ -121,7 +121,7 @@ Partial Public Module _modIndicators
         Try
             RelMom = PluginDataRelMom("Relative Momentum", nPeriods, sRefSymbol)
         Catch ex As Exception When _
-            modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sMSG)
+            modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sMSG)
 
             'NOTE: we want to log all native exceptions to help verify which exceptions occur most frequently and warrant support effort
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sMSG, False)
@@ -172,7 +172,7 @@ Partial Public Module _modIndicators
         Try
             TSB = PluginTradeScopeBias("TradeScope Bias", bSymbol, sTradeScopeName)
         Catch ex As Exception When _
-            modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sMSG)
+            modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sMSG)
 
             'NOTE: we want to log all native exceptions to help verify which exceptions occur most frequently and warrant support effort
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sMSG, False)
@@ -189,7 +189,7 @@ Partial Public Module _modIndicators
         Try
             TSP_Upper = PluginTradeScopeProbability("TradeScope Probability", bSymbol, nSegment, sTradeScopeName, True)
         Catch ex As Exception When _
-            modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sMSG)
+            modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sMSG)
 
             'NOTE: we want to log all native exceptions to help verify which exceptions occur most frequently and warrant support effort
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sMSG, False)
@@ -203,7 +203,7 @@ Partial Public Module _modIndicators
         Try
             TSP_Lower = PluginTradeScopeProbability("TradeScope Probability", bSymbol, nSegment, sTradeScopeName, False)
         Catch ex As Exception When _
-            modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sMSG)
+            modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sMSG)
 
             'NOTE: we want to log all native exceptions to help verify which exceptions occur most frequently and warrant support effort
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sMSG, False)
@@ -397,7 +397,7 @@ Partial Public Module _modIndicators
             ReDim afUpper(SymbolData.NumRec - 1)
             Return afUpper
         Catch ex As Exception When _
-            modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sMSG)
+            modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sMSG)
 
             'NOTE: we want to log all native exceptions to help verify which exceptions occur most frequently and warrant support effort
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sMSG, False)
@@ -435,7 +435,7 @@ Partial Public Module _modIndicators
 
             Return afRet
         Catch ex As Exception When _
-            modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sMSG)
+            modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sMSG)
 
             'NOTE: we want to log all native exceptions to help verify which exceptions occur most frequently and warrant support effort
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sMSG, False)
@@ -466,7 +466,7 @@ Partial Public Module _modIndicators
 
             Return afRet
         Catch ex As Exception When _
-            modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sMSG)
+            modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sMSG)
 
             'NOTE: we want to log all native exceptions to help verify which exceptions occur most frequently and warrant support effort
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sMSG, False)
@@ -505,7 +505,7 @@ Partial Public Module _modIndicators
 
             Return afRet
         Catch ex As Exception When _
-            modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sMSG)
+            modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sMSG)
 
             'NOTE: we want to log all native exceptions to help verify which exceptions occur most frequently and warrant support effort
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sMSG, False)
@@ -541,7 +541,7 @@ Partial Public Module _modIndicators
 
             Return afRet
         Catch ex As Exception When _
-            modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sMSG)
+            modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sMSG)
 
             'NOTE: we want to log all native exceptions to help verify which exceptions occur most frequently and warrant support effort
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sMSG, False)
@@ -574,7 +574,7 @@ Partial Public Module _modIndicators
 
             Return afRet
         Catch ex As Exception When _
-            modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sMSG)
+            modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sMSG)
 
             'NOTE: we want to log all native exceptions to help verify which exceptions occur most frequently and warrant support effort
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sMSG, False)
@@ -602,7 +602,7 @@ Partial Public Module _modIndicators
 
             Return afRet
         Catch ex As Exception When _
-            modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sMSG)
+            modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sMSG)
 
             'NOTE: we want to log all native exceptions to help verify which exceptions occur most frequently and warrant support effort
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sMSG, False)

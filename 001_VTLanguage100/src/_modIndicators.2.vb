@@ -45,7 +45,7 @@ Partial Public Module _modIndicators
                 ReDim afResult(afData.Length - 1)
             End If
             Return (afResult)
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNAMessage)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNAMessage)
             ' After logging, control leaves the function without reaching a Return, so the caller
             ' receives Nothing rather than an array.
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNAMessage, False)
@@ -66,7 +66,7 @@ Partial Public Module _modIndicators
             ' the attribute. The nested overload has its own handler, so an exception it catches
             ' comes back through here as Nothing.
             Return (BollingerBandLower(SymbolData.ArrClose(), nPeriods, fDeviations))
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNAMessage)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNAMessage)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNAMessage, False)
         End Try
     End Function
@@ -96,7 +96,7 @@ Partial Public Module _modIndicators
 
             Return (afLower)
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNAMessage)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNAMessage)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNAMessage, False)
         End Try
     End Function
@@ -113,7 +113,7 @@ Partial Public Module _modIndicators
         Try
             ' Reads the current symbol's closes, as the "C" series in the attribute names.
             Return (BollingerBandMiddle(SymbolData.ArrClose(), nPeriods, fDeviations))
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNAMessage)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNAMessage)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNAMessage, False)
         End Try
     End Function
@@ -140,7 +140,7 @@ Partial Public Module _modIndicators
 
             Return (afBandWidth)
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNAMessage)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNAMessage)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNAMessage, False)
         End Try
     End Function
@@ -157,7 +157,7 @@ Partial Public Module _modIndicators
         Try
             ' Reads the current symbol's closes, as the "C" series in the attribute names.
             Return (BollingerBandUpper(SymbolData.ArrClose(), nPeriods, fDeviations))
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNAMessage)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNAMessage)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNAMessage, False)
         End Try
     End Function
@@ -186,7 +186,7 @@ Partial Public Module _modIndicators
 
             Return (afUpper)
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNAMessage)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNAMessage)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNAMessage, False)
         End Try
     End Function
@@ -202,7 +202,7 @@ Partial Public Module _modIndicators
             ' Arguments go high first, then close, the same order as the "H,C" series list in the
             ' attribute.
             Return (BullPower(SymbolData.ArrHigh(), SymbolData.ArrClose(), nPeriods))
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNAMessage)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNAMessage)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNAMessage, False)
         End Try
     End Function
@@ -228,7 +228,7 @@ Partial Public Module _modIndicators
                 ReDim afResult(afHigh.Length - 1)
             End If
             Return (afResult)
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNAMessage)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNAMessage)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNAMessage, False)
         End Try
     End Function
@@ -247,7 +247,7 @@ Partial Public Module _modIndicators
             ' High, low, close and volume are passed in the same order as the "H,L,C,V" series
             ' list in the attribute.
             Return (ChaikinMoneyFlow(SymbolData.ArrHigh(), SymbolData.ArrLow(), SymbolData.ArrClose(), SymbolData.ArrVolume(), nPeriods))
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNAMessage)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNAMessage)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNAMessage, False)
         End Try
     End Function
@@ -275,7 +275,7 @@ Partial Public Module _modIndicators
                 ReDim afResult(afHigh.Length - 1)
             End If
             Return (afResult)
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNAMessage)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNAMessage)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNAMessage, False)
         End Try
     End Function
@@ -291,7 +291,7 @@ Partial Public Module _modIndicators
         Try
             ' Takes no period count, so every call on the same symbol data gets the same spans.
             Return (ChaikinOscillator(SymbolData.ArrHigh(), SymbolData.ArrLow(), SymbolData.ArrClose(), SymbolData.ArrVolume()))
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNAMessage)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNAMessage)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNAMessage, False)
         End Try
     End Function
@@ -317,7 +317,7 @@ Partial Public Module _modIndicators
                 ReDim afResult(afHigh.Length - 1)
             End If
             Return (afResult)
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNAMessage)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNAMessage)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNAMessage, False)
         End Try
     End Function
@@ -334,7 +334,7 @@ Partial Public Module _modIndicators
         Try
             ' Only high and low are read, as the "H,L" series list in the attribute names.
             Return (ChaikinVolatility(SymbolData.ArrHigh(), SymbolData.ArrLow(), nPeriods))
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNAMessage)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNAMessage)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNAMessage, False)
         End Try
     End Function
@@ -360,7 +360,7 @@ Partial Public Module _modIndicators
                 ReDim afResult(afHigh.Length - 1)
             End If
             Return (afResult)
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNAMessage)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNAMessage)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNAMessage, False)
         End Try
     End Function
@@ -377,7 +377,7 @@ Partial Public Module _modIndicators
         Try
             ' Reads the current symbol's closes, as the "C" series in the attribute names.
             Return (ChandeMomentumOscillator(SymbolData.ArrClose(), nPeriods))
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNAMessage)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNAMessage)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNAMessage, False)
         End Try
     End Function
@@ -402,7 +402,7 @@ Partial Public Module _modIndicators
                 ReDim afResult(afData.Length - 1)
             End If
             Return (afResult)
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNAMessage)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNAMessage)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNAMessage, False)
         End Try
     End Function
@@ -421,7 +421,7 @@ Partial Public Module _modIndicators
             ' High, low and close are passed in the same order as the "H,L,C" series list in the
             ' attribute.
             Return (Choppiness(SymbolData.ArrHigh(), SymbolData.ArrLow(), SymbolData.ArrClose(), nPeriods))
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNAMessage)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNAMessage)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNAMessage, False)
         End Try
     End Function
@@ -448,7 +448,7 @@ Partial Public Module _modIndicators
                 ReDim afResult(afHigh.Length - 1)
             End If
             Return (afResult)
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNAMessage)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNAMessage)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNAMessage, False)
         End Try
     End Function
@@ -467,7 +467,7 @@ Partial Public Module _modIndicators
             ' High, low and close are passed in the same order as the "H,L,C" series list in the
             ' attribute.
             Return (CommodityChannelIndex(SymbolData.ArrHigh(), SymbolData.ArrLow(), SymbolData.ArrClose(), nPeriods))
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNAMessage)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNAMessage)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNAMessage, False)
         End Try
     End Function
@@ -494,7 +494,7 @@ Partial Public Module _modIndicators
                 ReDim afResult(afHigh.Length - 1)
             End If
             Return (afResult)
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNAMessage)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNAMessage)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNAMessage, False)
         End Try
     End Function
@@ -512,7 +512,7 @@ Partial Public Module _modIndicators
             ' The period count and commission are passed through unchanged, along with the current
             ' symbol's high, low and close in "H,L,C" order.
             Return (CommoditySelectionIndex(SymbolData.ArrHigh(), SymbolData.ArrLow(), SymbolData.ArrClose(), nPeriods, fCommission))
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNAMessage)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNAMessage)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNAMessage, False)
         End Try
     End Function

@@ -33,7 +33,7 @@ Partial Public Module _modIndicators
             Return (adDayOfMonth)
 
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sFailText)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sFailText)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sFailText, False)
         End Try
     End Function
@@ -53,7 +53,7 @@ Partial Public Module _modIndicators
             Return (adDayOfWeek)
 
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sFailText)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sFailText)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sFailText, False)
         End Try
     End Function
@@ -73,7 +73,7 @@ Partial Public Module _modIndicators
             Return (adDayOfYear)
 
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sFailText)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sFailText)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sFailText, False)
         End Try
     End Function
@@ -93,7 +93,7 @@ Partial Public Module _modIndicators
             Return (adHour)
 
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sFailText)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sFailText)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sFailText, False)
         End Try
     End Function
@@ -112,7 +112,7 @@ Partial Public Module _modIndicators
             Return (adMinute)
 
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sFailText)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sFailText)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sFailText, False)
         End Try
     End Function
@@ -160,7 +160,7 @@ Partial Public Module _modIndicators
 
             Return adNumBarsSinceOpen
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sFailText)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sFailText)
             ' After logging, the function reaches End Function and returns Nothing rather than an
             ' array; exceptions the filter rejects propagate to the caller.
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sFailText, False)

@@ -46,7 +46,7 @@ Partial Public Module _modIndicators
             ' The current symbol's open, high, low and close arrays are read inside this Try, so a
             ' fault while fetching them is logged here rather than in the array overload.
             GapCounterDown = GapCounterDown(SymbolData.ArrOpen, SymbolData.ArrHigh, SymbolData.ArrLow, SymbolData.ArrClose, nPeriods, fValue, enuUnits, nATRPeriods)
-        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sCallStack)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sCallStack)
             ' This runs only when FilterNativeException returns True; otherwise the exception
             ' passes on to the caller. The filter runs before the stack unwinds, so the exception
             ' pointers still describe the fault. The function result is never assigned on this
@@ -130,7 +130,7 @@ Partial Public Module _modIndicators
             GapCounterDown = afGap
 
 
-        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sCallStack)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sCallStack)
             ' After a logged exception GapCounterDown returns Nothing, because the result was
             ' never assigned.
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sCallStack, False)
@@ -173,7 +173,7 @@ Partial Public Module _modIndicators
             ' Fetching the current symbol's price arrays happens inside this Try, so a fault there
             ' is logged at this level.
             GapCounterUp = GapCounterUp(SymbolData.ArrOpen, SymbolData.ArrHigh, SymbolData.ArrLow, SymbolData.ArrClose, nPeriods, fValue, enuUnits, nATRPeriods)
-        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sCallStack)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sCallStack)
             ' If the array overload caught its own exception, it returned Nothing, and that
             ' Nothing passes straight through here.
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sCallStack, False)
@@ -243,7 +243,7 @@ Partial Public Module _modIndicators
 
             GapCounterUp = afGap
 
-        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sCallStack)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sCallStack)
             ' Because no value was assigned, the caller receives Nothing after a logged exception.
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sCallStack, False)
         End Try
@@ -270,7 +270,7 @@ Partial Public Module _modIndicators
         Try
             ' Only the high prices of the current symbol are used.
             HighestHigh = HighestHigh(SymbolData.ArrHigh, nPeriods)
-        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sCallStack)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sCallStack)
             ' The result is Nothing if an exception was logged here or in the array overload.
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sCallStack, False)
         End Try
@@ -319,7 +319,7 @@ Partial Public Module _modIndicators
 
             HighestHigh = afHighestHigh
 
-        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sCallStack)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sCallStack)
             ' After a logged exception HighestHigh returns Nothing instead of an array.
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sCallStack, False)
         End Try
@@ -359,7 +359,7 @@ Partial Public Module _modIndicators
         Try
             ' The current symbol's highs and lows are passed; Inertia takes no close or volume.
             Inertia = Inertia(SymbolData.ArrHigh, SymbolData.ArrLow, nRVIPeriods, nStdDevs, nMovAvgPeriods)
-        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sCallStack)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sCallStack)
             ' A Nothing result from the array overload is passed on unchanged.
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sCallStack, False)
         End Try
@@ -418,7 +418,7 @@ Partial Public Module _modIndicators
 
             Inertia = afInertia
 
-        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sCallStack)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sCallStack)
             ' Inertia returns Nothing when this handler runs, because the result was never
             ' assigned.
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sCallStack, False)
@@ -452,7 +452,7 @@ Partial Public Module _modIndicators
             ' The current symbol's high, low and close arrays are all passed even though only the
             ' lower band is kept.
             KeltnerChannelLower = KeltnerChannelLower(SymbolData.ArrHigh, SymbolData.ArrLow, SymbolData.ArrClose, nPeriods)
-        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sCallStack)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sCallStack)
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sCallStack, False)
         End Try
     End Function
@@ -504,7 +504,7 @@ Partial Public Module _modIndicators
 
             KeltnerChannelLower = afLower
 
-        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sCallStack)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sCallStack)
             ' After a logged exception the lower band is Nothing, not a zero array.
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sCallStack, False)
         End Try
@@ -533,7 +533,7 @@ Partial Public Module _modIndicators
             ' This is the same source data as KeltnerChannelLower; the two differ only in which
             ' band is kept.
             KeltnerChannelUpper = KeltnerChannelUpper(SymbolData.ArrHigh, SymbolData.ArrLow, SymbolData.ArrClose, nPeriods)
-        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sCallStack)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sCallStack)
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sCallStack, False)
         End Try
     End Function
@@ -585,7 +585,7 @@ Partial Public Module _modIndicators
 
             KeltnerChannelUpper = afUpper
 
-        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sCallStack)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sCallStack)
             ' The upper band is Nothing after a logged exception.
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sCallStack, False)
         End Try
@@ -616,7 +616,7 @@ Partial Public Module _modIndicators
             ' Volume is passed alongside high, low and close; the oscillator cannot be computed
             ' from price alone.
             KlingerOscillator = KlingerOscillator(SymbolData.ArrHigh, SymbolData.ArrLow, SymbolData.ArrClose, SymbolData.ArrVolume, nPeriods)
-        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sCallStack)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sCallStack)
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sCallStack, False)
         End Try
     End Function
@@ -674,7 +674,7 @@ Partial Public Module _modIndicators
 
             KlingerOscillator = afKVO
 
-        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sCallStack)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sCallStack)
             ' KlingerOscillator returns Nothing after a logged exception.
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sCallStack, False)
         End Try
@@ -704,7 +704,7 @@ Partial Public Module _modIndicators
             ' This reads the same four arrays as KlingerOscillator; only the returned series
             ' differs.
             KlingerOscillatorTrigger = KlingerOscillatorTrigger(SymbolData.ArrHigh, SymbolData.ArrLow, SymbolData.ArrClose, SymbolData.ArrVolume, nPeriods)
-        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sCallStack)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sCallStack)
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sCallStack, False)
         End Try
     End Function
@@ -759,7 +759,7 @@ Partial Public Module _modIndicators
 
             KlingerOscillatorTrigger = afKVOTrigger
 
-        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sCallStack)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sCallStack)
             ' The trigger is Nothing after a logged exception.
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sCallStack, False)
         End Try
@@ -793,7 +793,7 @@ Partial Public Module _modIndicators
         Try
             ' Only closing prices of the current symbol feed the curve.
             LinearRegressionCurve = LinearRegressionCurve(SymbolData.ArrClose, nPeriods)
-        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sCallStack)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sCallStack)
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sCallStack, False)
         End Try
     End Function
@@ -845,7 +845,7 @@ Partial Public Module _modIndicators
 
             LinearRegressionCurve = afLinearRegressionCurve
 
-        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sCallStack)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sCallStack)
             ' The curve is Nothing after a logged exception.
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sCallStack, False)
         End Try
@@ -873,7 +873,7 @@ Partial Public Module _modIndicators
         Try
             ' This is built from closes only, the same as the curve.
             LinearRegressionLine = LinearRegressionLine(SymbolData.ArrClose, nPeriods)
-        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sCallStack)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sCallStack)
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sCallStack, False)
         End Try
     End Function
@@ -922,7 +922,7 @@ Partial Public Module _modIndicators
 
             LinearRegressionLine = afLinearRegressionLine
 
-        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sCallStack)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sCallStack)
             ' The line is Nothing after a logged exception.
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sCallStack, False)
         End Try
@@ -950,7 +950,7 @@ Partial Public Module _modIndicators
         Try
             ' Only closing prices of the current symbol are passed to the array overload.
             LinearRegressionSlope = LinearRegressionSlope(SymbolData.ArrClose, nPeriods)
-        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sCallStack)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sCallStack)
             ' Whatever the array overload returns, including Nothing after its own logged
             ' exception, is passed on unchanged.
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sCallStack, False)

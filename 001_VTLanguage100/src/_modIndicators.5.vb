@@ -45,7 +45,7 @@ Partial Public Module _modIndicators
             Return LinearRegressionSlope
 
 
-        Catch e_ As System.Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), strCallStack)
+        Catch e_ As System.Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), strCallStack)
             ' The When filter runs before the stack unwinds, so native exception details can be
             ' captured into strCallStack, which is then logged. Only exceptions the filter accepts
             ' are caught here; the rest propagate. After logging, nothing has been assigned to the
@@ -67,7 +67,7 @@ Partial Public Module _modIndicators
             Return LinearRegressionSlopeHistogram
 
 
-        Catch e_ As System.Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), strCallStack)
+        Catch e_ As System.Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), strCallStack)
             Call modOTError.LogError(e_, Err.Number, Err.Description, e_.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strCallStack, False)
         End Try
     End Function
@@ -99,7 +99,7 @@ Partial Public Module _modIndicators
 
             Return LinearRegressionSlopeHistogram
 
-        Catch e_ As System.Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), strCallStack)
+        Catch e_ As System.Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), strCallStack)
             Call modOTError.LogError(e_, Err.Number, Err.Description, e_.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strCallStack, False)
         End Try
     End Function
@@ -117,7 +117,7 @@ Partial Public Module _modIndicators
             Return LowestLow
 
 
-        Catch e_ As System.Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), strCallStack)
+        Catch e_ As System.Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), strCallStack)
             Call modOTError.LogError(e_, Err.Number, Err.Description, e_.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strCallStack, False)
         End Try
     End Function
@@ -150,7 +150,7 @@ Partial Public Module _modIndicators
             Return LowestLow
 
 
-        Catch e_ As System.Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), strCallStack)
+        Catch e_ As System.Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), strCallStack)
             Call modOTError.LogError(e_, Err.Number, Err.Description, e_.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strCallStack, False)
         End Try
     End Function
@@ -169,7 +169,7 @@ Partial Public Module _modIndicators
             Return MovingAverageConvergenceDivergence
 
 
-        Catch e_ As System.Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), strCallStack)
+        Catch e_ As System.Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), strCallStack)
             Call modOTError.LogError(e_, Err.Number, Err.Description, e_.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strCallStack, False)
         End Try
     End Function
@@ -200,7 +200,7 @@ Partial Public Module _modIndicators
             Return MovingAverageConvergenceDivergence
 
 
-        Catch e_ As System.Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), strCallStack)
+        Catch e_ As System.Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), strCallStack)
             Call modOTError.LogError(e_, Err.Number, Err.Description, e_.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strCallStack, False)
         End Try
     End Function
@@ -221,7 +221,7 @@ Partial Public Module _modIndicators
             Return MovingAverageConvergenceDivergenceTrigger
 
 
-        Catch e_ As System.Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), strCallStack)
+        Catch e_ As System.Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), strCallStack)
             Call modOTError.LogError(e_, Err.Number, Err.Description, e_.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strCallStack, False)
         End Try
     End Function
@@ -267,7 +267,7 @@ Partial Public Module _modIndicators
             Return MovingAverageConvergenceDivergenceTrigger
 
 
-        Catch e_ As System.Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), strCallStack)
+        Catch e_ As System.Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), strCallStack)
             Call modOTError.LogError(e_, Err.Number, Err.Description, e_.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strCallStack, False)
         End Try
     End Function
@@ -287,7 +287,7 @@ Partial Public Module _modIndicators
             Return MACrossOverCount
 
 
-        Catch e_ As System.Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), strCallStack)
+        Catch e_ As System.Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), strCallStack)
             Call modOTError.LogError(e_, Err.Number, Err.Description, e_.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strCallStack, False)
         End Try
     End Function
@@ -304,7 +304,7 @@ Partial Public Module _modIndicators
             Return MACrossOverCount
 
 
-        Catch e_ As System.Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), strCallStack)
+        Catch e_ As System.Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), strCallStack)
             Call modOTError.LogError(e_, Err.Number, Err.Description, e_.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strCallStack, False)
         End Try
     End Function
@@ -321,7 +321,7 @@ Partial Public Module _modIndicators
             Return MAXoverCount
 
 
-        Catch e_ As System.Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), strCallStack)
+        Catch e_ As System.Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), strCallStack)
             Call modOTError.LogError(e_, Err.Number, Err.Description, e_.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strCallStack, False)
         End Try
     End Function
@@ -355,7 +355,7 @@ Partial Public Module _modIndicators
             Return MAXoverCount
 
 
-        Catch e_ As System.Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), strCallStack)
+        Catch e_ As System.Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), strCallStack)
             Call modOTError.LogError(e_, Err.Number, Err.Description, e_.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strCallStack, False)
         End Try
     End Function
@@ -374,7 +374,7 @@ Partial Public Module _modIndicators
             Return MovingAverageConvergenceDivergenceHistogram
 
 
-        Catch e_ As System.Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), strCallStack)
+        Catch e_ As System.Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), strCallStack)
             Call modOTError.LogError(e_, Err.Number, Err.Description, e_.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strCallStack, False)
         End Try
     End Function
@@ -407,7 +407,7 @@ Partial Public Module _modIndicators
             Return MovingAverageConvergenceDivergenceHistogram
 
 
-        Catch e_ As System.Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), strCallStack)
+        Catch e_ As System.Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), strCallStack)
             Call modOTError.LogError(e_, Err.Number, Err.Description, e_.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strCallStack, False)
         End Try
     End Function
@@ -425,7 +425,7 @@ Partial Public Module _modIndicators
             Return MarketFacilitationIndex
 
 
-        Catch e_ As System.Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), strCallStack)
+        Catch e_ As System.Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), strCallStack)
             Call modOTError.LogError(e_, Err.Number, Err.Description, e_.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strCallStack, False)
         End Try
     End Function
@@ -459,7 +459,7 @@ Partial Public Module _modIndicators
             Return MarketFacilitationIndex
 
 
-        Catch e_ As System.Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), strCallStack)
+        Catch e_ As System.Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), strCallStack)
             Call modOTError.LogError(e_, Err.Number, Err.Description, e_.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strCallStack, False)
         End Try
     End Function
@@ -477,7 +477,7 @@ Partial Public Module _modIndicators
             Return MassIndex
 
 
-        Catch e_ As System.Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), strCallStack)
+        Catch e_ As System.Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), strCallStack)
             Call modOTError.LogError(e_, Err.Number, Err.Description, e_.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strCallStack, False)
         End Try
     End Function
@@ -514,7 +514,7 @@ Partial Public Module _modIndicators
             Return MassIndex
 
 
-        Catch e_ As System.Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), strCallStack)
+        Catch e_ As System.Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), strCallStack)
             Call modOTError.LogError(e_, Err.Number, Err.Description, e_.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strCallStack, False)
         End Try
     End Function
@@ -532,7 +532,7 @@ Partial Public Module _modIndicators
             Return MedianPrice
 
 
-        Catch e_ As System.Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), strCallStack)
+        Catch e_ As System.Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), strCallStack)
             Call modOTError.LogError(e_, Err.Number, Err.Description, e_.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strCallStack, False)
         End Try
     End Function
@@ -566,7 +566,7 @@ Partial Public Module _modIndicators
             Return MedianPrice
 
 
-        Catch e_ As System.Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), strCallStack)
+        Catch e_ As System.Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), strCallStack)
             Call modOTError.LogError(e_, Err.Number, Err.Description, e_.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strCallStack, False)
         End Try
     End Function
@@ -584,7 +584,7 @@ Partial Public Module _modIndicators
             Return Momentum
 
 
-        Catch e_ As System.Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), strCallStack)
+        Catch e_ As System.Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), strCallStack)
             Call modOTError.LogError(e_, Err.Number, Err.Description, e_.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strCallStack, False)
         End Try
     End Function
@@ -619,7 +619,7 @@ Partial Public Module _modIndicators
             Return Momentum
 
 
-        Catch e_ As System.Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), strCallStack)
+        Catch e_ As System.Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), strCallStack)
             Call modOTError.LogError(e_, Err.Number, Err.Description, e_.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strCallStack, False)
         End Try
     End Function

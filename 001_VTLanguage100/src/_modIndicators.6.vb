@@ -34,7 +34,7 @@ Partial Public Module _modIndicators
             ' Passes the symbol's high, low, close and volume, the series listed as "H,L,C,V" in
             ' the attribute. Failures inside the array overload are flagged or logged there.
             MoneyFlowIndex = MoneyFlowIndex(SymbolData.ArrHigh, SymbolData.ArrLow, SymbolData.ArrClose, SymbolData.ArrVolume, nPeriods)
-        Catch exc As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sCallStack)
+        Catch exc As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sCallStack)
             ' Inside a Catch, Err is set from the caught exception, so Err.Number and
             ' Err.Description describe it. On this path the return value was never assigned, so
             ' the caller gets Nothing rather than a zero-filled array.
@@ -86,7 +86,7 @@ Partial Public Module _modIndicators
                 ReDim fResult(afHigh.Length - 1)
             End If
             MoneyFlowIndex = fResult
-        Catch exc As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sCallStack)
+        Catch exc As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sCallStack)
             modOTError.LogError( _
              exc, _
              Err.Number, _
@@ -119,7 +119,7 @@ Partial Public Module _modIndicators
         Try
             ' Uses closing prices only, as "C" in the attribute shows.
             MovingAverage = MovingAverage(SymbolData.ArrClose, nPeriods, sType)
-        Catch exc As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sCallStack)
+        Catch exc As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sCallStack)
             modOTError.LogError( _
              exc, _
              Err.Number, _
@@ -162,7 +162,7 @@ Partial Public Module _modIndicators
                     Dim fResults(afData.Length - 1) As Single
                     MovingAverage = fResults
             End Select
-        Catch exc As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sCallStack)
+        Catch exc As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sCallStack)
             modOTError.LogError( _
              exc, _
              Err.Number, _
@@ -196,7 +196,7 @@ Partial Public Module _modIndicators
             ' The parameter order is unchanged here; the reordering happens only at the native
             ' call.
             MovingAverageAdaptive = MovingAverageAdaptive(SymbolData.ArrClose, nEffPeriods, nFastPeriods, nSlowPeriods)
-        Catch exc As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sCallStack)
+        Catch exc As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sCallStack)
             modOTError.LogError( _
              exc, _
              Err.Number, _
@@ -238,7 +238,7 @@ Partial Public Module _modIndicators
                 ReDim fResult(afData.Length - 1)
             End If
             MovingAverageAdaptive = fResult
-        Catch exc As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sCallStack)
+        Catch exc As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sCallStack)
             modOTError.LogError( _
              exc, _
              Err.Number, _
@@ -277,7 +277,7 @@ Partial Public Module _modIndicators
             MovingAverageEnvelopeLower = MovingAverageEnvelopeLower( _
              SymbolData.ArrHigh, SymbolData.ArrLow, _
              nPeriods, nOffset, fPctAbove, fPctBelow)
-        Catch exc As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sCallStack)
+        Catch exc As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sCallStack)
             modOTError.LogError( _
              exc, _
              Err.Number, _
@@ -329,7 +329,7 @@ Partial Public Module _modIndicators
                 ReDim fLow(afHigh.Length - 1)
             End If
             MovingAverageEnvelopeLower = fLow
-        Catch exc As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sCallStack)
+        Catch exc As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sCallStack)
             modOTError.LogError( _
              exc, _
              Err.Number, _
@@ -364,7 +364,7 @@ Partial Public Module _modIndicators
             MovingAverageEnvelopeUpper = MovingAverageEnvelopeUpper( _
              SymbolData.ArrHigh, SymbolData.ArrLow, _
              nPeriods, nOffset, fPctAbove, fPctBelow)
-        Catch exc As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sCallStack)
+        Catch exc As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sCallStack)
             modOTError.LogError( _
              exc, _
              Err.Number, _
@@ -414,7 +414,7 @@ Partial Public Module _modIndicators
                 ReDim fHigh(afHigh.Length - 1)
             End If
             MovingAverageEnvelopeUpper = fHigh
-        Catch exc As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sCallStack)
+        Catch exc As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sCallStack)
             modOTError.LogError( _
              exc, _
              Err.Number, _
@@ -443,7 +443,7 @@ Partial Public Module _modIndicators
 
         Try
             MovingAverageExponential = MovingAverageExponential(SymbolData.ArrClose, nPeriods)
-        Catch exc As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sCallStack)
+        Catch exc As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sCallStack)
             modOTError.LogError( _
              exc, _
              Err.Number, _
@@ -482,7 +482,7 @@ Partial Public Module _modIndicators
                 ReDim fResult(afData.Length - 1)
             End If
             MovingAverageExponential = fResult
-        Catch exc As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sCallStack)
+        Catch exc As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sCallStack)
             modOTError.LogError( _
              exc, _
              Err.Number, _
@@ -510,7 +510,7 @@ Partial Public Module _modIndicators
 
         Try
             MovingAverageSimple = MovingAverageSimple(SymbolData.ArrClose, nPeriods)
-        Catch exc As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sCallStack)
+        Catch exc As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sCallStack)
             modOTError.LogError( _
              exc, _
              Err.Number, _
@@ -549,7 +549,7 @@ Partial Public Module _modIndicators
                 ReDim fResult(afData.Length - 1)
             End If
             MovingAverageSimple = fResult
-        Catch exc As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sCallStack)
+        Catch exc As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sCallStack)
             modOTError.LogError( _
              exc, _
              Err.Number, _
@@ -577,7 +577,7 @@ Partial Public Module _modIndicators
 
         Try
             MovingAverageTriangular = MovingAverageTriangular(SymbolData.ArrClose, nPeriods)
-        Catch exc As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sCallStack)
+        Catch exc As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sCallStack)
             modOTError.LogError( _
              exc, _
              Err.Number, _
@@ -617,7 +617,7 @@ Partial Public Module _modIndicators
                 ReDim fResults(afData.Length - 1)
             End If
             MovingAverageTriangular = fResults
-        Catch exc As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sCallStack)
+        Catch exc As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sCallStack)
             modOTError.LogError( _
              exc, _
              Err.Number, _
@@ -645,7 +645,7 @@ Partial Public Module _modIndicators
 
         Try
             MovingAverageWeighted = MovingAverageWeighted(SymbolData.ArrClose, nPeriods)
-        Catch exc As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sCallStack)
+        Catch exc As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sCallStack)
             modOTError.LogError( _
              exc, _
              Err.Number, _
@@ -684,7 +684,7 @@ Partial Public Module _modIndicators
                 ReDim fResult(afData.Length - 1)
             End If
             MovingAverageWeighted = fResult
-        Catch exc As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sCallStack)
+        Catch exc As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sCallStack)
             modOTError.LogError( _
              exc, _
              Err.Number, _
@@ -712,7 +712,7 @@ Partial Public Module _modIndicators
 
         Try
             MovingAverageZeroLagExponential = MovingAverageZeroLagExponential(SymbolData.ArrClose, nPeriods)
-        Catch exc As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sCallStack)
+        Catch exc As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sCallStack)
             modOTError.LogError( _
              exc, _
              Err.Number, _
@@ -751,7 +751,7 @@ Partial Public Module _modIndicators
                 ReDim fResult(afData.Length - 1)
             End If
             MovingAverageZeroLagExponential = fResult
-        Catch exc As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sCallStack)
+        Catch exc As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sCallStack)
             modOTError.LogError( _
              exc, _
              Err.Number, _
@@ -783,7 +783,7 @@ Partial Public Module _modIndicators
         Try
             ' The two array arguments select the array overload.
             NegativeVolumeIndex = _modIndicators.NegativeVolumeIndex(SymbolData.ArrClose, SymbolData.ArrVolume)
-        Catch exc As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sCallStack)
+        Catch exc As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sCallStack)
             modOTError.LogError( _
              exc, _
              Err.Number, _

@@ -45,9 +45,9 @@ Partial Public Module _modIndicators
             ' Assigned only after the library call and the failure handling complete. If an
             ' exception is caught, afData is left as Nothing.
             afData = afReturn
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStackInfo)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStackInfo)
             ' The filter runs FilterNativeException before the stack unwinds, while
-            ' Marshal.GetExceptionPointers still describes this exception, and writes its details
+            ' DravoNo.modOTError.GetExceptionPointers still describes this exception, and writes its details
             ' into sStackInfo. Exceptions the filter rejects are not caught here and go on to the
             ' caller.
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine + vbNewLine + "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStackInfo, False)
@@ -66,7 +66,7 @@ Partial Public Module _modIndicators
             ' This catch covers reading the SymbolData series. Errors in the calculation itself
             ' are handled by the two-array overload, which logs them and returns Nothing.
             afData = OnBalanceVolume(SymbolData.ArrClose, SymbolData.ArrVolume)
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStackInfo)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStackInfo)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine + vbNewLine + "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStackInfo, False)
         End Try
         Return afData
@@ -95,7 +95,7 @@ Partial Public Module _modIndicators
                 ReDim afReturn(afClose.Length - 1)
             End If
             afData = afReturn
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStackInfo)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStackInfo)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine + vbNewLine + "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStackInfo, False)
         End Try
         Return afData
@@ -110,7 +110,7 @@ Partial Public Module _modIndicators
             ' Uses the current symbol's high, low and close series. fSARStep and fSARMax are
             ' passed through unchanged.
             afData = ParabolicSAR(SymbolData.ArrHigh, SymbolData.ArrLow, SymbolData.ArrClose, fSARStep, fSARMax)
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStackInfo)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStackInfo)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine + vbNewLine + "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStackInfo, False)
         End Try
         Return afData
@@ -139,7 +139,7 @@ Partial Public Module _modIndicators
                 ReDim afReturn(afHigh.Length - 1)
             End If
             afData = afReturn
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStackInfo)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStackInfo)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine + vbNewLine + "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStackInfo, False)
         End Try
         Return afData
@@ -154,7 +154,7 @@ Partial Public Module _modIndicators
             ' Only the volume series is used. nPeriods1 and nPeriods2 keep their order when passed
             ' on.
             afData = PercentageVolumeOscillator(SymbolData.ArrVolume, nPeriods1, nPeriods2)
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStackInfo)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStackInfo)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine + vbNewLine + "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStackInfo, False)
         End Try
         Return afData
@@ -181,7 +181,7 @@ Partial Public Module _modIndicators
                 ReDim afReturn(afVolume.Length - 1)
             End If
             afData = afReturn
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStackInfo)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStackInfo)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine + vbNewLine + "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStackInfo, False)
         End Try
         Return afData
@@ -196,7 +196,7 @@ Partial Public Module _modIndicators
             ' Same wrapper pattern as OnBalanceVolume, using the current symbol's close and volume
             ' series.
             afData = PositiveVolumeIndex(SymbolData.ArrClose, SymbolData.ArrVolume)
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStackInfo)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStackInfo)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine + vbNewLine + "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStackInfo, False)
         End Try
         Return afData
@@ -224,7 +224,7 @@ Partial Public Module _modIndicators
                 ReDim afReturn(afClose.Length - 1)
             End If
             afData = afReturn
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStackInfo)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStackInfo)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine + vbNewLine + "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStackInfo, False)
         End Try
         Return afData
@@ -240,7 +240,7 @@ Partial Public Module _modIndicators
             ' Uses the current symbol's closes. The two-argument overload can be given any other
             ' series instead.
             afData = PriceOscillator(SymbolData.ArrClose, nPeriods1, nPeriods2)
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStackInfo)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStackInfo)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine + vbNewLine + "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStackInfo, False)
         End Try
         Return afData
@@ -266,7 +266,7 @@ Partial Public Module _modIndicators
                 ReDim afReturn(afData.Length - 1)
             End If
             afValues = afReturn
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStackInfo)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStackInfo)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine + vbNewLine + "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStackInfo, False)
         End Try
         ' Nothing if an exception was caught. Otherwise it has one value per input bar,
@@ -281,7 +281,7 @@ Partial Public Module _modIndicators
         Dim afData() As Single
         Try
             afData = PriceRateOfChange(SymbolData.ArrClose, nPeriods)
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStackInfo)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStackInfo)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine + vbNewLine + "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStackInfo, False)
         End Try
         Return afData
@@ -308,7 +308,7 @@ Partial Public Module _modIndicators
                 ReDim afReturn(afData.Length - 1)
             End If
             afValues = afReturn
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStackInfo)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStackInfo)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine + vbNewLine + "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStackInfo, False)
         End Try
         Return afValues
@@ -324,7 +324,7 @@ Partial Public Module _modIndicators
             ' Returns only the high line. RandomWalkLow repeats the full calculation to get the
             ' low line.
             afData = RandomWalkHigh(SymbolData.ArrHigh, SymbolData.ArrLow, SymbolData.ArrClose, nLBMin, nLBMax)
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStackInfo)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStackInfo)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine + vbNewLine + "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStackInfo, False)
         End Try
         Return afData
@@ -358,7 +358,7 @@ Partial Public Module _modIndicators
                 ReDim afRWHigh(afHigh.Length - 1)
             End If
             afData = afRWHigh
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStackInfo)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStackInfo)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine + vbNewLine + "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStackInfo, False)
         End Try
         Return afData
@@ -373,7 +373,7 @@ Partial Public Module _modIndicators
         Try
             ' Same inputs as RandomWalkHigh. Only the returned line differs.
             afData = RandomWalkLow(SymbolData.ArrHigh, SymbolData.ArrLow, SymbolData.ArrClose, nLBMin, nLBMax)
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStackInfo)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStackInfo)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine + vbNewLine + "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStackInfo, False)
         End Try
         Return afData
@@ -406,7 +406,7 @@ Partial Public Module _modIndicators
                 ReDim afRWLow(afHigh.Length - 1)
             End If
             afData = afRWLow
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStackInfo)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStackInfo)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine + vbNewLine + "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStackInfo, False)
         End Try
         Return afData
@@ -420,7 +420,7 @@ Partial Public Module _modIndicators
         Try
             ' Uses the current symbol's closes as the series compared against sRefSymbol.
             afData = RelativeStrength(SymbolData.ArrClose, nPeriods, sRefSymbol)
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStackInfo)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStackInfo)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine + vbNewLine + "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStackInfo, False)
         End Try
         Return afData
@@ -450,7 +450,7 @@ Partial Public Module _modIndicators
                 ReDim afReturn(afData.Length - 1)
             End If
             afValues = afReturn
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStackInfo)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStackInfo)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine + vbNewLine + "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStackInfo, False)
         End Try
         Return afValues
@@ -466,7 +466,7 @@ Partial Public Module _modIndicators
             ' nUnit is passed through, unlike the two-argument form, which fixes the unit to
             ' points.
             afData = RelativeStrength(SymbolData.ArrClose, nPeriods, sRefSymbol, nUnit)
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStackInfo)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStackInfo)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine + vbNewLine + "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStackInfo, False)
         End Try
         Return afData
@@ -496,7 +496,7 @@ Partial Public Module _modIndicators
                 ReDim afReturn(afData.Length - 1)
             End If
             afValues = afReturn
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStackInfo)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStackInfo)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine + vbNewLine + "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStackInfo, False)
         End Try
         Return afValues
@@ -511,7 +511,7 @@ Partial Public Module _modIndicators
         Try
             ' Uses the current symbol's closes. nPeriods is passed on unchanged.
             afData = RelativeStrengthIndex(SymbolData.ArrClose, nPeriods)
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStackInfo)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStackInfo)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine + vbNewLine + "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStackInfo, False)
         End Try
         Return afData

@@ -78,8 +78,8 @@ Partial Public Module _modIndicators
 
             Return afValues
 
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sStackTrace)
-            ' The filter runs before the stack unwinds, which is why Marshal.GetExceptionPointers
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sStackTrace)
+            ' The filter runs before the stack unwinds, which is why DravoNo.modOTError.GetExceptionPointers
             ' is called in the When clause rather than in this block. Exceptions the filter
             ' rejects are not caught here and travel on to the caller. Visual Basic sets
             ' Err.Number and Err.Description from ex when the Catch is entered.
@@ -124,7 +124,7 @@ Partial Public Module _modIndicators
             ' filter a second time.
             Return RelativeVolatilityIndex(SymbolData.ArrClose(), nPeriods, lStdDevPeriods)
 
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sStackTrace)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sStackTrace)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & _
                 "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStackTrace, False)
         End Try
@@ -186,7 +186,7 @@ Partial Public Module _modIndicators
 
             Return afValues
 
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sStackTrace)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sStackTrace)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & _
                 "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStackTrace, False)
         End Try
@@ -220,7 +220,7 @@ Partial Public Module _modIndicators
             ' handled in the array overload, so this handler covers fetching the series.
             Return RunningAveragePrice(SymbolData.ArrClose())
 
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sStackTrace)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sStackTrace)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & _
                 "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStackTrace, False)
         End Try
@@ -271,7 +271,7 @@ Partial Public Module _modIndicators
 
             Return afValues
 
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sStackTrace)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sStackTrace)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & _
                 "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStackTrace, False)
         End Try
@@ -319,7 +319,7 @@ Partial Public Module _modIndicators
             ' the array overload.
             Return CorrelationNormalized(SymbolData.ArrClose(), GetClose(sSymbol), nPeriods)
 
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sStackTrace)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sStackTrace)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & _
                 "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStackTrace, False)
         End Try
@@ -383,7 +383,7 @@ Partial Public Module _modIndicators
 
             Return afValues
 
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sStackTrace)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sStackTrace)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & _
                 "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStackTrace, False)
         End Try
@@ -452,7 +452,7 @@ Partial Public Module _modIndicators
 
             Return afValues
 
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sStackTrace)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sStackTrace)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & _
                 "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStackTrace, False)
         End Try
@@ -514,7 +514,7 @@ Partial Public Module _modIndicators
 
             Return afValues
 
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sStackTrace)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sStackTrace)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & _
                 "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStackTrace, False)
         End Try
@@ -560,7 +560,7 @@ Partial Public Module _modIndicators
             ' covers the native call, and Nothing from it is passed straight back.
             Return StandardDeviation(SymbolData.ArrClose(), nPeriods)
 
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sStackTrace)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sStackTrace)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & _
                 "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStackTrace, False)
         End Try
@@ -625,7 +625,7 @@ Partial Public Module _modIndicators
 
             Return afValues
 
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sStackTrace)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sStackTrace)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & _
                 "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStackTrace, False)
         End Try
@@ -671,7 +671,7 @@ Partial Public Module _modIndicators
             ' three times.
             Return StandardErrorBandLower(SymbolData.ArrClose(), nLRPeriods, nSmoothingPeriods, nOffset)
 
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sStackTrace)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sStackTrace)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & _
                 "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStackTrace, False)
         End Try
@@ -740,7 +740,7 @@ Partial Public Module _modIndicators
 
             Return afChannelLower
 
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sStackTrace)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sStackTrace)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & _
                 "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStackTrace, False)
         End Try
@@ -803,7 +803,7 @@ Partial Public Module _modIndicators
             ' array overload.
             Return StandardErrorBandMid(SymbolData.ArrClose(), nLRPeriods, nSmoothingPeriods, nOffset)
 
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sStackTrace)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sStackTrace)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & _
                 "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStackTrace, False)
         End Try
@@ -886,7 +886,7 @@ Partial Public Module _modIndicators
             ' function.
             Return afMid
 
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sStackTrace)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sStackTrace)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & _
                 "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStackTrace, False)
         End Try
@@ -931,7 +931,7 @@ Partial Public Module _modIndicators
             ' either the cleaned upper band, a zero placeholder or Nothing.
             Return StandardErrorBandUpper(SymbolData.ArrClose(), nLRPeriods, nSmoothingPeriods, nOffset)
 
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sStackTrace)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sStackTrace)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & _
                 "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStackTrace, False)
         End Try
@@ -997,7 +997,7 @@ Partial Public Module _modIndicators
 
             Return afUpper
 
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sStackTrace)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sStackTrace)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & _
                 "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStackTrace, False)
         End Try
@@ -1048,7 +1048,7 @@ Partial Public Module _modIndicators
             ' count. They are evaluated in that order before the call.
             Return Stochastics(SymbolData.ArrHigh(), SymbolData.ArrLow(), SymbolData.ArrClose(), nPeriodK, nPeriodKslow, nPeriodD)
 
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sStackTrace)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sStackTrace)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & _
                 "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStackTrace, False)
         End Try
@@ -1127,7 +1127,7 @@ Partial Public Module _modIndicators
             End If
 
             Return afD
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sStackTrace)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sStackTrace)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & _
                 "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStackTrace, False)
         End Try
@@ -1175,7 +1175,7 @@ Partial Public Module _modIndicators
             Return StochasticDPerc(SymbolData.ArrHigh(), SymbolData.ArrLow(), SymbolData.ArrClose(), _
                 lPeriodK, lPeriodKslow, lPeriodD)
 
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sStackTrace)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sStackTrace)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & _
                 "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStackTrace, False)
         End Try
@@ -1252,7 +1252,7 @@ Partial Public Module _modIndicators
 
             Return afKslow
 
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sStackTrace)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sStackTrace)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & _
                 "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStackTrace, False)
         End Try
@@ -1287,7 +1287,7 @@ Partial Public Module _modIndicators
             ' returns, including Nothing, comes straight back.
             Return TimeSeriesForecast(SymbolData.ArrClose(), nPeriods)
 
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sStackTrace)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sStackTrace)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & _
                 "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStackTrace, False)
         End Try

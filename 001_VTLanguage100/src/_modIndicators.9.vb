@@ -52,7 +52,7 @@ Partial Public Module _modIndicators
             'Set the function return value
             TimeSeriesForecast = afTimeSeriesForecast
 
-        Catch e As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sDebug)
+        Catch e As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sDebug)
 
             'Handle the error that we encountered
             LogError(e, Err.Number, Err.Description, e.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sDebug, False)
@@ -78,7 +78,7 @@ Partial Public Module _modIndicators
         Try
             'Call the function
             Return TradingBandLower(SymbolData.ArrHigh(), SymbolData.ArrLow(), nPeriods, fPercent)
-        Catch e As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sDebug)
+        Catch e As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sDebug)
 
             'Handle the error that we encountered
             LogError(e, Err.Number, Err.Description, e.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sDebug, False)
@@ -129,7 +129,7 @@ Partial Public Module _modIndicators
             'Set the function return value
             TradingBandLower = afBandLower
 
-        Catch e As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sDebug)
+        Catch e As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sDebug)
 
             'Handle the error that we encountered
             LogError(e, Err.Number, Err.Description, e.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sDebug, False)
@@ -152,7 +152,7 @@ Partial Public Module _modIndicators
         Try
             'Call the function
             Return TradingBandUpper(SymbolData.ArrHigh(), SymbolData.ArrLow(), nPeriods, fPercent)
-        Catch e As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sDebug)
+        Catch e As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sDebug)
 
             'Handle the error that we encountered
             LogError(e, Err.Number, Err.Description, e.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sDebug, False)
@@ -203,7 +203,7 @@ Partial Public Module _modIndicators
             'Set the function return value
             TradingBandUpper = afBandUpper
 
-        Catch e As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sDebug)
+        Catch e As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sDebug)
 
             'Handle the error that we encountered
             LogError(e, Err.Number, Err.Description, e.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sDebug, False)
@@ -227,7 +227,7 @@ Partial Public Module _modIndicators
         Try
             'Call the function
             Return TradingChannelIndex(SymbolData.ArrHigh(), SymbolData.ArrLow(), SymbolData.ArrClose(), nPeriods1, nPeriods2)
-        Catch e As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sDebug)
+        Catch e As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sDebug)
 
             'Handle the error that we encountered
             LogError(e, Err.Number, Err.Description, e.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sDebug, False)
@@ -274,7 +274,7 @@ Partial Public Module _modIndicators
             'Set the function return value
             TradingChannelIndex = afTradingChannelIndex
 
-        Catch e As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sDebug)
+        Catch e As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sDebug)
 
             'Handle the error that we encountered
             LogError(e, Err.Number, Err.Description, e.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sDebug, False)
@@ -297,7 +297,7 @@ Partial Public Module _modIndicators
         Try
             'Call the function
             Return TradingRange(SymbolData.ArrHigh(), SymbolData.ArrLow())
-        Catch e As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sDebug)
+        Catch e As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sDebug)
 
             'Handle the error that we encountered
             LogError(e, Err.Number, Err.Description, e.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sDebug, False)
@@ -344,7 +344,7 @@ Partial Public Module _modIndicators
             'Set the function return value
             TradingRange = afTradingRange
 
-        Catch e As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sDebug)
+        Catch e As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sDebug)
 
             'Handle the error that we encountered
             LogError(e, Err.Number, Err.Description, e.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sDebug, False)
@@ -367,7 +367,7 @@ Partial Public Module _modIndicators
         Try
             'Call the function
             Return TradingRangeToClose(SymbolData.ArrHigh(), SymbolData.ArrLow(), SymbolData.ArrClose())
-        Catch e As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sDebug)
+        Catch e As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sDebug)
 
             'Handle the error that we encountered
             LogError(e, Err.Number, Err.Description, e.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sDebug, False)
@@ -421,7 +421,7 @@ Partial Public Module _modIndicators
             'Set the function return value
             TradingRangeToClose = afTradingRangeToClose
 
-        Catch e As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sDebug)
+        Catch e As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sDebug)
 
             'Handle the error that we encountered
             LogError(e, Err.Number, Err.Description, e.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sDebug, False)
@@ -445,7 +445,7 @@ Partial Public Module _modIndicators
         Try
             'Call the function
             Return TrendIntensityIndex(SymbolData.ArrClose(), nPeriods1, nPeriods2)
-        Catch e As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sDebug)
+        Catch e As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sDebug)
 
             'Handle the error that we encountered
             LogError(e, Err.Number, Err.Description, e.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sDebug, False)
@@ -492,7 +492,7 @@ Partial Public Module _modIndicators
             'Set the function return value
             TrendIntensityIndex = afTrendIntensityIndex
 
-        Catch e As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sDebug)
+        Catch e As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sDebug)
 
             'Handle the error that we encountered
             LogError(e, Err.Number, Err.Description, e.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sDebug, False)
@@ -516,7 +516,7 @@ Partial Public Module _modIndicators
         Try
             'Call the function
             Return TripleExponentialAverage(SymbolData.ArrClose(), nPeriods)
-        Catch e As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sDebug)
+        Catch e As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sDebug)
 
             'Handle the error that we encountered
             LogError(e, Err.Number, Err.Description, e.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sDebug, False)
@@ -563,7 +563,7 @@ Partial Public Module _modIndicators
             'Set the function return value
             TripleExponentialAverage = afTripleExponentialAverage
 
-        Catch e As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sDebug)
+        Catch e As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sDebug)
 
             'Handle the error that we encountered
             LogError(e, Err.Number, Err.Description, e.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sDebug, False)
@@ -586,7 +586,7 @@ Partial Public Module _modIndicators
         Try
             'Call the function
             Return TrixMomentum(SymbolData.ArrClose(), nPeriods)
-        Catch e As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sDebug)
+        Catch e As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sDebug)
 
             'Handle the error that we encountered
             LogError(e, Err.Number, Err.Description, e.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sDebug, False)
@@ -632,7 +632,7 @@ Partial Public Module _modIndicators
             'Set the function return value
             TrixMomentum = afTrixMomentum
 
-        Catch e As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sDebug)
+        Catch e As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sDebug)
 
             'Handle the error that we encountered
             LogError(e, Err.Number, Err.Description, e.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sDebug, False)
@@ -656,7 +656,7 @@ Partial Public Module _modIndicators
         Try
             'Call the function
             Return TypicalPrice(SymbolData.ArrHigh(), SymbolData.ArrLow(), SymbolData.ArrClose())
-        Catch e As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sDebug)
+        Catch e As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sDebug)
 
             'Handle the error that we encountered
             LogError(e, Err.Number, Err.Description, e.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sDebug, False)
@@ -703,7 +703,7 @@ Partial Public Module _modIndicators
             'Set the function return value
             TypicalPrice = afTypicalPrice
 
-        Catch e As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sDebug)
+        Catch e As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sDebug)
 
             'Handle the error that we encountered
             LogError(e, Err.Number, Err.Description, e.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sDebug, False)
@@ -727,7 +727,7 @@ Partial Public Module _modIndicators
         Try
             'Call the function
             Return UltimateOscillator(SymbolData.ArrHigh(), SymbolData.ArrLow(), SymbolData.ArrClose(), nPeriods1, nPeriods2, nPeriods3)
-        Catch e As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sDebug)
+        Catch e As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sDebug)
 
             'Handle the error that we encountered
             LogError(e, Err.Number, Err.Description, e.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sDebug, False)
@@ -774,7 +774,7 @@ Partial Public Module _modIndicators
             'Set the function return value
             UltimateOscillator = afUltimateOscillator
 
-        Catch e As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sDebug)
+        Catch e As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sDebug)
 
             'Handle the error that we encountered
             LogError(e, Err.Number, Err.Description, e.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sDebug, False)
@@ -799,7 +799,7 @@ Partial Public Module _modIndicators
         Try
             'Call the function
             Return VerticalHorizontalFilter(SymbolData.ArrClose(), nPeriods)
-        Catch e As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sDebug)
+        Catch e As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sDebug)
 
             'Handle the error that we encountered
             LogError(e, Err.Number, Err.Description, e.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sDebug, False)

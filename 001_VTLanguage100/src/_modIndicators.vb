@@ -37,7 +37,7 @@ Partial Public Module _modIndicators
     Public Sub _Initialize(ByVal oIndicators As CIndicatorLibBase)
         Dim sTrace As String = String.Empty
 
-        ' The filter runs before the stack unwinds, which is why Marshal.GetExceptionPointers can
+        ' The filter runs before the stack unwinds, which is why DravoNo.modOTError.GetExceptionPointers can
         ' still be read inside it. Only exceptions the filter accepts are logged here; the rest
         ' propagate to the caller. The same handler pattern is used in every member of this
         ' module.
@@ -45,7 +45,7 @@ Partial Public Module _modIndicators
 
             moIndicators = oIndicators
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sTrace)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sTrace)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sTrace, False)
         End Try
     End Sub
@@ -68,7 +68,7 @@ Partial Public Module _modIndicators
                     Return Nothing
                 End If
 
-            Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sTrace)
+            Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sTrace)
                 modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sTrace, False)
             End Try
         End Get
@@ -93,7 +93,7 @@ Partial Public Module _modIndicators
                 ' The same instance set by _Initialize. It is Nothing until then.
                 Return moIndicators
 
-            Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sTrace)
+            Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sTrace)
                 modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sTrace, False)
             End Try
         End Get
@@ -131,7 +131,7 @@ Partial Public Module _modIndicators
             ' rather than an array.
             Return AccumulationDistribution(SymbolData.ArrHigh, SymbolData.ArrLow, SymbolData.ArrClose, SymbolData.ArrVolume)
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sTrace)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sTrace)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sTrace, False)
         End Try
     End Function
@@ -203,7 +203,7 @@ Partial Public Module _modIndicators
 
             Return afAccumDist
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sTrace)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sTrace)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sTrace, False)
         End Try
     End Function
@@ -239,7 +239,7 @@ Partial Public Module _modIndicators
             ' expects. A caught exception returns Nothing.
             Return AccumulationSwingIndex(SymbolData.ArrOpen, SymbolData.ArrHigh, SymbolData.ArrLow, SymbolData.ArrClose, nPeriods, fLimitMove)
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sTrace)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sTrace)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sTrace, False)
         End Try
     End Function
@@ -305,7 +305,7 @@ Partial Public Module _modIndicators
 
             Return afAccumSwingIndex
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sTrace)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sTrace)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sTrace, False)
         End Try
     End Function
@@ -339,7 +339,7 @@ Partial Public Module _modIndicators
             ' High, low and close of the loaded symbol. A caught exception returns Nothing.
             Return AverageDirectionalMovementIndex(SymbolData.ArrHigh, SymbolData.ArrLow, SymbolData.ArrClose, nPeriods)
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sTrace)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sTrace)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sTrace, False)
         End Try
     End Function
@@ -406,7 +406,7 @@ Partial Public Module _modIndicators
 
             Return afAdxTr
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sTrace)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sTrace)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sTrace, False)
         End Try
     End Function
@@ -440,7 +440,7 @@ Partial Public Module _modIndicators
             ' High, low and close of the loaded symbol. A caught exception returns Nothing.
             Return AverageDirectionalMovementRating(SymbolData.ArrHigh, SymbolData.ArrLow, SymbolData.ArrClose, nPeriods)
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sTrace)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sTrace)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sTrace, False)
         End Try
     End Function
@@ -502,7 +502,7 @@ Partial Public Module _modIndicators
 
             Return afAdxSum
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sTrace)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sTrace)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sTrace, False)
         End Try
     End Function
@@ -536,7 +536,7 @@ Partial Public Module _modIndicators
             ' Only the loaded symbol's closes are used. A caught exception returns Nothing.
             Return AroonDown(SymbolData.ArrClose, nPeriods)
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sTrace)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sTrace)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sTrace, False)
         End Try
     End Function
@@ -592,7 +592,7 @@ Partial Public Module _modIndicators
 
             Return afAroonDown
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sTrace)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sTrace)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sTrace, False)
         End Try
     End Function
@@ -626,7 +626,7 @@ Partial Public Module _modIndicators
             ' Only the loaded symbol's closes are used. A caught exception returns Nothing.
             Return AroonUp(SymbolData.ArrClose, nPeriods)
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sTrace)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sTrace)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sTrace, False)
         End Try
     End Function
@@ -679,7 +679,7 @@ Partial Public Module _modIndicators
 
             Return afAroonUp
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sTrace)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sTrace)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sTrace, False)
         End Try
     End Function
@@ -712,7 +712,7 @@ Partial Public Module _modIndicators
             ' Only the loaded symbol's closes are used. A caught exception returns Nothing.
             Return AroonOscillator(SymbolData.ArrClose, nPeriods)
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sTrace)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sTrace)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sTrace, False)
         End Try
     End Function
@@ -763,7 +763,7 @@ Partial Public Module _modIndicators
 
             Return afAroonOscillator
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sTrace)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sTrace)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sTrace, False)
         End Try
     End Function
@@ -798,7 +798,7 @@ Partial Public Module _modIndicators
             Return BalanceOfPower(SymbolData.ArrOpen, SymbolData.ArrHigh, SymbolData.ArrLow, SymbolData.ArrClose, _
                                   nPeriods)
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sTrace)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sTrace)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sTrace, False)
         End Try
     End Function
@@ -862,7 +862,7 @@ Partial Public Module _modIndicators
 
             Return afBalanceOfPower
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sTrace)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sTrace)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sTrace, False)
         End Try
     End Function
@@ -896,7 +896,7 @@ Partial Public Module _modIndicators
             ' exception returns Nothing.
             Return BearPower(SymbolData.ArrLow, SymbolData.ArrClose, nPeriods)
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sTrace)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sTrace)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sTrace, False)
         End Try
     End Function
@@ -952,7 +952,7 @@ Partial Public Module _modIndicators
 
             Return afBearPower
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sTrace)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sTrace)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sTrace, False)
         End Try
     End Function
@@ -989,7 +989,7 @@ Partial Public Module _modIndicators
             ' caught exception returns Nothing.
             Return Beta(SymbolData.ArrClose, nPeriods, sRefSymbol)
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sTrace)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sTrace)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sTrace, False)
         End Try
     End Function

@@ -18,7 +18,7 @@ Public Module modErrorLanguage
 
         Try
             modOTError.InitError(sPath, sLogFileName)
-        Catch exc As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+        Catch exc As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeExceptionInfo)
             modOTError.LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
     End Sub
@@ -29,7 +29,7 @@ Public Module modErrorLanguage
         Try
             ' If the call throws and the filter accepts it, this returns the default False.
             ErrorOccurred = modOTError.ErrorOccurred
-        Catch exc As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+        Catch exc As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeExceptionInfo)
             modOTError.LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
     End Function
@@ -39,7 +39,7 @@ Public Module modErrorLanguage
 
         Try
             modOTError.ResetError()
-        Catch exc As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+        Catch exc As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeExceptionInfo)
             modOTError.LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
     End Sub
@@ -54,7 +54,7 @@ Public Module modErrorLanguage
         Try
             ' Test Class Level Error Handling, an error is raised on purpose.
             Err.Raise(CInt(IIf(bErrorHasBeenSolved, -1, -2)), "modErrorLanguage.TestErrorHandling", "Testing error handling")
-        Catch exc As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+        Catch exc As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeExceptionInfo)
             ' Err.Number here is the -1 or -2 raised above.
             modOTError.LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
@@ -69,7 +69,7 @@ Public Module modErrorLanguage
         Try
             modOTError.AddFilterException(sExceptionTypeName)
 
-        Catch exc As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+        Catch exc As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeExceptionInfo)
             modOTError.LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
     End Sub
@@ -80,7 +80,7 @@ Public Module modErrorLanguage
         Try
             modOTError.AddFilterException(sExceptionTypeName, nErrorNr)
 
-        Catch exc As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+        Catch exc As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeExceptionInfo)
             modOTError.LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
     End Sub

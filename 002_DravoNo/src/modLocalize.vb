@@ -29,7 +29,7 @@ Public Module modLocalize
 
             TL = sFormat
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), _
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), _
             stack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & _
                 "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & stack, False)
@@ -48,7 +48,7 @@ Public Module modLocalize
 
         Try
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), _
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), _
             stack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & _
                 "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & stack, False)

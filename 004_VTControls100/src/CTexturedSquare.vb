@@ -40,7 +40,7 @@ Public Class CTexturedSquare
 
             Try
                 nBitmapSize = mnBitmapSize
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
@@ -52,7 +52,7 @@ Public Class CTexturedSquare
 
             Try
                 fTU1 = mfTU1
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
@@ -64,7 +64,7 @@ Public Class CTexturedSquare
 
             Try
                 fTV1 = mfTV1
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
@@ -76,7 +76,7 @@ Public Class CTexturedSquare
 
             Try
                 fTU2 = mfTU2
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
@@ -88,7 +88,7 @@ Public Class CTexturedSquare
 
             Try
                 fTV2 = mfTV2
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
@@ -100,7 +100,7 @@ Public Class CTexturedSquare
 
             Try
                 fTU3 = mfTU3
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
@@ -112,7 +112,7 @@ Public Class CTexturedSquare
 
             Try
                 fTV3 = mfTV3
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
@@ -124,7 +124,7 @@ Public Class CTexturedSquare
 
             Try
                 fTU4 = mfTU4
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
@@ -136,7 +136,7 @@ Public Class CTexturedSquare
 
             Try
                 fTV4 = mfTV4
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get

@@ -20,7 +20,7 @@ Imports VTUtility100.modUtility
                 ' An empty slot returns Nothing. When a caught exception is logged, such as a bad
                 ' nIndex, Textures is never assigned and the getter also returns Nothing.
                 Textures = gaoTexture(nIndex)
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
@@ -32,7 +32,7 @@ Imports VTUtility100.modUtility
 
             Try
                 TexturePath = gsTexturePath
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
@@ -58,7 +58,7 @@ Imports VTUtility100.modUtility
 
             ' Runs after the paths are set, so they stay set even if log setup fails.
             Call modOTError.InitError(sAppPath, sLogFileName)
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
     End Sub
@@ -68,7 +68,7 @@ Imports VTUtility100.modUtility
 
         Try
             ErrorOccurred = modOTError.ErrorOccurred()
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
     End Function
@@ -87,7 +87,7 @@ Imports VTUtility100.modUtility
                 Err.Raise(TIIf(bErrorHasBeenSolved, -1, -2), "CVTControls.TestErrorHandling", "Testing error handling")
             Catch ex As Exception
             End Try
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
     End Sub
@@ -160,7 +160,7 @@ Imports VTUtility100.modUtility
 				.mfTU4 = (nTU4 + 0.5F) / nBitmapSize
 				.mfTV4 = (nTV4 + 0.5F) / nBitmapSize
 			End With
-		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
 		End Try
 	End Sub

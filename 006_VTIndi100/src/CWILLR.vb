@@ -59,7 +59,7 @@ Public NotInheritable Class CWILLR
 
             End If
 
-        Catch exError As System.Exception When DravoNo.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+        Catch exError As System.Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeExceptionInfo)
 
             'Data will get logged with inner exception(s)
             DravoNo.modOTError.LogError(exError, Err.Number, Err.Description, exError.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
@@ -96,7 +96,7 @@ Public NotInheritable Class CWILLR
             'All parameters ok
             ValidParameters = True
 
-        Catch exError As System.Exception When DravoNo.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+        Catch exError As System.Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeExceptionInfo)
 
             'Data will get logged with inner exception(s)
             DravoNo.modOTError.LogError(exError, Err.Number, Err.Description, exError.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
@@ -132,7 +132,7 @@ Public NotInheritable Class CWILLR
             ' exception is caught first.
             bSeperateArrays = False
 
-        Catch exError As System.Exception When DravoNo.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+        Catch exError As System.Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeExceptionInfo)
 
             'Data will get logged with inner exception(s)
             DravoNo.modOTError.LogError(exError, Err.Number, Err.Description, exError.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)

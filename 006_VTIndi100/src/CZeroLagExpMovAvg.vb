@@ -44,7 +44,7 @@ Public NotInheritable Class CZeroLagExpMovAvg
             End If
 
 
-        Catch exError As System.Exception When DravoNo.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+        Catch exError As System.Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeExceptionInfo)
 
             'Data will get logged with inner exception(s)
             DravoNo.modOTError.LogError(exError, Err.Number, Err.Description, exError.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
@@ -79,7 +79,7 @@ Public NotInheritable Class CZeroLagExpMovAvg
             'All parameters ok
             ValidParameters = True
 
-        Catch exError As System.Exception When DravoNo.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+        Catch exError As System.Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeExceptionInfo)
 
             'Data will get logged with inner exception(s)
             DravoNo.modOTError.LogError(exError, Err.Number, Err.Description, exError.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
@@ -115,7 +115,7 @@ Public NotInheritable Class CZeroLagExpMovAvg
             ' caught before it.
             bSeperateArrays = False
 
-        Catch exError As System.Exception When DravoNo.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+        Catch exError As System.Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeExceptionInfo)
 
             'Data will get logged with inner exception(s)
             DravoNo.modOTError.LogError(exError, Err.Number, Err.Description, exError.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)

@@ -19,7 +19,7 @@ Public Class CPatternsLib
       Dim sNativeException As String = String.Empty
       Try
          Call DravoNo.modOTError.InitError(sPath, sLogFileName) '2016-02-29
-      Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeException)
+      Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeException)
          ' The When filter runs before the stack unwinds, so the exception pointers still describe
          ' the original fault. If it returns False, the exception reaches the caller unlogged.
          LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeException)
@@ -33,7 +33,7 @@ Public Class CPatternsLib
       Try
          ' If this throws and is caught, the function returns its default, False.
          ErrorOccurred = DravoNo.modOTError.ErrorOccurred
-      Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeException)
+      Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeException)
          LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeException)
       End Try
    End Function
@@ -44,7 +44,7 @@ Public Class CPatternsLib
       Dim sNativeException As String = String.Empty
       Try
          Call DravoNo.modOTError.ResetError()
-      Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeException)
+      Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeException)
          LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeException)
       End Try
    End Sub
@@ -56,7 +56,7 @@ Public Class CPatternsLib
       Try
          ' Err.Number becomes -1 or -2, and the handler passes it on to LogError.
          Err.Raise(IIf(bErrorHasBeenSolved, -1, -2), "CPatternsLib.TestErrorHandling", "Testing error handling")
-      Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeException)
+      Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeException)
          LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeException)
       End Try
    End Sub

@@ -15,7 +15,7 @@ Public Class CReportEquityStatistics
 
             Try
                 ResourceName = "CReportEquityStatistics.rpt"
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), ErrorString)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), ErrorString)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & ErrorString, False)
             End Try
         End Get
@@ -30,7 +30,7 @@ Public Class CReportEquityStatistics
 
             Try
                 NewGenerator = True
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), ErrorString)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), ErrorString)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & ErrorString, False)
             End Try
         End Get
@@ -45,7 +45,7 @@ Public Class CReportEquityStatistics
 
             Try
                 FullResourceName = "OTReportingEngine2015.CReportEquityStatistics.rpt"
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), ErrorString)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), ErrorString)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & ErrorString, False)
             End Try
         End Get
@@ -61,7 +61,7 @@ Public Class CReportEquityStatistics
 
             Try
                 Section1 = Me.ReportDefinition.Sections(0)
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), ErrorString)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), ErrorString)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & ErrorString, False)
             End Try
         End Get
@@ -74,7 +74,7 @@ Public Class CReportEquityStatistics
 
             Try
                 Section2 = Me.ReportDefinition.Sections(1)
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), ErrorString)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), ErrorString)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & ErrorString, False)
             End Try
         End Get
@@ -87,7 +87,7 @@ Public Class CReportEquityStatistics
 
             Try
                 Section3 = Me.ReportDefinition.Sections(2)
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), ErrorString)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), ErrorString)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & ErrorString, False)
             End Try
         End Get
@@ -100,7 +100,7 @@ Public Class CReportEquityStatistics
 
             Try
                 Section4 = Me.ReportDefinition.Sections(3)
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), ErrorString)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), ErrorString)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & ErrorString, False)
             End Try
         End Get
@@ -113,7 +113,7 @@ Public Class CReportEquityStatistics
 
             Try
                 Section5 = Me.ReportDefinition.Sections(4)
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), ErrorString)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), ErrorString)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & ErrorString, False)
             End Try
         End Get
@@ -126,7 +126,7 @@ Public Class CReportEquityStatistics
 
             Try
                 Parameter_STRATEGY_NAME = Me.DataDefinition.ParameterFields(0)
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), ErrorString)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), ErrorString)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & ErrorString, False)
             End Try
         End Get
@@ -139,7 +139,7 @@ Public Class CReportEquityStatistics
 
             Try
                 Parameter_PROFILE_NAME = Me.DataDefinition.ParameterFields(1)
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), ErrorString)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), ErrorString)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & ErrorString, False)
             End Try
         End Get
@@ -152,7 +152,7 @@ Public Class CReportEquityStatistics
 
             Try
                 Parameter_PERIODICITY = Me.DataDefinition.ParameterFields(2)
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), ErrorString)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), ErrorString)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & ErrorString, False)
             End Try
         End Get
@@ -165,7 +165,7 @@ Public Class CReportEquityStatistics
 
             Try
                 Parameter_SYMBOL = Me.DataDefinition.ParameterFields(3)
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), ErrorString)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), ErrorString)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & ErrorString, False)
             End Try
         End Get
@@ -178,7 +178,7 @@ Public Class CReportEquityStatistics
 
             Try
                 Parameter_REPORT_TITLE = Me.DataDefinition.ParameterFields(4)
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), ErrorString)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), ErrorString)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & ErrorString, False)
             End Try
         End Get
@@ -191,7 +191,7 @@ Public Class CReportEquityStatistics
 
             Try
                 Parameter_Method1 = Me.DataDefinition.ParameterFields(5)
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), ErrorString)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), ErrorString)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & ErrorString, False)
             End Try
         End Get
@@ -204,7 +204,7 @@ Public Class CReportEquityStatistics
 
             Try
                 Parameter_Method2 = Me.DataDefinition.ParameterFields(6)
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), ErrorString)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), ErrorString)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & ErrorString, False)
             End Try
         End Get
@@ -217,7 +217,7 @@ Public Class CReportEquityStatistics
 
             Try
                 Parameter_Method3 = Me.DataDefinition.ParameterFields(7)
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), ErrorString)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), ErrorString)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & ErrorString, False)
             End Try
         End Get
@@ -230,7 +230,7 @@ Public Class CReportEquityStatistics
 
             Try
                 Parameter_Method4 = Me.DataDefinition.ParameterFields(8)
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), ErrorString)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), ErrorString)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & ErrorString, False)
             End Try
         End Get
@@ -243,7 +243,7 @@ Public Class CReportEquityStatistics
 
             Try
                 Parameter_Method5 = Me.DataDefinition.ParameterFields(9)
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), ErrorString)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), ErrorString)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & ErrorString, False)
             End Try
         End Get
@@ -256,7 +256,7 @@ Public Class CReportEquityStatistics
 
             Try
                 Parameter_Method6 = Me.DataDefinition.ParameterFields(10)
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), ErrorString)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), ErrorString)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & ErrorString, False)
             End Try
         End Get
@@ -269,7 +269,7 @@ Public Class CReportEquityStatistics
 
             Try
                 Parameter_Method7 = Me.DataDefinition.ParameterFields(11)
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), ErrorString)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), ErrorString)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & ErrorString, False)
             End Try
         End Get
@@ -282,7 +282,7 @@ Public Class CReportEquityStatistics
 
             Try
                 Parameter_TradeSource = Me.DataDefinition.ParameterFields(12)
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), ErrorString)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), ErrorString)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & ErrorString, False)
             End Try
         End Get
@@ -295,7 +295,7 @@ Public Class CReportEquityStatistics
 
             Try
                 Parameter_Method8 = Me.DataDefinition.ParameterFields(13)
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), ErrorString)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), ErrorString)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & ErrorString, False)
             End Try
         End Get
@@ -308,7 +308,7 @@ Public Class CReportEquityStatistics
 
             Try
                 Parameter_Method9 = Me.DataDefinition.ParameterFields(14)
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), ErrorString)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), ErrorString)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & ErrorString, False)
             End Try
         End Get
@@ -321,7 +321,7 @@ Public Class CReportEquityStatistics
 
             Try
                 Parameter_Method10 = Me.DataDefinition.ParameterFields(15)
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), ErrorString)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), ErrorString)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & ErrorString, False)
             End Try
         End Get
@@ -334,7 +334,7 @@ Public Class CReportEquityStatistics
 
             Try
                 Parameter_Method11 = Me.DataDefinition.ParameterFields(16)
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), ErrorString)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), ErrorString)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & ErrorString, False)
             End Try
         End Get

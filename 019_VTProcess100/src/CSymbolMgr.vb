@@ -35,7 +35,7 @@ Public Class CSymbolMgr
         Try
             mcolFields.Clear()
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sContext)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sContext)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sContext, False)
         End Try
 
@@ -70,7 +70,7 @@ Public Class CSymbolMgr
             'add the symbol to the list
             mcolSymbols.Add(oSymbol)
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sContext)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sContext)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sContext, False)
         End Try
 
@@ -126,7 +126,7 @@ Public Class CSymbolMgr
 
             Next
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sContext)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sContext)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sContext, False)
         End Try
 
@@ -154,7 +154,7 @@ Public Class CSymbolMgr
 
             mcolSymbols.Remove(oSymbol)
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sContext)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sContext)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sContext, False)
         End Try
 
@@ -174,7 +174,7 @@ Public Class CSymbolMgr
                 oSymbol.ReleaseFocusList()
             Next
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sCntxt)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sCntxt)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sCntxt, False)
         End Try
     End Sub
@@ -195,7 +195,7 @@ Public Class CSymbolMgr
                 oSymbol.AcquireFocusList()
             Next
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sCntxt)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sCntxt)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sCntxt, False)
         End Try
     End Sub
@@ -209,7 +209,7 @@ Public Class CSymbolMgr
             Try
                 Count = mcolSymbols.Count()
 
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sCntxt)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sCntxt)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sCntxt, False)
             End Try
         End Get
@@ -249,7 +249,7 @@ Public Class CSymbolMgr
 
             Return sReturn
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sContext)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sContext)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sContext, False)
         End Try
 
@@ -276,7 +276,7 @@ Public Class CSymbolMgr
                 RecordsetFields = sNewField
             End If
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sContext)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sContext)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sContext, False)
         End Try
 

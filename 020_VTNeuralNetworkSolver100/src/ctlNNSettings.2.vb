@@ -108,7 +108,7 @@ Partial Public Class ctlNNSettings
             ' mbInitialized is set last, so an exception earlier in the method leaves it False.
             mbDirty = False
             mbInitialized = True
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNA)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNA)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNA, False)
         End Try
     End Sub
@@ -121,7 +121,7 @@ Partial Public Class ctlNNSettings
 
         Try
             mbInitialized = False
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNA)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNA)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNA, False)
         End Try
     End Sub
@@ -259,7 +259,7 @@ Partial Public Class ctlNNSettings
             oShortNN = moShortNN
             ' Index 0 means the long side was showing, matching bShowLong in Initialize.
             bShowLong = (lstShowSettings.SelectedIndex = 0)
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNA)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNA)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNA, False)
         End Try
     End Sub
@@ -454,7 +454,7 @@ Partial Public Class ctlNNSettings
             moLongNN.Inputs = nInputsLong
             moShortNN.Inputs = nInputsShort
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNA)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNA)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNA, False)
         End Try
     End Sub

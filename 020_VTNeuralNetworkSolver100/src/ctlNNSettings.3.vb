@@ -55,7 +55,7 @@ Partial Public Class ctlNNSettings
                 moShortNN = oNN
             End If
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
 
@@ -105,7 +105,7 @@ Partial Public Class ctlNNSettings
 
             DisplaySettings()
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
 
@@ -188,7 +188,7 @@ Partial Public Class ctlNNSettings
 
             Return True
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
 
@@ -286,7 +286,7 @@ Partial Public Class ctlNNSettings
 
             mbDirty = True
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
 
@@ -302,7 +302,7 @@ Partial Public Class ctlNNSettings
             fraConvergenceSettings.Enabled = Not chkDataMining.Checked
             mbDirty = True
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
 
@@ -340,7 +340,7 @@ Partial Public Class ctlNNSettings
             EnableControls()
             mbDirty = True
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
 
@@ -364,7 +364,7 @@ Partial Public Class ctlNNSettings
 
             mbDirty = True
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
 
@@ -386,7 +386,7 @@ Partial Public Class ctlNNSettings
 
             mbDirty = True
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
 
@@ -406,7 +406,7 @@ Partial Public Class ctlNNSettings
 
             mbDirty = True
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
 
@@ -422,7 +422,7 @@ Partial Public Class ctlNNSettings
             txtLastDate.Enabled = optCustomDate.Checked And (Not mdelAddParam Is Nothing)
             mbDirty = True
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
 
@@ -455,7 +455,7 @@ Partial Public Class ctlNNSettings
             lblPriorTo.Enabled = Not optDynamic.Checked
             txtLastDate.Enabled = Not optDynamic.Checked
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
 
@@ -471,7 +471,7 @@ Partial Public Class ctlNNSettings
             If (mdelAddParam Is Nothing) Then Exit Sub
             optCluster.Checked = moLongNN.Cluster
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
 
@@ -485,7 +485,7 @@ Partial Public Class ctlNNSettings
             If (mdelAddParam Is Nothing) Then Exit Sub
             optAllSymbols.Checked = moLongNN.Global
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
 
@@ -507,7 +507,7 @@ Partial Public Class ctlNNSettings
                 Case CNeuralNetwork.enuPrecision.enuHigh : optHigh.Checked = True
             End Select
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
 
@@ -531,7 +531,7 @@ Partial Public Class ctlNNSettings
                 Case CNeuralNetwork.enuDynamicStepType.enuRebalancing : lstDynamicStep.SelectedIndex = 5
             End Select
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
 
@@ -552,7 +552,7 @@ Partial Public Class ctlNNSettings
                 lstTransferFunction.SelectedIndex = moShortNN.TransferFunction
             End If
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
 

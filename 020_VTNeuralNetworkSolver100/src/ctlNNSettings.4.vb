@@ -31,7 +31,7 @@ Partial Public Class ctlNNSettings
             End If
             ' Runs on every path, including before initialization and after a failed validation.
             DisplaySettings()
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             ' The filter runs before the stack unwinds, so the exception pointers are still valid.
             ' Only exceptions for which FilterNativeException returns True are logged here; any
             ' others propagate to the caller.
@@ -74,7 +74,7 @@ Partial Public Class ctlNNSettings
                 End If
             End If
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & _
                 "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeStack, True)
         End Try
@@ -92,7 +92,7 @@ Partial Public Class ctlNNSettings
             ' Any change of method counts as an edit, even when the new index equals the old one
             ' in value.
             mbDirty = True
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & _
                 "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeStack, True)
         End Try
@@ -121,7 +121,7 @@ Partial Public Class ctlNNSettings
             ' -1, 0, 1.
             mdelAddParam(asParam, enuFieldType.ftBoolean, True, -1, 0, 1)
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & _
                 "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeStack, True)
         End Try
@@ -143,7 +143,7 @@ Partial Public Class ctlNNSettings
 
             mdelAddParam(asParam, enuFieldType.ftBoolean, True, -1, 0, 1)
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & _
                 "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeStack, True)
         End Try
@@ -165,7 +165,7 @@ Partial Public Class ctlNNSettings
             ' Unlike the plain numeric fields, this passes non-zero trailing arguments 0, 4, 1.
             mdelAddParam(asParam, enuFieldType.ftNumber, False, 0, 4, 1)
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & _
                 "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeStack, True)
         End Try
@@ -187,7 +187,7 @@ Partial Public Class ctlNNSettings
 
             mdelAddParam(asParam, enuFieldType.ftBoolean, True, -1, 0, 1)
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & _
                 "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeStack, True)
         End Try
@@ -209,7 +209,7 @@ Partial Public Class ctlNNSettings
             ' Plain numeric fields pass 0, 0, 0 as their trailing arguments.
             mdelAddParam(asParam, enuFieldType.ftNumber, False, 0, 0, 0)
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & _
                 "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeStack, True)
         End Try
@@ -230,7 +230,7 @@ Partial Public Class ctlNNSettings
 
             mdelAddParam(asParam, enuFieldType.ftNumber, False, 0, 0, 0)
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & _
                 "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeStack, True)
         End Try
@@ -252,7 +252,7 @@ Partial Public Class ctlNNSettings
 
             mdelAddParam(asParam, enuFieldType.ftNumber, False, 0, 0, 0)
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & _
                 "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeStack, True)
         End Try
@@ -273,7 +273,7 @@ Partial Public Class ctlNNSettings
 
             mdelAddParam(asParam, enuFieldType.ftNumber, False, 0, 0, 0)
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & _
                 "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeStack, True)
         End Try
@@ -296,7 +296,7 @@ Partial Public Class ctlNNSettings
 
             mdelAddParam(asParam, enuFieldType.ftNumber, False, 0, 2, 1)
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & _
                 "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeStack, True)
         End Try
@@ -324,7 +324,7 @@ Partial Public Class ctlNNSettings
             ' The transfer function is registered as a Boolean, the same as the on/off settings.
             mdelAddParam(asParam, enuFieldType.ftBoolean, True, -1, 0, 1)
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & _
                 "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeStack, True)
         End Try
@@ -350,7 +350,7 @@ Partial Public Class ctlNNSettings
 
             mdelAddParam(asParam, enuFieldType.ftNumber, False, 0, 0, 0)
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & _
                 "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeStack, True)
         End Try
@@ -375,7 +375,7 @@ Partial Public Class ctlNNSettings
 
             mdelAddParam(asParam, enuFieldType.ftNumber, False, 0, 0, 0)
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & _
                 "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeStack, True)
         End Try
@@ -400,7 +400,7 @@ Partial Public Class ctlNNSettings
 
             mdelAddParam(asParam, enuFieldType.ftNumber, False, 0, 0, 0)
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & _
                 "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeStack, True)
         End Try
@@ -427,7 +427,7 @@ Partial Public Class ctlNNSettings
             ' Registered as a Boolean with the on/off argument pattern.
             mdelAddParam(asParam, enuFieldType.ftBoolean, True, -1, 0, 1)
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & _
                 "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeStack, True)
         End Try
@@ -448,7 +448,7 @@ Partial Public Class ctlNNSettings
 
                 Return mbDirty
 
-            Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
                 ' Unlike the event handlers, this passes False as the last LogError argument.
                 ' After a caught exception the Get falls through and returns the Boolean default,
                 ' False.

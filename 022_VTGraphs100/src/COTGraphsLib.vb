@@ -13,11 +13,11 @@ Public Class COTGraphsLib
     Public Sub InitError(sPath As String, sLogFileName As String)
         Dim sNativeInfo As String = String.Empty
         ' The filter runs before the stack unwinds, the only point where
-        ' Marshal.GetExceptionPointers still sees this exception. When it returns False, the
+        ' DravoNo.modOTError.GetExceptionPointers still sees this exception. When it returns False, the
         ' exception passes on to the caller.
         Try
             modOTError.InitError(sPath, sLogFileName)
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
     End Sub
@@ -27,7 +27,7 @@ Public Class COTGraphsLib
         Try
             ' If the call throws and is caught, the function returns False.
             ErrorOccurred = modOTError.ErrorOccurred()
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
     End Function
@@ -36,7 +36,7 @@ Public Class COTGraphsLib
         Dim sNativeInfo As String = String.Empty
         Try
             modOTError.ResetError()
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
     End Sub
@@ -50,7 +50,7 @@ Public Class COTGraphsLib
         Try
             ' True raises error number -1, False raises -2.
             Err.Raise(CInt(IIf(bErrorHasBeenSolved, -1, -2)), "COTGraphsLib.TestErrorHandling", "Testing error handling")
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
     End Sub

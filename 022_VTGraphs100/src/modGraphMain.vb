@@ -21,7 +21,7 @@ Friend Module modGraphMain
   Public Sub Main()
     Dim sStackTrace As String = String.Empty
     Try
-    Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sStackTrace)
+    Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStackTrace)
       modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStackTrace, True)
     End Try
   End Sub

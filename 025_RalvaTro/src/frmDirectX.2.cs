@@ -41,7 +41,7 @@ namespace RalvaTro
                 // and logging path as any failure inside the call.
                 modMain.goConverted.mnuPopupRenameSectorClick();
             }
-            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackTrace))
+            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackTrace))
             {
                                 // The order matters here. LogError reads Information.Err() before
                                 // ClearProjectError resets it, and swapping the two lines would
@@ -67,7 +67,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuPopupDeleteSectorClick();
             }
-            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackTrace))
+            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackTrace))
             {
                                 modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackTrace, true);
                                 ProjectData.ClearProjectError();
@@ -85,7 +85,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuPopupAddMarketScanGroupClick();
             }
-            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackTrace))
+            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackTrace))
             {
                                 modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackTrace, true);
                                 ProjectData.ClearProjectError();
@@ -99,7 +99,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuPopupAddCorrelatedGroupClick();
             }
-            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackTrace))
+            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackTrace))
             {
                                 modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackTrace, true);
                                 ProjectData.ClearProjectError();
@@ -117,7 +117,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuPopupPlaybackBookmarksClick();
             }
-            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackTrace))
+            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackTrace))
             {
                                 modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackTrace, true);
                                 ProjectData.ClearProjectError();
@@ -131,7 +131,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuPopupPlaybackLabmodeClick();
             }
-            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackTrace))
+            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackTrace))
             {
                                 modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackTrace, true);
                                 ProjectData.ClearProjectError();
@@ -145,7 +145,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuPopupPositionsClosePositionClick();
             }
-            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackTrace))
+            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackTrace))
             {
                                 modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackTrace, true);
                                 ProjectData.ClearProjectError();
@@ -159,7 +159,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuPopupPositionsPropertiesClick();
             }
-            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackTrace))
+            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackTrace))
             {
                                 modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackTrace, true);
                                 ProjectData.ClearProjectError();
@@ -173,7 +173,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuPopupAlertsEditClick();
             }
-            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackTrace))
+            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackTrace))
             {
                                 modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackTrace, true);
                                 ProjectData.ClearProjectError();
@@ -187,7 +187,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuPopupAlertsDeleteClick();
             }
-            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackTrace))
+            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackTrace))
             {
                                 modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackTrace, true);
                                 ProjectData.ClearProjectError();
@@ -201,7 +201,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuPopupAlertsDeleteAllClick();
             }
-            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackTrace))
+            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackTrace))
             {
                                 modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackTrace, true);
                                 ProjectData.ClearProjectError();
@@ -219,7 +219,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuPopupLoadAllDataClick();
             }
-            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackTrace))
+            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackTrace))
             {
                                 modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackTrace, true);
                                 ProjectData.ClearProjectError();
@@ -233,7 +233,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuPopupAlertsDeleteAllWatchlistItemsClick();
             }
-            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackTrace))
+            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackTrace))
             {
                                 modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackTrace, true);
                                 ProjectData.ClearProjectError();
@@ -247,7 +247,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuPopupAlertsDeleteAllFiredClick();
             }
-            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackTrace))
+            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackTrace))
             {
                                 modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackTrace, true);
                                 ProjectData.ClearProjectError();
@@ -261,7 +261,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuPopupAlertsDeleteAllAcknowledgedClick();
             }
-            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackTrace))
+            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackTrace))
             {
                                 modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackTrace, true);
                                 ProjectData.ClearProjectError();
@@ -275,7 +275,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuPopupAlertsDeleteAllUnacknowledgedClick();
             }
-            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackTrace))
+            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackTrace))
             {
                                 modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackTrace, true);
                                 ProjectData.ClearProjectError();
@@ -289,7 +289,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuPopupReloadClick();
             }
-            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackTrace))
+            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackTrace))
             {
                                 modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackTrace, true);
                                 ProjectData.ClearProjectError();
@@ -306,7 +306,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuPopupReloadAllDataClick();
             }
-            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackTrace))
+            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackTrace))
             {
                                 modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackTrace, true);
                                 ProjectData.ClearProjectError();
@@ -326,7 +326,7 @@ namespace RalvaTro
 			if ( modMain.goConverted != null)
                 modMain.goConverted.mnuPopupLeadingIndicatorNewClockClick();
             }
-            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackTrace))
+            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackTrace))
             {
                                 modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackTrace, true);
                                 ProjectData.ClearProjectError();
@@ -346,7 +346,7 @@ namespace RalvaTro
 			if ( modMain.goConverted != null)
                 modMain.goConverted.mnuPopupChartBookNewPageClick();
             }
-            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackTrace))
+            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackTrace))
             {
                                 modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackTrace, true);
                                 ProjectData.ClearProjectError();
@@ -364,7 +364,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuPopupLeadingIndicatorPropertiesClick();
             }
-            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackTrace))
+            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackTrace))
             {
                                 modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackTrace, true);
                                 ProjectData.ClearProjectError();
@@ -378,7 +378,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuPopupLeadingIndicatorEnableClick();
             }
-            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackTrace))
+            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackTrace))
             {
                                 modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackTrace, true);
                                 ProjectData.ClearProjectError();
@@ -392,7 +392,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuPopupLeadingIndicatorSilenceClick();
             }
-            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackTrace))
+            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackTrace))
             {
                                 modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackTrace, true);
                                 ProjectData.ClearProjectError();
@@ -410,7 +410,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuPopupLeadingIndicatorEnableAllClick();
             }
-            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackTrace))
+            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackTrace))
             {
                                 modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackTrace, true);
                                 ProjectData.ClearProjectError();
@@ -424,7 +424,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuPopupLeadingIndicatorSilenceAllClick();
             }
-            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackTrace))
+            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackTrace))
             {
                                 modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackTrace, true);
                                 ProjectData.ClearProjectError();
@@ -451,7 +451,7 @@ namespace RalvaTro
                 // left to the core method.
                 modMain.goConverted.mnuPopupLeadingIndicatorAddClockClick(FolderPath);
             }
-            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackTrace))
+            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackTrace))
             {
                                 modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackTrace, true);
                                 ProjectData.ClearProjectError();
@@ -465,7 +465,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuPopupLeadingIndicatorRemoveClockClick();
             }
-            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackTrace))
+            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackTrace))
             {
                                 modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackTrace, true);
                                 ProjectData.ClearProjectError();
@@ -483,7 +483,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuPopupLeadingIndicatorEnableGeometryServerClick();
             }
-            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackTrace))
+            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackTrace))
             {
                                 modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackTrace, true);
                                 ProjectData.ClearProjectError();
@@ -497,7 +497,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuPopupLeadingIndicatorDisableGeometryServerClick();
             }
-            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackTrace))
+            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackTrace))
             {
                                 modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackTrace, true);
                                 ProjectData.ClearProjectError();
@@ -515,7 +515,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuPopupPlaybackPropertiesClick();
             }
-            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackTrace))
+            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackTrace))
             {
                                 modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackTrace, true);
                                 ProjectData.ClearProjectError();
@@ -529,7 +529,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuPopupPlaybackPauseClick();
             }
-            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackTrace))
+            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackTrace))
             {
                                 modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackTrace, true);
                                 ProjectData.ClearProjectError();
@@ -543,7 +543,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuPopupPlaybackPlayClick();
             }
-            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackTrace))
+            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackTrace))
             {
                                 modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackTrace, true);
                                 ProjectData.ClearProjectError();
@@ -561,7 +561,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuPopupPlaybackStopClick();
             }
-            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackTrace))
+            catch (Exception ex) when( RegisterProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackTrace))
             {
                                 modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackTrace, true);
                                 ProjectData.ClearProjectError();

@@ -41,7 +41,7 @@ namespace RalvaTro
 			// A ref argument must be definitely assigned before the call. The value stays empty in
 			// the log text if the filter writes nothing to it.
 			string nativeEx = string.Empty;
-			// The catch filter runs before the stack unwinds, while Marshal.GetExceptionPointers
+			// The catch filter runs before the stack unwinds, while modOTError.GetExceptionPointers
 			// still describes the thrown exception. SetPopupProjectError comes first so Err is
 			// filled before FilterNativeException runs. If FilterNativeException returns false,
 			// the catch is skipped and the exception leaves this handler without being logged
@@ -52,7 +52,7 @@ namespace RalvaTro
 				// file take a flag.
 				modMain.goConverted.mnuPopupAddAlertClick(true);
 			}
-			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeEx))
+			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeEx))
 			{
 				// This reads the Err values set in the filter. The log text is the managed stack
 				// trace, a blank line, the native header, then whatever the filter wrote into
@@ -75,7 +75,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupAddGroupClick();
 			}
-			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeEx))
+			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeEx))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, $"{ex.StackTrace}\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n{nativeEx}", true);
 				ProjectData.ClearProjectError();
@@ -89,7 +89,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupAddoptionGroupClick();
 			}
-			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeEx))
+			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeEx))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, $"{ex.StackTrace}\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n{nativeEx}", true);
 				ProjectData.ClearProjectError();
@@ -103,7 +103,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupAddToWatchListClick();
 			}
-			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeEx))
+			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeEx))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, $"{ex.StackTrace}\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n{nativeEx}", true);
 				ProjectData.ClearProjectError();
@@ -117,7 +117,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupRenameGroupClick();
 			}
-			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeEx))
+			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeEx))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, $"{ex.StackTrace}\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n{nativeEx}", true);
 				ProjectData.ClearProjectError();
@@ -131,7 +131,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupShowDataSourceClick();
 			}
-			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeEx))
+			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeEx))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, $"{ex.StackTrace}\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n{nativeEx}", true);
 				ProjectData.ClearProjectError();
@@ -145,7 +145,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupViewOptionChainClick();
 			}
-			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeEx))
+			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeEx))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, $"{ex.StackTrace}\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n{nativeEx}", true);
 				ProjectData.ClearProjectError();
@@ -159,7 +159,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupTradeBasketClick();
 			}
-			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeEx))
+			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeEx))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, $"{ex.StackTrace}\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n{nativeEx}", true);
 				ProjectData.ClearProjectError();
@@ -173,7 +173,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupCloseBasketPositionsClick();
 			}
-			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeEx))
+			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeEx))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, $"{ex.StackTrace}\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n{nativeEx}", true);
 				ProjectData.ClearProjectError();
@@ -187,7 +187,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupFindSymbolClick();
 			}
-			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeEx))
+			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeEx))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, $"{ex.StackTrace}\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n{nativeEx}", true);
 				ProjectData.ClearProjectError();
@@ -201,7 +201,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuRemoveGroupOrSymbolClick();
 			}
-			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeEx))
+			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeEx))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, $"{ex.StackTrace}\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n{nativeEx}", true);
 				ProjectData.ClearProjectError();
@@ -215,7 +215,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupAddCorrelatedGroupClick();
 			}
-			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeEx))
+			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeEx))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, $"{ex.StackTrace}\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n{nativeEx}", true);
 				ProjectData.ClearProjectError();
@@ -229,7 +229,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupAddMarketScanGroupClick();
 			}
-			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeEx))
+			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeEx))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, $"{ex.StackTrace}\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n{nativeEx}", true);
 				ProjectData.ClearProjectError();
@@ -243,7 +243,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupChartBookAddClick();
 			}
-			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeEx))
+			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeEx))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, $"{ex.StackTrace}\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n{nativeEx}", true);
 				ProjectData.ClearProjectError();
@@ -257,7 +257,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupChartBookDeleteClick();
 			}
-			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeEx))
+			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeEx))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, $"{ex.StackTrace}\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n{nativeEx}", true);
 				ProjectData.ClearProjectError();
@@ -271,7 +271,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupChartBookCopyLayoutClick();
 			}
-			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeEx))
+			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeEx))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, $"{ex.StackTrace}\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n{nativeEx}", true);
 				ProjectData.ClearProjectError();
@@ -285,7 +285,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupChartBookRenameClick();
 			}
-			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeEx))
+			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeEx))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, $"{ex.StackTrace}\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n{nativeEx}", true);
 				ProjectData.ClearProjectError();
@@ -299,7 +299,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupChartBookPrintClick();
 			}
-			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeEx))
+			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeEx))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, $"{ex.StackTrace}\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n{nativeEx}", true);
 				ProjectData.ClearProjectError();
@@ -317,7 +317,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupColumnsRemoveClick();
 			}
-			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeEx))
+			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeEx))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, $"{ex.StackTrace}\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n{nativeEx}", true);
 				ProjectData.ClearProjectError();
@@ -331,7 +331,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupColumnsAboveClick();
 			}
-			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeEx))
+			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeEx))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, $"{ex.StackTrace}\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n{nativeEx}", true);
 				ProjectData.ClearProjectError();
@@ -345,7 +345,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupColumnsBelowClick();
 			}
-			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeEx))
+			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeEx))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, $"{ex.StackTrace}\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n{nativeEx}", true);
 				ProjectData.ClearProjectError();
@@ -359,7 +359,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupColumnsBodyClick();
 			}
-			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeEx))
+			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeEx))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, $"{ex.StackTrace}\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n{nativeEx}", true);
 				ProjectData.ClearProjectError();
@@ -373,7 +373,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupColumnsLastPriceClick();
 			}
-			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeEx))
+			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeEx))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, $"{ex.StackTrace}\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n{nativeEx}", true);
 				ProjectData.ClearProjectError();
@@ -387,7 +387,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupColumnsCompClick();
 			}
-			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeEx))
+			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeEx))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, $"{ex.StackTrace}\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n{nativeEx}", true);
 				ProjectData.ClearProjectError();
@@ -407,7 +407,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupColumnsLTime1Click(((ToolStripMenuItem)sender).Text);
 			}
-			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeEx))
+			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeEx))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, $"{ex.StackTrace}\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n{nativeEx}", true);
 				ProjectData.ClearProjectError();
@@ -424,7 +424,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupColumnsLTime2Click(((ToolStripMenuItem)sender).Text);
 			}
-			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeEx))
+			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeEx))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, $"{ex.StackTrace}\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n{nativeEx}", true);
 				ProjectData.ClearProjectError();
@@ -438,7 +438,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupColumnsLTime3Click(((ToolStripMenuItem)sender).Text);
 			}
-			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeEx))
+			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeEx))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, $"{ex.StackTrace}\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n{nativeEx}", true);
 				ProjectData.ClearProjectError();
@@ -452,7 +452,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupColumnsLTime4Click(((ToolStripMenuItem)sender).Text);
 			}
-			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeEx))
+			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeEx))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, $"{ex.StackTrace}\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n{nativeEx}", true);
 				ProjectData.ClearProjectError();
@@ -466,7 +466,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupColumnsLTime5Click(((ToolStripMenuItem)sender).Text);
 			}
-			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeEx))
+			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeEx))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, $"{ex.StackTrace}\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n{nativeEx}", true);
 				ProjectData.ClearProjectError();
@@ -480,7 +480,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupColumnsLTime6Click(((ToolStripMenuItem)sender).Text);
 			}
-			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeEx))
+			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeEx))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, $"{ex.StackTrace}\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n{nativeEx}", true);
 				ProjectData.ClearProjectError();
@@ -494,7 +494,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupColumnsLTime7Click(((ToolStripMenuItem)sender).Text);
 			}
-			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeEx))
+			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeEx))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, $"{ex.StackTrace}\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n{nativeEx}", true);
 				ProjectData.ClearProjectError();
@@ -512,7 +512,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupColumnsSTime1Click(((ToolStripMenuItem)sender).Text);
 			}
-			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeEx))
+			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeEx))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, $"{ex.StackTrace}\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n{nativeEx}", true);
 				ProjectData.ClearProjectError();
@@ -526,7 +526,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupColumnsSTime2Click(((ToolStripMenuItem)sender).Text);
 			}
-			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeEx))
+			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeEx))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, $"{ex.StackTrace}\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n{nativeEx}", true);
 				ProjectData.ClearProjectError();

@@ -12,7 +12,7 @@ namespace RalvaTro
 	{
 		/// <summary>
 		/// The exception filter runs before the stack unwinds. That is why
-		/// Marshal.GetExceptionPointers still returns the faulting context here. Inside a catch
+		/// modOTError.GetExceptionPointers still returns the faulting context here. Inside a catch
 		/// body it would no longer return it, so the native details would be lost. Every handler in
 		/// this file uses the same shape, so a change to this pattern should be made to all of them
 		/// together.
@@ -41,7 +41,7 @@ namespace RalvaTro
 				// any other.
 				modMain.goConverted.mnuPopupColumnsSTime3Click(((ToolStripMenuItem)sender).Text);
 			}
-			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeInfo))
+			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeInfo))
 			{
 				// Information.Err() is read here, after SetProjectError ran in the filter, so
 				// Number and Description belong to ex and not to an earlier error. The last
@@ -71,7 +71,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupColumnsSTime4Click(((ToolStripMenuItem)sender).Text);
 			}
-			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeInfo))
+			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeInfo))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeInfo, true);
 				ProjectData.ClearProjectError();
@@ -93,7 +93,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupColumnsSTime5Click(((ToolStripMenuItem)sender).Text);
 			}
-			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeInfo))
+			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeInfo))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeInfo, true);
 				ProjectData.ClearProjectError();
@@ -115,7 +115,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupColumnsSTime6Click(((ToolStripMenuItem)sender).Text);
 			}
-			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeInfo))
+			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeInfo))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeInfo, true);
 				ProjectData.ClearProjectError();
@@ -138,7 +138,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupColumnsSTime7Click(((ToolStripMenuItem)sender).Text);
 			}
-			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeInfo))
+			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeInfo))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeInfo, true);
 				ProjectData.ClearProjectError();
@@ -165,7 +165,7 @@ namespace RalvaTro
 				// ClearProjectError runs only inside the catch body.
 				modMain.goConverted.mnuPopupColumnsPatternClick();
 			}
-			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeInfo))
+			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeInfo))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeInfo, true);
 				ProjectData.ClearProjectError();
@@ -184,7 +184,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupColumnsPatternNameClick();
 			}
-			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeInfo))
+			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeInfo))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeInfo, true);
 				ProjectData.ClearProjectError();
@@ -203,7 +203,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupColumnsRoofClick();
 			}
-			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeInfo))
+			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeInfo))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeInfo, true);
 				ProjectData.ClearProjectError();
@@ -222,7 +222,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupColumnsSetupClick();
 			}
-			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeInfo))
+			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeInfo))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeInfo, true);
 				ProjectData.ClearProjectError();
@@ -241,7 +241,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupColumnsPositionClick();
 			}
-			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeInfo))
+			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeInfo))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeInfo, true);
 				ProjectData.ClearProjectError();
@@ -260,7 +260,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupColumnsIndicatorClick();
 			}
-			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeInfo))
+			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeInfo))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeInfo, true);
 				ProjectData.ClearProjectError();
@@ -279,7 +279,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupColumnsStrategyNameClick();
 			}
-			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeInfo))
+			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeInfo))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeInfo, true);
 				ProjectData.ClearProjectError();
@@ -303,7 +303,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupColumnsAdvClick();
 			}
-			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeInfo))
+			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeInfo))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeInfo, true);
 				ProjectData.ClearProjectError();
@@ -326,7 +326,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupColumnsBarsClick();
 			}
-			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeInfo))
+			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeInfo))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeInfo, true);
 				ProjectData.ClearProjectError();
@@ -349,7 +349,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupColumnsBTNTClick();
 			}
-			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeInfo))
+			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeInfo))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeInfo, true);
 				ProjectData.ClearProjectError();
@@ -368,7 +368,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupColumnsBTNLClick();
 			}
-			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeInfo))
+			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeInfo))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeInfo, true);
 				ProjectData.ClearProjectError();
@@ -387,7 +387,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupColumnsBTNSClick();
 			}
-			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeInfo))
+			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeInfo))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeInfo, true);
 				ProjectData.ClearProjectError();
@@ -406,7 +406,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupColumnsBTHRClick();
 			}
-			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeInfo))
+			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeInfo))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeInfo, true);
 				ProjectData.ClearProjectError();
@@ -425,7 +425,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupColumnsBTAPRClick();
 			}
-			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeInfo))
+			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeInfo))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeInfo, true);
 				ProjectData.ClearProjectError();
@@ -444,7 +444,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupColumnsBTProfClick();
 			}
-			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeInfo))
+			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeInfo))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeInfo, true);
 				ProjectData.ClearProjectError();
@@ -467,7 +467,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupColumnsFTNTClick();
 			}
-			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeInfo))
+			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeInfo))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeInfo, true);
 				ProjectData.ClearProjectError();
@@ -486,7 +486,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupColumnsFTNLClick();
 			}
-			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeInfo))
+			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeInfo))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeInfo, true);
 				ProjectData.ClearProjectError();
@@ -505,7 +505,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupColumnsFTNSClick();
 			}
-			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeInfo))
+			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeInfo))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeInfo, true);
 				ProjectData.ClearProjectError();
@@ -524,7 +524,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupColumnsFTHRClick();
 			}
-			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeInfo))
+			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeInfo))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeInfo, true);
 				ProjectData.ClearProjectError();
@@ -543,7 +543,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupColumnsFTAPRClick();
 			}
-			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeInfo))
+			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeInfo))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeInfo, true);
 				ProjectData.ClearProjectError();
@@ -562,7 +562,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupColumnsFTProfClick();
 			}
-			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeInfo))
+			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeInfo))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeInfo, true);
 				ProjectData.ClearProjectError();
@@ -585,7 +585,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupColumnsCloseClick();
 			}
-			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeInfo))
+			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeInfo))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeInfo, true);
 				ProjectData.ClearProjectError();
@@ -604,7 +604,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupColumnsHighClick();
 			}
-			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeInfo))
+			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeInfo))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeInfo, true);
 				ProjectData.ClearProjectError();
@@ -623,7 +623,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupColumnsLowClick();
 			}
-			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeInfo))
+			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeInfo))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeInfo, true);
 				ProjectData.ClearProjectError();
@@ -642,7 +642,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupColumnsOpenClick();
 			}
-			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeInfo))
+			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeInfo))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeInfo, true);
 				ProjectData.ClearProjectError();
@@ -661,7 +661,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupColumnsVolumeClick();
 			}
-			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeInfo))
+			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeInfo))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeInfo, true);
 				ProjectData.ClearProjectError();
@@ -680,7 +680,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupColumnsATRClick();
 			}
-			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeInfo))
+			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeInfo))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeInfo, true);
 				ProjectData.ClearProjectError();
@@ -699,7 +699,7 @@ namespace RalvaTro
 			{
 				modMain.goConverted.mnuPopupColumnsExchangeClick();
 			}
-			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeInfo))
+			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeInfo))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeInfo, true);
 				ProjectData.ClearProjectError();
@@ -720,7 +720,7 @@ namespace RalvaTro
 				// popup menu stays usable after the shared logic fails.
 				modMain.goConverted.mnuPopupColumnsNameClick();
 			}
-			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeInfo))
+			catch (Exception ex) when (SetProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeInfo))
 			{
 				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, ex.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeInfo, true);
 				ProjectData.ClearProjectError();

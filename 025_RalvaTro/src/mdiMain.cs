@@ -41,7 +41,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuHelpAboutClick();
             }
-            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackInfo))
+            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackInfo))
             {
                 // Err().Number and Err().Description come from the SetProjectError call made in
                 // the filter. Reading them before that call, or in a method without the filter,
@@ -67,7 +67,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuTestAllFullRunClick();
             }
-            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackInfo))
+            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackInfo))
             {
                 modOTError.LogError(excep, Information.Err().Number, Information.Err().Description, excep.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackInfo, true);
                 ProjectData.ClearProjectError();
@@ -84,7 +84,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuTestAllShortRunClick();
             }
-            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackInfo))
+            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackInfo))
             {
                 modOTError.LogError(excep, Information.Err().Number, Information.Err().Description, excep.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackInfo, true);
                 ProjectData.ClearProjectError();
@@ -101,7 +101,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuTestAlertsClick();
             }
-            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackInfo))
+            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackInfo))
             {
                 modOTError.LogError(excep, Information.Err().Number, Information.Err().Description, excep.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackInfo, true);
                 ProjectData.ClearProjectError();
@@ -118,7 +118,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuTestChartBookClick();
             }
-            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackInfo))
+            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackInfo))
             {
                 modOTError.LogError(excep, Information.Err().Number, Information.Err().Description, excep.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackInfo, true);
                 ProjectData.ClearProjectError();
@@ -135,7 +135,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuTestChartingClick();
             }
-            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackInfo))
+            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackInfo))
             {
                 modOTError.LogError(excep, Information.Err().Number, Information.Err().Description, excep.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackInfo, true);
                 ProjectData.ClearProjectError();
@@ -152,7 +152,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuTestDataFeedsClick();
             }
-            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackInfo))
+            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackInfo))
             {
                 modOTError.LogError(excep, Information.Err().Number, Information.Err().Description, excep.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackInfo, true);
                 ProjectData.ClearProjectError();
@@ -169,7 +169,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuTestSizingClick();
             }
-            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackInfo))
+            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackInfo))
             {
                 modOTError.LogError(excep, Information.Err().Number, Information.Err().Description, excep.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackInfo, true);
                 ProjectData.ClearProjectError();
@@ -186,7 +186,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuTestSmokeClick();
             }
-            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackInfo))
+            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackInfo))
             {
                 modOTError.LogError(excep, Information.Err().Number, Information.Err().Description, excep.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackInfo, true);
                 ProjectData.ClearProjectError();
@@ -204,7 +204,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuTestFullTestClick();
             }
-            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackInfo))
+            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackInfo))
             {
                 modOTError.LogError(excep, Information.Err().Number, Information.Err().Description, excep.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackInfo, true);
                 ProjectData.ClearProjectError();
@@ -221,7 +221,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuTestTBOsClick();
             }
-            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackInfo))
+            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackInfo))
             {
                 modOTError.LogError(excep, Information.Err().Number, Information.Err().Description, excep.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackInfo, true);
                 ProjectData.ClearProjectError();
@@ -238,7 +238,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuTestProfilesClick();
             }
-            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackInfo))
+            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackInfo))
             {
                 modOTError.LogError(excep, Information.Err().Number, Information.Err().Description, excep.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackInfo, true);
                 ProjectData.ClearProjectError();
@@ -256,7 +256,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuTestLocaleSetToInternationalClick();
             }
-            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackInfo))
+            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackInfo))
             {
                 modOTError.LogError(excep, Information.Err().Number, Information.Err().Description, excep.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackInfo, true);
                 ProjectData.ClearProjectError();
@@ -274,7 +274,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuTestLocaleResetToEnglishClick();
             }
-            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackInfo))
+            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackInfo))
             {
                 modOTError.LogError(excep, Information.Err().Number, Information.Err().Description, excep.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackInfo, true);
                 ProjectData.ClearProjectError();
@@ -291,7 +291,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuTestEditListClick();
             }
-            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackInfo))
+            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackInfo))
             {
                 modOTError.LogError(excep, Information.Err().Number, Information.Err().Description, excep.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackInfo, true);
                 ProjectData.ClearProjectError();
@@ -310,7 +310,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuTestErrorHandlingSolvedClick();
             }
-            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackInfo))
+            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackInfo))
             {
                 modOTError.LogError(excep, Information.Err().Number, Information.Err().Description, excep.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackInfo, true);
                 ProjectData.ClearProjectError();
@@ -328,7 +328,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuTestErrorHandlingUnsolvedClick();
             }
-            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackInfo))
+            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackInfo))
             {
                 modOTError.LogError(excep, Information.Err().Number, Information.Err().Description, excep.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackInfo, true);
                 ProjectData.ClearProjectError();
@@ -345,7 +345,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuTestErrorHandlingExchangeMgrSolvedClick();
             }
-            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackInfo))
+            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackInfo))
             {
                 modOTError.LogError(excep, Information.Err().Number, Information.Err().Description, excep.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackInfo, true);
                 ProjectData.ClearProjectError();
@@ -363,7 +363,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuTestErrorHandlingExchangeMgrUnSolvedClick();
             }
-            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackInfo))
+            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackInfo))
             {
                 modOTError.LogError(excep, Information.Err().Number, Information.Err().Description, excep.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackInfo, true);
                 ProjectData.ClearProjectError();
@@ -380,7 +380,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuTestErrorHandlingGraphsSolvedClick();
             }
-            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackInfo))
+            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackInfo))
             {
                 modOTError.LogError(excep, Information.Err().Number, Information.Err().Description, excep.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackInfo, true);
                 ProjectData.ClearProjectError();
@@ -397,7 +397,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuTestErrorHandlingGraphsUnsolvedClick();
             }
-            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackInfo))
+            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackInfo))
             {
                 modOTError.LogError(excep, Information.Err().Number, Information.Err().Description, excep.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackInfo, true);
                 ProjectData.ClearProjectError();
@@ -414,7 +414,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuTestErrorHandlingIndicatorSolvedClick();
             }
-            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackInfo))
+            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackInfo))
             {
                 modOTError.LogError(excep, Information.Err().Number, Information.Err().Description, excep.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackInfo, true);
                 ProjectData.ClearProjectError();
@@ -431,7 +431,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuTestErrorHandlingIndicatorUnsolvedClick();
             }
-            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackInfo))
+            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackInfo))
             {
                 modOTError.LogError(excep, Information.Err().Number, Information.Err().Description, excep.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackInfo, true);
                 ProjectData.ClearProjectError();
@@ -448,7 +448,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuTestErrorHandlingMeasureSolvedClick();
             }
-            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackInfo))
+            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackInfo))
             {
                 modOTError.LogError(excep, Information.Err().Number, Information.Err().Description, excep.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackInfo, true);
                 ProjectData.ClearProjectError();
@@ -465,7 +465,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuTestErrorHandlingMeasureUnsolvedClick();
             }
-            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackInfo))
+            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackInfo))
             {
                 modOTError.LogError(excep, Information.Err().Number, Information.Err().Description, excep.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackInfo, true);
                 ProjectData.ClearProjectError();
@@ -482,7 +482,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuTestErrorHandlingLoadSaveSolvedClick();
             }
-            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackInfo))
+            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackInfo))
             {
                 modOTError.LogError(excep, Information.Err().Number, Information.Err().Description, excep.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackInfo, true);
                 ProjectData.ClearProjectError();
@@ -499,7 +499,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuTestErrorHandlingLoadSaveUnsolvedClick();
             }
-            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackInfo))
+            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackInfo))
             {
                 modOTError.LogError(excep, Information.Err().Number, Information.Err().Description, excep.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackInfo, true);
                 ProjectData.ClearProjectError();
@@ -516,7 +516,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuTestErrorHandlingControlsSolvedClick();
             }
-            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackInfo))
+            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackInfo))
             {
                 modOTError.LogError(excep, Information.Err().Number, Information.Err().Description, excep.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackInfo, true);
                 ProjectData.ClearProjectError();
@@ -533,7 +533,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuTestErrorHandlingControlsUnsolvedClick();
             }
-            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackInfo))
+            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackInfo))
             {
                 modOTError.LogError(excep, Information.Err().Number, Information.Err().Description, excep.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackInfo, true);
                 ProjectData.ClearProjectError();
@@ -550,7 +550,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuTestErrorHandlingReportingEngineSolvedClick();
             }
-            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackInfo))
+            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackInfo))
             {
                 modOTError.LogError(excep, Information.Err().Number, Information.Err().Description, excep.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackInfo, true);
                 ProjectData.ClearProjectError();
@@ -567,7 +567,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuTestErrorHandlingReportingEngineUnsolvedClick();
             }
-            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackInfo))
+            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackInfo))
             {
                 modOTError.LogError(excep, Information.Err().Number, Information.Err().Description, excep.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackInfo, true);
                 ProjectData.ClearProjectError();
@@ -584,7 +584,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuTestExchangeInfoClick();
             }
-            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackInfo))
+            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackInfo))
             {
                 modOTError.LogError(excep, Information.Err().Number, Information.Err().Description, excep.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackInfo, true);
                 ProjectData.ClearProjectError();
@@ -601,7 +601,7 @@ namespace RalvaTro
             {
                 modMain.goConverted.mnuTestFileMenusClick();
             }
-            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(Marshal.GetExceptionPointers(), ref nativeStackInfo))
+            catch (Exception excep) when (SetProjectErrorFilter(excep) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeStackInfo))
             {
                 modOTError.LogError(excep, Information.Err().Number, Information.Err().Description, excep.StackTrace + "\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n" + nativeStackInfo, true);
                 ProjectData.ClearProjectError();

@@ -74,7 +74,7 @@ Partial Public Class CSymbolList
             Try
                 Return msVTGroupName
 
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -109,7 +109,7 @@ Partial Public Class CSymbolList
                 If mcolSubListColl Is Nothing Then mcolSubListColl = New CSymbolListCollection
                 Return mcolSubListColl
 
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -128,7 +128,7 @@ Partial Public Class CSymbolList
                 If moStartLists Is Nothing Then moStartLists = New CSymbolListCollection
                 Return moStartLists
 
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -159,7 +159,7 @@ Partial Public Class CSymbolList
                 If mcolCriteriaRules Is Nothing Then mcolCriteriaRules = New CCriteriaRuleCollection
                 Return mcolCriteriaRules
 
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -177,7 +177,7 @@ Partial Public Class CSymbolList
             Dim sNativeStackTrace As String = String.Empty
             Try
                 Return moSortCriteria
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -197,7 +197,7 @@ Partial Public Class CSymbolList
                 ' SQLText and SQLTextActive add the ScanSortValues filter.
                 Return moSortCriteria IsNot Nothing AndAlso moSortCriteria.RuleText <> String.Empty
 
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -212,7 +212,7 @@ Partial Public Class CSymbolList
             Dim sNativeStackTrace As String = String.Empty
             Try
                 Return msSortOrder
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -229,7 +229,7 @@ Partial Public Class CSymbolList
             Dim sNativeStackTrace As String = String.Empty
             Try
                 Return mnTopSymbolsCount
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -250,7 +250,7 @@ Partial Public Class CSymbolList
                 Else
                     Return Nothing
                 End If
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -272,7 +272,7 @@ Partial Public Class CSymbolList
                     If rule.IsTechnicalRule Then i = i + 1
                 Next
                 Return i
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -303,7 +303,7 @@ Partial Public Class CSymbolList
 
             GetStaticSymbolsVB6 = nIndex
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                            "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
 
@@ -322,7 +322,7 @@ Partial Public Class CSymbolList
                 ' This is the live set, not a copy. Callers changing it skip the duplicate checks
                 ' in AddStaticSymbol and DeleteStaticSymbol.
                 Return moStaticSymbols
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -342,7 +342,7 @@ Partial Public Class CSymbolList
             Try
                 Return moSymbols
 
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -364,7 +364,7 @@ Partial Public Class CSymbolList
             Try
                 Return msListName
 
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -392,7 +392,7 @@ Partial Public Class CSymbolList
                 Else
                     Return "LIST_" & msListID
                 End If
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -409,7 +409,7 @@ Partial Public Class CSymbolList
                 ' The file name is derived from the list name, so a rename changes the VBA file
                 ' and the formula names that Compile writes and Evaluate reads.
                 Return ListFileName(msListName)
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -424,7 +424,7 @@ Partial Public Class CSymbolList
             Dim sNativeStackTrace As String = String.Empty
             Try
                 Return CIDE.MakeValidVBAFileName(sListName)
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -442,7 +442,7 @@ Partial Public Class CSymbolList
                 ' bare name. "Growth" with profile "Daily" gives "Growth (Daily)".
                 If msProfile = String.Empty Then Return msListName
                 Return msListName & " (" & msProfile & ")"
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -457,7 +457,7 @@ Partial Public Class CSymbolList
             Dim sNativeStackTrace As String = String.Empty
             Try
                 Return msListID
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -493,7 +493,7 @@ Partial Public Class CSymbolList
 
                 Return sPrefix & msListID
 
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -508,7 +508,7 @@ Partial Public Class CSymbolList
             Dim sNativeStackTrace As String = String.Empty
             Try
                 Return msParentListID
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -526,7 +526,7 @@ Partial Public Class CSymbolList
             Dim sNativeStackTrace As String = String.Empty
             Try
                 Return msFolderID
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -544,7 +544,7 @@ Partial Public Class CSymbolList
             Dim sNativeStackTrace As String = String.Empty
             Try
                 Return msFolderLookupID
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -562,7 +562,7 @@ Partial Public Class CSymbolList
             Dim sNativeStackTrace As String = String.Empty
             Try
                 Return msDescription
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -580,7 +580,7 @@ Partial Public Class CSymbolList
             Dim sNativeStackTrace As String = String.Empty
             Try
                 Return msProfile
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -598,7 +598,7 @@ Partial Public Class CSymbolList
             Dim sNativeStackTrace As String = String.Empty
             Try
                 Return msScript
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -616,7 +616,7 @@ Partial Public Class CSymbolList
             Dim sNativeStackTrace As String = String.Empty
             Try
                 Return msSortCriteria
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -650,7 +650,7 @@ Partial Public Class CSymbolList
                 Else
                     Return msSQLText
                 End If
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -678,7 +678,7 @@ Partial Public Class CSymbolList
             Dim sNativeStackTrace As String = String.Empty
             Try
                 Return mbUpdatePeriodically
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -696,7 +696,7 @@ Partial Public Class CSymbolList
             Dim sNativeStackTrace As String = String.Empty
             Try
                 Return mnUpdateInterval
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -726,7 +726,7 @@ Partial Public Class CSymbolList
                     Return msSQLText
                 End If
 
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -741,7 +741,7 @@ Partial Public Class CSymbolList
             Dim sNativeStackTrace As String = String.Empty
             Try
                 Return mbIsEditable
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -759,7 +759,7 @@ Partial Public Class CSymbolList
             Dim sNativeStackTrace As String = String.Empty
             Try
                 Return mbIsViewable
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -777,7 +777,7 @@ Partial Public Class CSymbolList
             Dim sNativeStackTrace As String = String.Empty
             Try
                 Return mbIsDeletable
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -796,7 +796,7 @@ Partial Public Class CSymbolList
             Try
                 ' Derived from IsQueryBased and cannot be set directly.
                 Return Not IsQueryBased
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -811,7 +811,7 @@ Partial Public Class CSymbolList
             Dim sNativeStackTrace As String = String.Empty
             Try
                 Return mbIsAnalyzed
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -839,7 +839,7 @@ Partial Public Class CSymbolList
                     If oList.IsAnalyzed Or oList.IsAnyChildAnalyzed Then Return True
                 Next
                 Return False
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -854,7 +854,7 @@ Partial Public Class CSymbolList
             Dim sNativeStackTrace As String = String.Empty
             Try
                 Return mbIsAlwaysAnalyzed
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -874,7 +874,7 @@ Partial Public Class CSymbolList
             Dim sNativeStackTrace As String = String.Empty
             Try
                 Return mbIsQueryBased
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -892,7 +892,7 @@ Partial Public Class CSymbolList
             Dim sNativeStackTrace As String = String.Empty
             Try
                 Return mcBasedOn
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -916,7 +916,7 @@ Partial Public Class CSymbolList
                 ' list.
                 Return Not (IsCustomGroup OrElse IsStatic OrElse IsOmniVest) AndAlso Convert.ToInt32(ListID) < 0
 
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -932,7 +932,7 @@ Partial Public Class CSymbolList
             Try
                 Return Not (IsStatic OrElse IsCustomGroup OrElse IsPairTrader OrElse IsOmniVest)
 
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -948,7 +948,7 @@ Partial Public Class CSymbolList
             Try
                 Return ListType = enuListType.enuStaticSymbolList
 
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -964,7 +964,7 @@ Partial Public Class CSymbolList
             Try
                 Return ListType = enuListType.enuCustomGroup
 
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -980,7 +980,7 @@ Partial Public Class CSymbolList
             Try
                 Return ListType = enuListType.enuPairTrader
 
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -996,7 +996,7 @@ Partial Public Class CSymbolList
             Try
                 Return ListType = enuListType.enuOmniVest
 
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -1018,7 +1018,7 @@ Partial Public Class CSymbolList
                 If FolderLookupID.Length > 0 AndAlso IsNumeric(FolderLookupID) Then igId = CInt(FolderLookupID)
 
                 Return igId > 0
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -1033,7 +1033,7 @@ Partial Public Class CSymbolList
             Dim sNativeStackTrace As String = String.Empty
             Try
                 Return msTemplate
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -1051,7 +1051,7 @@ Partial Public Class CSymbolList
             Dim sNativeStackTrace As String = String.Empty
             Try
                 Return mnListType
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -1069,7 +1069,7 @@ Partial Public Class CSymbolList
             Dim sNativeStackTrace As String = String.Empty
             Try
                 Return Lists.Count > 0
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -1089,7 +1089,7 @@ Partial Public Class CSymbolList
                     If list.ListType <> enuListType.enuCustomList AndAlso list.ListType <> enuListType.enuSystemList Then Return True
                 Next
                 Return False
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -1103,7 +1103,7 @@ Partial Public Class CSymbolList
             Dim sNativeStackTrace As String = String.Empty
             Try
                 Return mnPassedCount
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -1121,7 +1121,7 @@ Partial Public Class CSymbolList
             Dim sNativeStackTrace As String = String.Empty
             Try
                 Return mnPeriodicity
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -1139,7 +1139,7 @@ Partial Public Class CSymbolList
             Dim sNativeStackTrace As String = String.Empty
             Try
                 Return mnCompression
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -1158,7 +1158,7 @@ Partial Public Class CSymbolList
             Try
                 ' 12345 shows as "12,345" with the current culture's group separator.
                 Return String.Format("{0:#,##0}", mnPassedCount)
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -1180,7 +1180,7 @@ Partial Public Class CSymbolList
                 ' reads return.
                 If mdLastEdited.Date = Date.MinValue Then mdLastEdited = Now
                 Return mdLastEdited
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -1200,7 +1200,7 @@ Partial Public Class CSymbolList
                 ' Same as LastEdited: reading an unset value stores Now and returns it.
                 If mdLastCalculated = Date.MinValue Then mdLastCalculated = Now
                 Return mdLastCalculated
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -1237,7 +1237,7 @@ Partial Public Class CSymbolList
                 Next
                 Return False
 
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
 
@@ -1260,7 +1260,7 @@ Partial Public Class CSymbolList
             Else
                 Return "LIST_" & nId.ToString
             End If
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                            "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -1273,7 +1273,7 @@ Partial Public Class CSymbolList
         Dim sNativeStackTrace As String = String.Empty
         Try
             Return sNewValue.Length > 0
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                            "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -1290,7 +1290,7 @@ Partial Public Class CSymbolList
             Lists.AddList(oSymbolList)
             AddList = oSymbolList
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                            "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -1305,7 +1305,7 @@ Partial Public Class CSymbolList
             ' Start list infos are not checked for duplicates. maoStartListsInfo must be set
             ' before this call.
             maoStartListsInfo.Add(New CStartListInfo(sListID, sListName, sProfile))
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
         End Try
     End Sub
@@ -1324,7 +1324,7 @@ Partial Public Class CSymbolList
             If StartLists.Contains(oSymbolList) Then Return False
             moStartLists.AddList(oSymbolList)
             Return True
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                            "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
         End Try
@@ -1337,7 +1337,7 @@ Partial Public Class CSymbolList
             ' Returns True even when the list was not present.
             StartLists.Remove(oSymbolList)
             Return True
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                            "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
         End Try
@@ -1354,7 +1354,7 @@ Partial Public Class CSymbolList
             moStaticSymbols.Add(sStaticSymbol)
             Return True
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                            "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -1369,7 +1369,7 @@ Partial Public Class CSymbolList
             If Not moStaticSymbols.Contains(sStaticSymbol) Then Return False
             moStaticSymbols.Remove(sStaticSymbol)
             Return True
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                            "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -1386,7 +1386,7 @@ Partial Public Class CSymbolList
             ' have sort values.
             goDBCD.GetNumSymbolSQL(enuSymbolType.enuSecurity, SQLText, True, nNumSymbols)
             Return nNumSymbols > 0
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                            "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -1497,7 +1497,7 @@ Partial Public Class CSymbolList
                        If(bTopMembersOnly, SQLText, SQLTextBasic), True, atSymbols, nNumSymbols)
                 Return nNumSymbols > 0
             End If
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                            "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -1645,7 +1645,7 @@ Partial Public Class CSymbolList
 
                 Return nNumSymbols > 0
             End If
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                            "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -1707,7 +1707,7 @@ Partial Public Class CSymbolList
 
             Return nNumSymbols > 0
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                            "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
         End Try
@@ -1750,7 +1750,7 @@ Partial Public Class CSymbolList
 
             GetDBFieldsUsed = nIndex
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                            "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
 
@@ -1765,7 +1765,7 @@ Partial Public Class CSymbolList
             ' errors, and both failure flags are thrown away here.
             Return Compile(sErrors, -1, False, False)
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                            "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -1866,7 +1866,7 @@ Partial Public Class CSymbolList
 
             Return sErrors Is Nothing OrElse sErrors.Length = 0
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                            "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -1921,7 +1921,7 @@ Partial Public Class CSymbolList
 
             oCustGroupMnrg.Save()
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                            "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -2026,7 +2026,7 @@ Partial Public Class CSymbolList
             ' Errors in other rules alone give False.
             Return sCurrRuleErrs.Length > 0
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                            "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -2041,7 +2041,7 @@ Partial Public Class CSymbolList
             Try
                 Return mcBasedOn = "F" OrElse mcBasedOn = "D" OrElse mcBasedOn = "M"
 
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -2383,7 +2383,7 @@ Partial Public Class CSymbolList
 
             Return True
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                            "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -2468,7 +2468,7 @@ Partial Public Class CSymbolList
                 End If
             Next
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                            "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -2490,7 +2490,7 @@ Partial Public Class CSymbolList
             sSQL = "UPDATE [Lists] SET [TotalCount] =" & NumericToUS(mnPassedCount) & " WHERE [ListID] = " & ListID
             goSymbolListManager.DAOSystemLists.Execute(sSQL)
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                            "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -2562,7 +2562,7 @@ Partial Public Class CSymbolList
                 Next
             End If
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                            "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -2592,7 +2592,7 @@ Partial Public Class CSymbolList
                 oList.GetLists(colLists, bAnalyzedOnly, sBasedOn)
             Next
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                            "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -2624,7 +2624,7 @@ Partial Public Class CSymbolList
             ' If the list is not found return nothing.
             Return Nothing
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                            "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -2654,7 +2654,7 @@ Partial Public Class CSymbolList
             ' If the list is not found return nothing.
             Return Nothing
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                            "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -2683,7 +2683,7 @@ Partial Public Class CSymbolList
             ' If the list is not found return nothing.
             Return Nothing
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                            "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -2724,7 +2724,7 @@ Partial Public Class CSymbolList
                     SetDefaultGroupListProperties()
             End Select
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                            "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -2757,7 +2757,7 @@ Partial Public Class CSymbolList
 
             Return False
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                            "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -2828,7 +2828,7 @@ Partial Public Class CSymbolList
 
             Return bFound
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                            "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
         End Try
@@ -2850,7 +2850,7 @@ Partial Public Class CSymbolList
 
             Return False
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                            "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
         End Try
@@ -2873,7 +2873,7 @@ Partial Public Class CSymbolList
 
             Return True
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                            "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
         End Try
@@ -2907,7 +2907,7 @@ Partial Public Class CSymbolList
 
             Return oMinTimeFrame
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                            "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
         End Try
@@ -2952,7 +2952,7 @@ Partial Public Class CSymbolList
             SortCriteria = New CCriteriaRule("AVG(C,10)*AVG(V,10)", "", enuCriteriaRuleType.enuTechnicalFormula)
             TopSymbolsCount = 30
             SortOrder = "DESC"
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                            "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -3005,7 +3005,7 @@ Partial Public Class CSymbolList
             ' ID 12 gives "[StaticLists] Like '*|12|*'", which does not match "|123|".
             SQLText = "[StaticLists] Like '*|" & SQLFixup(ListID) & "|*'"
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                            "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
@@ -3096,7 +3096,7 @@ Partial Public Class CSymbolList
 
             Return True
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                                "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
         End Try
@@ -3175,7 +3175,7 @@ Partial Public Class CSymbolList
             End If
 
             Return False
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                            "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
         End Try
@@ -3219,7 +3219,7 @@ Partial Public Class CSymbolList
                     ' Nothing when the filter accepts it.
                     Throw New ApplicationException("Can't build a technical formula for other criteria than fundamental range.")
             End Select
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStackTrace)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStackTrace)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                            "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStackTrace)
         End Try

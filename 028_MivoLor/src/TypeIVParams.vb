@@ -38,7 +38,7 @@ Public Structure TypeIVParams
 
             Return (fIVA = 0 AndAlso fIVB = 0 AndAlso fIVC = 0 AndAlso fIVD = 0 AndAlso fIVE = 0 AndAlso fIVAvg = 0)
 
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sErrInfo)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sErrInfo)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sErrInfo, False)
         End Try
 
@@ -67,7 +67,7 @@ Public Structure TypeIVParams
                 fOISum = oBin.ReadSingle
             End If
 
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sErrInfo)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sErrInfo)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sErrInfo, False)
         End Try
 
@@ -94,7 +94,7 @@ Public Structure TypeIVParams
                 oBin.Write(fOISum)
             End If
 
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sErrInfo)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sErrInfo)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sErrInfo, False)
         End Try
 
@@ -114,7 +114,7 @@ Public Structure TypeIVParams
 
             Return 6 * Len(New Single) ' 6 Single Types
 
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sErrInfo)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sErrInfo)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sErrInfo, False)
         End Try
     End Function
@@ -160,7 +160,7 @@ Public Structure TypeIVParams
 
             Return 0 'If all is equal, then return 0.
 
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sErrInfo)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sErrInfo)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sErrInfo, False)
         End Try
     End Function
@@ -205,7 +205,7 @@ Public Structure TypeIVParams
 
             Return 0 'If all is equal, then return 0.
 
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sErrInfo)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sErrInfo)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sErrInfo, False)
         End Try
     End Function
@@ -218,7 +218,7 @@ Public Structure TypeIVParams
             ' separator.
             Return String.Format("IVA={0},IVB={1},IVC={2},IVD={3},IVE={4},IVAvg={5},VolAvg={6},OIAvg={7}", _
                  Format$(fIVA, "G"), Format$(fIVB, "G"), Format$(fIVC, "G"), Format$(fIVD, "G"), Format$(fIVE, "G"), Format$(fIVAvg, "G"), Format$(fVolSum, "G"), Format$(fOISum, "G"))
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sErrInfo)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sErrInfo)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sErrInfo, False)
         End Try
     End Function

@@ -40,7 +40,7 @@ Public Class CMeasureRMST
 
                 PositiveThreshold = 0
 
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNATIVESTACK)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNATIVESTACK)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNATIVESTACK, False)
             End Try
 
@@ -56,7 +56,7 @@ Public Class CMeasureRMST
 
                 NegativeThreshold = 0
 
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNATIVESTACK)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNATIVESTACK)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNATIVESTACK, False)
             End Try
 
@@ -116,7 +116,7 @@ Public Class CMeasureRMST
 
             Transform = True
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNATIVESTACK)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNATIVESTACK)
             ' Errors the filter accepts are logged with the native stack, and the function
             ' returns its default False.
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNATIVESTACK, False)
@@ -169,7 +169,7 @@ Public Class CMeasureRMST
 
             TransformAll = True
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNATIVESTACK)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNATIVESTACK)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNATIVESTACK, False)
         End Try
 
@@ -193,7 +193,7 @@ Public Class CMeasureRMST
 
             End If
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNATIVESTACK)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNATIVESTACK)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNATIVESTACK, False)
         End Try
 
@@ -254,7 +254,7 @@ Public Class CMeasureRMST
 
                 DisplayName = TL("Relative Momentum (S)")
 
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNATIVESTACK)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNATIVESTACK)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNATIVESTACK, False)
             End Try
 
@@ -274,7 +274,7 @@ Public Class CMeasureRMST
                         Parameter = Periods
                 End Select
 
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNATIVESTACK)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNATIVESTACK)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNATIVESTACK, False)
             End Try
 

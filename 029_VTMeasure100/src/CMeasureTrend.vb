@@ -26,7 +26,7 @@ Public Class CMeasureTrend
 
                 DisplayName = TL("Trend")
 
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNATIVESTACK)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNATIVESTACK)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNATIVESTACK, False)
             End Try
 
@@ -46,7 +46,7 @@ Public Class CMeasureTrend
                         Parameter = mnNumBars
                 End Select
 
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNATIVESTACK)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNATIVESTACK)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNATIVESTACK, False)
             End Try
 

@@ -148,7 +148,7 @@ Friend Class frmEditAlert
             Me.ctlCmbPC.Left = Me.cmdSave.Right - Me.ctlCmbPC.Width
 
             mbLoaded = True
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
     End Sub
@@ -163,7 +163,7 @@ Friend Class frmEditAlert
             ' finishes, stay silent.
             If Not mbLoaded Then Exit Sub
             cmdTestWAV_Click(Nothing, Nothing)
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
     End Sub
@@ -179,7 +179,7 @@ Friend Class frmEditAlert
             ' Runs on every close, Cancel included.
             oINI.SaveFormPosition(Me)
             oINI.Dispose()
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
     End Sub
@@ -193,7 +193,7 @@ Friend Class frmEditAlert
             chkRepeat.Enabled = chkPlaySound.Checked
             txtRepeatTimes.Enabled = chkPlaySound.Checked
             lblTimes.Enabled = chkPlaySound.Checked
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
     End Sub
@@ -207,7 +207,7 @@ Friend Class frmEditAlert
             chkAutoClose.Enabled = chkMsgBox.Checked
             txtTimeout.Enabled = chkMsgBox.Checked
             lblSeconds.Enabled = chkMsgBox.Checked
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
     End Sub
@@ -256,7 +256,7 @@ Friend Class frmEditAlert
                     mnRTField = IAlertManager.enuAlertType.IndicatorAlert
                 End If
             End If
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
     End Sub
@@ -273,7 +273,7 @@ Friend Class frmEditAlert
             For nRow = 0 To mdtPatterns.Rows.Count - 1
                 mdtPatterns.Rows(nRow)("Enabled") = True
             Next nRow
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
     End Sub
@@ -289,7 +289,7 @@ Friend Class frmEditAlert
             For nRow = 0 To mdtPatterns.Rows.Count - 1
                 mdtPatterns.Rows(nRow)("Enabled") = False
             Next nRow
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
     End Sub
@@ -329,7 +329,7 @@ Friend Class frmEditAlert
 
             ctlCmbPC.Visible = Not bShowValue
             SignalRelatedControls(nRTField)
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
     End Sub
@@ -384,7 +384,7 @@ Friend Class frmEditAlert
             ' Defaults are saved only when the data is valid, and the form stays open.
             If Not ValidateData() Then Exit Sub
             SaveUserDefaults()
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
     End Sub
@@ -397,7 +397,7 @@ Friend Class frmEditAlert
         Try
             DialogResult = Windows.Forms.DialogResult.Cancel
             Close()
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
     End Sub
@@ -413,7 +413,7 @@ Friend Class frmEditAlert
                 DialogResult = Windows.Forms.DialogResult.OK
                 Close()
             End If
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
     End Sub
@@ -445,7 +445,7 @@ Friend Class frmEditAlert
                     Exit Sub
                 End If
             Next nItem
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
     End Sub
@@ -457,7 +457,7 @@ Friend Class frmEditAlert
         Dim sNativeInfo As String = String.Empty
         Try
             CUtility.PlaySound(AppPath() & "\WAV\" & lstWAVFile.Text & ".wav")
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
     End Sub
@@ -469,7 +469,7 @@ Friend Class frmEditAlert
         Dim sNativeInfo As String = String.Empty
         Try
             EditCondition(False)
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
     End Sub
@@ -481,7 +481,7 @@ Friend Class frmEditAlert
         Dim sNativeInfo As String = String.Empty
         Try
             EditCondition(True)
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
     End Sub
@@ -1289,7 +1289,7 @@ Friend Class frmEditAlert
                 txtShortIndicator.Enabled = True
 
             End If
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
     End Sub
@@ -1355,7 +1355,7 @@ Friend Class frmEditAlert
                 nSignalType = nSignalType Or enuSignalEvents.Reinforced
             End If
             mnSignalType = nSignalType
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
     End Sub

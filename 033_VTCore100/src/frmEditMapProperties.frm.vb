@@ -51,7 +51,7 @@ Partial Public Class frmEditMapProperties
             goWorld.UpdateWorld(True)
             goUserInterface.Render()
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), gsSTACK_TRACE)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), gsSTACK_TRACE)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & gsSTACK_TRACE, True)
         End Try
     End Sub
@@ -72,7 +72,7 @@ Partial Public Class frmEditMapProperties
             goWorld.UpdateWorld(True)
             goUserInterface.Render()
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), gsSTACK_TRACE)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), gsSTACK_TRACE)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & gsSTACK_TRACE, True)
         End Try
     End Sub
@@ -95,7 +95,7 @@ Partial Public Class frmEditMapProperties
             goWorld.UpdateWorld(True)
             goUserInterface.Render()
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), gsSTACK_TRACE)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), gsSTACK_TRACE)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & gsSTACK_TRACE, True)
         End Try
     End Sub
@@ -115,7 +115,7 @@ Partial Public Class frmEditMapProperties
             goWorld.UpdateWorld(True)
             goUserInterface.Render()
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), gsSTACK_TRACE)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), gsSTACK_TRACE)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & gsSTACK_TRACE, True)
         End Try
     End Sub
@@ -134,7 +134,7 @@ Partial Public Class frmEditMapProperties
             goWorld.UpdateWorld(True)
             goUserInterface.Render()
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), gsSTACK_TRACE)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), gsSTACK_TRACE)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & gsSTACK_TRACE, True)
         End Try
     End Sub
@@ -153,7 +153,7 @@ Partial Public Class frmEditMapProperties
             goUserInterface.DisplayWorldGrid = CType(Me.chkShowGrid.Checked, Boolean)
             goUserInterface.Render()
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), gsSTACK_TRACE)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), gsSTACK_TRACE)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & gsSTACK_TRACE, True)
         End Try
     End Sub
@@ -167,7 +167,7 @@ Partial Public Class frmEditMapProperties
             goUserInterface.TextVisible = CType(Me.chkGroupNames.Checked, Boolean)
             goUserInterface.Render()
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), gsSTACK_TRACE)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), gsSTACK_TRACE)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & gsSTACK_TRACE, True)
         End Try
     End Sub
@@ -181,7 +181,7 @@ Partial Public Class frmEditMapProperties
             goUserInterface.MouseInfoEnabled = CType(Me.chkDisplaySymbolInfo.Checked, Boolean)
             goUserInterface.Render()
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), gsSTACK_TRACE)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), gsSTACK_TRACE)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & gsSTACK_TRACE, True)
         End Try
     End Sub
@@ -199,7 +199,7 @@ Partial Public Class frmEditMapProperties
             End If
 
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), gsSTACK_TRACE)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), gsSTACK_TRACE)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & gsSTACK_TRACE, True)
         End Try
     End Sub
@@ -214,7 +214,7 @@ Partial Public Class frmEditMapProperties
             goUserInterface.Render()
 
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), gsSTACK_TRACE)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), gsSTACK_TRACE)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & gsSTACK_TRACE, True)
         End Try
     End Sub
@@ -231,7 +231,7 @@ Partial Public Class frmEditMapProperties
             goUserInterface.Render()
 
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), gsSTACK_TRACE)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), gsSTACK_TRACE)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & gsSTACK_TRACE, True)
         End Try
     End Sub
@@ -246,7 +246,7 @@ Partial Public Class frmEditMapProperties
             goUserInterface.Render()
 
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), gsSTACK_TRACE)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), gsSTACK_TRACE)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & gsSTACK_TRACE, True)
         End Try
     End Sub
@@ -260,7 +260,7 @@ Partial Public Class frmEditMapProperties
             goUserInterface.DisplayNewSignals = CType(Me.chkDisplayNewSignals.Checked, Boolean)
             goUserInterface.Render()
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), gsSTACK_TRACE)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), gsSTACK_TRACE)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & gsSTACK_TRACE, True)
         End Try
     End Sub
@@ -274,7 +274,7 @@ Partial Public Class frmEditMapProperties
             goUserInterface.DisplayReinforcedSignals = CType(Me.chkDisplayReinforcedSignals.Checked, Boolean)
             goUserInterface.Render()
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), gsSTACK_TRACE)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), gsSTACK_TRACE)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & gsSTACK_TRACE, True)
         End Try
     End Sub
@@ -309,7 +309,7 @@ Partial Public Class frmEditMapProperties
 
             goUserInterface.Render()
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), gsSTACK_TRACE)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), gsSTACK_TRACE)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & gsSTACK_TRACE, True)
         End Try
     End Sub
@@ -333,7 +333,7 @@ Partial Public Class frmEditMapProperties
             goWorld.UpdateWorld(True)
             goUserInterface.Render()
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), gsSTACK_TRACE)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), gsSTACK_TRACE)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & gsSTACK_TRACE, True)
         End Try
     End Sub
@@ -356,7 +356,7 @@ Partial Public Class frmEditMapProperties
             goWorld.UpdateWorld(True)
             goUserInterface.Render()
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), gsSTACK_TRACE)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), gsSTACK_TRACE)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & gsSTACK_TRACE, True)
         End Try
     End Sub
@@ -376,7 +376,7 @@ Partial Public Class frmEditMapProperties
 
             goUserInterface.Render()
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), gsSTACK_TRACE)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), gsSTACK_TRACE)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & gsSTACK_TRACE, True)
         End Try
     End Sub
@@ -395,7 +395,7 @@ Partial Public Class frmEditMapProperties
 
             goUserInterface.Render()
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), gsSTACK_TRACE)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), gsSTACK_TRACE)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & gsSTACK_TRACE, True)
         End Try
     End Sub
@@ -414,7 +414,7 @@ Partial Public Class frmEditMapProperties
 
             goUserInterface.Render()
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), gsSTACK_TRACE)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), gsSTACK_TRACE)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & gsSTACK_TRACE, True)
         End Try
     End Sub
@@ -432,7 +432,7 @@ Partial Public Class frmEditMapProperties
 
             goUserInterface.Render()
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), gsSTACK_TRACE)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), gsSTACK_TRACE)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & gsSTACK_TRACE, True)
         End Try
     End Sub
@@ -464,7 +464,7 @@ Partial Public Class frmEditMapProperties
 
             goUserInterface.Render()
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), gsSTACK_TRACE)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), gsSTACK_TRACE)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & gsSTACK_TRACE, True)
         End Try
     End Sub
@@ -492,7 +492,7 @@ Partial Public Class frmEditMapProperties
             goUserInterface.Render()
 
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), gsSTACK_TRACE)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), gsSTACK_TRACE)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & gsSTACK_TRACE, True)
         End Try
     End Sub
@@ -537,7 +537,7 @@ Partial Public Class frmEditMapProperties
             End If
 
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), gsSTACK_TRACE)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), gsSTACK_TRACE)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & gsSTACK_TRACE, True)
         End Try
     End Sub
@@ -557,7 +557,7 @@ Partial Public Class frmEditMapProperties
             End If
 
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), gsSTACK_TRACE)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), gsSTACK_TRACE)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & gsSTACK_TRACE, True)
         End Try
     End Sub

@@ -26,7 +26,7 @@ Partial Public Class frmEditMapProperties
             ' handlers below change directly while the dialog is open.
             Initialize()
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), pstrMiniDump)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), pstrMiniDump)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & pstrMiniDump, True)
         End Try
 
@@ -54,7 +54,7 @@ Partial Public Class frmEditMapProperties
                 End If
             End If
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), pstrMiniDump)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), pstrMiniDump)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & pstrMiniDump, True)
         End Try
 
@@ -85,7 +85,7 @@ Partial Public Class frmEditMapProperties
                 goUserInterface.Render()
             End If
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), pstrMiniDump)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), pstrMiniDump)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & pstrMiniDump, True)
         End Try
 
@@ -109,7 +109,7 @@ Partial Public Class frmEditMapProperties
 EventExitSub:
             Exit Sub
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), pstrMiniDump)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), pstrMiniDump)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & pstrMiniDump, True)
         End Try
 
@@ -122,7 +122,7 @@ EventExitSub:
         Try
             Me.Close()
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), pstrMiniDump)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), pstrMiniDump)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & pstrMiniDump, True)
         End Try
 
@@ -138,7 +138,7 @@ EventExitSub:
             ' (x = 0, y = button height).
             mnuSkins.Show(cmdReset, 0, cmdReset.Height)
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), pstrMiniDump)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), pstrMiniDump)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & pstrMiniDump, True)
         End Try
 
@@ -198,7 +198,7 @@ EventExitSub:
             ' prompts and restores the saved preferences.
             mbDirty = True
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), pstrMiniDump)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), pstrMiniDump)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & pstrMiniDump, True)
         End Try
 
@@ -246,7 +246,7 @@ EventExitSub:
             Initialize()
             mbDirty = True
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), pstrMiniDump)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), pstrMiniDump)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & pstrMiniDump, True)
         End Try
 
@@ -294,7 +294,7 @@ EventExitSub:
             Initialize()
             mbDirty = True
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), pstrMiniDump)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), pstrMiniDump)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & pstrMiniDump, True)
         End Try
 
@@ -344,7 +344,7 @@ EventExitSub:
             Initialize()
             mbDirty = True
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), pstrMiniDump)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), pstrMiniDump)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & pstrMiniDump, True)
         End Try
 
@@ -373,7 +373,7 @@ EventExitSub:
                 goUserInterface.Render()
             End If
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), pstrMiniDump)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), pstrMiniDump)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & pstrMiniDump, True)
         End Try
 
@@ -394,7 +394,7 @@ EventExitSub:
                 goUserInterface.Render()
             End If
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), pstrMiniDump)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), pstrMiniDump)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & pstrMiniDump, True)
         End Try
 
@@ -428,7 +428,7 @@ EventExitSub:
                 goMouse.Done()
             End If
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), pstrMiniDump)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), pstrMiniDump)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & pstrMiniDump, True)
         End Try
 
@@ -455,7 +455,7 @@ EventExitSub:
                 goMouse.Done()
             End If
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), pstrMiniDump)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), pstrMiniDump)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & pstrMiniDump, True)
         End Try
 
@@ -483,7 +483,7 @@ EventExitSub:
                 goMouse.Done()
             End If
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), pstrMiniDump)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), pstrMiniDump)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & pstrMiniDump, True)
         End Try
 
@@ -505,7 +505,7 @@ EventExitSub:
                 goTransform.ColorHighLight = CUtility.ReverseColor(sColor.ToArgb)
             End If
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), pstrMiniDump)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), pstrMiniDump)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & pstrMiniDump, True)
         End Try
 
@@ -534,7 +534,7 @@ EventExitSub:
 EventExitSub:
             Exit Sub
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), pstrMiniDump)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), pstrMiniDump)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & pstrMiniDump, True)
         End Try
 

@@ -42,7 +42,7 @@ Public Class frmUpdateRelease
                 Case 3
                     nNumDays = 30
             End Select
-        Catch ex As Exception When FilterNativeException(GetExceptionPointers(), sWhere)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sWhere)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace + vbCrLf + vbCrLf + "NATIVE EXCEPTION INFO/STACK:" + vbCrLf + sWhere, False)
         End Try
 
@@ -57,7 +57,7 @@ Public Class frmUpdateRelease
 
             mbUpdateNow = True
 
-        Catch ex As Exception When FilterNativeException(GetExceptionPointers, sWhere)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sWhere)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace + vbCrLf + vbCrLf + "NATIVE EXCEPTION INFO/STACK:" + vbCrLf + sWhere, True)
         End Try
         
@@ -68,7 +68,7 @@ Public Class frmUpdateRelease
 
         Try
             mnListIndex = cmbRemindMeLater.SelectedIndex
-        Catch ex As Exception When FilterNativeException(GetExceptionPointers, sWhere)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sWhere)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace + vbCrLf + vbCrLf + "NATIVE EXCEPTION INFO/STACK:" + vbCrLf + sWhere, True)
         End Try
     End Sub

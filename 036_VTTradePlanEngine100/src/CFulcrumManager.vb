@@ -165,7 +165,7 @@ Public Class CFulcrumManager
          oGraph.SetProperties(227, False)
          moOTUtility.RefreshChart(oFulcrum.Symbol, oFulcrum.Country, oFulcrum.Exchange, oFulcrum.SymbolType)
 
-      Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+      Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
          LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
       End Try
 
@@ -199,7 +199,7 @@ Public Class CFulcrumManager
             moOTUtility.RefreshChart(oFulcrum.Symbol, oFulcrum.Country, oFulcrum.Exchange, oFulcrum.SymbolType)
          End If
 
-      Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+      Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
          LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
       End Try
 
@@ -262,7 +262,7 @@ Public Class CFulcrumManager
 
          moOTUtility.RefreshChart(oEditFulcrum.Symbol, oEditFulcrum.Country, oEditFulcrum.Exchange, oEditFulcrum.SymbolType)
 
-      Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+      Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
          LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
       End Try
 
@@ -325,7 +325,7 @@ Public Class CFulcrumManager
             nValidationError = frmEditFulcrum.enuFulcrumValidationError.enuFireOnSubmit
          End If
 
-      Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+      Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
          LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
       End Try
 
@@ -363,7 +363,7 @@ Public Class CFulcrumManager
             moOTUtility.RefreshChart(oFulcrum.Symbol, oFulcrum.Country, oFulcrum.Exchange, oFulcrum.SymbolType)
          End If
 
-      Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+      Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
          LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
       End Try
 
@@ -379,7 +379,7 @@ Public Class CFulcrumManager
 
       Try
          DeleteFulcrum(nFulcrumID)
-      Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+      Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
          LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
       End Try
 
@@ -408,7 +408,7 @@ Public Class CFulcrumManager
             DeleteFulcrum(nFulcrumID)
          Next
 
-      Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+      Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
          LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
       End Try
 
@@ -436,7 +436,7 @@ Public Class CFulcrumManager
             End If
          End If
 
-      Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+      Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
          LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
       End Try
 
@@ -448,7 +448,7 @@ Public Class CFulcrumManager
 
       Try
          moOTUtility.ReplaceChart(e.sSymbol, e.sCountry, e.sExchange, e.nSymbolType, e.nPeriodicity, e.nCompression)
-      Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+      Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
          LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
       End Try
 
@@ -460,7 +460,7 @@ Public Class CFulcrumManager
 
       Try
          mbActive = bActive
-      Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+      Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
          LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
       End Try
 
@@ -1717,7 +1717,7 @@ Public Class CFulcrumManager
 
          bResult = bArmed
 
-      Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+      Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
          LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
       End Try
 

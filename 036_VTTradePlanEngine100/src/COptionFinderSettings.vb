@@ -138,7 +138,7 @@ Partial Public Class COptionFinderSettings
                 .Write(CInt(mnOptionFinderDirection))
             End With
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
             ' The filter runs FilterNativeException first. An exception it rejects is not caught
             ' here and passes on to the caller.
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
@@ -198,7 +198,7 @@ Partial Public Class COptionFinderSettings
                 mnOptionFinderDirection = CType(.ReadInt32, IOptionFinderSettings.enuOptionFinderDirection)
             End With
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
         End Try
     End Sub
@@ -281,7 +281,7 @@ Partial Public Class COptionFinderSettings
             ' what clears changes made through the setters before the reload.
             mbDirty = False
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
         End Try
     End Sub
@@ -353,7 +353,7 @@ Partial Public Class COptionFinderSettings
             ' a failed save leaves the settings marked dirty.
             mbDirty = False
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
         End Try
     End Sub
@@ -604,7 +604,7 @@ Partial Public Class COptionFinderSettings
             oValue = oSettings.OptionLabelJustify.CompareTo(mnOptionLabelJustify)
             CompareTo = oValue
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
         End Try
     End Function
@@ -677,7 +677,7 @@ Partial Public Class COptionFinderSettings
             ' If an exception is caught before this line, Clone returns Nothing.
             Clone = oCloned
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
         End Try
     End Function
@@ -692,7 +692,7 @@ Partial Public Class COptionFinderSettings
             Try
                 TargetType = mnTargetType
 
-            Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
             End Try
         End Get
@@ -713,7 +713,7 @@ Partial Public Class COptionFinderSettings
             Try
                 PointPrice = msPointPrice
 
-            Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
             End Try
         End Get
@@ -734,7 +734,7 @@ Partial Public Class COptionFinderSettings
             Try
                 PointTime = msPointTime
 
-            Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
             End Try
         End Get
@@ -751,7 +751,7 @@ Partial Public Class COptionFinderSettings
             Try
                 PointLoss = msPointLoss
 
-            Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
             End Try
         End Get
@@ -768,7 +768,7 @@ Partial Public Class COptionFinderSettings
             Try
                 RangePrice1 = msRangePrice1
 
-            Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
             End Try
         End Get
@@ -785,7 +785,7 @@ Partial Public Class COptionFinderSettings
             Try
                 RangeTime1 = msRangeTime1
 
-            Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
             End Try
         End Get
@@ -802,7 +802,7 @@ Partial Public Class COptionFinderSettings
             Try
                 RangePrice2 = msRangePrice2
 
-            Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
             End Try
         End Get
@@ -819,7 +819,7 @@ Partial Public Class COptionFinderSettings
             Try
                 RangeTime2 = msRangeTime2
 
-            Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
             End Try
         End Get
@@ -837,7 +837,7 @@ Partial Public Class COptionFinderSettings
             Try
                 RangeLoss1 = msRangeLoss1
 
-            Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
             End Try
         End Get
@@ -854,7 +854,7 @@ Partial Public Class COptionFinderSettings
             Try
                 RangeLoss2 = msRangeLoss2
 
-            Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
             End Try
         End Get
@@ -871,7 +871,7 @@ Partial Public Class COptionFinderSettings
             Try
                 DoubleRangePrice1 = msDoubleRangePrice1
 
-            Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
             End Try
         End Get
@@ -889,7 +889,7 @@ Partial Public Class COptionFinderSettings
             Try
                 DoubleRangeTime1 = msDoubleRangeTime1
 
-            Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
             End Try
         End Get
@@ -907,7 +907,7 @@ Partial Public Class COptionFinderSettings
             Try
                 DoubleRangePrice2 = msDoubleRangePrice2
 
-            Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
             End Try
         End Get
@@ -925,7 +925,7 @@ Partial Public Class COptionFinderSettings
             Try
                 DoubleRangeTime2 = msDoubleRangeTime2
 
-            Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
             End Try
         End Get
@@ -943,7 +943,7 @@ Partial Public Class COptionFinderSettings
             Try
                 DoubleRangePrice3 = msDoubleRangePrice3
 
-            Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
             End Try
         End Get
@@ -961,7 +961,7 @@ Partial Public Class COptionFinderSettings
             Try
                 DoubleRangePrice4 = msDoubleRangePrice4
 
-            Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
             End Try
         End Get
@@ -978,7 +978,7 @@ Partial Public Class COptionFinderSettings
             Try
                 ApplyFilters = mbApplyFilters
 
-            Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
             End Try
         End Get
@@ -995,7 +995,7 @@ Partial Public Class COptionFinderSettings
             Try
                 RunAllPlans = mbRunAllPlans
 
-            Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
             End Try
         End Get
@@ -1012,7 +1012,7 @@ Partial Public Class COptionFinderSettings
             Try
                 RiskFixedLoss = mbRiskFixedLoss
 
-            Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
             End Try
         End Get
@@ -1068,7 +1068,7 @@ Partial Public Class COptionFinderSettings
             Try
                 MarginMin = mdMarginMin
 
-            Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
             End Try
         End Get
@@ -1085,7 +1085,7 @@ Partial Public Class COptionFinderSettings
             Try
                 MarginMax = mdMarginMax
 
-            Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
             End Try
         End Get
@@ -1102,7 +1102,7 @@ Partial Public Class COptionFinderSettings
             Try
                 PriceMin = mfPriceMin
 
-            Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
             End Try
         End Get
@@ -1122,7 +1122,7 @@ Partial Public Class COptionFinderSettings
             Try
                 PriceMax = mfPriceMax
 
-            Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
             End Try
         End Get
@@ -1139,7 +1139,7 @@ Partial Public Class COptionFinderSettings
             Try
                 VolumeMin = mfVolumeMin
 
-            Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
             End Try
         End Get
@@ -1156,7 +1156,7 @@ Partial Public Class COptionFinderSettings
             Try
                 VolumeMax = mfVolumeMax
 
-            Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
             End Try
         End Get
@@ -1173,7 +1173,7 @@ Partial Public Class COptionFinderSettings
             Try
                 BidAskSpreadMin = mfBASpreadMin
 
-            Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
             End Try
         End Get
@@ -1190,7 +1190,7 @@ Partial Public Class COptionFinderSettings
             Try
                 BidAskSpreadMax = mfBASpreadMax
 
-            Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
             End Try
         End Get
@@ -1253,7 +1253,7 @@ Partial Public Class COptionFinderSettings
             Try
                 IVMin = mfIVMin
 
-            Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
             End Try
         End Get
@@ -1270,7 +1270,7 @@ Partial Public Class COptionFinderSettings
             Try
                 IVMax = mfIVMax
 
-            Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
             End Try
         End Get
@@ -1301,7 +1301,7 @@ Partial Public Class COptionFinderSettings
             Try
                 AdjustedLossAmount1 = mdAdjustedLossAmount1
 
-            Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
             End Try
         End Get
@@ -1320,7 +1320,7 @@ Partial Public Class COptionFinderSettings
             Try
                 AdjustedLossAmount2 = mdAdjustedLossAmount2
 
-            Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
             End Try
         End Get
@@ -1338,7 +1338,7 @@ Partial Public Class COptionFinderSettings
             Try
                 IVMultiplier = mfIVMultiplier
 
-            Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
             End Try
         End Get
@@ -1356,7 +1356,7 @@ Partial Public Class COptionFinderSettings
             Try
                 CalcMarginMax = mdCalcMarginMax
 
-            Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
             End Try
         End Get
@@ -1373,7 +1373,7 @@ Partial Public Class COptionFinderSettings
             Try
                 CalcRiskMax = mdCalcRiskMax
 
-            Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
             End Try
         End Get
@@ -1391,7 +1391,7 @@ Partial Public Class COptionFinderSettings
             Try
                 MaxPriceAtExpiration = mfMaxPriceAtExpiration
 
-            Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
             End Try
         End Get
@@ -1408,7 +1408,7 @@ Partial Public Class COptionFinderSettings
             Try
                 OptionFinderDirection = mnOptionFinderDirection
 
-            Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
             End Try
         End Get
@@ -1424,7 +1424,7 @@ Partial Public Class COptionFinderSettings
             Try
                 OptionLabelJustify = mnOptionLabelJustify
 
-            Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
             End Try
         End Get
@@ -1444,7 +1444,7 @@ Partial Public Class COptionFinderSettings
             Try
                 Dirty = mbDirty
 
-            Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
             End Try
         End Get

@@ -98,7 +98,7 @@ Public Class COptionSearchDistance
             nComp = oDistance.MaxExpirationDistance.CompareTo(mnMaxExpirationDistance)
             Return nComp
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sSource)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sSource)
             ' A Nothing argument throws on the first access. An exception is caught only when the
             ' filter accepts it. After logging, no value has been assigned, so the function
             ' returns 0 and the two objects compare as equal.
@@ -119,7 +119,7 @@ Public Class COptionSearchDistance
 
             Try
                 Return mnLeg1
-            Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sSource)
+            Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sSource)
                 modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sSource, False)
             End Try
         End Get
@@ -139,7 +139,7 @@ Public Class COptionSearchDistance
             Try
                 Return mnLeg2
 
-            Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sSource)
+            Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sSource)
                 modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sSource, False)
             End Try
         End Get
@@ -158,7 +158,7 @@ Public Class COptionSearchDistance
 
             Try
                 Return mnMinStrikeDistance
-            Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sSource)
+            Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sSource)
                 modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sSource, False)
             End Try
         End Get
@@ -177,7 +177,7 @@ Public Class COptionSearchDistance
 
             Try
                 Return mnMinExpirationDistance
-            Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sSource)
+            Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sSource)
                 modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sSource, False)
             End Try
         End Get
@@ -196,7 +196,7 @@ Public Class COptionSearchDistance
 
             Try
                 Return mnMaxStrikeDistance
-            Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sSource)
+            Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sSource)
                 modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sSource, False)
             End Try
         End Get
@@ -215,7 +215,7 @@ Public Class COptionSearchDistance
 
             Try
                 Return mnMaxExpirationDistance
-            Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sSource)
+            Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sSource)
                 modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sSource, False)
             End Try
         End Get

@@ -55,7 +55,7 @@ Public Class COptionSearchSettings
       For nIndex As Integer = 0 To mlistDistances.Count - 1
         mlistDistances(nIndex).ToBinary(oWriter)
       Next nIndex
-    Catch ex As System.Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sError)
+    Catch ex As System.Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sError)
       modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError)
     End Try
   End Sub
@@ -89,7 +89,7 @@ Public Class COptionSearchSettings
         oDistance.FromBinary(oReader)
         mlistDistances.Add(oDistance)
       Next nIndex
-    Catch ex As System.Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sError)
+    Catch ex As System.Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sError)
       modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError)
     End Try
   End Sub
@@ -121,7 +121,7 @@ Public Class COptionSearchSettings
         oClone.Distances.Add(mlistDistances(nIndex))
       Next nIndex
       Return oClone
-    Catch ex As System.Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sError)
+    Catch ex As System.Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sError)
       modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError)
     End Try
   End Function
@@ -185,7 +185,7 @@ Public Class COptionSearchSettings
       Next nIndex
       ' Reaching this line means every compared field and item matched, so the result is zero.
       Return nReturn
-    Catch ex As System.Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sError)
+    Catch ex As System.Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sError)
       ' If an exception is caught and logged here, the function yields 0, which reads the same as
       ' equal.
       modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError)
@@ -238,7 +238,7 @@ Public Class COptionSearchSettings
       Dim sError As String = String.Empty
       Try
         Return mbDirty
-      Catch ex As System.Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sError)
+      Catch ex As System.Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sError)
         modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError)
       End Try
     End Get
@@ -249,7 +249,7 @@ Public Class COptionSearchSettings
       Dim sError As String = String.Empty
       Try
         Return mbSearchOptionSpace
-      Catch ex As System.Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sError)
+      Catch ex As System.Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sError)
         modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError)
       End Try
     End Get
@@ -267,7 +267,7 @@ Public Class COptionSearchSettings
       Dim sError As String = String.Empty
       Try
         Return mnSearchObjective
-      Catch ex As System.Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sError)
+      Catch ex As System.Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sError)
         modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError)
       End Try
     End Get
@@ -282,7 +282,7 @@ Public Class COptionSearchSettings
       Dim sError As String = String.Empty
       Try
         Return mbHighest
-      Catch ex As System.Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sError)
+      Catch ex As System.Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sError)
         modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError)
       End Try
     End Get
@@ -297,7 +297,7 @@ Public Class COptionSearchSettings
       Dim sError As String = String.Empty
       Try
         Return mbAllowCrossATM
-      Catch ex As System.Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sError)
+      Catch ex As System.Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sError)
         modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError)
       End Try
     End Get
@@ -312,7 +312,7 @@ Public Class COptionSearchSettings
       Dim sError As String = String.Empty
       Try
         Return mbAllowExpiration
-      Catch ex As System.Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sError)
+      Catch ex As System.Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sError)
         modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError)
       End Try
     End Get
@@ -327,7 +327,7 @@ Public Class COptionSearchSettings
       Dim sError As String = String.Empty
       Try
         Return mnStrikeMinOffset
-      Catch ex As System.Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sError)
+      Catch ex As System.Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sError)
         modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError)
       End Try
     End Get
@@ -342,7 +342,7 @@ Public Class COptionSearchSettings
       Dim sError As String = String.Empty
       Try
         Return mnStrikeMaxOffset
-      Catch ex As System.Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sError)
+      Catch ex As System.Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sError)
         modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError)
       End Try
     End Get
@@ -357,7 +357,7 @@ Public Class COptionSearchSettings
       Dim sError As String = String.Empty
       Try
         Return mnExpMinOffset
-      Catch ex As System.Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sError)
+      Catch ex As System.Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sError)
         modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError)
       End Try
     End Get
@@ -372,7 +372,7 @@ Public Class COptionSearchSettings
       Dim sError As String = String.Empty
       Try
         Return mnExpMaxOffset
-      Catch ex As System.Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sError)
+      Catch ex As System.Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sError)
         modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError)
       End Try
     End Get
@@ -390,7 +390,7 @@ Public Class COptionSearchSettings
       Dim sError As String = String.Empty
       Try
         Return mlistEquivalencies
-      Catch ex As System.Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sError)
+      Catch ex As System.Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sError)
         modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError)
       End Try
     End Get
@@ -401,7 +401,7 @@ Public Class COptionSearchSettings
       Dim sError As String = String.Empty
       Try
         Return mlistDistances
-      Catch ex As System.Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sError)
+      Catch ex As System.Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sError)
         modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError)
       End Try
     End Get

@@ -89,7 +89,7 @@ Partial Public Class CTradePlanManager
 
 			' True selects the basket log and shows the basket name as the group title.
 			CloseBasketPositions(True, sBasket, sSymbol, sCountry, sExchange, nSymbolType, sName)
-		Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack)
+		Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
 			modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sStack, False)
 		End Try
 	End Sub
@@ -198,7 +198,7 @@ Partial Public Class CTradePlanManager
 			Else
 				Return ""
 			End If
-		Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack)
+		Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
 			modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sStack, False)
 		End Try
 		Return Nothing
@@ -218,7 +218,7 @@ Partial Public Class CTradePlanManager
 			Else
 				Return ""
 			End If
-		Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack)
+		Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
 			modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sStack, False)
 		End Try
 		Return Nothing
@@ -266,7 +266,7 @@ Partial Public Class CTradePlanManager
 					End If
 				End If
 			Next
-		Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack)
+		Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
 			modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sStack, False)
 		End Try
 	End Sub
@@ -495,7 +495,7 @@ Partial Public Class CTradePlanManager
 			Dim sStack As String = String.Empty
 			Try
 				Return "TradePlanEngine.CTradePlanManager"
-			Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack)
+			Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
 				modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sStack, False)
 			End Try
 			Return Nothing
@@ -512,7 +512,7 @@ Partial Public Class CTradePlanManager
 		Const sPROC As String = "NotifyBars"
 		Dim sStack As String = String.Empty
 		Try
-		Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack)
+		Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
 			modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sStack, False)
 		End Try
 	End Sub

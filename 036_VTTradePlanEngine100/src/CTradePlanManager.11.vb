@@ -61,7 +61,7 @@ Partial Public Class CTradePlanManager
                     End If
                 End If
             End If
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sStackTrace)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStackTrace)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStackTrace, False)
         End Try
     End Sub
@@ -72,7 +72,7 @@ Partial Public Class CTradePlanManager
 
         Try
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sStackTrace)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStackTrace)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStackTrace, False)
         End Try
     End Sub
@@ -84,7 +84,7 @@ Partial Public Class CTradePlanManager
             Try
                 ' If building the name throws, the error is logged and Nothing is returned.
                 sReturnString = moClient.Name & "-TradePlanManager"
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sStackTrace)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStackTrace)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStackTrace, False)
             End Try
             Return sReturnString
@@ -177,7 +177,7 @@ Partial Public Class CTradePlanManager
             Next oAccount
 
             Exit Sub
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sStackTrace)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStackTrace)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStackTrace, False)
         End Try
 

@@ -136,7 +136,7 @@ Partial Public Class CTradePlanManager
             SynchTradePlans()
 
             goProcess.ProcessMajor = sSavedMajorTXT
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             ' The filter runs before the stack unwinds, so it can capture native details at
             ' the throw point. An exception it rejects goes on to the caller instead of being
             ' logged here.
@@ -338,7 +338,7 @@ Partial Public Class CTradePlanManager
             'hook up and compile plan:
             StartTradePlan(oTP, False, False)
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
     End Function

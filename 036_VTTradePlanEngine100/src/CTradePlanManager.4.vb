@@ -49,7 +49,7 @@ Partial Public Class CTradePlanManager
             ' A disposed template manager is replaced at once, so moTemplateManagerCopy always
             ' holds an undisposed form.
             moTemplateManagerCopy = New frmTemplateManager()
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sEH)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sEH)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sEH, True)
         End Try
     End Sub
@@ -139,7 +139,7 @@ Partial Public Class CTradePlanManager
                 End With
             End Using
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sEH)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sEH)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sEH, False)
         End Try
     End Sub
@@ -164,7 +164,7 @@ Partial Public Class CTradePlanManager
 
             End If
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sEH)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sEH)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sEH, False)
         End Try
     End Sub

@@ -33,8 +33,8 @@ Partial Public Class CTradePlanManager
 			
 5490:		Exit Sub
 
-		Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeInfo)
-			' The When filter runs before the stack unwinds, so Marshal.GetExceptionPointers still
+		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeInfo)
+			' The When filter runs before the stack unwinds, so DravoNo.modOTError.GetExceptionPointers still
 			' refers to the throwing frame. Exceptions the filter rejects are not caught here and
 			' reach the caller. Every handler below uses the same pattern.
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
@@ -64,7 +64,7 @@ Partial Public Class CTradePlanManager
 
 25540:	Exit Sub
 
-	Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeInfo)
+	Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeInfo)
 25550:		LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
 	End Try
 
@@ -112,7 +112,7 @@ Partial Public Class CTradePlanManager
 
 1500:	Exit Sub
 
-		Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeInfo)
+		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeInfo)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
 		End Try
 
@@ -136,7 +136,7 @@ Partial Public Class CTradePlanManager
 	
 1040:		Exit Sub
 
-		Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeInfo)
+		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeInfo)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
 		End Try
 
@@ -150,7 +150,7 @@ Partial Public Class CTradePlanManager
 
 25500:	Exit Sub
 
-	Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeInfo)
+	Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeInfo)
 25520:		LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
 	End Try
     End Sub
@@ -179,7 +179,7 @@ Partial Public Class CTradePlanManager
 
 1500:	Exit Sub
 
-		Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeInfo)
+		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeInfo)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
 		End Try
 
@@ -201,7 +201,7 @@ Partial Public Class CTradePlanManager
 
 1500:	Exit Sub
 
-		Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeInfo)
+		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeInfo)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
 		End Try
 
@@ -216,7 +216,7 @@ Partial Public Class CTradePlanManager
 
 1030:		Exit Sub
 
-		Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeInfo)
+		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeInfo)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
 		End Try
 
@@ -261,7 +261,7 @@ Partial Public Class CTradePlanManager
 
 1700:	Exit Sub
 
-		Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeInfo)
+		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeInfo)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
 		End Try
 
@@ -303,7 +303,7 @@ Partial Public Class CTradePlanManager
 
 1400:       Exit Sub
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeInfo)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
 
@@ -339,7 +339,7 @@ Partial Public Class CTradePlanManager
 
 1700:       Exit Sub
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeInfo)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
 
@@ -389,7 +389,7 @@ Partial Public Class CTradePlanManager
 
 1500:		Exit Sub
 
-		Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeInfo)
+		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeInfo)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
 		End Try
 
@@ -403,7 +403,7 @@ Partial Public Class CTradePlanManager
 
 5490:		Exit Sub
 
-		Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeInfo)
+		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeInfo)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
 		End Try
 
@@ -422,7 +422,7 @@ Partial Public Class CTradePlanManager
 
 5090:		Exit Sub
 
-		Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeInfo)
+		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeInfo)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
 		End Try
 
@@ -444,7 +444,7 @@ Partial Public Class CTradePlanManager
 
 5490:		Exit Sub
 
-		Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeInfo)
+		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeInfo)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
 		End Try
 
@@ -494,7 +494,7 @@ Partial Public Class CTradePlanManager
 
 5490:		Exit Sub
 
-		Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeInfo)
+		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeInfo)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
 		End Try
 
@@ -512,7 +512,7 @@ Partial Public Class CTradePlanManager
 
 5500:		Exit Sub
 
-		Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeInfo)
+		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeInfo)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
 		End Try
 
@@ -658,7 +658,7 @@ Partial Public Class CTradePlanManager
 
 1500:		Exit Sub
 
-		Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeInfo)
+		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeInfo)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
 		End Try
 
@@ -712,7 +712,7 @@ Partial Public Class CTradePlanManager
 
 1500:		Exit Sub
 
-		Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeInfo)
+		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeInfo)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
 		End Try
 	End Sub

@@ -121,7 +121,7 @@ Partial Public Class CTradePlanManager
                 moOTUtility.RefreshChart(sSymbol, sExchange, sCountry, nSymbolType)
             End If
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sMsg)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sMsg)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sMsg, True)
         End Try
     End Sub
@@ -136,7 +136,7 @@ Partial Public Class CTradePlanManager
             moTradeManagerCopy = Nothing
             moTradeManagerCopy = New frmTradeManager
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sMsg)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sMsg)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sMsg, True)
         End Try
     End Sub
@@ -148,7 +148,7 @@ Partial Public Class CTradePlanManager
         Try
             ValidateTradePlan(oTradePlan, oOrderSupport, True, nError, sError)
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sMsg)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sMsg)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sMsg, True)
         End Try
     End Sub
@@ -177,7 +177,7 @@ Partial Public Class CTradePlanManager
             'Do not disable TP
             StartTradePlan(oPlan, False, True)
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sMsg)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sMsg)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sMsg, True)
         End Try
     End Sub
@@ -232,7 +232,7 @@ Partial Public Class CTradePlanManager
                 If Not goMouse Is Nothing Then goMouse.Done()
             End Try
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sMsg)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sMsg)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sMsg, True)
         End Try
     End Sub
@@ -248,7 +248,7 @@ Partial Public Class CTradePlanManager
             'Delegator for applying a Trade Plan to positions (like finding an already existing position when adding a via Trade Manager)
             ApplyTradePlanToPosition(oDP, oTradePlan, bApplied)
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sMsg)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sMsg)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sMsg, True)
         End Try
     End Sub
@@ -262,7 +262,7 @@ Partial Public Class CTradePlanManager
             ' caller passed in.
             oClone = oSourcePlan.Clone(mcolAllStops, moOTUtility)
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sMsg)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sMsg)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sMsg, True)
         End Try
     End Sub
@@ -303,7 +303,7 @@ Partial Public Class CTradePlanManager
                 If Not goMouse Is Nothing Then goMouse.Done()
             End Try
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sMsg)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sMsg)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sMsg, True)
         End Try
     End Sub
@@ -360,7 +360,7 @@ Partial Public Class CTradePlanManager
                 moOTUtility.RefreshChart(sSymbol, sExchange, sCountry, nSymbolType)
             End If
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sMsg)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sMsg)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sMsg, True)
         End Try
     End Sub
@@ -378,7 +378,7 @@ Partial Public Class CTradePlanManager
             moTradePlanRemoteCopy = Nothing
             moTradePlanRemoteCopy = New frmTradePlanSetupRemote
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sMsg)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sMsg)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sMsg, True)
         End Try
     End Sub
@@ -424,7 +424,7 @@ Partial Public Class CTradePlanManager
             moTradePlanRemote = Nothing
             ' Uses the template captured above, since moTradePlanRemote is already Nothing here.
             moOTUtility.RefreshChart(oTemplate.Symbol, oTemplate.Country, oTemplate.Exchange, oTemplate.SymbolType)
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sMsg)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sMsg)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sMsg, True)
         End Try
     End Sub
@@ -468,7 +468,7 @@ Partial Public Class CTradePlanManager
 
             goMouse.Done()
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sMsg)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sMsg)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sMsg, True)
         End Try
     End Sub
@@ -603,7 +603,7 @@ Partial Public Class CTradePlanManager
             ' above.
             RefreshTradeThrottle()
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sMsg)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sMsg)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sMsg, True)
         End Try
     End Sub

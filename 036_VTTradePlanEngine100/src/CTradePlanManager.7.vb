@@ -41,7 +41,7 @@ Partial Public Class CTradePlanManager
             ObtainCurrentThrottlePositions(True, False)
             RefreshTradeThrottle()
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStack, True)
         End Try
     End Sub
@@ -52,7 +52,7 @@ Partial Public Class CTradePlanManager
 
             ObtainCurrentThrottlePositions(False, bUseAllBP)
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStack, True)
         End Try
     End Sub
@@ -63,7 +63,7 @@ Partial Public Class CTradePlanManager
 
             UpdateThrottleStatus()
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStack, True)
         End Try
     End Sub
@@ -78,7 +78,7 @@ Partial Public Class CTradePlanManager
             If oTemplate Is Nothing Then Exit Sub
             bOption = (oTemplate.Target = ITradePlanTemplate.enuTemplateTarget.eOption)
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStack, True)
         End Try
     End Sub

@@ -87,7 +87,7 @@ Partial Public Class CTradePlanManager
             'Update the status of the throttle in case there were not yet any throttle trades and now there are
             UpdateThrottleStatus()
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStack, True)
         End Try
 
@@ -528,7 +528,7 @@ Partial Public Class CTradePlanManager
             'To display existing Throttle trades in Actual Positions
             Call RefreshTradeThrottle()
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStack, True)
         End Try
 
@@ -564,7 +564,7 @@ Partial Public Class CTradePlanManager
                 moTradeThrottle.Hide()
             End If
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStack, True)
         End Try
 
@@ -581,7 +581,7 @@ Partial Public Class CTradePlanManager
             ' The chart opens with the main periodicity and compression, not the trade's own.
             moOTUtility.ReplaceChart(sSymbol, sCountry, sExchange, nSymbolType, goGlobals.MainPeriodicity, goGlobals.MainCompression)
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStack, True)
         End Try
 
@@ -626,7 +626,7 @@ Partial Public Class CTradePlanManager
                 MsgBox(TL("All symbols in the selected basket are already in trade."), MsgBoxStyle.OkOnly + MsgBoxStyle.Information, TL("Trade Basket Failure"))
             End If
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStack, False)
         End Try
 

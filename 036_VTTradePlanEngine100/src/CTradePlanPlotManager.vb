@@ -345,7 +345,7 @@ Public Class CTradePlanPlotManager
 
             If moDP Is Nothing Then Return
 
-        Catch oEx As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sMethodName)
+        Catch oEx As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sMethodName)
             modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sMethodName, False)
         End Try
 
@@ -378,7 +378,7 @@ Public Class CTradePlanPlotManager
             mcolGraphs.Clear()
             mnGraphKey = 0
 
-        Catch oEx As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sMethodName)
+        Catch oEx As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sMethodName)
             modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sMethodName, False)
         End Try
 
@@ -397,7 +397,7 @@ Public Class CTradePlanPlotManager
                 End If
 
                 Name = sName
-            Catch oEx As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sMethodName)
+            Catch oEx As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sMethodName)
                 modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sMethodName, False)
             End Try
 
@@ -419,7 +419,7 @@ Public Class CTradePlanPlotManager
                     Throw New ApplicationException("Invalid signal property: " & CType(nPropID, enuGraphProp).ToString)
             End Select
 
-        Catch oEx As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sMethodName)
+        Catch oEx As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sMethodName)
             modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sMethodName, False)
         End Try
 
@@ -439,7 +439,7 @@ Public Class CTradePlanPlotManager
                                     CType(nPropID, enuGraphProp).ToString)
             End Select
 
-        Catch oEx As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sMethodName)
+        Catch oEx As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sMethodName)
             modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sMethodName, False)
         End Try
 
@@ -452,7 +452,7 @@ Public Class CTradePlanPlotManager
             Try
                 GraphScale = 0
 
-            Catch oEx As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sMethodName)
+            Catch oEx As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sMethodName)
                 modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sMethodName, False)
             End Try
 
@@ -469,7 +469,7 @@ Public Class CTradePlanPlotManager
         Try
             GetTag = Nothing
 
-        Catch oEx As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sMethodName)
+        Catch oEx As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sMethodName)
             modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sMethodName, False)
         End Try
 
@@ -481,7 +481,7 @@ Public Class CTradePlanPlotManager
 
         Try
 
-        Catch oEx As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sMethodName)
+        Catch oEx As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sMethodName)
             modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sMethodName, False)
         End Try
 
@@ -494,7 +494,7 @@ Public Class CTradePlanPlotManager
             Try
                 Type = 0
 
-            Catch oEx As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sMethodName)
+            Catch oEx As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sMethodName)
                 modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sMethodName, False)
             End Try
 
@@ -509,7 +509,7 @@ Public Class CTradePlanPlotManager
             Try
                 Selected = mbSelected
 
-            Catch oEx As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sMethodName)
+            Catch oEx As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sMethodName)
                 modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sMethodName, False)
             End Try
 
@@ -527,7 +527,7 @@ Public Class CTradePlanPlotManager
         Try
             GetSettings = Nothing
 
-        Catch oEx As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sMethodName)
+        Catch oEx As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sMethodName)
             modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sMethodName, False)
         End Try
 
@@ -539,7 +539,7 @@ Public Class CTradePlanPlotManager
 
         Try
 
-        Catch oEx As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sMethodName)
+        Catch oEx As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sMethodName)
             modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sMethodName, False)
         End Try
 
@@ -552,7 +552,7 @@ Public Class CTradePlanPlotManager
             Try
                 IsEmpty = moDP Is Nothing
 
-            Catch oEx As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sMethodName)
+            Catch oEx As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sMethodName)
                 modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sMethodName, False)
             End Try
 
@@ -633,7 +633,7 @@ Public Class CTradePlanPlotManager
             Finally
                 sbNested = False
             End Try
-        Catch oEx As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sMethodName)
+        Catch oEx As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sMethodName)
             modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sMethodName, False)
         End Try
 
@@ -730,7 +730,7 @@ Public Class CTradePlanPlotManager
 
             MouseMove = mbSelected
 
-        Catch oEx As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sMethodName)
+        Catch oEx As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sMethodName)
             modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sMethodName, False)
         End Try
 
@@ -789,7 +789,7 @@ Public Class CTradePlanPlotManager
 
             MouseDown = mbSelected
 
-        Catch oEx As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sMethodName)
+        Catch oEx As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sMethodName)
             modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sMethodName, False)
         End Try
 
@@ -938,7 +938,7 @@ Public Class CTradePlanPlotManager
             mbSelected = mbMovingTradingChevron
             MouseUp = mbSelected
 
-        Catch oEx As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sMethodName)
+        Catch oEx As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sMethodName)
             modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sMethodName, False)
         Finally
             mbDragging = False
@@ -976,7 +976,7 @@ Public Class CTradePlanPlotManager
                 Call EditTradePlan(0, False, False)
             End If
 
-        Catch oEx As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sMethodName)
+        Catch oEx As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sMethodName)
             modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sMethodName, True)
         End Try
 
@@ -3864,7 +3864,7 @@ Public Class CTradePlanPlotManager
             If oDummyCalculation Is Nothing Then Return
             oDummyCalculation.OptionCurveSettings = tSettings
             If bDirty Then oDummyCalculation.Calculate(oDp, 0)
-        Catch oEx As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sMethodName)
+        Catch oEx As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sMethodName)
             modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sMethodName, False)
         End Try
 

@@ -163,7 +163,7 @@ Public Class CTradePlanTemplate
             n = oTemplate.ShortPlan.CompareTo(moShortPlan, False)
 
             Return n
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNative)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNative)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNative, False)
         End Try
     End Function
@@ -362,7 +362,7 @@ Public Class CTradePlanTemplate
                 Case Else
                     OptionsClassToString = "Unknown"
             End Select
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNative)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNative)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNative, False)
         End Try
     End Function

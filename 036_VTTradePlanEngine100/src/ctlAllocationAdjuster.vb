@@ -61,7 +61,7 @@ Partial Friend Class ctlAllocationAdjuster
             'if x , y exists within the thumb return true for move
             mbAdjust = (e.X >= mtThumb.aoPoints(0).X And e.X <= mtThumb.aoPoints(1).X) And (e.Y >= mtThumb.aoPoints(1).Y And e.Y <= mtThumb.aoPoints(2).Y)
 
-        Catch excep As Exception When DravoNo.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sProcName)
+        Catch excep As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sProcName)
 
             ' Only exceptions the filter accepts are logged here; the rest propagate.
             DravoNo.modOTError.LogError(excep, Err.Number, Err.Description, excep.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sProcName, True)
@@ -82,7 +82,7 @@ Partial Friend Class ctlAllocationAdjuster
             'set move flag to false if we are leaving the mouse up
             mbAdjust = False
 
-        Catch excep As Exception When DravoNo.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sProcName)
+        Catch excep As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sProcName)
 
             DravoNo.modOTError.LogError(excep, Err.Number, Err.Description, excep.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sProcName, True)
 
@@ -130,7 +130,7 @@ Partial Friend Class ctlAllocationAdjuster
 
             End If
 
-        Catch excep As Exception When DravoNo.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sProcName)
+        Catch excep As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sProcName)
 
             DravoNo.modOTError.LogError(excep, Err.Number, Err.Description, excep.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sProcName, True)
 
@@ -174,7 +174,7 @@ Partial Friend Class ctlAllocationAdjuster
             'dispose of of stuff now
             oFillBrush.Dispose()
 
-        Catch excep As Exception When DravoNo.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sProcName)
+        Catch excep As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sProcName)
 
             DravoNo.modOTError.LogError(excep, Err.Number, Err.Description, excep.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sProcName, True)
 

@@ -46,7 +46,7 @@ Partial Public Class ctlOptionFinder
 
             oIni.Dispose()
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub
@@ -60,7 +60,7 @@ Partial Public Class ctlOptionFinder
             ' clears the filter.
             mdvPlans.RowFilter = CStr(TIIf(chkPlansShow.Checked, "[Test] = 'True'", ""))
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub
@@ -84,7 +84,7 @@ Partial Public Class ctlOptionFinder
                 moGridPlans.SelectRow(0)
             End If
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub
@@ -101,7 +101,7 @@ Partial Public Class ctlOptionFinder
         Try
             RaiseEvent OnCancel()
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub
@@ -140,7 +140,7 @@ Partial Public Class ctlOptionFinder
                 If goMouse IsNot Nothing Then goMouse.Done()
             End Try
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub
@@ -164,7 +164,7 @@ Partial Public Class ctlOptionFinder
                 If goMouse IsNot Nothing Then goMouse.Done()
             End Try
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub
@@ -184,7 +184,7 @@ Partial Public Class ctlOptionFinder
                 EnableFinderUI(False)
             End If
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub
@@ -208,7 +208,7 @@ Partial Public Class ctlOptionFinder
 
             End Select
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub
@@ -220,7 +220,7 @@ Partial Public Class ctlOptionFinder
             ' filter see the change without waiting for the row to lose focus.
             tdbPlans.UpdateData()
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub
@@ -243,7 +243,7 @@ Partial Public Class ctlOptionFinder
 
             If nRow >= 0 AndAlso nRow < mdvPlans.Count Then moGridPlans.SelectRow(nRow)
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub
@@ -277,7 +277,7 @@ Partial Public Class ctlOptionFinder
 
             If nRow >= 0 AndAlso nRow < mdvPositions.Count Then moGridPositions.SelectRow(nRow)
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub
@@ -303,7 +303,7 @@ Partial Public Class ctlOptionFinder
                 e.CellStyle.BackColor = Color.LightGray
             End If
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub
@@ -324,7 +324,7 @@ Partial Public Class ctlOptionFinder
                 e.CellStyle.BackColor = Color.LightGray
             End If
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub
@@ -359,7 +359,7 @@ Partial Public Class ctlOptionFinder
                 End If
             Next
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub
@@ -373,7 +373,7 @@ Partial Public Class ctlOptionFinder
             ' raised the event.
             mnuPosition.Show(CType(sender, Control), New Point(e.X, e.Y))
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub
@@ -385,7 +385,7 @@ Partial Public Class ctlOptionFinder
 
             mnuPrices.Show(CType(sender, Control), New Point(e.X, e.Y))
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub
@@ -433,7 +433,7 @@ Partial Public Class ctlOptionFinder
 
             End If
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub
@@ -465,7 +465,7 @@ Partial Public Class ctlOptionFinder
                 End If
             End If
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub
@@ -476,7 +476,7 @@ Partial Public Class ctlOptionFinder
             ' Runs the search using the direction held in mnDirection.
             RunFinder(True, mnDirection)
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub
@@ -505,7 +505,7 @@ Partial Public Class ctlOptionFinder
                 End With
             End If
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub

@@ -59,7 +59,7 @@ Partial Public Class ctlOptionFinder
             dlg.Initialize(dpDate, nDateRec, Me.mcolAllPositions, 0, mfIVMultiplier, Math.Min(0, oResult.LossLevel), oResult.ProfitLevel, oResult.MultiplierDate)
             dlg.Show(Me)
 
-        Catch exc As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeErrInfo)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeErrInfo)
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeErrInfo, True)
         End Try
 
@@ -137,7 +137,7 @@ Partial Public Class ctlOptionFinder
                 End With
             End If
 
-        Catch exc As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeErrInfo)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeErrInfo)
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeErrInfo, True)
         End Try
 
@@ -195,7 +195,7 @@ Partial Public Class ctlOptionFinder
                 If bRunFinder Then Call RunFinder(True, Me.mnDirection)
             End If
 
-        Catch exc As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeErrInfo)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeErrInfo)
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeErrInfo, True)
         End Try
 
@@ -238,7 +238,7 @@ Partial Public Class ctlOptionFinder
             ' auto-run is checked.
             If Me.chkAutoRun.Checked = True Then Call RunFinder(True, Me.mnDirection)
 
-        Catch exc As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeErrInfo)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeErrInfo)
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeErrInfo, True)
         End Try
 
@@ -279,7 +279,7 @@ Partial Public Class ctlOptionFinder
             iniDb.Dispose()
             ProfileIni.Dispose()
 
-        Catch exc As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeErrInfo)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeErrInfo)
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeErrInfo, True)
         End Try
 
@@ -348,7 +348,7 @@ Partial Public Class ctlOptionFinder
             ' curves reflect the changed holding.
             ctlOptionChain_SelectedContract(Me.mcolGridPositions)
 
-        Catch exc As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeErrInfo)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeErrInfo)
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeErrInfo, True)
         End Try
 
@@ -458,7 +458,7 @@ Partial Public Class ctlOptionFinder
             End If
 
 
-        Catch exc As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeErrInfo)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeErrInfo)
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeErrInfo, True)
         End Try
 
@@ -493,7 +493,7 @@ Partial Public Class ctlOptionFinder
             ' with the next plan's legs to decide whether to restore the same position row.
             Me.tdbPositions.Tag = result.Positions
 
-        Catch exc As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeErrInfo)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeErrInfo)
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeErrInfo, True)
         End Try
     End Sub

@@ -188,7 +188,7 @@ Partial Public Class ctlOptionFinder
 			lblChainLastUpdated.Text = moDP.OptionData.LastUpdated.ToString
 			lblChainLastChange.Text = TimeZoneInfo.ConvertTime(moDP.OptionData.MostRecentQuoteTime, TimeZoneInfo.FindSystemTimeZoneById("Eastern Standard Time"), TimeZoneInfo.Local).ToString
 
-		Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeException)
+		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeException)
 			' The filter runs before the stack unwinds, which is when GetExceptionPointers still
 			' describes the exception. sNativeException is filled in the filter, and only then is
 			' it logged here.
@@ -208,7 +208,7 @@ Partial Public Class ctlOptionFinder
 			lblChainLastUpdated.Text = moDP.OptionData.LastUpdated.ToString
 			lblChainLastChange.Text = TimeZoneInfo.ConvertTime(moDP.OptionData.MostRecentQuoteTime, TimeZoneInfo.FindSystemTimeZoneById("Eastern Standard Time"), TimeZoneInfo.Local).ToString
 
-		Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeException)
+		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeException)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeException, False)
 		End Try
 	End Sub
@@ -220,7 +220,7 @@ Partial Public Class ctlOptionFinder
 			lblChainLastUpdated.Text = moDP.OptionData.LastUpdated.ToString
 			lblChainLastChange.Text = TimeZoneInfo.ConvertTime(moDP.OptionData.MostRecentQuoteTime, TimeZoneInfo.FindSystemTimeZoneById("Eastern Standard Time"), TimeZoneInfo.Local).ToString
 
-		Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeException)
+		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeException)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeException, False)
 		End Try
 	End Sub
@@ -241,7 +241,7 @@ Partial Public Class ctlOptionFinder
 			If (moPlansSort IsNot Nothing) Then moPlansSort.Dispose()
 			If (moPositionsSort IsNot Nothing) Then moPositionsSort.Dispose()
 
-		Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeException)
+		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeException)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeException, False)
 		End Try
 
@@ -358,7 +358,7 @@ Partial Public Class ctlOptionFinder
 				mbRunningFinder = False
 			End Try
 
-		Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeException)
+		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeException)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeException, False)
 		End Try
 
@@ -379,7 +379,7 @@ Partial Public Class ctlOptionFinder
 			tdbPositions.Refresh()
 
 
-		Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeException)
+		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeException)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeException, False)
 		End Try
 
@@ -408,7 +408,7 @@ Partial Public Class ctlOptionFinder
 				goMouse.Done()
 			End Try
 
-		Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeException)
+		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeException)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeException, False)
 		End Try
 	End Sub
@@ -623,7 +623,7 @@ Partial Public Class ctlOptionFinder
 
 			GetPlan = oTradePlan
 
-		Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeException)
+		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeException)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeException, False)
 		End Try
 
@@ -717,7 +717,7 @@ Partial Public Class ctlOptionFinder
 
             GetProfitLossStats = True
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeException)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeException)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeException, False)
         End Try
 

@@ -58,7 +58,7 @@ Partial Public Class ctlOptionFinder
                         moSettings.AdjustedLossAmount2 = fLossLevel
                 End Select
             End If
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
     End Sub
@@ -91,7 +91,7 @@ Partial Public Class ctlOptionFinder
             If bForceSelection = True Then
                 moGridPlans.SelectRow(0)
             End If
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
     End Sub
@@ -111,7 +111,7 @@ Partial Public Class ctlOptionFinder
                 nPeriodicity = .Periodicity
                 nCompression = .Compression
             End With
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
     End Sub
@@ -130,7 +130,7 @@ Partial Public Class ctlOptionFinder
             bSame = bSame And moDP.Exchange.CompareTo(sExchange) = 0
             bSame = bSame And moDP.SymbolType.CompareTo(nSymbolType) = 0
             SymbolMatch = bSame
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
     End Function
@@ -147,7 +147,7 @@ Partial Public Class ctlOptionFinder
             bSame = bSame AndAlso moDP.Periodicity.CompareTo(nPeriodicity) = 0
             bSame = bSame AndAlso moDP.Compression.CompareTo(nCompression) = 0
             SymbolPCMatch = bSame
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
     End Function
@@ -159,7 +159,7 @@ Partial Public Class ctlOptionFinder
             Dim sNativeInfo As String = String.Empty
             Try
                 Symbol = moDP.Symbol
-            Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+            Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
                 ' All getters return the type's default (Nothing, 0 or False) when an exception is
                 ' caught.
                 modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -172,7 +172,7 @@ Partial Public Class ctlOptionFinder
             Dim sNativeInfo As String = String.Empty
             Try
                 Country = moDP.Country
-            Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+            Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
                 modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
@@ -183,7 +183,7 @@ Partial Public Class ctlOptionFinder
             Dim sNativeInfo As String = String.Empty
             Try
                 Exchange = moDP.Exchange
-            Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+            Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
                 modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
@@ -194,7 +194,7 @@ Partial Public Class ctlOptionFinder
             Dim sNativeInfo As String = String.Empty
             Try
                 SymbolType = moDP.SymbolType
-            Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+            Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
                 modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
@@ -205,7 +205,7 @@ Partial Public Class ctlOptionFinder
             Dim sNativeInfo As String = String.Empty
             Try
                 AutoDirection = mbAutoDirection
-            Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+            Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
                 modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
@@ -216,7 +216,7 @@ Partial Public Class ctlOptionFinder
             Dim sNativeInfo As String = String.Empty
             Try
                 Direction = mnDirection
-            Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+            Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
                 modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
@@ -228,7 +228,7 @@ Partial Public Class ctlOptionFinder
             Try
                 ' A negative value means there is no record. AdjustLossLevel treats it that way.
                 CurrentRecord = CTradePlanUtils.GetLastRec(moDP)
-            Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+            Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
                 modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
@@ -239,7 +239,7 @@ Partial Public Class ctlOptionFinder
             Dim sNativeInfo As String = String.Empty
             Try
                 UpdatingGraph = mbUpdatingGraph
-            Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+            Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
                 modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
@@ -254,7 +254,7 @@ Partial Public Class ctlOptionFinder
             Dim sNativeInfo As String = String.Empty
             Try
                 UpdatingLossLevel = mbUpdatingLossLevel
-            Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+            Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
                 modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
@@ -268,7 +268,7 @@ Partial Public Class ctlOptionFinder
             Dim sNativeInfo As String = String.Empty
             Try
                 Graph = moGraph
-            Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+            Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
                 modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
@@ -290,7 +290,7 @@ Partial Public Class ctlOptionFinder
             Dim sNativeInfo As String = String.Empty
             Try
                 AutoRun = chkAutoRun.Checked
-            Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+            Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
                 modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
@@ -301,7 +301,7 @@ Partial Public Class ctlOptionFinder
             Dim sNativeInfo As String = String.Empty
             Try
                 RunningFinder = mbRunningFinder
-            Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+            Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
                 modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get

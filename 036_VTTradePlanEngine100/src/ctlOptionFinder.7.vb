@@ -135,7 +135,7 @@ Partial Public Class ctlOptionFinder
       Timer1.Start()
       mbAnimationPlaying = True
 
-    Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sErrorDescription)
+    Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sErrorDescription)
       modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sErrorDescription, True)
     End Try
   End Sub
@@ -161,7 +161,7 @@ Partial Public Class ctlOptionFinder
         UpdateFormFields()
       End If
 
-    Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sErrorDescription)
+    Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sErrorDescription)
       modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sErrorDescription, True)
     End Try
   End Sub
@@ -175,7 +175,7 @@ Partial Public Class ctlOptionFinder
       'It takes speed, measured in frames per second, and returns the time Interval in 1000ths of a second.
       Timer1.Interval = CInt((1000 / sbAnimationSpeed.Value))
 
-    Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sErrorDescription)
+    Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sErrorDescription)
       modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sErrorDescription, True)
     End Try
   End Sub
@@ -190,7 +190,7 @@ Partial Public Class ctlOptionFinder
       If moDP Is Nothing Then Exit Sub
       UpdateFormFields()
 
-    Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sErrorDescription)
+    Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sErrorDescription)
       modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sErrorDescription, True)
     End Try
   End Sub
@@ -209,7 +209,7 @@ Partial Public Class ctlOptionFinder
       mb3dChartButtonDepressed = True
 
 
-    Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sErrorDescription)
+    Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sErrorDescription)
       modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sErrorDescription, True)
     End Try
   End Sub
@@ -223,7 +223,7 @@ Partial Public Class ctlOptionFinder
         AdjustChart(e.X - mn3dChartMouseDownX, e.Y - mn3dChartMouseDownY)
       End If
 
-    Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sErrorDescription)
+    Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sErrorDescription)
       modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sErrorDescription, True)
     End Try
   End Sub
@@ -242,7 +242,7 @@ Partial Public Class ctlOptionFinder
 
       mb3dChartButtonDepressed = False
 
-    Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sErrorDescription)
+    Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sErrorDescription)
       modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sErrorDescription, True)
     End Try
   End Sub
@@ -258,7 +258,7 @@ Partial Public Class ctlOptionFinder
 
       mb3dChartButtonDepressed = False
 
-    Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sErrorDescription)
+    Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sErrorDescription)
       modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sErrorDescription, True)
     End Try
   End Sub
@@ -302,7 +302,7 @@ Partial Public Class ctlOptionFinder
       If moDP Is Nothing Then Exit Sub
       UpdateFormFields()
 
-    Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sErrorDescription)
+    Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sErrorDescription)
       modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sErrorDescription, True)
     End Try
   End Sub

@@ -366,7 +366,7 @@ Partial Public Class ctlOptionFinder
                     .Item(e.Row, "Trade") = ""
                 End If
 
-            Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), TextDescription)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), TextDescription)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & TextDescription, True)
             End Try
         End With
@@ -404,7 +404,7 @@ Partial Public Class ctlOptionFinder
                 Me.ctlOptionChain.SelectOption(dExpiration, dStrike)
 
             End With
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), TextDescription)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), TextDescription)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & TextDescription, True)
         End Try
     End Sub
@@ -415,7 +415,7 @@ Partial Public Class ctlOptionFinder
             If (Asc(e.KeyChar) < 48 Or Asc(e.KeyChar) > 57) AndAlso Asc(e.KeyChar) <> 45 AndAlso Asc(e.KeyChar) <> 8 Then
                 e.Handled = True
             End If
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), TextDescription)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), TextDescription)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & TextDescription, True)
         End Try
     End Sub
@@ -443,7 +443,7 @@ Partial Public Class ctlOptionFinder
                     e.Value = Format(CSng(e.Value), "0.000")
                 End If
             End If
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), TextDescription)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), TextDescription)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & TextDescription, True)
         End Try
     End Sub
@@ -480,7 +480,7 @@ Partial Public Class ctlOptionFinder
             End If
 
             oForm.Dispose()
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), TextDescription)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), TextDescription)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & TextDescription, True)
         End Try
     End Sub
@@ -514,7 +514,7 @@ Partial Public Class ctlOptionFinder
             End If
 
             oForm.Dispose()
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), TextDescription)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), TextDescription)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & TextDescription, True)
         End Try
     End Sub
@@ -604,7 +604,7 @@ Partial Public Class ctlOptionFinder
             mdVolatilityDate = moDP.ArrDate(mnVolatilityBar)
 
             UpdateFormFields()
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), TextDescription)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), TextDescription)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & TextDescription, True)
         End Try
     End Sub
@@ -631,7 +631,7 @@ Partial Public Class ctlOptionFinder
             mnVolatilityBar = nPos
             mdVolatilityDate = moDP.ArrDate(mnVolatilityBar)
             UpdateFormFields()
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), TextDescription)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), TextDescription)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & TextDescription, True)
         End Try
     End Sub

@@ -170,7 +170,7 @@ Public Class ctlOrder
 
                 RaiseEvent OrderDataChanged(mnOrderIndex)
             End If
-        Catch ex As System.Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sStack)
+        Catch ex As System.Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sStack)
             LogError(ex, Err.Number, Err.Description, (ex.StackTrace & vbNewLine & _
                 vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStack), True)
             Err.Clear()
@@ -186,7 +186,7 @@ Public Class ctlOrder
 
             RaiseEvent DeleteOrder(mnOrderIndex)
 
-        Catch ex As System.Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sStack)
+        Catch ex As System.Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sStack)
             LogError(ex, Err.Number, Err.Description, (ex.StackTrace & vbNewLine & _
                 vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStack), True)
             Err.Clear()
@@ -208,7 +208,7 @@ Public Class ctlOrder
 
             txt.Focus()
 
-        Catch ex As System.Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sStack)
+        Catch ex As System.Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sStack)
             LogError(ex, Err.Number, Err.Description, (ex.StackTrace & vbNewLine & _
                 vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStack), True)
             Err.Clear()
@@ -233,7 +233,7 @@ Public Class ctlOrder
                 RaiseEvent OrderDataChanged(mnOrderIndex)
             End If
 
-        Catch ex As System.Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sStack)
+        Catch ex As System.Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sStack)
             LogError(ex, Err.Number, Err.Description, (ex.StackTrace & vbNewLine & _
                 vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStack), True)
             Err.Clear()
@@ -254,7 +254,7 @@ Public Class ctlOrder
             ' Any change in parameters is considered a change in order data
             RaiseEvent OrderDataChanged(mnOrderIndex)
 
-        Catch ex As System.Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sStack)
+        Catch ex As System.Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sStack)
             LogError(ex, Err.Number, Err.Description, (ex.StackTrace & vbNewLine & _
                 vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStack), True)
             Err.Clear()
@@ -270,7 +270,7 @@ Public Class ctlOrder
 
             RaiseEvent OrderDataChanged(mnOrderIndex)
 
-        Catch ex As System.Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sStack)
+        Catch ex As System.Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sStack)
             LogError(ex, Err.Number, Err.Description, (ex.StackTrace & vbNewLine & _
                 vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStack), True)
             Err.Clear()
@@ -288,7 +288,7 @@ Public Class ctlOrder
             ' fills.
             RaiseEvent AddStrategyWizardParam(mnOrderIndex, "StopLevel")
 
-        Catch ex As System.Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sStack)
+        Catch ex As System.Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sStack)
             LogError(ex, Err.Number, Err.Description, (ex.StackTrace & vbNewLine & _
                 vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStack), True)
             Err.Clear()
@@ -304,7 +304,7 @@ Public Class ctlOrder
 
             RaiseEvent AddStrategyWizardParam(mnOrderIndex, "LimitLevel")
 
-        Catch ex As System.Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sStack)
+        Catch ex As System.Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sStack)
             LogError(ex, Err.Number, Err.Description, (ex.StackTrace & vbNewLine & _
                 vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStack), True)
             Err.Clear()
@@ -350,7 +350,7 @@ Public Class ctlOrder
 
             End Try
 
-        Catch ex As System.Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sStack)
+        Catch ex As System.Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sStack)
             LogError(ex, Err.Number, Err.Description, (ex.StackTrace & vbNewLine & _
                 vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStack), False)
             Err.Clear()
@@ -446,7 +446,7 @@ Public Class ctlOrder
 
             End Try
 
-        Catch ex As System.Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sStack)
+        Catch ex As System.Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sStack)
             LogError(ex, Err.Number, Err.Description, (ex.StackTrace & vbNewLine & _
                 vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStack), False)
             Err.Clear()
@@ -602,7 +602,7 @@ Public Class ctlOrder
             ' Update the UI so that it conforms to the current profile
             SetValues(nStep, oTPOrder)
 
-        Catch ex As System.Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sStack)
+        Catch ex As System.Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sStack)
             LogError(ex, Err.Number, Err.Description, (ex.StackTrace & vbNewLine & _
                 vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStack), False)
             Err.Clear()
@@ -635,7 +635,7 @@ Public Class ctlOrder
             ' Add a little buffer
             Return nHeight + 2
 
-        Catch ex As System.Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sStack)
+        Catch ex As System.Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sStack)
             LogError(ex, Err.Number, Err.Description, (ex.StackTrace & vbNewLine & _
                 vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStack), False)
             Err.Clear()

@@ -93,7 +93,7 @@ Public Class ctlOrderQuick
       UpdateActionColor()
       UpdateOrder()
 
-    Catch Ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack) = True
+    Catch Ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack) = True
       LogError(Ex, Err.Number, Err.Description, String.Concat(Ex.StackTrace, vbNewLine, vbNewLine, _
                                                               "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStack), True)
     End Try
@@ -106,7 +106,7 @@ Public Class ctlOrderQuick
       UpdateActionColor()
       UpdateOrder()
 
-    Catch Ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack) = True
+    Catch Ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack) = True
       LogError(Ex, Err.Number, Err.Description, String.Concat(Ex.StackTrace, vbNewLine, vbNewLine, _
                                                               "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStack), True)
     End Try
@@ -182,7 +182,7 @@ Public Class ctlOrderQuick
       SetOrder(moTradePlan, moSymbol, moDP, mnAdvisor, mnStep, mnCondition, mnOrder)
       UpdateOrder()
 
-    Catch Ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack) = True
+    Catch Ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack) = True
       LogError(Ex, Err.Number, Err.Description, String.Concat(Ex.StackTrace, vbNewLine, vbNewLine, _
                                                               "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStack), True)
     End Try
@@ -205,7 +205,7 @@ Public Class ctlOrderQuick
 
       oSettings.Dispose()
 
-    Catch Ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack) = True
+    Catch Ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack) = True
       LogError(Ex, Err.Number, Err.Description, String.Concat(Ex.StackTrace, vbNewLine, vbNewLine, _
                                                               "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStack), True)
     End Try
@@ -217,7 +217,7 @@ Public Class ctlOrderQuick
     Try
       UpdateOrder()
 
-    Catch Ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack) = True
+    Catch Ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack) = True
       LogError(Ex, Err.Number, Err.Description, String.Concat(Ex.StackTrace, vbNewLine, vbNewLine, _
                                                               "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStack), True)
     End Try
@@ -245,7 +245,7 @@ Public Class ctlOrderQuick
 
       UpdateOrder()
 
-    Catch Ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack) = True
+    Catch Ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack) = True
       LogError(Ex, Err.Number, Err.Description, String.Concat(Ex.StackTrace, vbNewLine, vbNewLine, _
                                                               "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStack), True)
     End Try
@@ -282,7 +282,7 @@ Public Class ctlOrderQuick
         End If
       End If
 
-    Catch Ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack) = True
+    Catch Ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack) = True
       LogError(Ex, Err.Number, Err.Description, String.Concat(Ex.StackTrace, vbNewLine, vbNewLine, _
                                                               "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStack), True)
     End Try
@@ -298,7 +298,7 @@ Public Class ctlOrderQuick
 
       UpdateOrder()
 
-    Catch Ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack) = True
+    Catch Ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack) = True
       LogError(Ex, Err.Number, Err.Description, String.Concat(Ex.StackTrace, vbNewLine, vbNewLine, _
                                                               "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStack), True)
     End Try
@@ -313,7 +313,7 @@ Public Class ctlOrderQuick
 
       UpdateOrder()
 
-    Catch Ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack) = True
+    Catch Ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack) = True
       LogError(Ex, Err.Number, Err.Description, String.Concat(Ex.StackTrace, vbNewLine, vbNewLine, _
                                                               "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStack), True)
     End Try
@@ -346,7 +346,7 @@ Public Class ctlOrderQuick
         End If
       End If
 
-    Catch Ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack) = True
+    Catch Ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack) = True
       LogError(Ex, Err.Number, Err.Description, String.Concat(Ex.StackTrace, vbNewLine, vbNewLine, _
                                                               "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStack), True)
     End Try
@@ -358,7 +358,7 @@ Public Class ctlOrderQuick
     Try
       UpdateOrder()
 
-    Catch Ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack) = True
+    Catch Ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack) = True
       LogError(Ex, Err.Number, Err.Description, String.Concat(Ex.StackTrace, vbNewLine, vbNewLine, _
                                                               "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStack), True)
     End Try
@@ -428,7 +428,7 @@ Public Class ctlOrderQuick
       oSettings.Dispose()
       oProfSettings.Dispose()
 
-    Catch Ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack) = True
+    Catch Ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack) = True
       LogError(Ex, Err.Number, Err.Description, String.Concat(Ex.StackTrace, vbNewLine, vbNewLine, _
                                                               "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStack), True)
     End Try
@@ -518,7 +518,7 @@ Public Class ctlOrderQuick
       '  Memory cleanup.
       oOptCh.Dispose()
 
-    Catch Ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack) = True
+    Catch Ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack) = True
       LogError(Ex, Err.Number, Err.Description, String.Concat(Ex.StackTrace, vbNewLine, vbNewLine, _
                                                               "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStack), True)
     End Try
@@ -550,7 +550,7 @@ Public Class ctlOrderQuick
       ' In DUMODE the symbol is read-only whatever the caller asks for.
       txtOrderSymbol.ReadOnly = mbReadOnlySymbol OrElse goGlobals.Mode = DravoNo.enuMode.DUMODE
 
-    Catch Ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack) = True
+    Catch Ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack) = True
       LogError(Ex, Err.Number, Err.Description, String.Concat(Ex.StackTrace, vbNewLine, vbNewLine, _
                                                               "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStack), False)
     End Try
@@ -577,7 +577,7 @@ Public Class ctlOrderQuick
       Me.txtOrderStopPrice.Enabled = False
       Me.chkOrderAllorNone.Enabled = False
 
-    Catch Ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack) = True
+    Catch Ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack) = True
       LogError(Ex, Err.Number, Err.Description, String.Concat(Ex.StackTrace, vbNewLine, vbNewLine, _
                                                               "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStack), False)
     End Try
@@ -656,7 +656,7 @@ Public Class ctlOrderQuick
       mnCondition = -1
       mnOrder = -1
 
-    Catch Ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack) = True
+    Catch Ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack) = True
       LogError(Ex, Err.Number, Err.Description, String.Concat(Ex.StackTrace, vbNewLine, vbNewLine, _
                                                               "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStack), False)
     End Try
@@ -713,7 +713,7 @@ Public Class ctlOrderQuick
       ' OnOrderUpdated is raised once.
       UpdateOrder()
 
-    Catch Ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack) = True
+    Catch Ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack) = True
       LogError(Ex, Err.Number, Err.Description, String.Concat(Ex.StackTrace, vbNewLine, vbNewLine, _
                                                               "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStack), False)
     End Try
@@ -878,7 +878,7 @@ Public Class ctlOrderQuick
         EnableUIEvents(True)
       End Try
 
-    Catch Ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack) = True
+    Catch Ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack) = True
       LogError(Ex, Err.Number, Err.Description, String.Concat(Ex.StackTrace, vbNewLine, vbNewLine, _
                                                               "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStack), False)
     End Try
@@ -894,7 +894,7 @@ Public Class ctlOrderQuick
       ' nothing happens.
       SetOrder(moTradePlan, moSymbol, moDP, mnAdvisor, mnStep, mnCondition, mnOrder)
 
-    Catch Ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack) = True
+    Catch Ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack) = True
       LogError(Ex, Err.Number, Err.Description, String.Concat(Ex.StackTrace, vbNewLine, vbNewLine, _
                                                               "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStack), False)
     End Try
@@ -908,7 +908,7 @@ Public Class ctlOrderQuick
         moTradeSize.UpdateAccount(moTradePlan.AccountName)
       End If
 
-    Catch Ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack) = True
+    Catch Ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack) = True
       LogError(Ex, Err.Number, Err.Description, String.Concat(Ex.StackTrace, vbNewLine, vbNewLine, _
                                                               "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStack), False)
     End Try
@@ -941,7 +941,7 @@ Public Class ctlOrderQuick
         Return (False)
       End If
 
-    Catch Ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack) = True
+    Catch Ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack) = True
       LogError(Ex, Err.Number, Err.Description, String.Concat(Ex.StackTrace, vbNewLine, vbNewLine, _
                                                               "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStack), False)
     End Try
@@ -955,7 +955,7 @@ Public Class ctlOrderQuick
       Try
         Return (moDP)
 
-      Catch Ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack) = True
+      Catch Ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack) = True
         LogError(Ex, Err.Number, Err.Description, String.Concat(Ex.StackTrace, vbNewLine, vbNewLine, _
                                                                 "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStack), False)
       End Try
@@ -972,7 +972,7 @@ Public Class ctlOrderQuick
       Try
         Return (mnStep)
 
-      Catch Ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack) = True
+      Catch Ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack) = True
         LogError(Ex, Err.Number, Err.Description, String.Concat(Ex.StackTrace, vbNewLine, vbNewLine, _
                                                                 "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStack), False)
       End Try
@@ -986,7 +986,7 @@ Public Class ctlOrderQuick
       Try
         Return (mnCondition)
 
-      Catch Ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack) = True
+      Catch Ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack) = True
         LogError(Ex, Err.Number, Err.Description, String.Concat(Ex.StackTrace, vbNewLine, vbNewLine, _
                                                                 "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStack), False)
       End Try
@@ -1000,7 +1000,7 @@ Public Class ctlOrderQuick
       Try
         Return (mnOrder)
 
-      Catch Ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack) = True
+      Catch Ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack) = True
         LogError(Ex, Err.Number, Err.Description, String.Concat(Ex.StackTrace, vbNewLine, vbNewLine, _
                                                                 "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStack), False)
       End Try
@@ -1014,7 +1014,7 @@ Public Class ctlOrderQuick
       Try
         Return (moTPOrder)
 
-      Catch Ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStack) = True
+      Catch Ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStack) = True
         LogError(Ex, Err.Number, Err.Description, String.Concat(Ex.StackTrace, vbNewLine, vbNewLine, _
                                                                 "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStack), False)
       End Try

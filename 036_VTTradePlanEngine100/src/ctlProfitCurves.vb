@@ -627,7 +627,7 @@ Friend Class ctlProfitCurves
             DetermineScales()
             Me.Refresh()
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sErrorText)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sErrorText)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sErrorText, True)
 
         End Try
@@ -639,7 +639,7 @@ Friend Class ctlProfitCurves
         Try
             DrawCurves(e.Graphics)
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sErrorText)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sErrorText)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sErrorText, True)
 
         End Try

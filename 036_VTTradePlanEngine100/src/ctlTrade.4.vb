@@ -51,7 +51,7 @@ Partial Public Class ctlTrade
             ctlCurrentConditions.Width = Me.Width
             ctlNextConditions.Width = Me.Width
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sErrorDescription)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sErrorDescription)
             ' The filter runs before the stack unwinds, so the exception pointers are still valid
             ' while sErrorDescription is filled. Any exception the filter rejects passes on to the
             ' caller.
@@ -84,7 +84,7 @@ Partial Public Class ctlTrade
                 ctlOrderQuick.UpdateAccount(sAccount)
             End If
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sErrorDescription)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sErrorDescription)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sErrorDescription, True)
         End Try
 
@@ -97,7 +97,7 @@ Partial Public Class ctlTrade
         Try
             RaiseEvent OnCancel()
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sErrorDescription)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sErrorDescription)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sErrorDescription, True)
         End Try
 
@@ -110,7 +110,7 @@ Partial Public Class ctlTrade
         Try
             RaiseEvent OnSubmit()
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sErrorDescription)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sErrorDescription)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sErrorDescription, True)
         End Try
 
@@ -249,7 +249,7 @@ Partial Public Class ctlTrade
                 End If
             End If
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sErrorDescription)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sErrorDescription)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sErrorDescription, True)
         End Try
 
@@ -264,7 +264,7 @@ Partial Public Class ctlTrade
             sFilename = AppPath() & "\HTML\" & "Virtual_Conditions.htm"
             CUtility.ShellExecute(0, Nothing, sFilename, Nothing, Nothing, 1)
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sErrorDescription)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sErrorDescription)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sErrorDescription, True)
         End Try
 
@@ -285,7 +285,7 @@ Partial Public Class ctlTrade
                 End If
             End If
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sErrorDescription)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sErrorDescription)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sErrorDescription, True)
         End Try
 
@@ -314,7 +314,7 @@ Partial Public Class ctlTrade
                 oForm.Show(ParentForm)
             End If
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sErrorDescription)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sErrorDescription)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sErrorDescription, True)
         End Try
 
@@ -330,7 +330,7 @@ Partial Public Class ctlTrade
             ' the handlers fall back to 0 when parsing fails.
             If (Char.IsDigit(e.KeyChar) = False AndAlso Char.IsControl(e.KeyChar) = False AndAlso Char.IsPunctuation(e.KeyChar) = False) Then e.Handled = True
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sErrorDescription)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sErrorDescription)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sErrorDescription, True)
         End Try
 
@@ -353,7 +353,7 @@ Partial Public Class ctlTrade
                 DeleteQuickStop(sKey, True)
             End If
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sErrorDescription)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sErrorDescription)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sErrorDescription, True)
         End Try
 
@@ -372,7 +372,7 @@ Partial Public Class ctlTrade
                 DeleteQuickStop(sKey, True)
             End If
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sErrorDescription)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sErrorDescription)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sErrorDescription, True)
         End Try
 
@@ -391,7 +391,7 @@ Partial Public Class ctlTrade
                 DeleteQuickStop(sKey, True)
             End If
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sErrorDescription)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sErrorDescription)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sErrorDescription, True)
         End Try
 
@@ -411,7 +411,7 @@ Partial Public Class ctlTrade
                 DeleteQuickStop(sKey, True)
             End If
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sErrorDescription)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sErrorDescription)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sErrorDescription, True)
         End Try
 
@@ -430,7 +430,7 @@ Partial Public Class ctlTrade
                 DeleteQuickStop(sKey, True)
             End If
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sErrorDescription)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sErrorDescription)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sErrorDescription, True)
         End Try
 
@@ -449,7 +449,7 @@ Partial Public Class ctlTrade
                 DeleteQuickStop(sKey, True)
             End If
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sErrorDescription)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sErrorDescription)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sErrorDescription, True)
         End Try
 
@@ -468,7 +468,7 @@ Partial Public Class ctlTrade
                 DeleteQuickStop(sKey, True)
             End If
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sErrorDescription)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sErrorDescription)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sErrorDescription, True)
         End Try
 
@@ -487,7 +487,7 @@ Partial Public Class ctlTrade
                 UpdateQuickStop(sKey, CSng(modUtility.TIIf(Single.TryParse(txtQuickPercentFixedLoss.Text, Nothing) = True, txtQuickPercentFixedLoss.Text, "0")))
             End If
 
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sErrorDescription)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sErrorDescription)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sErrorDescription, True)
         End Try
 

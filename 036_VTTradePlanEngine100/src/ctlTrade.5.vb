@@ -37,7 +37,7 @@ Partial Public Class ctlTrade
             End If
 
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sKey)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sKey)
             ' The When filter runs before the stack unwinds, so the native exception pointers are
             ' still valid and sKey is filled. Exceptions the filter rejects are not caught here
             ' and reach the caller.
@@ -55,7 +55,7 @@ Partial Public Class ctlTrade
                 UpdateQuickStop(sName, TIIf(Single.TryParse(txtQuickPercentTrailingProfit.Text, 0), txtQuickPercentTrailingProfit.Text, "0"))
             End If
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sKey)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sKey)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, True)
             Err.Clear()
         End Try
@@ -68,7 +68,7 @@ Partial Public Class ctlTrade
                 UpdateQuickStop("Below Price Stop", TIIf(Single.TryParse(txtQuickPointsFixedBelow.Text, 0), txtQuickPointsFixedBelow.Text, "0"))
             End If
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sKey)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sKey)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, True)
             Err.Clear()
         End Try
@@ -81,7 +81,7 @@ Partial Public Class ctlTrade
                 UpdateQuickStop("Above Price Stop", TIIf(Single.TryParse(txtQuickPointsFixedAbove.Text, 0), txtQuickPointsFixedAbove.Text, "0"))
             End If
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sKey)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sKey)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, True)
             Err.Clear()
         End Try
@@ -94,7 +94,7 @@ Partial Public Class ctlTrade
                 UpdateQuickStop("Up Trailing Stop", TIIf(Single.TryParse(txtQuickPointsUpTrailing.Text, 0), txtQuickPointsUpTrailing.Text, "0"))
             End If
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sKey)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sKey)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, True)
             Err.Clear()
         End Try
@@ -107,7 +107,7 @@ Partial Public Class ctlTrade
                 UpdateQuickStop("Down Trailing Stop", TIIf(Single.TryParse(txtQuickPointsDownTrailing.Text, 0), txtQuickPointsDownTrailing.Text, "0"))
             End If
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sKey)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sKey)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, True)
             Err.Clear()
         End Try
@@ -140,7 +140,7 @@ Partial Public Class ctlTrade
             End If
 
             AdjustLayout()
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sKey)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sKey)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, True)
             Err.Clear()
         End Try
@@ -211,7 +211,7 @@ Partial Public Class ctlTrade
                 ctlTradeConditions_OnAddCondition(ctlCurrentConditions, New ctlTradeConditions.CEventArgs(ctlCurrentConditions.Step, -1, -1, False))
                 ctlTradeConditions_OnAddOrder(ctlCurrentConditions, New ctlTradeConditions.CAddOrderEventArgs(ctlTradeOrders.Step, ctlTradeOrders.Condition, -1, False, ePOCAction, dQuantity, oPosition.OptionContract, False))
             End If
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sKey)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sKey)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, True)
             Err.Clear()
         End Try
@@ -277,7 +277,7 @@ Partial Public Class ctlTrade
                 End With
             End If
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sKey)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sKey)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, True)
             Err.Clear()
         End Try
@@ -287,7 +287,7 @@ Partial Public Class ctlTrade
         Dim sKey As String = String.Empty
         Try
             AdjustLayout()
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sKey)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sKey)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, True)
             Err.Clear()
         End Try
@@ -305,7 +305,7 @@ Partial Public Class ctlTrade
             ElseIf ctlNextConditions.Step = oArgs.StepIndex Then
                 ctlNextConditions.SetSelections(oArgs.ConditionIndex, oArgs.OrderIndex)
             End If
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sKey)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sKey)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, True)
             Err.Clear()
         End Try
@@ -331,7 +331,7 @@ Partial Public Class ctlTrade
                 ctlTradeConditions_OnAddOrder(ctlCurrentConditions, New ctlTradeConditions.CAddOrderEventArgs(ctlTradeOrders.Step, ctlTradeOrders.Condition, -1, False, IOrder.enuOrderAction.None, dQuantity, Nothing, False))
             End If
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sKey)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sKey)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, True)
             Err.Clear()
         End Try
@@ -350,7 +350,7 @@ Partial Public Class ctlTrade
                 ctlTradeConditions_OnDeleteOrder(ctlNextConditions, New ctlTradeConditions.CEventArgs(oArgs.StepIndex, oArgs.ConditionIndex, oArgs.OrderIndex, False))
             End If
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sKey)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sKey)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, True)
             Err.Clear()
         End Try
@@ -438,7 +438,7 @@ Partial Public Class ctlTrade
                     moOTUtility.RefreshChart(.Symbol, .Country, .Exchange, .SymbolType)
                 End With
             End If
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sKey)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sKey)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, True)
             Err.Clear()
         End Try

@@ -186,7 +186,7 @@ Partial Public Class ctlTrade
             Finally
                 mbIgnoreEvents = False
             End Try
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sError)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sError)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace() & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sError, True)
         End Try
     End Sub
@@ -250,7 +250,7 @@ Partial Public Class ctlTrade
                 End If
             End If
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sError)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sError)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sError, True)
         End Try
     End Sub
@@ -361,7 +361,7 @@ Partial Public Class ctlTrade
                 moOTUtility.RefreshChart(.Symbol, .Country, .Exchange, .SymbolType)
             End With
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sError)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sError)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sError, True)
         End Try
     End Sub
@@ -502,7 +502,7 @@ Partial Public Class ctlTrade
                     End With
                 End If
             End If
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sError)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sError)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sError, True)
         End Try
     End Sub
@@ -555,7 +555,7 @@ Partial Public Class ctlTrade
             With moDP
                 moOTUtility.RefreshChart(.Symbol, .Country, .Exchange, .SymbolType)
             End With
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sError)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sError)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sError, True)
         End Try
     End Sub
@@ -662,7 +662,7 @@ Partial Public Class ctlTrade
                 fraQuickStopsUnderlyer.Height = 0
             End If
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sError)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sError)
             ' Unlike the event handlers, this handler passes False as the last argument to
             ' LogError.
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sError, False)

@@ -38,7 +38,7 @@ Partial Public Class ctlTrade
 
             Me.ctlTradePositions.Terminate()
 
-        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNative)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNative)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNative, False)
 
@@ -53,7 +53,7 @@ Partial Public Class ctlTrade
             ' Goes through the same handler as the order list. Order index -1 means no particular
             ' order is targeted.
             Me.ctlTradeOrders_OnAddOrder(Me.ctlTradeOrders, New ctlTradeOrders.CEventArgs(nStep, nCondition, -1))
-        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNative)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNative)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNative, False)
 
@@ -76,7 +76,7 @@ Partial Public Class ctlTrade
             ' Runs after every image swap, so the new image also gets white made transparent.
             CFormUtils.MakeTransparent(Me.cmdExpandCollapse, Drawing.ColorTranslator.FromWin32(&HFFFFFF))
 
-        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNative)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNative)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNative, False)
 
@@ -143,7 +143,7 @@ Partial Public Class ctlTrade
                 Next
             End If
 
-        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNative)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNative)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNative, False)
 
@@ -173,7 +173,7 @@ Partial Public Class ctlTrade
                 Me.ctlTradeOrders.UpdateOrder(Me.moTradePlan, Me.maoPositions, Me.moSymbol, Me.moDP, Me.moIndicatorLib, nTPOrderIndex)
             End If
 
-        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNative)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNative)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNative, False)
 
@@ -204,7 +204,7 @@ Partial Public Class ctlTrade
 
             Me.AdjustLayout()
 
-        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNative)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNative)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNative, False)
 
@@ -244,7 +244,7 @@ Partial Public Class ctlTrade
                 Me.ctlCurrentConditions.SetSelections(0, 0)
             End If
 
-        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNative)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNative)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNative, False)
 
@@ -284,7 +284,7 @@ Partial Public Class ctlTrade
             Else
                 Return Me.cmdExpandCollapse.Top + Me.cmdExpandCollapse.Height
             End If
-        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNative)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNative)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNative, False)
 
@@ -313,7 +313,7 @@ Partial Public Class ctlTrade
 
             Return nMaxWidth
 
-        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNative)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNative)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNative, False)
 
@@ -337,7 +337,7 @@ Partial Public Class ctlTrade
 
                 Me.ctlOrderQuick.DP = Me.moDP
 
-            Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNative)
+            Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNative)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNative, False)
 

@@ -48,7 +48,7 @@ Partial Public Class ctlTrade
         Dim sNativeExceptionInfo As String = String.Empty
         Try
           Return msName
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeExceptionInfo)
           LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
       End Get
@@ -63,7 +63,7 @@ Partial Public Class ctlTrade
         Dim sNativeExceptionInfo As String = String.Empty
         Try
           Return msProgID
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeExceptionInfo)
           LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
       End Get

@@ -88,7 +88,7 @@ Partial Class ctlTradePlanEditor
 
             End If
 
-        Catch ex As Exception When vtBE.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), snNative) = True
+        Catch ex As Exception When vtBE.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), snNative) = True
             ' Only exceptions the filter accepts are caught here. They are logged with the native
             ' stack text and Err is cleared, so the event handler returns normally and does not
             ' rethrow.
@@ -109,7 +109,7 @@ Partial Class ctlTradePlanEditor
                 fraVirtuals.Width = fraStopParams.Left - fraVirtuals.Left - fraStopParams.Margin.Left
             End If
 
-        Catch ex As Exception When vtBE.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), snNative) = True
+        Catch ex As Exception When vtBE.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), snNative) = True
             vtBE.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & snNative, True)
             Err.Clear()
         End Try
@@ -125,7 +125,7 @@ Partial Class ctlTradePlanEditor
         Try
             SetupTabs()
 
-        Catch ex As Exception When vtBE.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), snNative) = True
+        Catch ex As Exception When vtBE.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), snNative) = True
             vtBE.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & snNative, True)
             Err.Clear()
         End Try
@@ -148,7 +148,7 @@ Partial Class ctlTradePlanEditor
                 End If
             End If
 
-        Catch ex As Exception When vtBE.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), snNative) = True
+        Catch ex As Exception When vtBE.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), snNative) = True
             vtBE.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & snNative, True)
             Err.Clear()
         End Try
@@ -176,7 +176,7 @@ Partial Class ctlTradePlanEditor
                 sfrmSearchSpace.GetValues(moTradePlan.OptionSearchSettings)
             End If
 
-        Catch ex As Exception When vtBE.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), snNative) = True
+        Catch ex As Exception When vtBE.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), snNative) = True
             vtBE.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & snNative, True)
             Err.Clear()
         End Try
@@ -203,7 +203,7 @@ Partial Class ctlTradePlanEditor
 
             End If
 
-        Catch ex As Exception When vtBE.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), snNative) = True
+        Catch ex As Exception When vtBE.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), snNative) = True
             vtBE.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & snNative, True)
             Err.Clear()
         End Try
@@ -222,7 +222,7 @@ Partial Class ctlTradePlanEditor
 
             SetupTabs()
 
-        Catch ex As Exception When vtBE.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), snNative) = True
+        Catch ex As Exception When vtBE.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), snNative) = True
             vtBE.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & snNative, True)
             Err.Clear()
         End Try
@@ -277,7 +277,7 @@ Partial Class ctlTradePlanEditor
 
             End Select
 
-        Catch ex As Exception When vtBE.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), snNative) = True
+        Catch ex As Exception When vtBE.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), snNative) = True
             vtBE.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & snNative, True)
             Err.Clear()
         End Try
@@ -307,7 +307,7 @@ Partial Class ctlTradePlanEditor
             End If
 
 
-        Catch ex As Exception When vtBE.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), snNative) = True
+        Catch ex As Exception When vtBE.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), snNative) = True
             vtBE.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & snNative, True)
             Err.Clear()
         End Try
@@ -347,7 +347,7 @@ Partial Class ctlTradePlanEditor
                 End If
             End If
 
-        Catch ex As Exception When vtBE.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), snNative) = True
+        Catch ex As Exception When vtBE.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), snNative) = True
             vtBE.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & snNative, True)
             Err.Clear()
         End Try
@@ -380,7 +380,7 @@ Partial Class ctlTradePlanEditor
 
             Exit Sub
 
-        Catch ex As Exception When vtBE.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), snNative) = True
+        Catch ex As Exception When vtBE.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), snNative) = True
             vtBE.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & snNative, True)
             Err.Clear()
         End Try
@@ -444,7 +444,7 @@ Partial Class ctlTradePlanEditor
                 e.Column.DataColumn.Value = 0
             End If
 
-        Catch ex As Exception When vtBE.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), snNative) = True
+        Catch ex As Exception When vtBE.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), snNative) = True
             vtBE.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & snNative, True)
             Err.Clear()
         End Try
@@ -480,7 +480,7 @@ Partial Class ctlTradePlanEditor
 
             Exit Sub
 
-        Catch ex As Exception When vtBE.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), snNative) = True
+        Catch ex As Exception When vtBE.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), snNative) = True
             vtBE.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & snNative, True)
             Err.Clear()
         End Try
@@ -507,7 +507,7 @@ Partial Class ctlTradePlanEditor
                 tdbVirtuals.Splits(0).Style.BackColor = LOCKED_COLOR
             End If
 
-        Catch ex As Exception When vtBE.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), snNative) = True
+        Catch ex As Exception When vtBE.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), snNative) = True
             vtBE.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & snNative, True)
             Err.Clear()
         End Try
@@ -525,7 +525,7 @@ Partial Class ctlTradePlanEditor
                 tdbStopParams.Splits(0).Style.BackColor = LOCKED_COLOR
             End If
 
-        Catch ex As Exception When vtBE.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), snNative) = True
+        Catch ex As Exception When vtBE.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), snNative) = True
             vtBE.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & snNative, True)
             Err.Clear()
         End Try
@@ -580,7 +580,7 @@ Partial Class ctlTradePlanEditor
                 ' the guard is never left set.
                 mbInit = False
             End Try
-        Catch ex As Exception When vtBE.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), snNative) = True
+        Catch ex As Exception When vtBE.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), snNative) = True
             vtBE.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & snNative, True)
             Err.Clear()
         End Try
@@ -597,7 +597,7 @@ Partial Class ctlTradePlanEditor
             ' Opens the local help page through the shell with the system's default viewer.
             vtUtility.CUtility.ShellExecute(0, Nothing, loLink, Nothing, Nothing, 1)
 
-        Catch ex As Exception When vtBE.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), snNative) = True
+        Catch ex As Exception When vtBE.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), snNative) = True
             vtBE.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & snNative, True)
             Err.Clear()
         End Try

@@ -48,7 +48,7 @@ Partial Public Class ctlTradePlanEditor
             Else
                 e.Cancel = True
             End If
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
     End Sub
@@ -63,7 +63,7 @@ Partial Public Class ctlTradePlanEditor
             If StrComp("ENABLED", e.Column.DataColumn.DataField, CompareMethod.Text) = 0 Or StrComp("SHOW", e.Column.DataColumn.DataField, CompareMethod.Text) = 0 Then
                 tdbVirtuals.UpdateData()
             End If
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
     End Sub
@@ -109,7 +109,7 @@ Partial Public Class ctlTradePlanEditor
             End If
             dv.Dispose()
             ConditionDataChanged(True)
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
     End Sub
@@ -133,7 +133,7 @@ Partial Public Class ctlTradePlanEditor
             If Not VTUtility100.CGrid.ValidateGridData(e, Type.GetType("System.Single"), grd.Columns(e.ColIndex).Text) Then
                 grd.Columns(e.ColIndex).Text = CStr(e.OldValue)
             End If
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
     End Sub
@@ -142,7 +142,7 @@ Partial Public Class ctlTradePlanEditor
         Dim sNativeInfo As String = String.Empty
         Try
             UpdateStopData()
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
     End Sub
@@ -184,7 +184,7 @@ Partial Public Class ctlTradePlanEditor
             If e.Button = MouseButtons.Right AndAlso grd Is tdbStopParams Then
                 mnuStopParams.Show(grd, New Point(e.X, e.Y))
             End If
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
     End Sub
@@ -193,7 +193,7 @@ Partial Public Class ctlTradePlanEditor
         Dim sNativeInfo As String = String.Empty
         Try
             UpdateStopData()
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
     End Sub
@@ -202,7 +202,7 @@ Partial Public Class ctlTradePlanEditor
         Dim sNativeInfo As String = String.Empty
         Try
             UpdateStopData()
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
     End Sub
@@ -291,7 +291,7 @@ Partial Public Class ctlTradePlanEditor
                     ConditionDataChanged(True)
                 End If
             End If
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
     End Sub
@@ -353,7 +353,7 @@ Partial Public Class ctlTradePlanEditor
                 End Try
                 UpdateStopData()
             End If
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
     End Sub
@@ -369,7 +369,7 @@ Partial Public Class ctlTradePlanEditor
             GetCurrentSelections(iStep, iCondition, bStepOnly)
             Dim oCondition As ITradeCondition = moTradePlan.Steps(iStep).Conditions(iCondition)
             oCondition.VBARule = e.Document.TextContent.Trim()
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
     End Sub
@@ -384,7 +384,7 @@ Partial Public Class ctlTradePlanEditor
             Dim frm As New frmStopParameters()
             frm.Initialize(mdvStopParams, AddressOf tdbStopParams_BeforeColUpdate, AddressOf tdbStopParams_AfterColUpdate, AddressOf tdbStopParams_MouseUp)
             frm.ShowDialog(Me)
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
     End Sub
@@ -393,7 +393,7 @@ Partial Public Class ctlTradePlanEditor
         Dim sNativeInfo As String = String.Empty
         Try
             ApplyVBA()
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
     End Sub
@@ -407,7 +407,7 @@ Partial Public Class ctlTradePlanEditor
                 Exit Sub
             End If
             moTradePlan.OptionSearchSettings.SearchOptionSpace = chkEnableSearch.Checked
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
     End Sub
@@ -416,7 +416,7 @@ Partial Public Class ctlTradePlanEditor
         Dim sNativeInfo As String = String.Empty
         Try
             AddOrder()
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
     End Sub
@@ -428,7 +428,7 @@ Partial Public Class ctlTradePlanEditor
             If Not mbInit Then
                 moTradePlan.CloseAllOnComplete = chkCloseAll.Checked
             End If
-        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
     End Sub

@@ -785,7 +785,7 @@ Partial Public Class ctlTradePlanEditor
             AddTradeStep(nStepIndex)
 
         Catch ex As Exception When FilterNativeException(
-                                       System.Runtime.InteropServices.Marshal.GetExceptionPointers(),
+                                       DravoNo.modOTError.GetExceptionPointers(),
                                        sNativeErrorReport)
             ' Reached only when FilterNativeException returned True. The filter runs before the
             ' stack unwinds, so GetExceptionPointers still sees the faulting context. Exceptions
@@ -822,7 +822,7 @@ Partial Public Class ctlTradePlanEditor
             RemoveTradeStep(nStepIndex)
 
         Catch ex As Exception When FilterNativeException(
-                               System.Runtime.InteropServices.Marshal.GetExceptionPointers(),
+                               DravoNo.modOTError.GetExceptionPointers(),
                                sNativeErrorReport)
             LogError(ex, Err.Number, Err.Description,
                     ex.StackTrace & vbCrLf & vbCrLf &
@@ -857,7 +857,7 @@ Partial Public Class ctlTradePlanEditor
             DisplayTradePlan(moTradePlan, moOrderSupport.DefaultRoute, nStepIndex, nConditionIndex)
 
         Catch ex As Exception When FilterNativeException(
-                              System.Runtime.InteropServices.Marshal.GetExceptionPointers(),
+                              DravoNo.modOTError.GetExceptionPointers(),
                               sNativeErrorReport)
             LogError(ex, Err.Number, Err.Description,
                    ex.StackTrace & vbCrLf & vbCrLf &

@@ -60,7 +60,7 @@ Partial Public Class ctlTradePlanEditor
             Else
                 MsgBox(TL("Please selected a step to add the condition under before trying to add a condition."), MsgBoxStyle.Information, TL("No Step Selected"))
             End If
-        Catch ex As Exception When FilterNativeException(GetExceptionPointers, sStage)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStage)
             ' The Catch runs only when FilterNativeException returns True. Otherwise the exception
             ' passes to the caller.
             LogError(ex, Err().Number, Err().Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStage, True)
@@ -107,7 +107,7 @@ Partial Public Class ctlTradePlanEditor
             Else
                 MsgBox(TL("Please select the condition you want to remove from the plan view before trying to remove a condition."), MsgBoxStyle.Information, TL("No Condition Selected"))
             End If
-        Catch ex As Exception When FilterNativeException(GetExceptionPointers, sStage)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sStage)
             LogError(ex, Err().Number, Err().Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStage, True)
         End Try
     End Sub

@@ -192,7 +192,7 @@ Partial Public Class ctlTradePlanEditor
             frm.ShowSymbolButton = False
             frm.ShowDialog()
             frm = Nothing
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sExceptionInfo)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sExceptionInfo)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sExceptionInfo, True)
         End Try
 
@@ -207,7 +207,7 @@ Partial Public Class ctlTradePlanEditor
         Try
             moTextEditorControl.Text = e.FormulaText
             ApplyVBA()
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sExceptionInfo)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sExceptionInfo)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sExceptionInfo, True)
         End Try
     End Sub
@@ -217,7 +217,7 @@ Partial Public Class ctlTradePlanEditor
 
         Try
             TerminateFormulaBuilder(DirectCast(sender, VTVBA100.frmFormulaBuilder))
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sExceptionInfo)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sExceptionInfo)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sExceptionInfo, True)
         End Try
     End Sub
@@ -231,7 +231,7 @@ Partial Public Class ctlTradePlanEditor
         Try
             moTextEditorControl.Text = e.FormulaText
             TerminateFormulaBuilder(DirectCast(sender, VTVBA100.frmFormulaBuilder))
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sExceptionInfo)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sExceptionInfo)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sExceptionInfo, True)
         End Try
     End Sub

@@ -66,7 +66,7 @@ Partial Friend Class ctlTradePlanSource
             ' node.
             cmbTemplates.Enabled = Not mbPlanStarted
 
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sExceptionInfo)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sExceptionInfo)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sExceptionInfo, True)
         End Try
     End Sub
@@ -81,7 +81,7 @@ Partial Friend Class ctlTradePlanSource
                 cmbTemplates.Width -= (cmbTemplates.Left + cmbTemplates.Margin.Right)
             End If
 
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sExceptionInfo)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sExceptionInfo)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sExceptionInfo, True)
         End Try
 
@@ -99,7 +99,7 @@ Partial Friend Class ctlTradePlanSource
 
             RaiseEvent OnLoadTemplate(CStr(cmbTemplates.Items(cmbTemplates.SelectedIndex)))
 
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sExceptionInfo)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sExceptionInfo)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sExceptionInfo, True)
         End Try
     End Sub
@@ -111,7 +111,7 @@ Partial Friend Class ctlTradePlanSource
 
             RaiseEvent OnEditTradePlan()
 
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sExceptionInfo)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sExceptionInfo)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sExceptionInfo, True)
         End Try
     End Sub

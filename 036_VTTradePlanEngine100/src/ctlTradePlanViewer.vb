@@ -122,7 +122,7 @@ Friend Class ctlTradePlanViewer
                         e.Value = DravoNo.modLocalize.TL("End")
                     End If
             End Select
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sName)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sName)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sName, True)
         End Try
     End Sub
@@ -140,7 +140,7 @@ Friend Class ctlTradePlanViewer
             ElseIf (CInt(tdbTradePlan.Columns("ConditionNumber").CellValue(e.Row)) < 0) Then
                 e.CellStyle.BackColor = STEPCOLOR
             End If
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sName)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sName)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sName, True)
         End Try
     End Sub
@@ -176,7 +176,7 @@ Friend Class ctlTradePlanViewer
                 End If
             End If
 
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sName)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sName)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sName, True)
         End Try
 
@@ -201,7 +201,7 @@ Friend Class ctlTradePlanViewer
             If (mbEdit) Then
                 RaiseEvent OnGridDoubleClick(Me, New GridEventArgs(nStep, nCondition, (tdbTradePlan.SelectedRows.Count > 0)))
             End If
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sName)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sName)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sName, True)
         End Try
     End Sub
@@ -249,7 +249,7 @@ Friend Class ctlTradePlanViewer
                 e.Column.DataColumn.Value = 0
             End If
 
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sName)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sName)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sName, True)
         End Try
     End Sub
@@ -266,7 +266,7 @@ Friend Class ctlTradePlanViewer
                 RaiseEvent OnNextStepUpdated(nStep, nCondition)
             End If
 
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sName)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sName)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sName, True)
         End Try
     End Sub
@@ -290,7 +290,7 @@ Friend Class ctlTradePlanViewer
                 RaiseEvent OnSelectedConditionChanged(nStep, nCondition, bLocked)
             End If
 
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sName)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sName)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sName, True)
         End Try
     End Sub

@@ -90,7 +90,7 @@ Public Class ctlTradeSummary
                 Exit Sub
             End If
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sCalid)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sCalid)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sCalid, True)
 
 
@@ -124,7 +124,7 @@ Public Class ctlTradeSummary
                 Exit Sub
             End If
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sCalid)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sCalid)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sCalid, True)
 
 
@@ -159,7 +159,7 @@ Public Class ctlTradeSummary
             End If
 
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sCalid)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sCalid)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sCalid, True)
 
 
@@ -196,7 +196,7 @@ Public Class ctlTradeSummary
                 End If
             End If
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sCalid)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sCalid)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sCalid, True)
 
         End Try
@@ -227,7 +227,7 @@ Public Class ctlTradeSummary
                 End If
             End If
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sCalid)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sCalid)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sCalid, True)
 
         End Try
@@ -255,7 +255,7 @@ Public Class ctlTradeSummary
                 Dim nStep As Integer = mdvPendingOrders.Item(nIndex).Item("Step")
             End If
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sCalid)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sCalid)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sCalid, True)
 
         End Try
@@ -296,7 +296,7 @@ Public Class ctlTradeSummary
             LoadExecutedOrders(listExecutedOrders)
             LoadClosedPositions(listClosedPositions)
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sCalid)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sCalid)
             ' sCalid starts empty and is handed to the exception filter. Its text is appended to
             ' the logged stack, and the error is logged only when the filter returns True.
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sCalid, False)
@@ -326,7 +326,7 @@ Public Class ctlTradeSummary
 
             LoadPendingTPOrders(oTradePlan)
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sCalid)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sCalid)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sCalid, False)
 
         End Try
@@ -346,7 +346,7 @@ Public Class ctlTradeSummary
             LoadOpenPositions(oPositionManager)
 
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sCalid)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sCalid)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sCalid, False)
 
 

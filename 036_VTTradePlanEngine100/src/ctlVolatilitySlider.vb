@@ -254,7 +254,7 @@ Friend Class ctlVolatilitySlider
             ' repainting.
             DetermineScales()
             Me.Refresh()
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sErrorString)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sErrorString)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sErrorString, True)
         End Try
     End Sub
@@ -263,7 +263,7 @@ Friend Class ctlVolatilitySlider
         Dim sErrorString As String = String.Empty
         Try
             DrawCurves(e.Graphics)
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sErrorString)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sErrorString)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sErrorString, True)
         End Try
     End Sub
@@ -289,7 +289,7 @@ Friend Class ctlVolatilitySlider
             mfMouseOffsetY = e.Y - fY
             mbClicked = True
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sErrorString)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sErrorString)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sErrorString, True)
         End Try
     End Sub
@@ -317,7 +317,7 @@ Friend Class ctlVolatilitySlider
             fIVPercent = (mfSlider - mafIV(mnRightRec)) / mafIV(mnRightRec)
             RaiseEvent IVPercentChanged(fIVPercent, False)
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sErrorString)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sErrorString)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sErrorString, True)
         End Try
     End Sub
@@ -342,7 +342,7 @@ Friend Class ctlVolatilitySlider
             fIVPercent = (mfSlider - mafIV(mnRightRec)) / mafIV(mnRightRec)
             RaiseEvent IVPercentChanged(fIVPercent, True)
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sErrorString)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sErrorString)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sErrorString, True)
         End Try
     End Sub
@@ -356,7 +356,7 @@ Friend Class ctlVolatilitySlider
             Me.Refresh()
             fIVPercent = (mfSlider - mafIV(mnRightRec)) / mafIV(mnRightRec)
             RaiseEvent IVPercentChanged(fIVPercent, True)
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sErrorString)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sErrorString)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sErrorString, True)
         End Try
     End Sub

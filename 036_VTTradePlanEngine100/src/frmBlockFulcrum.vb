@@ -158,7 +158,7 @@ Friend Class frmBlockFulcrum
 
             End If
 
-        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers, sProcedure)
+        Catch ex As System.Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sProcedure)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sProcedure, True)
 
@@ -174,7 +174,7 @@ Friend Class frmBlockFulcrum
 
             Me.Close()
 
-        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers, sProcedure)
+        Catch ex As System.Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sProcedure)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sProcedure, True)
 
@@ -194,7 +194,7 @@ Friend Class frmBlockFulcrum
             End If
 
 
-        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers, sProcedure)
+        Catch ex As System.Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sProcedure)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sProcedure, True)
 
@@ -210,7 +210,7 @@ Friend Class frmBlockFulcrum
 
             EditFormula(True)
 
-        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers, sProcedure)
+        Catch ex As System.Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sProcedure)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sProcedure, True)
 
@@ -226,7 +226,7 @@ Friend Class frmBlockFulcrum
 
             EditFormula(False)
 
-        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers, sProcedure)
+        Catch ex As System.Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sProcedure)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sProcedure, True)
 
@@ -274,7 +274,7 @@ Friend Class frmBlockFulcrum
 
 
 
-        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers, sProcedure)
+        Catch ex As System.Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sProcedure)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sProcedure, True)
 
@@ -296,7 +296,7 @@ Friend Class frmBlockFulcrum
             ' compiles is not created from here.
             oStop = moOTUtility.CreateStop(CStr(sortStops.Item(sName)))
 
-        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers, sProcedure)
+        Catch ex As System.Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sProcedure)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sProcedure, True)
 
@@ -325,7 +325,7 @@ Friend Class frmBlockFulcrum
 
             moTemplateEditor.EditTemplate(oTemplate, Nothing, Nothing, Nothing, mnEntryType, True, True)
 
-        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers, sProcedure)
+        Catch ex As System.Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sProcedure)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sProcedure, True)
 
@@ -342,7 +342,7 @@ Friend Class frmBlockFulcrum
             ' Clones use the stops that compile at the time of the call.
             oClone = oSourcePlan.Clone(GetCompiledStops, moOTUtility)
 
-        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers, sProcedure)
+        Catch ex As System.Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sProcedure)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sProcedure, True)
 

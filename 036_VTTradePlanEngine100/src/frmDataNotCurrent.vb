@@ -34,7 +34,7 @@ Public Class frmDataNotCurrent
             ' need to close the form in a way that does not cause the end of the application
             Exit Sub
 
-        Catch ex As System.Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), nativeError)
+        Catch ex As System.Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), nativeError)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & nativeError, True)
         End Try
 
@@ -59,7 +59,7 @@ Public Class frmDataNotCurrent
             ' need to close the form in a way that does not cause the end of the application
             Exit Sub
 
-        Catch ex As System.Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), nativeError)
+        Catch ex As System.Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), nativeError)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & nativeError, True)
         End Try
 
@@ -84,7 +84,7 @@ Public Class frmDataNotCurrent
 
             Exit Function
 
-        Catch ex As System.Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), nativeError)
+        Catch ex As System.Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), nativeError)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & nativeError, False)
         End Try
 

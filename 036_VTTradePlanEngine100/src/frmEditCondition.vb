@@ -89,7 +89,7 @@ Public Class frmEditCondition
             VTUtility100.CGrid.SaveGrid(oIni, Me.tdbEditStopParams)
             oIni.Dispose()
 
-        Catch exc As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sSTACK)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sSTACK)
             ' sSTACK was filled by FilterNativeException in the When clause, which runs before the
             ' stack unwinds. Exceptions for which it returns False are not caught here.
             LogError(exc, Err.Number, Err.Description, (exc.StackTrace + Environment.NewLine + Environment.NewLine + "NATIVE EXCEPTION INFO/STACK:" & Environment.NewLine & sSTACK), True)
@@ -116,7 +116,7 @@ Public Class frmEditCondition
             ' the cell's previous value.
             If Not ValidateGridData(e, GetType(System.Single), oGrid.Columns(e.ColIndex).Text) Then oGrid.Columns(e.ColIndex).Text = CStr(e.OldValue)
 
-        Catch exc As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sSTACK)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sSTACK)
             LogError(exc, Err.Number, Err.Description, (exc.StackTrace + Environment.NewLine + Environment.NewLine + "NATIVE EXCEPTION INFO/STACK:" & Environment.NewLine & sSTACK), True)
 
         End Try
@@ -157,7 +157,7 @@ Public Class frmEditCondition
                 mdelConditionUpdated(mnStep, mnCondition)
             End If
 
-        Catch exc As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sSTACK)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sSTACK)
             LogError(exc, Err.Number, Err.Description, (exc.StackTrace + Environment.NewLine + Environment.NewLine + "NATIVE EXCEPTION INFO/STACK:" & Environment.NewLine & sSTACK), True)
 
         End Try
@@ -182,7 +182,7 @@ Public Class frmEditCondition
             oForm.ShowDialog()
             oForm = Nothing
 
-        Catch exc As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sSTACK)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sSTACK)
             LogError(exc, Err.Number, Err.Description, (exc.StackTrace + Environment.NewLine + Environment.NewLine + "NATIVE EXCEPTION INFO/STACK:" & Environment.NewLine & sSTACK), True)
 
         End Try
@@ -200,7 +200,7 @@ Public Class frmEditCondition
 
             ApplyVBA()
 
-        Catch exc As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sSTACK)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sSTACK)
             LogError(exc, Err.Number, Err.Description, (exc.StackTrace + Environment.NewLine + Environment.NewLine + "NATIVE EXCEPTION INFO/STACK:" & Environment.NewLine & sSTACK), True)
 
         End Try
@@ -218,7 +218,7 @@ Public Class frmEditCondition
 
             Me.Close()
 
-        Catch exc As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sSTACK)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sSTACK)
             LogError(exc, Err.Number, Err.Description, (exc.StackTrace + Environment.NewLine + Environment.NewLine + "NATIVE EXCEPTION INFO/STACK:" & Environment.NewLine & sSTACK), True)
 
         End Try
@@ -238,7 +238,7 @@ Public Class frmEditCondition
             ' ApplyVBA compiles the script first.
             moCondition.VBARule = e.Document.TextContent.Trim
 
-        Catch exc As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sSTACK)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sSTACK)
             LogError(exc, Err.Number, Err.Description, (exc.StackTrace + Environment.NewLine + Environment.NewLine + "NATIVE EXCEPTION INFO/STACK:" & Environment.NewLine & sSTACK), True)
 
         End Try
@@ -337,7 +337,7 @@ Public Class frmEditCondition
             ' that is neither Condition nor VBA leaves both hidden.
             Me.fraStopParameters.Visible = (oCondition.VirtualType = DravoNo.ITradeCondition.enuVirtualType.Condition)
             Me.fraVBAEditor.Visible = (oCondition.VirtualType = DravoNo.ITradeCondition.enuVirtualType.VBA)
-        Catch exc As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sSTACK)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sSTACK)
             LogError(exc, Err.Number, Err.Description, exc.StackTrace + Environment.NewLine + Environment.NewLine + "NATIVE EXCEPTION INFO/STACK:" & Environment.NewLine & sSTACK, False)
 
         End Try
@@ -362,7 +362,7 @@ Public Class frmEditCondition
                 ' Initialize to have created the table first.
                 oRow("ParameterValue") = CStr(moCondition.Stop.ParameterValue(nParameterNumber))
             Next
-        Catch exc As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sSTACK)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sSTACK)
             LogError(exc, Err.Number, Err.Description, (exc.StackTrace + Environment.NewLine + Environment.NewLine + "NATIVE EXCEPTION INFO/STACK:" & Environment.NewLine & sSTACK), False)
 
         End Try
@@ -379,7 +379,7 @@ Public Class frmEditCondition
 
             Try
                 Return mnStep
-            Catch exc As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sSTACK)
+            Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sSTACK)
                 LogError(exc, Err.Number, Err.Description, (exc.StackTrace + Environment.NewLine + Environment.NewLine + "NATIVE EXCEPTION INFO/STACK:" & Environment.NewLine & sSTACK), False)
 
             End Try
@@ -399,7 +399,7 @@ Public Class frmEditCondition
 
                 Return mnCondition
 
-            Catch exc As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sSTACK)
+            Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sSTACK)
                 LogError(exc, Err.Number, Err.Description, (exc.StackTrace + Environment.NewLine + Environment.NewLine + "NATIVE EXCEPTION INFO/STACK:" & Environment.NewLine & sSTACK), False)
 
             End Try
@@ -473,7 +473,7 @@ Public Class frmEditCondition
             moTextEditorControl.Text = e.FormulaText
             ApplyVBA()
 
-        Catch exc As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sSTACK)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sSTACK)
             LogError(exc, Err.Number, Err.Description, (exc.StackTrace + Environment.NewLine + Environment.NewLine + "NATIVE EXCEPTION INFO/STACK:" & Environment.NewLine & sSTACK), True)
 
         End Try
@@ -493,7 +493,7 @@ Public Class frmEditCondition
             ' Cancel closes the builder without touching the editor text.
             TerminateFormulaBuilder(CType(sender, VTVBA100.frmFormulaBuilder))
 
-        Catch exc As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sSTACK)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sSTACK)
             LogError(exc, Err.Number, Err.Description, (exc.StackTrace + Environment.NewLine + Environment.NewLine + "NATIVE EXCEPTION INFO/STACK:" & Environment.NewLine & sSTACK), True)
 
         End Try
@@ -514,7 +514,7 @@ Public Class frmEditCondition
             moTextEditorControl.Text = e.FormulaText
             TerminateFormulaBuilder(CType(sender, VTVBA100.frmFormulaBuilder))
 
-        Catch exc As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sSTACK)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sSTACK)
             LogError(exc, Err.Number, Err.Description, (exc.StackTrace + Environment.NewLine + Environment.NewLine + "NATIVE EXCEPTION INFO/STACK:" & Environment.NewLine & sSTACK), True)
 
         End Try

@@ -109,7 +109,7 @@ Friend Class frmFulcrumList
             ' True raises OnActivateFulcrums(True) during Initialize.
             RaiseEvent OnActivateFulcrums(Me.chkActivate.Checked)
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             ' The When filter runs before the stack unwinds, so FilterNativeException sees the
             ' faulting context and fills sNativeStack. Exceptions it rejects go on to the caller
             ' without being logged here.
@@ -133,7 +133,7 @@ Friend Class frmFulcrumList
 
             mbLoaded = True
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub
@@ -151,7 +151,7 @@ Friend Class frmFulcrumList
                 Return
             End If
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub
@@ -161,7 +161,7 @@ Friend Class frmFulcrumList
         Try
             Me.Close()
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub
@@ -182,7 +182,7 @@ Friend Class frmFulcrumList
             ' the sort object in step with the order the view now uses.
             moActiveFulcrumsSort.SetSort(tdbActiveFulcrums.Splits(0).DisplayColumns, mdvActiveFulcrums.Sort)
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub
@@ -198,7 +198,7 @@ Friend Class frmFulcrumList
 
             moExpiredFulcrumsSort.SetSort(tdbExpiredFulcrums.Splits(0).DisplayColumns, mdvExpiredFulcrums.Sort)
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub
@@ -213,7 +213,7 @@ Friend Class frmFulcrumList
                 Me.mnuActiveFulcrums.Show(Me.tdbActiveFulcrums, New Drawing.Point(e.X, e.Y))
             End If
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub
@@ -231,7 +231,7 @@ Friend Class frmFulcrumList
                 End If
             End If
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub
@@ -244,7 +244,7 @@ Friend Class frmFulcrumList
             If e.Row < 0 Or e.Row >= Me.mdvActiveFulcrums.Count Then Return
             GridFormatText(sender, e, mdvActiveFulcrums)
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub
@@ -255,7 +255,7 @@ Friend Class frmFulcrumList
             If e.Row < 0 Or e.Row >= Me.mdvExpiredFulcrums.Count Then Return
             GridFormatText(sender, e, mdvExpiredFulcrums)
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub
@@ -323,7 +323,7 @@ Friend Class frmFulcrumList
 
             End If
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub
@@ -346,7 +346,7 @@ Friend Class frmFulcrumList
                 RaiseEvent OnGridDoubleClick(Me, New GridClickEventArgs(sSymbol, sCountry, sExchange, nSymbolType, nPeriodicity, nCompression, Me.tdbActiveFulcrums.SelectedRows.Count > 0))
             End If
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub
@@ -366,7 +366,7 @@ Friend Class frmFulcrumList
                 RaiseEvent OnGridDoubleClick(Me, New GridClickEventArgs(sSymbol, sCountry, sExchange, nSymbolType, nPeriodicity, nCompression, Me.tdbExpiredFulcrums.SelectedRows.Count > 0))
             End If
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub
@@ -382,7 +382,7 @@ Friend Class frmFulcrumList
                 MsgBox(TL("Select a fulcrum to delete."), MsgBoxStyle.Information, TL("Delete Fulcrum"))
             End If
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub
@@ -398,7 +398,7 @@ Friend Class frmFulcrumList
                 MsgBox(TL("Select a fulcrum to delete."), MsgBoxStyle.Information, TL("Delete Fulcrum"))
             End If
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub
@@ -412,7 +412,7 @@ Friend Class frmFulcrumList
             RaiseEvent OnDeleteAllFulcrums(True)
 
             modMain.goMouse.Done()
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub
@@ -428,7 +428,7 @@ Friend Class frmFulcrumList
                 MsgBox(TL("Select a fulcrum to edit."), MsgBoxStyle.Information, TL("Edit Fulcrum"))
             End If
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub
@@ -444,7 +444,7 @@ Friend Class frmFulcrumList
                 MsgBox(TL("Select a fulcrum to edit."), MsgBoxStyle.Information, TL("Edit Fulcrum"))
             End If
 
-        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub

@@ -22,7 +22,7 @@ Friend Class frmOptionDistance
             Else
                 MsgBox(TL(sError), MsgBoxStyle.Information, TL("Option Distance Validation"))
             End If
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sMsg)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sMsg)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & _
                 "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sMsg, True)
         End Try
@@ -36,7 +36,7 @@ Friend Class frmOptionDistance
         Try
             Me.DialogResult = Windows.Forms.DialogResult.Cancel
             Me.Close()
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sMsg)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sMsg)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & _
                 "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sMsg, True)
         End Try
@@ -60,7 +60,7 @@ Friend Class frmOptionDistance
                     MsgBox(TL(sError), MsgBoxStyle.Information, TL("Option Distance Validation"))
                 End If
             End If
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sMsg)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sMsg)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & _
                         "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sMsg, True)
         End Try

@@ -19,7 +19,7 @@ Inherits DravoNo.frmBase
             End If
 
             MsgBox(TL(sError), MsgBoxStyle.Information, TL("Option Equivalency Validation"))
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             ' The When filter runs before the stack unwinds, so the native pointers are still
             ' valid when sNativeStack is filled. Exceptions the filter rejects are not caught
             ' here.
@@ -34,7 +34,7 @@ Inherits DravoNo.frmBase
         Try
             Me.DialogResult = Windows.Forms.DialogResult.Cancel
             Me.Close()
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub
@@ -53,7 +53,7 @@ Inherits DravoNo.frmBase
                     MsgBox(TL(sError), MsgBoxStyle.Information, TL("Option Finder Filter Validation"))
                 End If
             End If
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub

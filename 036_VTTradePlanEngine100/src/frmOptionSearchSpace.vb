@@ -39,7 +39,7 @@ Friend Class frmOptionSearchSpace
                 LoadEquivalencies()
             End If
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sProcName)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sProcName)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & _
                      ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sProcName, True)
         End Try
@@ -65,7 +65,7 @@ Friend Class frmOptionSearchSpace
                 LoadDistances()
             End If
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sProcName)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sProcName)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & _
                      ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sProcName, True)
         End Try
@@ -89,7 +89,7 @@ Friend Class frmOptionSearchSpace
             mlistEquivalencies.RemoveAt(lstEquivalencies.SelectedIndex)
             LoadEquivalencies()
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sProcName)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sProcName)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & _
                      ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sProcName, True)
         End Try
@@ -112,7 +112,7 @@ Friend Class frmOptionSearchSpace
             mlistDistances.RemoveAt(lstDistances.SelectedIndex)
             LoadDistances()
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sProcName)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sProcName)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & _
                      ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sProcName, True)
         End Try
@@ -137,7 +137,7 @@ Friend Class frmOptionSearchSpace
                 MsgBox(TL(sError), MsgBoxStyle.Information, TL("Option Finder Search Space Validation"))
             End If
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sProcName)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sProcName)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & _
                      ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sProcName, True)
         End Try
@@ -154,7 +154,7 @@ Friend Class frmOptionSearchSpace
             Me.DialogResult = Windows.Forms.DialogResult.Cancel
             Me.Close()
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sProcName)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sProcName)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & _
                      ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sProcName, True)
         End Try
@@ -184,7 +184,7 @@ Friend Class frmOptionSearchSpace
 
             End If
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sProcName)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sProcName)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & _
                      ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sProcName, True)
         End Try

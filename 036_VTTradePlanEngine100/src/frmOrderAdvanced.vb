@@ -30,7 +30,7 @@ Public Class frmOrderAdvanced
          Me.DialogResult = Windows.Forms.DialogResult.OK
          Me.Close()
 
-      Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sOTMsgs)
+      Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sOTMsgs)
          LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sOTMsgs, True)
       End Try
    End Sub
@@ -44,7 +44,7 @@ Public Class frmOrderAdvanced
          Me.DialogResult = Windows.Forms.DialogResult.Cancel
          Me.Close()
 
-      Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sOTMsgs)
+      Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sOTMsgs)
          LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sOTMsgs, True)
       End Try
    End Sub
@@ -74,7 +74,7 @@ Public Class frmOrderAdvanced
          Me.chkTimeTrigger.Enabled = bAllowTimeTrigger
          Me.ctlTimePicker.Enabled = bAllowTimeTrigger
 
-      Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sOTMsgs)
+      Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sOTMsgs)
          LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sOTMsgs, False)
       End Try
    End Sub
@@ -97,7 +97,7 @@ Public Class frmOrderAdvanced
             dTriggerTime = Me.ctlTimePicker.Value
          End If
 
-      Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sOTMsgs)
+      Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sOTMsgs)
          LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sOTMsgs, False)
       End Try
    End Sub

@@ -20,7 +20,7 @@ Public Class frmProfitCurves
          ctlProfitCurves1.Initialize(oDP, nCurrentRec, colPositions, True, fCommissionsPerContract, fIVMultiplier, fLossLevel, fProfitLevel, True, dMultiplierDate)
          Me.Text = TL("Expiration Graph: " & oDP.Symbol)
 
-      Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sOTMsgs)
+      Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sOTMsgs)
          LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sOTMsgs, False)
       End Try
    End Sub

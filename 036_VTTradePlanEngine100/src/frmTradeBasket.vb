@@ -41,7 +41,7 @@ Public Class frmTradeBasket
             ' This runs on every close path: Cancel, the close box, or after a submit.
             RaiseEvent OnTradeBasketFormClosing(Me)
 
-        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeError)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeError)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeError, True)
         End Try
     End Sub
@@ -188,7 +188,7 @@ Public Class frmTradeBasket
             ' function falls through and returns the default False.
             Return bAnySelected
 
-        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeError)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeError)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeError, False)
         End Try
     End Function
@@ -374,7 +374,7 @@ Public Class frmTradeBasket
             If Not ValidData(nInvestmentMethod, fInvestmentValue, nRoundTo, True) Then fInvestmentValue = 0
             ctlBasketTrades.UpdateQuantities(nInvestmentMethod, fInvestmentValue, chkRoundTo.Checked, nRoundTo)
 
-        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeError)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeError)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeError, True)
         End Try
     End Sub
@@ -385,7 +385,7 @@ Public Class frmTradeBasket
 
         Try
             RaiseEvent OnChartSymbol(sSymbol, sCountry, sExchange, nSymbolType)
-        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeError)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeError)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeError, True)
         End Try
     End Sub
@@ -443,7 +443,7 @@ Public Class frmTradeBasket
             'we're done, close the form
             Me.Close()
 
-        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeError)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeError)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeError, True)
         End Try
     End Sub
@@ -454,7 +454,7 @@ Public Class frmTradeBasket
 
         Try
             Me.Close()
-        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeError)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeError)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeError, True)
         End Try
     End Sub
@@ -467,7 +467,7 @@ Public Class frmTradeBasket
         Try
             Me.TopMost = chkStayOnTop.Checked
 
-        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeError)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeError)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeError, True)
         End Try
     End Sub
@@ -542,7 +542,7 @@ Public Class frmTradeBasket
                 chkStayOnTop.Left = mStayOnTopLeft
             End If
 
-        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeError)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeError)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeError, True)
         End Try
     End Sub
@@ -558,7 +558,7 @@ Public Class frmTradeBasket
             txtDollarPerBasket.Enabled = optDollarPerBasket.Checked
             txtDollarPerSymbol.Enabled = optDollarPerSymbol.Checked
 
-        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeError)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeError)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeError, True)
         End Try
     End Sub
@@ -585,7 +585,7 @@ Public Class frmTradeBasket
                 optLong.BackColor = Me.BackColor
             End If
 
-        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeError)
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeError)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeError, True)
         End Try
     End Sub

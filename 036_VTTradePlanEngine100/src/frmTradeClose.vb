@@ -33,7 +33,7 @@ Public Class frmTradeClose
 
         sNativeExceptionInfo = String.Empty
 
-        ' The Catch filter runs before the stack unwinds, while Marshal.GetExceptionPointers still
+        ' The Catch filter runs before the stack unwinds, while DravoNo.modOTError.GetExceptionPointers still
         ' describes the exception. Exceptions the filter rejects propagate to the caller.
         Try
 
@@ -48,7 +48,7 @@ Public Class frmTradeClose
 
             bIni.Dispose()
 
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo) = True
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeExceptionInfo) = True
 
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sNativeExceptionInfo, True)
 
@@ -77,7 +77,7 @@ Public Class frmTradeClose
             'clean up
             bIni.Dispose()
 
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo) = True
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeExceptionInfo) = True
 
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sNativeExceptionInfo, True)
 
@@ -101,7 +101,7 @@ Public Class frmTradeClose
             'cleanup will occur on event triggered when form is closing
             Me.Close()
 
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo) = True
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeExceptionInfo) = True
 
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sNativeExceptionInfo, True)
 
@@ -122,7 +122,7 @@ Public Class frmTradeClose
             'cleanup will occur on event triggered when form is closing
             Me.Close()
 
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo) = True
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeExceptionInfo) = True
 
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sNativeExceptionInfo, True)
 
@@ -155,7 +155,7 @@ Public Class frmTradeClose
             ' is shown.
             Me.mnActiveChartHandle = nActiveChartHandle
 
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo) = True
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeExceptionInfo) = True
 
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sNativeExceptionInfo, False)
 
@@ -177,7 +177,7 @@ Public Class frmTradeClose
             'give the values back to our caller
             bNoTradeConfirmation = Me.chkDoNotShow.Checked
 
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo) = True
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeExceptionInfo) = True
 
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sNativeExceptionInfo, False)
 

@@ -29,7 +29,7 @@ Public Class frmTradeConfirm
             'cleanup will occur on event triggered when form is closing
             Me.Close()
 
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo) = True
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeExceptionInfo) = True
 
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sNativeExceptionInfo, True)
 
@@ -50,7 +50,7 @@ Public Class frmTradeConfirm
             'cleanup will occur on event triggered when form is closing
             Me.Close()
 
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo) = True
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeExceptionInfo) = True
 
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sNativeExceptionInfo, True)
 
@@ -91,7 +91,7 @@ Public Class frmTradeConfirm
             ' the right-anchored buttons move with the edge.
             Me.Width = (nBorderWidth + Me.ctlTradeOrders.Margin.Left + (Me.ctlTradeOrders.tlpOrders.PreferredSize.Width + 10) + Me.ctlTradeOrders.Margin.Right)
 
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo) = True
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeExceptionInfo) = True
 
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sNativeExceptionInfo, False)
 
@@ -113,7 +113,7 @@ Public Class frmTradeConfirm
             'give the values back to our caller
             bNoTradeConfirmation = Me.chkDoNotShow.Checked
 
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo) = True
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeExceptionInfo) = True
 
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sNativeExceptionInfo, False)
 

@@ -40,7 +40,7 @@ Public Class frmTradeNTBWarning
             oINI.RestoreFormPosition(Me, Me.Location, Me.Size)
 
             oINI.Dispose()
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, True)
         End Try
     End Sub
@@ -60,7 +60,7 @@ Public Class frmTradeNTBWarning
             oINI.SaveFormPosition(Me)
 
             oINI.Dispose()
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, True)
         End Try
     End Sub
@@ -71,7 +71,7 @@ Public Class frmTradeNTBWarning
         Try
             Me.DialogResult = Windows.Forms.DialogResult.Cancel
             Me.Close()
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, True)
         End Try
     End Sub
@@ -83,7 +83,7 @@ Public Class frmTradeNTBWarning
             ' The caller reads DialogResult to learn which button ended the dialog.
             Me.DialogResult = Windows.Forms.DialogResult.OK
             Me.Close()
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, True)
         End Try
     End Sub
@@ -95,7 +95,7 @@ Public Class frmTradeNTBWarning
             ' The URL is read from the "URLS" section of the web INI under the application path.
             ' Paper mode opens "NTBTrading"; otherwise "NTBKey" opens.
             VTUtility100.CUtility.JumpToWeb("", VTUtility100.modAppUtils.AppPath & EvveRen.CDBUtils.WebINIPath, "URLS", VTUtility100.modUtility.TIIf(mbPaper, "NTBTrading", "NTBKey"), "")
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, True)
         End Try
     End Sub
@@ -124,7 +124,7 @@ Public Class frmTradeNTBWarning
             ' only button left.
             chkDoNotShow.Visible = mbPaper
             cmdCancel.Visible = mbPaper
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
         End Try
     End Sub
@@ -138,7 +138,7 @@ Public Class frmTradeNTBWarning
         Dim sStack As String = String.Empty
         Try
             bNoNTBWarning = chkDoNotShow.Checked
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sStack)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, False)
         End Try
     End Sub

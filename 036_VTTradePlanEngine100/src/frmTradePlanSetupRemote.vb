@@ -60,7 +60,7 @@ Friend Class frmTradePlanSetupRemote
             'Set the parent window of the new form to the active child chart
             'This treats all the forms as one unit when they are moved around the screen
             Call EvveRen.CFormUtils.SetParentWindow(mnActiveChartHandle, Me.Handle.ToInt32())
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sError)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sError)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError, True)
         End Try
 
@@ -82,7 +82,7 @@ Friend Class frmTradePlanSetupRemote
 
                 RaiseEvent OnSessionClosed()
             End If
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sError)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sError)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError, True)
         End Try
 
@@ -97,7 +97,7 @@ Friend Class frmTradePlanSetupRemote
             ' SelectedIndex is read directly, so this relies on a selected item existing when the
             ' index changes.
             RaiseEvent OnTemplateLoad(CStr(lstTemplates.Items(lstTemplates.SelectedIndex)), msProfile, True)
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sError)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sError)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError, True)
         End Try
     End Sub
@@ -113,7 +113,7 @@ Friend Class frmTradePlanSetupRemote
             'Let the parent know that we are done
             'for now, this will cause the parent to hide the form
             RaiseEvent OnSessionClosed()
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sError)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sError)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError, True)
         End Try
     End Sub
@@ -132,7 +132,7 @@ Friend Class frmTradePlanSetupRemote
                 'for now, this will cause the parent to hide the form
                 RaiseEvent OnSessionClosed()
             End If
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sError)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sError)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError, True)
         End Try
     End Sub

@@ -88,7 +88,7 @@ Public Class frmTradeQuick
 
             Me.ShowInTaskbar = True
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sProcID)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sProcID)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.CrLf + ControlChars.CrLf + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.CrLf + sProcID, True)
 
@@ -122,7 +122,7 @@ Public Class frmTradeQuick
                 Me.ctlTradePositions.Terminate()
             End If
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sProcID)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sProcID)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.CrLf + ControlChars.CrLf + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.CrLf + sProcID, True)
 
@@ -158,7 +158,7 @@ Public Class frmTradeQuick
 
             End If
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sProcID)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sProcID)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.CrLf + ControlChars.CrLf + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.CrLf + sProcID, True)
 
@@ -262,7 +262,7 @@ Public Class frmTradeQuick
                 MsgBox(TL("Please enter a valid symbol to trade."), MsgBoxStyle.Information, TL("Invalid Symbol"))
             End If
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sProcID)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sProcID)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.CrLf + ControlChars.CrLf + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.CrLf + sProcID, True)
 
@@ -279,7 +279,7 @@ Public Class frmTradeQuick
 
             RaiseEvent OnViewTradeManager(enuTradeInterface.ManagerTab, moDP)
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sProcID)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sProcID)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.CrLf + ControlChars.CrLf + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.CrLf + sProcID, True)
 
@@ -295,7 +295,7 @@ Public Class frmTradeQuick
 
             RaiseEvent OnViewTradeManager(enuTradeInterface.TradePlanTab, moDP)
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sProcID)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sProcID)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.CrLf + ControlChars.CrLf + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.CrLf + sProcID, True)
 
@@ -311,7 +311,7 @@ Public Class frmTradeQuick
 
             RaiseEvent OnViewTradeManager(enuTradeInterface.TradeLogTab, moDP)
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sProcID)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sProcID)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.CrLf + ControlChars.CrLf + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.CrLf + sProcID, True)
 
@@ -327,7 +327,7 @@ Public Class frmTradeQuick
 
             RaiseEvent OnViewTradeManager(enuTradeInterface.OptionFinderTab, moDP)
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sProcID)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sProcID)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.CrLf + ControlChars.CrLf + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.CrLf + sProcID, True)
 
@@ -366,7 +366,7 @@ Public Class frmTradeQuick
             End If
             oIni.Dispose()
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sProcID)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sProcID)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.CrLf + ControlChars.CrLf + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.CrLf + sProcID, True)
 
@@ -432,7 +432,7 @@ Public Class frmTradeQuick
             ' Refresh the screen.
             Me.ctlOrderQuick.RefreshOrderData()
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sProcID)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sProcID)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.CrLf + ControlChars.CrLf + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.CrLf + sProcID, True)
 
@@ -447,7 +447,7 @@ Public Class frmTradeQuick
         Try
             AdjustLayout()
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sProcID)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sProcID)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.CrLf + ControlChars.CrLf + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.CrLf + sProcID, True)
 
@@ -464,7 +464,7 @@ Public Class frmTradeQuick
             ' An account must be selected, because SelectedItem is Nothing otherwise.
             RaiseEvent OnSymbolChange(oSymbol, Me.cmbAccounts.SelectedItem.ToString)
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sProcID)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sProcID)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.CrLf + ControlChars.CrLf + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.CrLf + sProcID, True)
 
@@ -482,7 +482,7 @@ Public Class frmTradeQuick
 
             End With
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sProcID)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sProcID)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.CrLf + ControlChars.CrLf + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.CrLf + sProcID, True)
 
@@ -530,7 +530,7 @@ Public Class frmTradeQuick
                 ctlOrderQuick.cmdOptionChain.Enabled = goGlobals.EntitledForOptions
             End If
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sProcID)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sProcID)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.CrLf + ControlChars.CrLf + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.CrLf + sProcID, False)
 
@@ -549,7 +549,7 @@ Public Class frmTradeQuick
             mbShutdown = True
             Me.Close()
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sProcID)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sProcID)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.CrLf + ControlChars.CrLf + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.CrLf + sProcID, False)
 
@@ -579,7 +579,7 @@ Public Class frmTradeQuick
             Me.ctlOrderQuick.Focus()
             Me.ctlOrderQuick.txtOrderSymbol.Focus()
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sProcID)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sProcID)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.CrLf + ControlChars.CrLf + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.CrLf + sProcID, False)
 
@@ -626,7 +626,7 @@ Public Class frmTradeQuick
             End If
 
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sProcID)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sProcID)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.CrLf + ControlChars.CrLf + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.CrLf + sProcID, False)
 
@@ -709,7 +709,7 @@ Public Class frmTradeQuick
                 moOTUtility.RefreshChart(.Symbol, .Country, .Exchange, .SymbolType)
             End With
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sProcID)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sProcID)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.CrLf + ControlChars.CrLf + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.CrLf + sProcID, False)
 
@@ -731,7 +731,7 @@ Public Class frmTradeQuick
                 Me.ctlOrderQuick.SetOrder(moTradePlan, moSymbol, moDP, mnAdvisor, Me.ctlOrderQuick.Step, Me.ctlOrderQuick.Condition, Me.ctlOrderQuick.Order)
             End If
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sProcID)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sProcID)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.CrLf + ControlChars.CrLf + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.CrLf + sProcID, False)
 
@@ -755,7 +755,7 @@ Public Class frmTradeQuick
 
             End If
             Me.AdjustLayout()
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sProcID)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sProcID)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.CrLf + ControlChars.CrLf + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.CrLf + sProcID, False)
 
@@ -787,7 +787,7 @@ Public Class frmTradeQuick
                 fQuantity = moTradePlan.InitialQuantity
             End If
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sProcID)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sProcID)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.CrLf + ControlChars.CrLf + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.CrLf + sProcID, False)
 
@@ -803,7 +803,7 @@ Public Class frmTradeQuick
 
             oTradePlan = moTradePlan
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sProcID)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sProcID)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.CrLf + ControlChars.CrLf + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.CrLf + sProcID, False)
 
@@ -828,7 +828,7 @@ Public Class frmTradeQuick
                 End With
             End If
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sProcID)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sProcID)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.CrLf + ControlChars.CrLf + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.CrLf + sProcID, False)
 
@@ -862,7 +862,7 @@ Public Class frmTradeQuick
                         moTradePlan.SymbolType.CompareTo(nSymbolType) = 0
             End If
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sProcID)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sProcID)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.CrLf + ControlChars.CrLf + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.CrLf + sProcID, False)
 
@@ -890,7 +890,7 @@ Public Class frmTradeQuick
                 End With
             End If
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sProcID)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sProcID)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.CrLf + ControlChars.CrLf + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.CrLf + sProcID, False)
 
@@ -912,7 +912,7 @@ Public Class frmTradeQuick
                 End With
             End If
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sProcID)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sProcID)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.CrLf + ControlChars.CrLf + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.CrLf + sProcID, False)
 
@@ -934,7 +934,7 @@ Public Class frmTradeQuick
                 End With
             End If
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sProcID)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sProcID)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.CrLf + ControlChars.CrLf + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.CrLf + sProcID, False)
 
@@ -967,7 +967,7 @@ Public Class frmTradeQuick
             End With
             Return bSymbolMatch AndAlso bMatch
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sProcID)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sProcID)
 
             LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.CrLf + ControlChars.CrLf + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.CrLf + sProcID, False)
 
@@ -990,7 +990,7 @@ Public Class frmTradeQuick
                 ' The order control always receives the same DP as this form.
                 Me.ctlOrderQuick.DP = moDP
 
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sProcID)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sProcID)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.CrLf + ControlChars.CrLf + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.CrLf + sProcID, False)
 
@@ -1009,7 +1009,7 @@ Public Class frmTradeQuick
 
                 Return moSymbol
 
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sProcID)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sProcID)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.CrLf + ControlChars.CrLf + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.CrLf + sProcID, False)
 
@@ -1028,7 +1028,7 @@ Public Class frmTradeQuick
 
                 Return mbPlanProcessing
 
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sProcID)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sProcID)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.CrLf + ControlChars.CrLf + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.CrLf + sProcID, False)
 
@@ -1051,7 +1051,7 @@ Public Class frmTradeQuick
                     Return True
                 End If
 
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sProcID)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sProcID)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.CrLf + ControlChars.CrLf + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.CrLf + sProcID, False)
 
@@ -1069,7 +1069,7 @@ Public Class frmTradeQuick
 
                 Return mnStep
 
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sProcID)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sProcID)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.CrLf + ControlChars.CrLf + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.CrLf + sProcID, False)
 
@@ -1087,7 +1087,7 @@ Public Class frmTradeQuick
 
                 Return mnCondition
 
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sProcID)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sProcID)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.CrLf + ControlChars.CrLf + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.CrLf + sProcID, False)
 
@@ -1114,7 +1114,7 @@ Public Class frmTradeQuick
                 End If
                 Return nPeriodicity
 
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sProcID)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sProcID)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.CrLf + ControlChars.CrLf + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.CrLf + sProcID, False)
 
@@ -1138,7 +1138,7 @@ Public Class frmTradeQuick
                 End If
                 Return nCompression
 
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sProcID)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sProcID)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.CrLf + ControlChars.CrLf + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.CrLf + sProcID, False)
 
@@ -1156,7 +1156,7 @@ Public Class frmTradeQuick
 
                 Return chkKeepOnDesktop.Checked
 
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sProcID)
+            Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sProcID)
 
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.CrLf + ControlChars.CrLf + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.CrLf + sProcID, False)
 

@@ -43,7 +43,7 @@ Public Class frmTradeSettings
             Me.Close()
 
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, cErr)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, cErr)
             LogError(ex, Err.Number, Err.Description, String.Concat(ex.StackTrace, ControlChars.NewLine, ControlChars.NewLine, _
                                   "NATIVE EXCEPTION INFO/STACK:", ControlChars.NewLine, _
                                   cErr), True)
@@ -59,7 +59,7 @@ Public Class frmTradeSettings
             Me.DialogResult = System.Windows.Forms.DialogResult.No
             Me.Close()
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, cErr)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, cErr)
             LogError(ex, Err.Number, Err.Description, String.Concat(ex.StackTrace, ControlChars.NewLine, ControlChars.NewLine, _
                      "NATIVE EXCEPTION INFO/STACK:", ControlChars.NewLine, _
                      cErr), True)
@@ -113,7 +113,7 @@ Public Class frmTradeSettings
 
             chkUseTradeConfirmation.Checked = bUseTradeConfirmation
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, cErr)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, cErr)
             LogError(ex, Err.Number, Err.Description, String.Concat(ex.StackTrace, ControlChars.NewLine, ControlChars.NewLine, _
                                   "NATIVE EXCEPTION INFO/STACK:", ControlChars.NewLine, _
                                   cErr), False)
@@ -141,7 +141,7 @@ Public Class frmTradeSettings
             nDefaultOrderType = mlistDefaultOrderTypes.Item(cmbDefaultOrderTypes.SelectedIndex)
             bUseTradeConfirmation = chkUseTradeConfirmation.Checked
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, cErr)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, cErr)
             LogError(ex, Err.Number, Err.Description, String.Concat(ex.StackTrace, ControlChars.NewLine, ControlChars.NewLine, _
                                   "NATIVE EXCEPTION INFO/STACK:", ControlChars.NewLine, _
                                   cErr), False)

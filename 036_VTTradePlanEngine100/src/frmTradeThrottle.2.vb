@@ -254,7 +254,7 @@ Partial Friend Class frmTradeThrottle
             moTradeThrottleTimer.Interval = 500
             moTradeThrottleTimer.Enabled = True
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, lsSymbol)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, lsSymbol)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace + vbCrLf + vbCrLf + "NATIVE EXCEPTION INFO/STACK:" + vbCrLf + lsSymbol, True)
         End Try
     End Sub

@@ -71,9 +71,9 @@ Partial Friend Class frmTradeThrottle
                 RaiseEvent OnExitThrottle(e.Cancel)
             End If
 
-        Catch exc As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             ' The When filter runs before the stack unwinds, which is why
-            ' Marshal.GetExceptionPointers can still be read here. Exceptions the filter rejects
+            ' DravoNo.modOTError.GetExceptionPointers can still be read here. Exceptions the filter rejects
             ' are not caught and propagate to the caller.
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
@@ -88,7 +88,7 @@ Partial Friend Class frmTradeThrottle
                 RaiseEvent OnCloseThrottle()
             End If
 
-        Catch exc As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub
@@ -104,7 +104,7 @@ Partial Friend Class frmTradeThrottle
                 RaiseEvent OnCloseThrottle()
             End If
 
-        Catch exc As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub
@@ -149,7 +149,7 @@ Partial Friend Class frmTradeThrottle
                 Me.nudBPperTrade.Value = Me.mnBPPerTrade
             End If
 
-        Catch exc As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub
@@ -159,7 +159,7 @@ Partial Friend Class frmTradeThrottle
         Try
             RaiseEvent OnChartSymbol(sSymbol, sCountry, sExchange, nSymbolType)
 
-        Catch exc As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub
@@ -176,7 +176,7 @@ Partial Friend Class frmTradeThrottle
             'Submit orders
             RaiseEvent OnSubmitOrders(colTrades, bCloseTrades)
 
-        Catch exc As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub
@@ -198,7 +198,7 @@ Partial Friend Class frmTradeThrottle
             ' slider at 25 of 100 gives 50.
             Me.txtTotalAllocation.Text = TL(Math.Round(fMAP * trkTotalAllocation.Value / trkTotalAllocation.Maximum, 2).ToString)
 
-        Catch exc As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub
@@ -215,7 +215,7 @@ Partial Friend Class frmTradeThrottle
             ' the slider at 5 on a 0..10 range, the value is 2 + 8 * 5 / 10 = 6.
             Me.cmdChoke.Text = TL(Math.Round(fChokeMin + (fChokeMax - fChokeMin) * (trkChoke.Value - trkChoke.Minimum) / (trkChoke.Maximum - trkChoke.Minimum), 2).ToString)
 
-        Catch exc As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub
@@ -229,7 +229,7 @@ Partial Friend Class frmTradeThrottle
         Try
             RaiseEvent OnChokeThrottle()
 
-        Catch exc As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub
@@ -240,7 +240,7 @@ Partial Friend Class frmTradeThrottle
             ' With "Any" checked, the long/short ratio is not user-adjustable.
             Me.trkLSRatio.Enabled = Not Me.chkAny.Checked
 
-        Catch exc As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub
@@ -270,7 +270,7 @@ Partial Friend Class frmTradeThrottle
             ' A form shown with ShowDialog is not disposed when it closes, so it is disposed here.
             Setting.Dispose()
 
-        Catch exc As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub
@@ -291,7 +291,7 @@ Partial Friend Class frmTradeThrottle
             End If
             Setting.Dispose()
 
-        Catch exc As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub
@@ -310,7 +310,7 @@ Partial Friend Class frmTradeThrottle
             End If
             Setting.Dispose()
 
-        Catch exc As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
 
@@ -329,7 +329,7 @@ Partial Friend Class frmTradeThrottle
                 End If
             End If
 
-        Catch exc As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub
@@ -407,7 +407,7 @@ Partial Friend Class frmTradeThrottle
 
             End Select
 
-        Catch exc As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)
+        Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
         End Try
     End Sub

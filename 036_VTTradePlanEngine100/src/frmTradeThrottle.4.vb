@@ -51,7 +51,7 @@ Partial Friend Class frmTradeThrottle
 
 			RaiseEvent OnUpdateTradeThrottlePotential(False)
 
-		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), lsMessage)
+		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), lsMessage)
 
 			' Only exceptions that the native filter accepts are logged here. Any other exception
 			' propagates to the caller.
@@ -79,7 +79,7 @@ Partial Friend Class frmTradeThrottle
 
 			RaiseEvent OnUpdateTradeThrottlePotential(False)
 
-		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), lsMessage)
+		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), lsMessage)
 
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & lsMessage, True)
 
@@ -105,7 +105,7 @@ Partial Friend Class frmTradeThrottle
 
 			RaiseEvent OnUpdateTradeThrottlePotential(False)
 
-		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), lsMessage)
+		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), lsMessage)
 
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & lsMessage, True)
 
@@ -145,7 +145,7 @@ Partial Friend Class frmTradeThrottle
 			cmdUp.Enabled = True
 			cmdDown.Enabled = True
 
-		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), lsMessage)
+		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), lsMessage)
 
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & lsMessage, True)
 
@@ -174,7 +174,7 @@ Partial Friend Class frmTradeThrottle
 			cmdDown.Enabled = False
 
 			msSelectedSignal = ""
-		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), lsMessage)
+		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), lsMessage)
 
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & lsMessage, True)
 
@@ -256,7 +256,7 @@ Partial Friend Class frmTradeThrottle
 
 			RaiseEvent OnUpdateTradeThrottlePotential(False)
 
-		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), lsMessage)
+		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), lsMessage)
 
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & lsMessage, True)
 
@@ -283,7 +283,7 @@ Partial Friend Class frmTradeThrottle
 			RaiseEvent OnUpdateTradeThrottlePotential(True)
 			RaiseEvent OnUpdateTradeThrottlePotential(False)
 
-		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), lsMessage)
+		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), lsMessage)
 
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & lsMessage, True)
 
@@ -297,7 +297,7 @@ Partial Friend Class frmTradeThrottle
 
 			RaiseEvent OnUpdateTradeThrottlePotential(False)
 
-		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), lsMessage)
+		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), lsMessage)
 
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & lsMessage, True)
 
@@ -317,7 +317,7 @@ Partial Friend Class frmTradeThrottle
 
 			RaiseEvent OnUpdateTradeThrottlePotential(False)
 
-		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), lsMessage)
+		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), lsMessage)
 
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & lsMessage, True)
 
@@ -335,7 +335,7 @@ Partial Friend Class frmTradeThrottle
 
 			RaiseEvent OnUpdateTradeThrottlePotential(False)
 
-		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), lsMessage)
+		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), lsMessage)
 
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & lsMessage, True)
 
@@ -352,7 +352,7 @@ Partial Friend Class frmTradeThrottle
 
 			RaiseEvent OnUpdateTradeThrottlePotential(False)
 
-		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), lsMessage)
+		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), lsMessage)
 
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & lsMessage, True)
 
@@ -369,7 +369,7 @@ Partial Friend Class frmTradeThrottle
 
 			RaiseEvent OnUpdateTradeThrottlePotential(False)
 
-		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), lsMessage)
+		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), lsMessage)
 
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & lsMessage, True)
 
@@ -386,7 +386,7 @@ Partial Friend Class frmTradeThrottle
 
 			RaiseEvent OnUpdateTradeThrottlePotential(False)
 
-		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), lsMessage)
+		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), lsMessage)
 
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & lsMessage, True)
 
@@ -402,7 +402,7 @@ Partial Friend Class frmTradeThrottle
 			trkLSRatio.Value = 1
 			RaiseEvent OnUpdateTradeThrottlePotential(False)
 
-		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), lsMessage)
+		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), lsMessage)
 
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & lsMessage, True)
 
@@ -418,7 +418,7 @@ Partial Friend Class frmTradeThrottle
 			trkLSRatio.Value = 0
 			RaiseEvent OnUpdateTradeThrottlePotential(False)
 
-		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), lsMessage)
+		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), lsMessage)
 
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & lsMessage, True)
 
@@ -458,7 +458,7 @@ Partial Friend Class frmTradeThrottle
 
 			loDialog.Dispose()
 
-		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), lsMessage)
+		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), lsMessage)
 
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & lsMessage, True)
 
@@ -489,7 +489,7 @@ Partial Friend Class frmTradeThrottle
 
 			End If
 
-		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), lsMessage)
+		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), lsMessage)
 
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & lsMessage, True)
 

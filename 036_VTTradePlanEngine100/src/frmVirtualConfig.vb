@@ -60,7 +60,7 @@ Public Class frmVirtualConfig
 
             oIni.Dispose()
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNative)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNative)
             LogError(ex, Err.Number, Err.Description, _
                 ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNative, True)
         End Try
@@ -79,7 +79,7 @@ Public Class frmVirtualConfig
             oIni.SaveFormPosition(Me)
             oIni.Dispose()
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNative)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNative)
             LogError(ex, Err.Number, Err.Description, _
                 ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNative, True)
         End Try
@@ -104,7 +104,7 @@ Public Class frmVirtualConfig
                 mdvVirtuals.RowFilter = ""
             End If
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNative)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNative)
             LogError(ex, Err.Number, Err.Description, _
                 ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNative, True)
         End Try
@@ -117,7 +117,7 @@ Public Class frmVirtualConfig
 
             Me.Close()
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNative)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNative)
             LogError(ex, Err.Number, Err.Description, _
                 ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNative, True)
         End Try
@@ -138,7 +138,7 @@ Public Class frmVirtualConfig
             End Try
             Me.Close()
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNative)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNative)
             LogError(ex, Err.Number, Err.Description, _
                 ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNative, True)
         End Try
@@ -192,7 +192,7 @@ Public Class frmVirtualConfig
 
             oIni.Dispose()
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNative)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNative)
             LogError(ex, Err.Number, Err.Description, _
                 ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNative, False)
         End Try

@@ -17,7 +17,7 @@ Friend Class frmVirtualStopDetails
         Dim sNativeStack As String = String.Empty
         Try
             Me.Close()
-        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(Marshal.GetExceptionPointers, sNativeStack)
+        Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeStack)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace + vbCrLf + vbCrLf + "NATIVE EXCEPTION INFO/STACK:" + vbCrLf + sNativeStack, True)
         End Try
     End Sub

@@ -21,7 +21,7 @@ Imports DravoNo.modOTError
 			
 			Try
 				Menu = moMenuItem
-			Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeException)
+			Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeException)
 				LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeException, False)
 			End Try
 		End Get
@@ -42,7 +42,7 @@ Imports DravoNo.modOTError
 			
 			' Handlers go on the root and every nested item, so deep submenu clicks still surface.
 			AddItemClickHandlers(moMenuItem)
-		Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeException)
+		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeException)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeException, False)
 		End Try
 		
@@ -62,7 +62,7 @@ Imports DravoNo.modOTError
 			moDummyCtl.Location = New System.Drawing.Point(nX, nY)
 			
 			moContextMenu.Show(moDummyCtl, New System.Drawing.Point(0, 0))
-		Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeException)
+		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeException)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeException, False)
 		End Try
 		
@@ -75,7 +75,7 @@ Imports DravoNo.modOTError
 		Try
 			' nX and nY are relative to oCtl's client area.
 			moContextMenu.Show(oCtl, New System.Drawing.Point(nX, nY))
-		Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeException)
+		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeException)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeException, False)
 		End Try
 		
@@ -110,7 +110,7 @@ Imports DravoNo.modOTError
 				moMenuItem.Dispose()
 				moMenuItem = Nothing
 			End If
-		Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeException)
+		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeException)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeException, False)
 		End Try
 		
@@ -123,7 +123,7 @@ Imports DravoNo.modOTError
 		
 		Try
 			RaiseEvent Click(sParentId, sId)
-		Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeException)
+		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeException)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeException, False)
 		End Try
 		

@@ -51,7 +51,7 @@ Public Class modAITypes
                 fMaxBin = DEFAULT_MAX_BIN
                 nNumBinsSize = DEFAULT_NUM_BINS_SIZE
                 sCustomBoundaries = DEFAULT_CUSTOM_BOUNDARIES
-            Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+            Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
                 Call modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Sub
@@ -65,7 +65,7 @@ Public Class modAITypes
                 fMaxBin = tBinSettings.fMaxBin
                 nNumBinsSize = tBinSettings.nNumBinsSize
                 sCustomBoundaries = tBinSettings.sCustomBoundaries
-            Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+            Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
                 Call modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Sub

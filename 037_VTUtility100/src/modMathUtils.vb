@@ -23,7 +23,7 @@ Public Module modMathUtils
         sNativeException = String.Empty
         Try
             ComparePrices = CompareSingles(fPrice1, fPrice2, PRICE_EPSILON)
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNativeException)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeException)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeException, False)
         End Try
     End Function
@@ -39,7 +39,7 @@ Public Module modMathUtils
             ' 0.1000000015, which is within the default 0.00001 of 0.1 but not within a much
             ' smaller precision.
             CompareDoubleToSingle = CompareDoubles(dDouble, fSingle, dPrecision)
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNativeException)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeException)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeException, False)
         End Try
     End Function
@@ -52,7 +52,7 @@ Public Module modMathUtils
         sNativeException = String.Empty
         Try
             CompareSingleToDouble = CompareDoubles(fSingle, dDouble, dPrecision)
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNativeException)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeException)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeException, False)
         End Try
     End Function
@@ -78,7 +78,7 @@ Public Module modMathUtils
             Else
                 CompareSingles = 1
             End If
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNativeException)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeException)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeException, False)
         End Try
     End Function
@@ -101,7 +101,7 @@ Public Module modMathUtils
             Else
                 CompareDoubles = 1
             End If
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNativeException)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeException)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeException, False)
         End Try
     End Function
@@ -135,7 +135,7 @@ Public Module modMathUtils
                 Case Else
                     GetDPPricePrecission = Math.Max(2, fMax)
             End Select
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNativeException)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeException)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeException, False)
         End Try
     End Function
@@ -147,7 +147,7 @@ Public Module modMathUtils
         Try
             ' Turns a ratio into a percent change, so 1.05 gives 5 and 0.9 gives -10.
             MakePercent = (fValue - 1) * 100
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNativeException)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeException)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeException, False)
         End Try
     End Function
@@ -173,7 +173,7 @@ Public Module modMathUtils
             Else
                 CompareSinglesPct = 1
             End If
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNativeException)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeException)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeException, False)
         End Try
     End Function
@@ -186,7 +186,7 @@ Public Module modMathUtils
             ' The maximum is applied first, so when min exceeds max the result is min.
             If val > max Then val = max
             If val < min Then val = min
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNativeException)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeException)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeException, False)
         End Try
     End Sub
@@ -205,7 +205,7 @@ Public Module modMathUtils
                 dRet = dRet * i
             Next i
             Factorial = dRet
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNativeException)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeException)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeException, False)
         End Try
     End Function
@@ -217,7 +217,7 @@ Public Module modMathUtils
             ' Only "True" and "False" in any letter case match. "1", "0" and "yes" do not, and
             ' StrComp treats Nothing as an empty string, so it returns False.
             IsBool = ((StrComp(Boolean.FalseString, sData, vbTextCompare) = 0) Or (StrComp(Boolean.TrueString, sData, vbTextCompare) = 0))
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNativeException)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeException)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeException, False)
         End Try
     End Function
@@ -237,7 +237,7 @@ Public Module modMathUtils
                 i = i + 1
             Loop
             NumDecimals = i
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNativeException)
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeException)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeException, False)
         End Try
     End Function

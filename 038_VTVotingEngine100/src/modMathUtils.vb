@@ -23,7 +23,7 @@ Public Module modMathUtils
 			ComparePrices = CompareSingles(fPrice1, fPrice2, PRICE_EPSILON)
 
 
-		Catch exc As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNatErr)
+		Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNatErr)
 			modOTError.LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNatErr, False)
 		End Try
 
@@ -40,7 +40,7 @@ Public Module modMathUtils
 
 			CompareDoubleToSingle = CompareDoubles(dDouble, fSingle, dPrecision)
 
-		Catch exc As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNatErr)
+		Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNatErr)
 			modOTError.LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNatErr, False)
 		End Try
 
@@ -53,7 +53,7 @@ Public Module modMathUtils
 
 			CompareSingleToDouble = CompareDoubles(fSingle, dDouble, dPrecision)
 
-		Catch exc As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNatErr)
+		Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNatErr)
 			modOTError.LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNatErr, False)
 		End Try
 
@@ -84,7 +84,7 @@ Public Module modMathUtils
 			Else
 				CompareSingles = 1
 			End If
-		Catch exc As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNatErr)
+		Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNatErr)
 			modOTError.LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNatErr, False)
 		End Try
 
@@ -115,7 +115,7 @@ Public Module modMathUtils
 				CompareDoubles = 1
 			End If
 
-		Catch exc As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNatErr)
+		Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNatErr)
 			modOTError.LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNatErr, False)
 		End Try
 
@@ -156,7 +156,7 @@ Public Module modMathUtils
 			End Select
 			GetDPPricePrecission = Math.Max(nDPPrecission, nPrecission)
 
-		Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNatErr)
+		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNatErr)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNatErr, False)
 		End Try
 
@@ -173,7 +173,7 @@ Public Module modMathUtils
 		Try
 
 			MakePercent = (fValue - 1) * 100
-		Catch exc As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNatErr)
+		Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNatErr)
 			modOTError.LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNatErr, False)
 		End Try
 
@@ -200,7 +200,7 @@ Public Module modMathUtils
 				CompareSinglesPct = 1
 			End If
 
-		Catch exc As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNatErr)
+		Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNatErr)
 			modOTError.LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNatErr, False)
 		End Try
 
@@ -217,7 +217,7 @@ Public Module modMathUtils
 			If val > max Then val = max
 			If val < min Then val = min
 
-		Catch exc As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNatErr)
+		Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNatErr)
 			modOTError.LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNatErr, False)
 		End Try
 
@@ -241,7 +241,7 @@ Public Module modMathUtils
 
 			Factorial = dFactorial
 
-		Catch exc As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNatErr)
+		Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNatErr)
 			modOTError.LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNatErr, False)
 		End Try
 	End Function
@@ -255,7 +255,7 @@ Public Module modMathUtils
 			' Only "True" or "False" in any letter case is accepted. "1" and "yes" are rejected.
 			IsBool = StrComp(Boolean.FalseString, sData, CompareMethod.Text) = 0 Or StrComp(Boolean.TrueString, sData, CompareMethod.Text) = 0
 
-		Catch exc As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNatErr)
+		Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNatErr)
 			modOTError.LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNatErr, False)
 		End Try
 	End Function
@@ -279,7 +279,7 @@ Public Module modMathUtils
 
 			NumDecimals = nDecimals
 
-		Catch exc As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNatErr)
+		Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNatErr)
 			modOTError.LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNatErr, False)
 		End Try
 
