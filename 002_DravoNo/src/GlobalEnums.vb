@@ -22,6 +22,39 @@ Public Enum enuSymbolType
     enuSymbolTypeForexBase = 12
     enuSymbolTypeOptionableEquity = 13
     enuSymbolTypeOptionableEquityV2 = 14
+    ' Names the other parts use for the members above
+    SYMBOL_STOCK = enuSymbolTypeStock
+    SYMBOL_FUTURE = enuSymbolTypeFuture
+    [Option] = enuSymbolTypeOption
+    Stock = enuSymbolTypeStock
+    enuComposite = enuSymbolTypeComposite
+    Future = enuSymbolTypeFuture
+    enuIndex = enuSymbolTypeIndex
+    enuFutureSpread = enuSymbolTypeFutureSpread
+    enuOption = enuSymbolTypeOption
+    FutureSpread = enuSymbolTypeFutureSpread
+    StockSpread = enuSymbolTypeStockSpread
+    eFUTURE = enuSymbolTypeFuture
+    eStock = enuSymbolTypeStock
+    eForex = enuSymbolTypeForex
+    Forex = enuSymbolTypeForex
+    eOption = enuSymbolTypeOption
+    stOption = enuSymbolTypeOption
+    CommodityFutures = enuSymbolTypeCommodity
+    CommonStock = enuSymbolTypeStock
+    Equity = enuSymbolTypeStock
+    nstEquity = enuSymbolTypeStock
+    FuturesSymbol = enuSymbolTypeFuture
+    Indexes = enuSymbolTypeIndex
+    MutualFund = enuSymbolTypeFund
+    SYMBOL_MUTUALFUND = enuSymbolTypeFund
+    OptionContract = enuSymbolTypeOption
+    Options = enuSymbolTypeOption
+    enuOptions = enuSymbolTypeOption
+    SYMBOL_FX = enuSymbolTypeForex
+    eFX = enuSymbolTypeForex
+    ForexType = enuSymbolTypeForex
+    enuNone = enuSymbolTypeInvalid
 End Enum
 
 <System.Runtime.InteropServices.Guid("CE579D63-230F-4132-BF60-B4539626A882")> _
@@ -160,6 +193,8 @@ Public Enum enuReleaseType
     AUTOBUILD = 2
     PRERELEASE = 3
     OFFICIALRELEASE = 4
+    ' Names the other parts use for the members above
+    enuReleaseTypeRelease = OFFICIALRELEASE
 End Enum
 
 <System.Runtime.InteropServices.Guid("BF07AC8F-A19C-41A5-A6BE-76DE93C94D0A")> _
@@ -274,6 +309,9 @@ Public Enum enuVBACompileProject
         enuCompileDSSMarketFilters
         enuCompileAlerts
         enuCompileQuickIndicators
+        ' Names the other parts use for the members above
+        TradePlan = enuCompileTradePlans
+        enuStrategyScript = enuCompileStrategies
     End Enum
 
 
@@ -319,6 +357,10 @@ Public Enum enumVBAScriptType
         enuEndEnum = enuQuickIndicator
         'List other (unchoosable types here)
         enuAny
+        ' Names the other parts use for the members above
+        Strategy = enuSystem
+        vbaScriptStrategy = enuSystem
+        Formula = enuTechFormula
     End Enum
 
     ''' <summary>
@@ -351,6 +393,9 @@ Public Enum enumVBAScriptType
         Both = 0
         SigLong
         SigShort
+        ' Names the other parts use for the members above
+        [Long] = SigLong
+        [Short] = SigShort
     End Enum
 
     ''' <summary>
@@ -375,6 +420,22 @@ Public Enum enumVBAScriptType
         enuSignalsPendingLong = &H1000
         enuSignalsPendingShort = &H2000
         enuSignalsPendingExit = &H800
+        ' Names the other parts use for the members above
+        NewSignalLong = enuSignalsLong
+        NewSignalShort = enuSignalsShort
+        ReinforcingSignalLong = enuSignalsReinforcingLong
+        ReinforcingSignalShort = enuSignalsReinforcingShort
+        FormingSignalLong = enuSignalsPendingLong
+        FormingSignalShort = enuSignalsPendingShort
+        LastInSignalLong = enuSignalsTradingLong
+        LastInSignalShort = enuSignalsTradingShort
+        BuyEntry = enuSignalsLong
+        SellEntry = enuSignalsShort
+        BuyReinforce1 = enuSignalsReinforcingLong
+        SellReinforce1 = enuSignalsReinforcingShort
+        enuBuySymbolSignal = enuSignalsLong
+        enuSellSignal = enuSignalsShort
+        enuExitSignal = enuSignalsExit
     End Enum
 
     <System.Runtime.InteropServices.Guid("5F39F379-8AAB-44b1-A253-5B1CF5B3BF7B")> _
@@ -659,6 +720,10 @@ Public Enum enuTextAlign
         ''' </summary>
         enuTextFormatEndEllipsis = &H8000&
         enuTextFormatWordEllipsis = &H40000
+        ' Names the other parts use for the members above
+        genuTextBottom = enuTextFormatBottom
+        genuTextHCenter = enuTextFormatHCenter
+        genuTextVCenter = enuTextFormatVCenter
     End Enum
 
     <System.Runtime.InteropServices.Guid("8B638795-1CA1-40FF-87EF-7C4BB9E804FA")> _
@@ -694,6 +759,9 @@ Public Enum enuTerm
         enuTermShort = 0
         enuTermMedium
         enuTermLong
+        ' Names the other parts use for the members above
+        None = enuTermNone
+        enuNone = enuTermNone
     End Enum
 
     <System.Runtime.InteropServices.Guid("6079E2DD-823E-4C3B-92A0-15E9A0D07A99")> _
@@ -876,6 +944,10 @@ Public Enum enuSymbolClass
         enuAuto = 0
         enuMaxRows
         enuMaxCols
+        ' Names the other parts use for the members above
+        enuSectorPlacementAuto = enuAuto
+        enuSectorPlacementMaxRows = enuMaxRows
+        enuSectorPlacementMaxColumns = enuMaxCols
     End Enum
 
     <System.Runtime.InteropServices.Guid("B864215A-C6B7-45C7-863E-BDDEDBDFC005")> _

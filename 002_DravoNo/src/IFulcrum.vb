@@ -18,6 +18,13 @@ Public Interface IFulcrum
         enuFired = 3
         enuInTrade = 4
         enuExpired = 5
+        ' Names the other parts use for the members above
+        Active = enuActive
+        Armed = enuArmed
+        Expired = enuExpired
+        Fired = enuFired
+        InTrade = enuInTrade
+        enuTrading = enuInTrade
     End Enum
     <System.Runtime.InteropServices.Guid("29BB508F-C0BD-4D4D-B8F3-7738E67397CE")> _
     Enum enuFulcrumTradeCondition
@@ -28,11 +35,20 @@ Public Interface IFulcrum
         enuLong ' IOrder.enuOrderAction.enuBuy
         enuShort   ' IOrder.enuOrderAction.enuSell
         enuBoth
+        ' Names the other parts use for the members above
+        [Long] = enuLong
+        [Short] = enuShort
+        LongOrShort = enuBoth
+        genuFulcTradeCondBoth = enuBoth
+        genuFulcTradeCondAbove = enuLong
+        genuFulcTradeCondBelow = enuShort
     End Enum
     <System.Runtime.InteropServices.Guid("3FD5862E-01B6-42B8-A927-D61F0F51BF4D")> _
     Enum enuFulcrumTradeRule
         enuLastTradeCrossesLevel
         enuBarClosesThruLevel
+        ' Names the other parts use for the members above
+        enuClose = enuBarClosesThruLevel
     End Enum
 
     ''' <summary>
@@ -44,6 +60,8 @@ Public Interface IFulcrum
     Enum enuFulcrumArmedRule
         enuLastTradeCrossesLevel
         enuBarClosesThruLevel
+        ' Names the other parts use for the members above
+        enuClose = enuBarClosesThruLevel
     End Enum
 
     Function Initialize() As IFulcrum

@@ -10,6 +10,15 @@ Public Interface INSStops
         enuUseClose = 1
         enuUseHighLow = 2
         enuUseOpen = 3
+        ' Names the other parts use for the members above
+        ecClose = enuUseClose
+        enuClose = enuUseClose
+        ecEntry = enuUseEntry
+        enuEntryPrice = enuUseEntry
+        EntryCalcOption_EntryLevel = enuUseEntry
+        ecHighLow = enuUseHighLow
+        ecOpen = enuUseOpen
+        CalculateAtTradeStepOpen = enuUseOpen
     End Enum
 
 End Interface

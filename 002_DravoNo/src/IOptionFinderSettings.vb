@@ -19,6 +19,14 @@ Public Interface IOptionFinderSettings
 		enuRange
 		enuDoubleRange
 		enuExpiration
+		' Names the other parts use for the members above
+		OptionTargetType_Expiration = enuExpiration
+		Point = enuPoint
+		Range = enuRange
+		Expiration = enuExpiration
+		eRange = enuRange
+		[Double] = enuDoubleRange
+		TargetPointPriceTime = enuPoint
 	End Enum
 
 	<System.Runtime.InteropServices.Guid("7A9D1723-1024-40A8-89AA-755836C725A0")> _
@@ -31,6 +39,15 @@ Public Interface IOptionFinderSettings
 		enuNeutral
 		enuNeutralBullish
 		enuNeutralBearish
+		' Names the other parts use for the members above
+		OptionFinderDirection_Bullish = enuBullish
+		OptionFinderDirection_Bearish = enuBearish
+		OptionFinderDirection_Neutral = enuNeutral
+		Bullish = enuBullish
+		Bearish = enuBearish
+		Neutral = enuNeutral
+		LongOnly = enuBullish
+		ShortOnly = enuBearish
 	End Enum
 
 	<System.Runtime.InteropServices.Guid("40B700E2-B085-436A-B5F8-5F522E0FDB78")> _
@@ -38,6 +55,10 @@ Public Interface IOptionFinderSettings
 		enuLeft
 		enuCenter
 		enuRight
+		' Names the other parts use for the members above
+		genuOptionLabelJustifyLeft = enuLeft
+		genuOptionLabelJustifyCenter = enuCenter
+		genuOptionLabelJustifyRight = enuRight
 	End Enum
 
 	''' <summary>

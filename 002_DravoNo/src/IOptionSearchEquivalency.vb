@@ -23,6 +23,12 @@ Public Interface IOptionSearchEquivalency
 		enuEqual
 		enuGreaterOrEqual
 		enuGreater
+		' Names the other parts use for the members above
+		EQ = enuEqual
+		GT = enuGreater
+		GTE = enuGreaterOrEqual
+		LT = enuLess
+		LTE = enuLessOrEqual
 	End Enum
 
 	''' <summary>

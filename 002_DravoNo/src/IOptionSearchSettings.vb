@@ -19,6 +19,19 @@ Public Interface IOptionSearchSettings
 		enuRiskPercent
 		enuRewardRisk
 		enuTotalValue
+		' Names the other parts use for the members above
+		Margin = enuMargin
+		Dollar = enuGainDollar
+		Percent = enuGainPercent
+		RewardRiskRatio = enuRewardRisk
+		RiskAsDollarAmount = enuRiskDollar
+		RiskAsPercentAmount = enuRiskPercent
+		LowestMargin = enuMargin
+		LowestRisk = enuRiskDollar
+		LowestPercentRisk = enuRiskPercent
+		MaxProfit = enuGainDollar
+		MaxPercentGain = enuGainPercent
+		HighestTotalValue = enuTotalValue
 	End Enum
 
 	Sub ToBinary(ByVal oWriter As System.IO.BinaryWriter)

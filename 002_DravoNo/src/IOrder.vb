@@ -80,6 +80,42 @@ Public Interface IOrder
 		enuSell
 		enuSellShort
 		enuCover
+		' Names the other parts use for the members above
+		Sell = enuSell
+		Cover = enuCover
+		Buy = enuBuy
+		ORDACT_BUY = enuBuy
+		ORDACT_SELL_SHORT = enuSellShort
+		SellShort = enuSellShort
+		OrderAction_SellShort = enuSellShort
+		eBuy = enuBuy
+		OrderAction_Buy = enuBuy
+		OrderAction_Sell = enuSell
+		oaBuy = enuBuy
+		oaSell = enuSell
+		oaSellShort = enuSellShort
+		BuyToCover = enuCover
+		ORDACT_BUY_TO_COVER = enuCover
+		OrderAction_BuyToCover = enuCover
+		eBuyToCover = enuCover
+		oaBuyToCover = enuCover
+		Buy_ToClose = enuCover
+		enuBuyToClose = enuCover
+		BuyToOpen = enuBuy
+		Sell_ToClose = enuSell
+		enuSellToClose = enuSell
+		SellShortToOpen = enuSellShort
+		None = enuNoAction
+		enuNone = enuNoAction
+		oaNone = enuNoAction
+		OrderAction_Default = enuNoAction
+		enuOrderActionUnknown = enuNoAction
+		OrderAction_OpenLong = enuBuy
+		OrderAction_OpenShort = enuSellShort
+		OrderAction_CloseLong = enuSell
+		OrderAction_CloseShort = enuCover
+		eLong = enuBuy
+		eShort = enuSellShort
 	End Enum
 
 	<System.Runtime.InteropServices.Guid("01CD2ABD-CC96-4177-A9BB-BB48111CD4F7")> _
@@ -93,6 +129,24 @@ Public Interface IOrder
 		enuSpread
 		enuSpreadA
 		enuSpreadB
+		' Names the other parts use for the members above
+		[Call] = enuCall
+		Put = enuPut
+		Call_ = enuCall
+		Equity = enuStockFuture
+		EquityBuySell = enuStockFuture
+		Stock = enuStockFuture
+		OrderClass_Stock = enuStockFuture
+		OrderClass_Future = enuStockFuture
+		ocStock = enuStockFuture
+		enuEquity = enuStockFuture
+		ORDER_CLASS_TRADEPLANEQUITY = enuStockFuture
+		CallOptionOrder = enuCall
+		PutOptionOrder = enuPut
+		ORDER_CLASS_TRADEPLANSPREADLEGA = enuSpreadA
+		ORDER_CLASS_TRADEPLANSPREADLEGB = enuSpreadB
+		oc_OptionSpread = enuSpread
+		enuOptionStrategy = enuSpread
 	End Enum
 
 	<System.Runtime.InteropServices.Guid("54346AEA-EF10-4D88-B41D-0426F6C89346")> _
@@ -118,6 +172,18 @@ Public Interface IOrder
 		enuOrderSubmitted
 		enuOrderPendingCancel
 		enuOrderExpired
+		' Names the other parts use for the members above
+		enuActiveOrder = enuOrderLive
+		enuCancelled = enuOrderCanceled
+		enuCancelledOrder = enuOrderCanceled
+		enuExecutedOrder = enuOrderExecuted
+		enuModifiedOrder = enuOrderReplacePlaced
+		enuPartialFillOrder = enuOrderExecuting
+		enuPendingOrder = enuOrderSubmitted
+		enuPurgedOrder = enuOrderRemoved
+		enuRejected = enuOrderRejected
+		enuTrailedOrder = enuOrderPriceUpdate
+		enuSuggestedOrder = enuOrderNotSubmitted
 	End Enum
 
 	<System.Runtime.InteropServices.Guid("3C400123-F7AC-4462-9B7B-8F5F626C3FB7")> _
@@ -159,6 +225,28 @@ Public Interface IOrder
 		enuTTOOrder
 		enuLimitStop
 		enuBarOpen
+		' Names the other parts use for the members above
+		StopLimit = enuStopLimit
+		Market = enuMarket
+		OT_Market = enuMarket
+		Limit = enuLimit
+		otMarket = enuMarket
+		LimitOnClose = enuLimitClose
+		LimitOrder = enuLimit
+		enuLimitOrder = enuLimit
+		PriceLimit = enuLimit
+		MarketOnOpen = enuMarketOpen
+		eOpeningMarket = enuMarketOpen
+		MarketOrder = enuMarket
+		None = enuNoOrder
+		ORD_NONE = enuNoOrder
+		eNone = enuNoOrder
+		Unknown = enuNoOrder
+		[Stop] = enuStopMarket
+		ORD_STOP = enuStopMarket
+		StopLimitOrder = enuStopLimit
+		TrailingPercent = enuTrailingStop
+		MarketsNextBar = enuBarOpen
 	End Enum
 
 	' CASH ORDER
@@ -187,6 +275,13 @@ Public Interface IOrder
 		enuGTC
 		enuIOC
 		enuOPG
+		' Names the other parts use for the members above
+		tifGTC = enuGTC
+		TimeInForce_DAY = enuDay
+		GTC = enuGTC
+		GoodTillCancel = enuGTC
+		enuGoodTillCancel = enuGTC
+		tifGoodUntilCanceled = enuGTC
 	End Enum
 
 	<System.Runtime.InteropServices.Guid("36FBA6AB-289F-4281-A3DA-CA896222B250")> _
@@ -199,6 +294,20 @@ Public Interface IOrder
 		enuOffsetUnitPercent
 		enuOffsetUnitPoints
 		enuOffsetVirtualLevel
+		' Names the other parts use for the members above
+		enuATR = enuOffsetUnitATR
+		enuPercent = enuOffsetUnitPercent
+		enuPoints = enuOffsetUnitPoints
+		OFFSET_UNIT_NONE = enuOffsetUnitNone
+		Points = enuOffsetUnitPoints
+		None = enuOffsetUnitNone
+		Percent = enuOffsetUnitPercent
+		ATRMultiplier = enuOffsetUnitATR
+		OU_POINTS = enuOffsetUnitPoints
+		UnitPoint = enuOffsetUnitPoints
+		NotApplicable = enuOffsetUnitNone
+		Unknown = enuOffsetUnitNone
+		ouVirtual = enuOffsetVirtualLevel
 	End Enum
 
 	<System.Runtime.InteropServices.Guid("E7B8FE86-6752-4716-BE66-9692604F19AF")> _

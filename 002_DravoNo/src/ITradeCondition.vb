@@ -142,6 +142,17 @@ Public Interface ITradeCondition
         enuVirtual
         enuOrder
         enuBoth
+        ' Names the other parts use for the members above
+        ConditionType_Order = enuOrder
+        ConditionType_None = enuUndefined
+        enuNone = enuUndefined
+        enuUnknown = enuUndefined
+        CONDITION_ORDERCOND = enuOrder
+        ConditionType_Stop = enuVirtual
+        [Stop] = enuVirtual
+        enuStopCondition = enuVirtual
+        enuStopOnlyCondition = enuVirtual
+        ConditionType_VirtualStopAndOrder = enuBoth
     End Enum
     ''' <summary>
     ''' enuNone is -1, which makes enuStop 0. An uninitialized field therefore reads as enuStop,
@@ -154,5 +165,23 @@ Public Interface ITradeCondition
         enuIndicator
         enuSystem
         enuVBA
+        ' Names the other parts use for the members above
+        None = enuNone
+        vtNone = enuNone
+        vtStop = enuStop
+        [Stop] = enuStop
+        VirtualType_Stop = enuStop
+        VBA = enuVBA
+        VIRTUAL_NONE = enuNone
+        NoCondition = enuNone
+        NoVirtual = enuNone
+        TRIG_NONE = enuNone
+        enuNormal = enuNone
+        StopCondition = enuStop
+        enuStandardStop = enuStop
+        OmniScript = enuVBA
+        OmniScriptCondition = enuVBA
+        vtOmniScript = enuVBA
+        VirtualType_OmniScript = enuVBA
     End Enum
 End Interface

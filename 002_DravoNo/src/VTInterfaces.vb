@@ -570,6 +570,8 @@ End Interface
         Alert_Active
         Alert_Triggered
         Alert_Expired
+        ' Names the other parts use for the members above
+        Active = Alert_Active
     End Enum
 
 
@@ -615,6 +617,16 @@ End Interface
         ALERT_rtPrevClose = 5
         ALERT_rtTradeSize = 10
         ALERT_rtVolume = 8
+        ' Names the other parts use for the members above
+        EnterExitSignal = ALERT_NewSignal
+        EnterExitSignalGroup = ALERT_NewSignalByGroup
+        EnterExitSignalMap = ALERT_NewSignalAnySymbol
+        IndicatorAlert = ALERT_Indicator
+        IndicatorAlertGroup = ALERT_IndicatorByGroup
+        IndicatorAlertMap = ALERT_IndicatorAnySymbol
+        PatternAlert = ALERT_NewPattern
+        PatternAlertGroup = ALERT_NewPatternByGroup
+        PatternAlertMap = ALERT_NewPatternAnySymbol
     End Enum
 
     ''' <summary>

@@ -17,4 +17,9 @@ Public Enum enuDPCalculationType
     enuDPCalculationOptionPLCurve
     enuDPCalculationWildersPivots
     enuDPCalculationDynamicTarget 'VT-2531
+    ' Names the other parts use for the members above
+    Volatility = enuDPCalculationTypeVolatility
+    enuVolatility = enuDPCalculationTypeVolatility
+    ImpliedVolatility = enuDPCalculationTypeVolatility
+    enuDPCalcTypeOptionProfileLossCurvesPTF = enuDPCalculationOptionPLCurve
 End Enum

@@ -21,12 +21,33 @@ Public Enum enuMode
     REMOTE_MODE = 9
     SIMULATION_MODE = 10
     HOT_STRATEGY_FINDER_MODE = 11
+    ' Names the other parts use for the members above
+    emGameMode = GAME_MODE
+    BackTest = LAB_MODE
+    Game = GAME_MODE
+    enuModeGame = GAME_MODE
+    ReplayGame = GAME_MODE
+    LiveTrading = REAL_MODE
+    Real = REAL_MODE
+    omLIVE = REAL_MODE
+    enuModeTrading = REAL_MODE
+    RealTime = REAL_MODE
+    Paper = SIMULATION_MODE
+    PaperTrading = SIMULATION_MODE
+    TradingSimulation = SIMULATION_MODE
+    enuSimulation = SIMULATION_MODE
+    SimData = SIMULATION_MODE
+    RealTimeRemoteMode = REMOTE_MODE
+    Redirected = REMOTE_MODE
+    MarketView = MARKET_MODE
 End Enum
 
 <Guid("04C0C4BE-0991-41AA-8EDF-0C27F8B7EEB0")> _
 Public Enum enuPriceScalePosition
     enuPriceScaleRight = 0
     enuPriceScaleLeft = 1
+    ' Names the other parts use for the members above
+    genuPriceScaleLeft = enuPriceScaleLeft
 End Enum
 
 <Guid("22B0C6DA-0E41-4455-85CD-F9DCBEAD5FCB")> _
@@ -65,6 +86,8 @@ Public Enum enuPatternDirection
     enuShortDistant = -6
     enuNone = -7
     enuBoth = -8
+    ' Names the other parts use for the members above
+    None = enuNone
 End Enum
 
 <Guid("C1C348AE-A82D-443F-9E90-A2D2075532D4")> _
@@ -100,6 +123,30 @@ Public Enum enuPeriodicity
     enuPeriodQuarterly = 5
     enuPeriodYearly = 6
     enuPeriodAll = 255
+    ' Names the other parts use for the members above
+    Daily = enuPeriodDaily
+    Monthly = enuPeriodMonthly
+    Weekly = enuPeriodWeekly
+    enuDaily = enuPeriodDaily
+    genuHeikinAshi = enuPeriodHeikinAshi
+    genuPointAndFigure = enuPeriodPointAndFigure
+    genuDaily = enuPeriodDaily
+    genuWeekly = enuPeriodWeekly
+    genuMonthly = enuPeriodMonthly
+    genuQuarterly = enuPeriodQuarterly
+    genuYearly = enuPeriodYearly
+    PERIODICITY_TICKS = enuPeriodTicks
+    DailyBars = enuPeriodDaily
+    Day = enuPeriodDaily
+    EndOfDay = enuPeriodDaily
+    Minute = enuPeriodMinutes
+    genu1Minute = enuPeriodMinutes
+    Intraday = enuPeriodMinutes
+    NOTSET = enuPeriodInvalid
+    None = enuPeriodInvalid
+    Unspecified = enuPeriodInvalid
+    genu3LineBreak = enuPeriodThreeLineBreak
+    genuTick = enuPeriodTicks
 End Enum
 
 <Guid("FC8C5C81-BDD9-4A76-AF49-57F4B8E5913A")> _
@@ -187,6 +234,15 @@ Public Enum enuField
     ''' leaves the sign bit clear so the mask stays positive.
     ''' </summary>
     enuFieldAll = &H7FFFFFFF
+    ' Names the other parts use for the members above
+    Close = enuFieldClose
+    enuBid = enuFieldBid
+    enuAsk = enuFieldAsk
+    rtBid = enuFieldBid
+    rtAsk = enuFieldAsk
+    BestAsk = enuFieldAsk
+    BestBid = enuFieldBid
+    PRICE_LAST = enuFieldLast
 End Enum
 
 <Guid("02845149-A8AC-4E87-8279-D3E42BCBD52E")> _
@@ -198,6 +254,9 @@ Public Enum enuFieldType
     enuFieldTypeSingle = 4
     enuFieldTypeDouble = 5
     enuFieldTypeBinary = 6
+    ' Names the other parts use for the members above
+    ftBoolean = enuFieldTypeBoolean
+    ftNumber = enuFieldTypeDouble
 End Enum
 
 <Guid("3E6D0A2C-D5FB-4EBA-8994-2657E5B97F3A")> _
@@ -238,6 +297,8 @@ Public Enum enuGraphProp
     enuGraphPoints = -9994
     enuGraphTPExchange = -9993
     enuGraphPropShowAcrossAllTimeframes = -9992
+    ' Names the other parts use for the members above
+    giGRAPH_PROP_CHARTZONE = enuGraphPropChartZone
 End Enum
 
 <Guid("D996FCF5-35EB-4E9C-9332-BCFBF87C8B83")> _
@@ -278,6 +339,8 @@ Public Enum enuGraphType
     enuGraphTypeInsideRange = 33
     enuGraphTypeOutsideRange = 34
     enuGraphTypeSineWave = 35
+    ' Names the other parts use for the members above
+    enuFulcrum = enuGraphTypeFulcrum
 End Enum
 
 <Guid("E5EA32F7-C1F8-4134-B744-64FC381572D4")> _
@@ -318,6 +381,9 @@ Public Enum enuLineStyle
     enuLineStyleDashDot = 3
     enuLineStyleDashDotDot = 4
     enuLineStyleLast = 4
+    ' Names the other parts use for the members above
+    Solid = enuLineStyleSolid
+    genuLineSolid = enuLineStyleSolid
 End Enum
 
 <Guid("8418DA2D-3812-440A-B009-96014E03FBDA")> _
@@ -374,6 +440,9 @@ Public Enum enuMouseButtons
     enuLeftButton = 1
     enuRightButton = 2
     enuMiddleButton = 4
+    ' Names the other parts use for the members above
+    genuMouseLeft = enuLeftButton
+    genuMouseRight = enuRightButton
 End Enum
 
 '---------------------------------------------------------------------------------
@@ -760,6 +829,9 @@ Public Enum enuParamType
     enuParamTypeEnum
     enuParamTypePeriod
     enuParamTypePlot
+    ' Names the other parts use for the members above
+    enuString = enuParamTypeString
+    enuEnum = enuParamTypeEnum
 End Enum
 
 <Guid("2274DDD9-EDCB-4C5A-8F45-B6492ED32A7C")> _
@@ -919,6 +991,11 @@ Public Enum enuPriceUnit
     enuPriceUnitATR = 1
     enuPriceUnitPercent = 2
     enuPriceUnitPoints = 3
+    ' Names the other parts use for the members above
+    ePercent = enuPriceUnitPercent
+    ATR = enuPriceUnitATR
+    PERCENT = enuPriceUnitPercent
+    POINTS = enuPriceUnitPoints
 End Enum
 
 <Guid("65D39A87-9505-49E9-BB7F-E5723CE200B9")> _
@@ -938,4 +1015,6 @@ Public Enum enuProfileMode
     enuEOD = 0
     enuRT = 1
     enuTest = 2
+    ' Names the other parts use for the members above
+    enuProfileModeTest = enuTest
 End Enum
