@@ -1,4 +1,4 @@
-Imports System.Runtime.InteropServices
+﻿Imports System.Runtime.InteropServices
 
 <Guid(ITradePlan_GUID)> _
 Public Interface ITradePlan
@@ -15,5 +15,66 @@ Public Interface ITradePlan
     Structure TypeTradePlanState
         Dim bActive As Boolean
     End Structure
+
+    <Guid(enuValidationError_GUID)> _
+    Enum enuValidationError
+        enuNone = 0
+        enuInvalidExpression = 1
+        enuInvalidRoute = 2
+        enuOrderSupportInvalid = 3
+        enuStopReverseInvalid = 4
+        ' Names the other parts use for the members above
+        None = enuNone
+        NoError = enuNone
+    End Enum
+
+    Property Symbol() As String
+    Property Country() As String
+    Property Exchange() As String
+    Property SymbolType() As enuSymbolType
+    Property AccountName() As String
+    Property Periodicity() As enuPeriodicity
+    Property Compression() As Short
+    ''' <summary>The exchange whose trading session the plan follows.</summary>
+    Property TPExchange() As String
+    Property TradePlanBase() As String
+    Property TemplateTarget() As ITradePlanTemplate.enuTemplateTarget
+    Property InitialQuantity() As Single
+    Property LongSide() As Boolean
+    Property CurrentStep() As Integer
+    Property Started() As Boolean
+    Property StartDate() As Date
+    Property Completed() As Boolean
+    Property CompletedDate() As Date
+    Property CloseAllOnComplete() As Boolean
+    Property CustomPlan() As Boolean
+    Property UpdateInDB() As Boolean
+    ReadOnly Property Steps() As List(Of ITradeStep)
+    ReadOnly Property UnderlyerLegID() As Integer
+    ReadOnly Property LegCount() As Integer
+    ReadOnly Property HasOptionOrders() As Boolean
+    ReadOnly Property OptionSearchSettings() As IOptionSearchSettings
+    ReadOnly Property OptionFinderSettings() As IOptionFinderSettings
+
+    Function Clone(ByVal colStops As SortedList, ByVal oOTUtility As IOTUtility) As ITradePlan
+    Sub FromBinary(ByVal sAccountName As String, ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short, ByVal sTPExchange As String, ByVal colStops As SortedList, ByVal oOTUtility As IOTUtility, ByVal oReader As System.IO.BinaryReader)
+    Sub ToBinary(ByVal oWriter As System.IO.BinaryWriter)
+    Function Validate(ByVal oOrderSupport As IOrderSupport, ByRef bOptionOrderWarning As Boolean, ByRef nError As enuValidationError, ByRef sError As String) As Boolean
+    Function ValidateForExecution(ByVal oOrderSupport As IOrderSupport, ByVal oDP As CNSDPBase, ByVal oIndicators As CIndicatorLibBase, ByVal nMode As enuMode, ByVal bCheckStops As Boolean, ByRef nError As enuValidationError, ByRef sError As String) As Boolean
+    Sub ExtendPlan(ByVal oOrderSupport As IOrderSupport, ByVal oDP As CNSDPBase, ByVal bQuickTrade As Boolean, ByVal oOption As IOption)
+    Sub IdentifyLegs()
+    Function GetExpectedLegQuantity(ByVal nLegID As Integer, ByVal nStep As Integer) As Single
+    Function GetExpectedLegs(ByVal nStep As Integer, ByVal oDP As CNSDPBase, ByVal nStepStartRec As Integer) As Dictionary(Of Integer, IOrderClassInfo)
+    Function GetRecentOrderLevel(ByVal nLegID As Integer, ByVal oDP As CNSDPBase, ByVal nRec As Integer) As Double
+    Sub CopyLegInfo(ByVal oOrder As ITradePlanOrder)
+    Sub SetOptionContractForLeg(ByVal oContract As IOptionContract, ByVal nLegID As Integer)
+    Function FirstOrder(ByVal nLegID As Integer) As ITradePlanOrder
+    Function FirstOrderInLeg(ByVal nStep As Integer, ByVal nCondition As Integer, ByVal nOrder As Integer) As Boolean
+    Function LegOrders(ByVal nLegID As Integer, ByVal bCurrentStepOnly As Boolean, ByVal bSubmittedOnly As Boolean, ByVal bFilledOnly As Boolean) As List(Of ITradePlanOrder)
+    Sub SetPlanDirection(ByVal nOrderAction As IOrder.enuOrderAction)
+    Sub SetLegDirection(ByVal nOrderAction As IOrder.enuOrderAction, ByVal nStep As Integer, ByVal nCondition As Integer, ByVal nOrder As Integer)
+    Sub ApplySpreadRatio(ByVal fRatio As Single)
+    Function GetStepSummary(ByVal nStep As Integer) As String
+    Function DetermineInitialQuantity(ByVal fQuantity As Single) As Single
 
 End Interface
