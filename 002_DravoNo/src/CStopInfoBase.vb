@@ -1,4 +1,4 @@
-''' <summary>
+﻿''' <summary>
 ''' Maps INSStopInfo onto overridable members, so derived classes only store the stops and answer
 ''' the per-stop queries by nStop.
 ''' </summary>
@@ -7,10 +7,11 @@ Public MustInherit Class CStopInfoBase
 
     ''' <summary>
     ''' The host passes an INSPlottable; CType throws InvalidCastException unless it is a CStopBase
-    ''' or derives from one.
+    ''' or derives from one. Returns the index (nStop) under which the host reads the added stop.
     ''' </summary>
     Private Function INSStopInfo_AddStop(ByVal oStop As INSPlottable) As Integer Implements INSStopInfo.AddStop
         AddStop(CType(oStop, CStopBase))
+        Return NumStops - 1
     End Function
 
     Public MustOverride Sub Dispose()
