@@ -1,2 +1,11 @@
+''' <summary>The details of an order to place or replace at a broker.</summary>
 Public Class CTypePlaceOrderDetails
+    Public sAccountName As String
+    Public nOrderAction As IOrder.enuOrderAction
+    Public nOrderType As IOrder.enuOrderType
+    Public nOrderTIF As IOrder.enuTimeInForce
+    Public sOrderRoute As String
+    Public fQuantity As Single
+    Public dLimitPrice As Double
+    Public dStopPrice As Double
 End Class
