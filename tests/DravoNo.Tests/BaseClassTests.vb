@@ -1,0 +1,119 @@
+Imports Xunit
+
+Public Class BaseClassTests
+
+    Private Class CSeries
+        Inherits CNSDPBase
+    End Class
+
+    Private Class CPointsStop
+        Inherits CStopBase
+    End Class
+
+    Private Class CStops
+        Inherits CStopInfoBase
+        Private ReadOnly mcolStops As New List(Of CStopBase)
+        Public Overrides Sub Dispose()
+        End Sub
+        Public Overrides Sub AddStop(ByVal oStop As CStopBase)
+            mcolStops.Add(oStop)
+        End Sub
+        Public Overrides ReadOnly Property NumStops() As Integer
+            Get
+                Return mcolStops.Count
+            End Get
+        End Property
+        Public Overrides ReadOnly Property Unit(ByVal nStop As Integer) As enuPriceUnit
+            Get
+                Return mcolStops(nStop).Unit
+            End Get
+        End Property
+        Public Overrides ReadOnly Property UsesClose(ByVal nStop As Integer) As Boolean
+            Get
+                Return mcolStops(nStop).UseClosePrice
+            End Get
+        End Property
+        Public Overrides ReadOnly Property EntryCalcOption(ByVal nStop As Integer) As INSStops.enuEntryCalcOptions
+            Get
+                Return mcolStops(nStop).EntryCalcOption
+            End Get
+        End Property
+        Public Overrides ReadOnly Property NumParams(ByVal nStop As Integer) As Integer
+            Get
+                Return mcolStops(nStop).NumParameters
+            End Get
+        End Property
+        Public Overrides ReadOnly Property ParamValue(ByVal nStop As Integer, ByVal nParam As Integer) As Single
+            Get
+                Return mcolStops(nStop).ParameterValue(nParam)
+            End Get
+        End Property
+    End Class
+
+    ' Monday 4 to Tuesday 12 March 2024, seven trading days.
+    Private Shared Function MakeSeries() As CSeries
+        Dim oDP As New CSeries
+        Dim adDate() As Date = {#3/4/2024#, #3/5/2024#, #3/6/2024#, #3/7/2024#, #3/8/2024#, #3/11/2024#, #3/12/2024#}
+        oDP.Symbol = "XYZ"
+        oDP.SetBars(adDate, New Single() {10, 11, 12, 13, 14, 15, 16}, New Single() {11, 12, 13, 14, 15, 16, 17}, _
+                    New Single() {9, 10, 11, 12, 13, 14, 15}, New Single() {10.5, 11.5, 12.5, 13.5, 14.5, 15.5, 12}, _
+                    New Single() {100, 100, 100, 100, 100, 200, 200})
+        Return oDP
+    End Function
+
+    <Fact>
+    Public Sub Series_ReadsBackByRecordArrayAndDate()
+        Dim oDP As CSeries = MakeSeries()
+        Assert.Equal(7, oDP.NumRec)
+        Assert.Equal(12.5F, oDP.Close(2))
+        Assert.Equal(oDP.High(4), oDP.ArrHigh(4))
+        Assert.Equal(#3/7/2024#, oDP.Date(3))
+        Assert.Equal(3, oDP.FindRecordByDate(#3/7/2024#))
+        Assert.Equal(4, oDP.FindRecordByDate(#3/10/2024#))        ' Sunday: the Friday before
+        Assert.Equal(-1, oDP.FindRecordByDate(#3/1/2024#))
+        Assert.Equal(oDP.TBO(4) + 1, oDP.TBO(5))                   ' Friday to Monday is one trading day
+        Assert.Equal(#3/11/2024#, oDP.ConvertTBOToDate(oDP.TBO(5), enuPeriodicity.enuPeriodDaily, 1))
+    End Sub
+
+    <Fact>
+    Public Sub Series_WeeklyFromDailyJoinsEachWeeksBars()
+        Dim oWeekly As CNSDPBase = MakeSeries().GetDP(enuDPConfirmation.enuDPConfirmationTimeFrame, enuPeriodicity.enuPeriodWeekly, 1)
+        Assert.Equal(2, oWeekly.NumRec)
+        Assert.Equal(10.0F, oWeekly.Open(0))
+        Assert.Equal(15.0F, oWeekly.High(0))
+        Assert.Equal(14.5F, oWeekly.Close(0))
+        Assert.Equal(500.0F, oWeekly.Volume(0))
+        Assert.Equal(14.0F, oWeekly.Low(1))
+        Assert.Null(MakeSeries().GetDP(enuDPConfirmation.enuDPConfirmationTimeFrame, enuPeriodicity.enuPeriodMinutes, 1))
+    End Sub
+
+    <Fact>
+    Public Sub Stop_ExitsOnTheFirstBarThatReachesItsLevel()
+        Dim oStop As New CPointsStop
+        Dim tExit As INSStops.TypeExitInfo
+        oStop.ParameterValue(0) = 2.5F
+        oStop.CalculateExit(True, MakeSeries(), Nothing, 4, 14.5F, False, Nothing, Nothing, Nothing, tExit)
+        Assert.Equal(12.0F, tExit.fCurrentLossLevel)
+        Assert.Equal(-1, tExit.nExitBar)                             ' lows 14 and 15 after the entry stay above
+        oStop.UseClosePrice = True
+        oStop.CalculateExit(True, MakeSeries(), Nothing, 5, 15.5F, False, Nothing, Nothing, Nothing, tExit)
+        Assert.Equal(6, tExit.nExitBar)                              ' close 12 on 12 March is below 13
+    End Sub
+
+    <Fact>
+    Public Sub StopInfo_AddStopReturnsTheIndexOfTheAddedStop()
+        Dim oInfo As INSStopInfo = New CStops
+        Assert.Equal(0, oInfo.AddStop(New CPointsStop))
+        Assert.Equal(1, oInfo.AddStop(New CPointsStop))
+        Assert.Equal(2, oInfo.NumStops)
+    End Sub
+
+    <Fact>
+    Public Sub EnumSynonyms_EqualTheMembersTheyStandFor()
+        Assert.Equal(enuSymbolType.enuSymbolTypeStock, enuSymbolType.Equity)
+        Assert.Equal(enuPeriodicity.enuPeriodDaily, enuPeriodicity.genuDaily)
+        Assert.Equal(IOrder.enuOrderAction.enuCover, IOrder.enuOrderAction.BuyToCover)
+        Assert.Equal(ITradePlan.enuValidationError.enuNone, ITradePlan.enuValidationError.NoError)
+    End Sub
+
+End Class
