@@ -1,4 +1,4 @@
-Option Strict Off
+﻿Option Strict Off
 Option Explicit On
 
 Imports System.Runtime.InteropServices
@@ -142,6 +142,8 @@ Public Enum enuPeriodicity
     Minute = enuPeriodMinutes
     genu1Minute = enuPeriodMinutes
     Intraday = enuPeriodMinutes
+    Hourly = enuPeriodMinutes
+    Quarter_Hour = enuPeriodMinutes
     NOTSET = enuPeriodInvalid
     None = enuPeriodInvalid
     Unspecified = enuPeriodInvalid
@@ -812,6 +814,8 @@ Public Enum enuPCDPalette
     enuPalSysConfirmEntry
     enuPalSysConfirmExit
     enuPalSysBlue
+    ' Names the other parts use for the members above
+    pcdaSYSTEMDEFAULT = enuPalSysplot1
 End Enum
 
 Public Enum enuPairRatioDateType
