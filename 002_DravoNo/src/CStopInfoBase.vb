@@ -1,4 +1,4 @@
-﻿''' <summary>
+''' <summary>
 ''' Maps INSStopInfo onto overridable members, so derived classes only store the stops and answer
 ''' the per-stop queries by nStop.
 ''' </summary>

@@ -1,4 +1,4 @@
-﻿Imports System.Runtime.InteropServices
+Imports System.Runtime.InteropServices
 
 <Guid(INSStopsGUID)> _
 Public Interface INSStops

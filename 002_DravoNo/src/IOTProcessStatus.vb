@@ -3,5 +3,5 @@ Imports System.Runtime.InteropServices
 <Guid(IOTProcessStatusGUID)> _
 Public Interface IOTProcessStatus
     Property ProcessMajor() As String
-    ReadOnly Property ProcessIsCancelable() As Boolean
+    Property ProcessIsCancelable() As Boolean
 End Interface

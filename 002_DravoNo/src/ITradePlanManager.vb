@@ -1,4 +1,4 @@
-﻿Imports System.Runtime.InteropServices
+Imports System.Runtime.InteropServices
 
 ''' <summary>
 ''' The trade plan engine: creates, edits, applies and closes the trade plans of each account and

@@ -1,4 +1,4 @@
-﻿Imports System.Runtime.InteropServices
+Imports System.Runtime.InteropServices
 
 ''' <summary>
 ''' A trade plan template: a named pair of plans (long and short) for a kind of instrument, copied
