@@ -7,6 +7,11 @@
 Public MustInherit Class CStopBase
     Inherits CPlottableBase
 
+    ''' <summary>The index of each parameter of the stop: ePoints is its distance.</summary>
+    Public Enum enuStopParameters
+        ePoints = 0
+    End Enum
+
     Private mnEntryCalcOption As INSStops.enuEntryCalcOptions = INSStops.enuEntryCalcOptions.enuUseEntry
     Private mnUnit As enuPriceUnit = enuPriceUnit.enuPriceUnitPoints
     Private mbUseClosePrice As Boolean

@@ -7,6 +7,11 @@ Imports System.Runtime.InteropServices
 <Guid(IOTGraphGUID)> _
 Public Interface IOTGraph
 
+    ''' <summary>Property numbers of the utility graphs (the option finder's target area).</summary>
+    Enum enuGraphUtilityType
+        TargetArea = 1
+    End Enum
+
     Sub Initialize(ByVal oPicture As IOTPicture, ByVal oGraphManager As IOTGraphManager, ByVal oDP As COTDPBase)
     Sub Terminate()
     ReadOnly Property Name() As String
