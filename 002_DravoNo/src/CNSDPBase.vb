@@ -216,6 +216,27 @@ Public MustInherit Class CNSDPBase
         Return nFound
     End Function
 
+    ''' <summary>
+    ''' The last record whose TBO is at or before nTBO; -1 when nTBO is before the first record.
+    ''' </summary>
+    Public Function FindRecordByTBO(ByVal nTBO As Integer) As Integer
+        Dim nLow As Integer = 0
+        Dim nHigh As Integer = madDate.Length - 1
+        Dim nMid As Integer
+        Dim nFound As Integer = -1
+
+        Do While nLow <= nHigh
+            nMid = (nLow + nHigh) \ 2
+            If TBO(nMid) <= nTBO Then
+                nFound = nMid
+                nLow = nMid + 1
+            Else
+                nHigh = nMid - 1
+            End If
+        Loop
+        Return nFound
+    End Function
+
     Private Shared Function IsTimeBased(ByVal nPeriodicity As enuPeriodicity) As Boolean
         Select Case nPeriodicity
             Case enuPeriodicity.enuPeriodMinutes, enuPeriodicity.enuPeriodDaily, enuPeriodicity.enuPeriodWeekly, _

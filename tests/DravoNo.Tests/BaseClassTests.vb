@@ -73,6 +73,7 @@ Public Class BaseClassTests
         Assert.Equal(-1, oDP.FindRecordByDate(#3/1/2024#))
         Assert.Equal(oDP.TBO(4) + 1, oDP.TBO(5))                   ' Friday to Monday is one trading day
         Assert.Equal(#3/11/2024#, oDP.ConvertTBOToDate(oDP.TBO(5), enuPeriodicity.enuPeriodDaily, 1))
+        Assert.Equal(4, oDP.FindRecordByTBO(oDP.TBO(5) - 1))
     End Sub
 
     <Fact>
