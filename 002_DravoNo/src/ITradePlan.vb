@@ -14,6 +14,98 @@ Public Interface ITradePlan
     <Guid(TypeTradePlanState_GUID)> _
     Structure TypeTradePlanState
         Dim bActive As Boolean
+        Dim sAccountName As String
+        Dim tSymbolInfo As tSymbol
+        Dim nPeriodicity As enuPeriodicity
+        Dim nCompression As Short
+        Dim sTPExchange As String
+        Dim bLong As Boolean
+        Dim bPending As Boolean
+        Dim bCompleted As Boolean
+        Dim bEditMode As Boolean
+        Dim bInPosition As Boolean
+        Dim bPosition As Boolean
+        Dim bFulcrum As Boolean
+        Dim bHasSpreadPlan As Boolean
+        Dim bOptionsOnly As Boolean
+        Dim fEntryLevel As Single
+        Dim fUnderlyerLevel As Single
+        Dim nCurrentStep As Integer
+        Dim nNumSteps As Integer
+        ''' <summary>The record each step started on, by step.</summary>
+        Dim anStepRecs() As Integer
+        Dim nNumOrders As Integer
+        Dim atOrders() As TypeTradePlanStateOrder
+        Dim nNumVirtuals As Integer
+        Dim atVirtuals() As TypeTradePlanStateVirtual
+        Dim nNumFulcrums As Integer
+        Dim atFulcrums() As TypeTradePlanStateFulcrum
+        ''' <summary>The option positions and how their profit/loss curves are drawn.</summary>
+        Dim colPositions As List(Of CPositionInfo)
+        Dim bProfitCurve As Boolean
+        Dim fProfitCurve As Single
+        Dim bLossCurve As Boolean
+        Dim fLossCurve As Single
+        Dim bCurveLabelsPercent As Boolean
+        Dim bCurveLabelsPoints As Boolean
+        Dim bCurveLabelsTotalGain As Boolean
+        Dim fCurveCommissions As Single
+        Dim dMultiplierDate As Date
+        Dim nOptionLabelJustify As IOptionFinderSettings.enuOptionLabelJustify
+
+        ''' <summary>Appends a fulcrum to atFulcrums and counts it in nNumFulcrums.</summary>
+        Sub AddFulcrum(ByVal tFulcrum As TypeTradePlanStateFulcrum)
+            ReDim Preserve atFulcrums(nNumFulcrums)
+            atFulcrums(nNumFulcrums) = tFulcrum
+            nNumFulcrums += 1
+        End Sub
+    End Structure
+
+    ''' <summary>An order of the current step as the chart shows it.</summary>
+    <Guid(TypeTradePlanStateOrder_GUID)> _
+    Structure TypeTradePlanStateOrder
+        Dim nStepIndex As Integer
+        Dim nConditionIndex As Integer
+        Dim nOrderIndex As Integer
+        Dim nOrderType As IOrder.enuOrderType
+        Dim sAbbreviation As String
+        Dim bEntry As Boolean
+        Dim bPriceBased As Boolean
+        Dim bSubmitted As Boolean
+        Dim bFilled As Boolean
+        Dim fStopLevel As Single
+        Dim fLimitLevel As Single
+    End Structure
+
+    ''' <summary>A virtual condition (stop, indicator, script) of the current step as the chart shows it.</summary>
+    <Guid(TypeTradePlanStateVirtual_GUID)> _
+    Structure TypeTradePlanStateVirtual
+        Dim nStepIndex As Integer
+        Dim nConditionIndex As Integer
+        Dim sAbbreviation As String
+        Dim bActive As Boolean
+        Dim bPriceBased As Boolean
+        Dim bLossType As Boolean
+        Dim bSaved As Boolean
+        Dim bHideFlag As Boolean
+        Dim bHasOrderTie As Boolean
+        Dim fCurrentLevel As Single
+        Dim fCurrentThreshold As Single
+    End Structure
+
+    ''' <summary>A fulcrum on the symbol as the chart shows it.</summary>
+    <Guid(TypeTradePlanStateFulcrum_GUID)> _
+    Structure TypeTradePlanStateFulcrum
+        Dim nID As Integer
+        Dim bArmed As Boolean
+        Dim bEditing As Boolean
+        Dim nArmedCondition As IFulcrum.enuFulcrumTradeCondition
+        Dim nTradeCondition As IFulcrum.enuFulcrumTradeCondition
+        Dim fLevel As Single
+        Dim fUpperTradingLevel As Single
+        Dim fLowerTradingLevel As Single
+        Dim nPeriodicity As enuPeriodicity
+        Dim nCompression As Short
     End Structure
 
     <Guid(enuValidationError_GUID)> _
