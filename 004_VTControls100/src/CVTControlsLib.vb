@@ -93,15 +93,15 @@ Imports VTUtility100.modUtility
     End Sub
 
 	''' <summary>
-	''' Fills the gaoTexture slot for nStyle. The slot must already hold a CTexturedSquare, because
-	''' With on Nothing throws NullReferenceException, which is logged only if the filter accepts
-	''' it.
+	''' Fills the gaoTexture slot for nStyle, creating its CTexturedSquare on first use.
 	''' </summary>
 	Sub InitializeTexture(ByVal nStyle As IVTControls.enuTextureID, ByVal bCaptionUsesBorder As Boolean, ByVal nBorderWidth As Integer, ByVal nBorderHeight As Integer, ByVal nWidth As Integer, ByVal nHeight As Integer, ByVal nWidth2 As Integer, ByVal nHeight2 As Integer, ByVal nOffsetX_MouseOver As Integer, ByVal nOffsetY_MouseOver As Integer, ByVal nOffsetX_Clicked As Integer, ByVal nOffsetY_Clicked As Integer, ByVal nOffsetX_State1 As Integer, ByVal nOffsetY_State1 As Integer, ByVal nOffsetX_State2 As Integer, ByVal nOffsetY_State2 As Integer, ByVal nTU1 As Integer, ByVal nTV1 As Integer, ByVal nTU2 As Integer, ByVal nTV2 As Integer, ByVal nTU3 As Integer, ByVal nTV3 As Integer, ByVal nTU4 As Integer, ByVal nTV4 As Integer)
 		Dim sNativeInfo As String = String.Empty
 
 		Try
 			Dim nBitmapSize As Integer = TEXTURESIZE
+
+			If gaoTexture(nStyle) Is Nothing Then gaoTexture(nStyle) = New CTexturedSquare
 
 			With gaoTexture(nStyle)
 				.mnBitmapSize = nBitmapSize
