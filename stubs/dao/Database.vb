@@ -1,12 +1,17 @@
 ' Stand-in for DAO 3.6's Database (Microsoft DAO is COM and Windows-only). A database file of
-' the program, opened through DBEngine; the members that the program calls are added as its
-' parts come in.
+' the program, kept as an SQLite file and opened through DBEngine; the members that the program
+' calls. Jet SQL is passed to SQLite as it is (SQLite reads [bracketed] names) except for the
+' forms that SQLite does not read, which JetToSqlite rewrites.
+Imports System.Text.RegularExpressions
+Imports Mono.Data.Sqlite
+
 Namespace dao
 
     Public Class Database
         Implements IDisposable
 
         Private ReadOnly msName As String
+        Private moConnection As SqliteConnection
 
         Public Sub New(ByVal sName As String)
             msName = sName
@@ -18,13 +23,117 @@ Namespace dao
             End Get
         End Property
 
+        Friend ReadOnly Property Connection() As SqliteConnection
+            Get
+                If moConnection Is Nothing Then
+                    moConnection = New SqliteConnection("Data Source=" & DBEngineClass.LocalPath(msName) & ";Version=3")
+                    moConnection.Open()
+                End If
+                Return moConnection
+            End Get
+        End Property
+
+        ''' <summary>Runs an action query; returns the number of rows it touched.</summary>
+        Public Function Execute(ByVal Query As String, Optional ByVal Options As Object = Nothing) As Integer
+            Using oCmd As New SqliteCommand(JetToSqlite(Query), Connection)
+                Return oCmd.ExecuteNonQuery()
+            End Using
+        End Function
+
+        Public Function OpenRecordset(ByVal Name As String, Optional ByVal Type As Object = Nothing, Optional ByVal Options As Object = Nothing, Optional ByVal LockEdit As Object = Nothing) As Recordset
+            Dim sSQL As String = Name
+            ' A bare table name opens the whole table.
+            If Not Regex.IsMatch(sSQL, "^\s*(SELECT|TRANSFORM|PARAMETERS)\b", RegexOptions.IgnoreCase) Then
+                sSQL = "SELECT * FROM [" & sSQL.Trim("[]".ToCharArray()) & "]"
+            End If
+            Return New Recordset(Me, JetToSqlite(sSQL))
+        End Function
+
+        Public ReadOnly Property TableDefs() As TableDefs
+            Get
+                Dim colNames As New List(Of String)
+                Using oCmd As New SqliteCommand("SELECT name FROM sqlite_master WHERE type='table' ORDER BY name", Connection)
+                    Using oReader = oCmd.ExecuteReader()
+                        While oReader.Read()
+                            colNames.Add(oReader.GetString(0))
+                        End While
+                    End Using
+                End Using
+                Return New TableDefs(colNames)
+            End Get
+        End Property
+
         Public Sub Close()
+            If Not moConnection Is Nothing Then
+                moConnection.Close()
+                moConnection.Dispose()
+                moConnection = Nothing
+            End If
         End Sub
 
         Public Sub Dispose() Implements IDisposable.Dispose
             Close()
         End Sub
 
+        ''' <summary>
+        ''' The Jet forms that the program's statements use and SQLite does not read:
+        ''' "DELETE * FROM" and the IMAGE/MEMO/YESNO/CURRENCY column types (kept as their SQLite
+        ''' affinities).
+        ''' </summary>
+        Friend Shared Function JetToSqlite(ByVal sSQL As String) As String
+            sSQL = Regex.Replace(sSQL, "^\s*DELETE\s+\*\s+FROM\b", "DELETE FROM", RegexOptions.IgnoreCase)
+            sSQL = Regex.Replace(sSQL, "\bIMAGE\b(?=\s*[,)])", "BLOB", RegexOptions.IgnoreCase)
+            sSQL = Regex.Replace(sSQL, "\b(MEMO|LONGTEXT)\b(?=\s*[,)])", "TEXT", RegexOptions.IgnoreCase)
+            Return sSQL
+        End Function
+
+    End Class
+
+    Public Class TableDef
+        Private ReadOnly msName As String
+        Friend Sub New(ByVal sName As String)
+            msName = sName
+        End Sub
+        Public ReadOnly Property Name() As String
+            Get
+                Return msName
+            End Get
+        End Property
+    End Class
+
+    Public Class TableDefs
+        Implements IEnumerable
+
+        Private ReadOnly mcolTables As New List(Of TableDef)
+
+        Friend Sub New(ByVal colNames As List(Of String))
+            For Each sName As String In colNames
+                mcolTables.Add(New TableDef(sName))
+            Next
+        End Sub
+
+        Public ReadOnly Property Count() As Integer
+            Get
+                Return mcolTables.Count
+            End Get
+        End Property
+
+        ''' <summary>By position or by name (names ignore case, as in Jet).</summary>
+        Default Public ReadOnly Property Item(ByVal Index As Object) As TableDef
+            Get
+                If TypeOf Index Is String Then
+                    For Each oTable As TableDef In mcolTables
+                        If String.Compare(oTable.Name, CStr(Index), StringComparison.OrdinalIgnoreCase) = 0 Then Return oTable
+                    Next
+                    Throw New IndexOutOfRangeException("Item not found in this collection: " & CStr(Index))
+                End If
+                Return mcolTables(CInt(Index))
+            End Get
+        End Property
+
+        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return mcolTables.GetEnumerator()
+        End Function
     End Class
 
 End Namespace
