@@ -1288,8 +1288,8 @@ Public Class CGlobals
                 ' profile is an EOD profile. Without a profile, the stored flag is returned as is.
                 ' Reading back right after setting True can therefore give False, whenever the
                 ' loaded profile's IsEODProfile is False.
-                If Not modUtilityMain.goProfile Is Nothing Then
-                    Return mbBatchDownload AndAlso modUtilityMain.goProfile.IsEODProfile
+                If Not modGlobals.goProfile Is Nothing Then
+                    Return mbBatchDownload AndAlso modGlobals.goProfile.IsEODProfile
                 End If
                 Return mbBatchDownload
             Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
@@ -2238,11 +2238,11 @@ Public Class CGlobals
                 Case enuTestingEnvironment.enuTestingEnvironmentTestProfile
                     ' goProfile is not Nothing here, because GetTestingEnvironment returns
                     ' TestProfile only after checking it.
-                    Return modUtilityMain.goProfile.MarketDate
+                    Return modGlobals.goProfile.MarketDate
                 Case enuTestingEnvironment.enuTestingEnvironmentDefault
-                    If Not modUtilityMain.goProfile Is Nothing Then
-                        If modUtilityMain.goProfile.FixedMarketDate Then
-                            Dim dMarketDate As Date = modUtilityMain.goProfile.MarketDate
+                    If Not modGlobals.goProfile Is Nothing Then
+                        If modGlobals.goProfile.FixedMarketDate Then
+                            Dim dMarketDate As Date = modGlobals.goProfile.MarketDate
                             ' A market date at exactly midnight moves to 23:59 of the same day (0
                             ' + 1439 minutes = 23 h 59 min). A date-only value therefore counts as
                             ' the end of that day. A value with any time of day, even one tick
@@ -2306,8 +2306,8 @@ Public Class CGlobals
             Case Else
                 ' Or and And do not short-circuit, but every operand is a plain read. goProfile is
                 ' dereferenced only inside the branch, after the Nothing check.
-                If (modUtilityMain.goGlobals.Mode = enuMode.enuModeServer Or modUtilityMain.goGlobals.Mode = enuMode.enuModeTrading) And Not modUtilityMain.goProfile Is Nothing Then
-                    If modUtilityMain.goProfile.ProfileMode = enuProfileMode.enuProfileModeTest Then
+                If (modUtilityMain.goGlobals.Mode = enuMode.enuModeServer Or modUtilityMain.goGlobals.Mode = enuMode.enuModeTrading) And Not modGlobals.goProfile Is Nothing Then
+                    If modGlobals.goProfile.ProfileMode = enuProfileMode.enuProfileModeTest Then
                         Return enuTestingEnvironment.enuTestingEnvironmentTestProfile
                     End If
                     Return enuTestingEnvironment.enuTestingEnvironmentDefault

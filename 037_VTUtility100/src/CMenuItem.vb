@@ -1,0 +1,75 @@
+''' <summary>
+''' One item of a menu tree: its caption and id, a WinForms MenuItem that shows it, and its
+''' sub-items. A click on the item raises Click with the parent's id and the item's id.
+''' </summary>
+Public Class CMenuItem
+    Implements IDisposable
+
+    Public Event Click(ByVal sParentId As String, ByVal sId As String)
+
+    Private msId As String = String.Empty
+    Private msParentId As String = String.Empty
+    Private WithEvents moMenu As MenuItem = New MenuItem
+    Private ReadOnly mcolItems As New Dictionary(Of String, CMenuItem)
+
+    Public Sub Initialize(ByVal sCaption As String, ByVal sId As String, ByVal bChecked As Boolean)
+        msId = sId
+        moMenu.Text = sCaption
+        moMenu.Checked = bChecked
+    End Sub
+
+    ''' <summary>Adds a sub-item ("-" as caption gives a separator) and returns it.</summary>
+    Public Function AddItem(ByVal sCaption As String, ByVal sId As String, ByVal bChecked As Boolean) As CMenuItem
+        Dim oItem As New CMenuItem
+        oItem.Initialize(sCaption, sId, bChecked)
+        oItem.msParentId = msId
+        Dim sKey As String = sId
+        ' The same id may be added twice (two items doing one thing); each keeps its own entry.
+        Do While mcolItems.ContainsKey(sKey)
+            sKey = sKey & "#"
+        Loop
+        mcolItems.Add(sKey, oItem)
+        moMenu.MenuItems.Add(oItem.Menu)
+        Return oItem
+    End Function
+
+    Public ReadOnly Property Count() As Integer
+        Get
+            Return mcolItems.Count
+        End Get
+    End Property
+
+    Public ReadOnly Property Id() As String
+        Get
+            Return msId
+        End Get
+    End Property
+
+    Public ReadOnly Property Menu() As MenuItem
+        Get
+            Return moMenu
+        End Get
+    End Property
+
+    Public ReadOnly Property Items() As Dictionary(Of String, CMenuItem)
+        Get
+            Return mcolItems
+        End Get
+    End Property
+
+    Private Sub moMenu_Click(ByVal sender As Object, ByVal e As EventArgs) Handles moMenu.Click
+        RaiseEvent Click(msParentId, msId)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each oItem As CMenuItem In mcolItems.Values
+            oItem.Dispose()
+        Next
+        mcolItems.Clear()
+        If Not moMenu Is Nothing Then
+            moMenu.Dispose()
+            moMenu = Nothing
+        End If
+    End Sub
+
+End Class

@@ -1,0 +1,26 @@
+' Types of this library that the host fills in and that the library only holds (modUtilityMain,
+' modGlobals, CGlobals): nothing here calls a member of them.
+
+''' <summary>The strategy manager of the host (modUtilityMain.goVote).</summary>
+Public Interface IStrategyManager
+End Interface
+
+''' <summary>The host's trade-period manager (modUtilityMain.goTradePeriodMgr).</summary>
+Public Interface ITradePeriodMgr
+End Interface
+
+''' <summary>The host's process callback (modUtilityMain.goOTProcessCallback).</summary>
+Public Interface IOTProcessCallback
+End Interface
+
+''' <summary>Queues the program's events for processing (modUtilityMain.goEventProcessingManager).</summary>
+Public Class CEventProcessingManager
+End Class
+
+''' <summary>The configuration database of the host (modGlobals.goDBConfig).</summary>
+Public Class CDBInterface
+End Class
+
+''' <summary>The host's symbol master (modGlobals.goSymbols).</summary>
+Public Class CSymbolMaster
+End Class
