@@ -4,7 +4,7 @@ Public Class CCustomDataCache
     ''' <summary>
     ''' Each value is a distinct bit so fields can be combined. enuFieldAll sets the low 31 bits,
     ''' which is 2147483647. Only Open, High, Low, Last and Volume are stored; Last maps to the
-    ''' close array.
+    ''' close array, and Close (the name the measures use) is its synonym.
     ''' </summary>
     Enum enuField
         enuFieldOpen = 2 ^ 0
@@ -33,6 +33,7 @@ Public Class CCustomDataCache
         enuFieldBidTime = 2 ^ 23
         enuFieldAskTime = 2 ^ 24
         enuFieldAll = 2 ^ 31 - 1
+        Close = enuFieldLast
     End Enum
 
     Private Class DataArraysPC
@@ -145,12 +146,12 @@ Public Class CCustomDataCache
         End Sub
     End Class
 
-    Private DATA_CACHE_TIMEOUT As New TimeSpan(0, 0, -2, 0)
+    Private DATA_CACHE_TIMEOUT As New TimeSpan(0, 0, 2, 0)
     ''' <summary>
     ''' Main chart symbol key, then requested symbol and period key, then date range key, then the
     ''' arrays.
     ''' </summary>
-    Private mcolDataArrays As SortedList(Of String, SortedList(Of String, DataArraysPC))
+    Private mcolDataArrays As New SortedList(Of String, SortedList(Of String, DataArraysPC))
 
     Function GetData(ByVal oDP As DravoNo.CNSDPBase, _
                       ByVal sSymbol As String, _

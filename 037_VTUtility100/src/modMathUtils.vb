@@ -12,7 +12,8 @@ Public Module modMathUtils
     ''' </summary>
     Public Const PRICE_EPSILON As Single = 0.01
     ''' <summary>
-    ''' Used by CompareDoubles whenever the precision passed is zero or negative.
+    ''' Used by CompareDoubles whenever the precision passed is zero or negative, and by
+    ''' CompareDoubles, CompareDoubleToSingle and CompareSingles when none is passed.
     ''' </summary>
     Public Const DEFAULT_DOUBLE_PRECISION As Double = 0.00001
 
@@ -30,7 +31,7 @@ Public Module modMathUtils
 
     Public Function CompareDoubleToSingle(ByVal dDouble As Double, _
                         ByVal fSingle As Single, _
-                        ByVal dPrecision As Double) As Integer
+                        Optional ByVal dPrecision As Double = DEFAULT_DOUBLE_PRECISION) As Integer
         Const sPROC As String = "CompareDoubleToSingle"
         Dim sNativeException As String
         sNativeException = String.Empty
@@ -64,7 +65,7 @@ Public Module modMathUtils
     ''' </summary>
     Public Function CompareSingles(ByVal fValue1 As Single, _
                     ByVal fValue2 As Single, _
-                    ByVal fPrecission As Single) As Integer
+                    Optional ByVal fPrecission As Single = CSng(DEFAULT_DOUBLE_PRECISION)) As Integer
         Const sPROC As String = "CompareSingles"
         Dim sNativeException As String
         Dim fDiff As Single
@@ -85,7 +86,7 @@ Public Module modMathUtils
 
     Public Function CompareDoubles(ByVal dValue1 As Double, _
                     ByVal dValue2 As Double, _
-                    ByVal dPrecision As Double) As Integer
+                    Optional ByVal dPrecision As Double = DEFAULT_DOUBLE_PRECISION) As Integer
         Const sPROC As String = "CompareDoubles"
         Dim sNativeException As String
         Dim dDiff As Double
