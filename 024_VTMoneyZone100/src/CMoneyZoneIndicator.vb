@@ -13,9 +13,6 @@ Imports DravoNo
 Public MustInherit Class CMoneyZoneIndicator
     Inherits DravoNo.CIndicatorBase
 
-    ''' <summary>Percent of the volume inside the money zone where it is not a parameter.</summary>
-    Public Const VALUE_AREA_PERCENT As Single = 70
-
     Private ReadOnly mnOutput As enuMZOutput
     Private ReadOnly mbDeveloping As Boolean
     Private ReadOnly mbMoneyZoneTwo As Boolean

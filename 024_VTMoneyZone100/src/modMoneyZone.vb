@@ -13,6 +13,9 @@ Imports DravoNo
 ''' </summary>
 Public Module modMoneyZone
 
+    ''' <summary>Percent of the volume inside the money zone where it is not a parameter.</summary>
+    Public Const VALUE_AREA_PERCENT As Single = 70
+
     Public Enum enuMZOutput
         enuMZMoneyZone
         enuMZValueLine

@@ -1,0 +1,30 @@
+Option Strict Off
+Option Explicit On
+
+Imports DravoNo
+
+''' <summary>
+''' What the two confluence indicators share: their ten parameters, in the order 001 passes them
+''' (Size, Unit, Lookback EOD, Lookback RT, Boundary, ATR Periods, Confluence Lookback,
+''' Confluence Buffer, Min Confluence, Level Duration), and GetEntryFilterData over modConfluence:
+''' the upper line goes to longs, the lower to shorts.
+''' </summary>
+Public MustInherit Class CConfluenceIndicator
+    Inherits DravoNo.CIndicatorBase
+
+    Private ReadOnly mbVolumeAtPrice As Boolean
+
+    Protected Sub New(ByVal bVolumeAtPrice As Boolean)
+        mbVolumeAtPrice = bVolumeAtPrice
+        ReDim mafParamValue(9)
+    End Sub
+
+    Public Overrides Function GetEntryFilterData(ByVal oDP As DravoNo.CNSDPBase, ByVal oIndicators As DravoNo.CIndicatorLibBase, ByRef afLongIndicator() As Single, ByRef afShortIndicator() As Single, ByRef bSeperateArrays As Boolean) As Boolean
+        GetEntryFilterData = CalculateConfluence(mbVolumeAtPrice, oDP.NumRec, oDP.ArrHigh, oDP.ArrLow, oDP.ArrClose, oDP.ArrVolume, oDP.ArrDate, oDP.TickSize, _
+            mafParamValue(0), CInt(mafParamValue(1)), CInt(mafParamValue(2)), CInt(mafParamValue(3)), CInt(mafParamValue(4)), _
+            CInt(mafParamValue(5)), CInt(mafParamValue(6)), mafParamValue(7), CInt(mafParamValue(8)), CInt(mafParamValue(9)), _
+            afLongIndicator, afShortIndicator)
+        bSeperateArrays = True
+    End Function
+
+End Class
