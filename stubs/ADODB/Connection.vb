@@ -28,7 +28,8 @@ Namespace ADODB
 
         Public Sub Open(Optional ByVal ConnectionString As String = "", Optional ByVal UserID As String = "", Optional ByVal Password As String = "", Optional ByVal Options As Integer = -1)
             If ConnectionString <> "" Then msConnectionString = ConnectionString
-            moSqlite = New SqliteConnection("Data Source=" & DataSource(msConnectionString))
+            ' The program writes Windows paths; SQLite opens them with the local separator, as in the dao stand-in.
+            moSqlite = New SqliteConnection("Data Source=" & DataSource(msConnectionString).Replace("\"c, IO.Path.DirectorySeparatorChar) & ";Version=3")
             moSqlite.Open()
         End Sub
 
