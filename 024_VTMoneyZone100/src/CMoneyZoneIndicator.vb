@@ -34,6 +34,29 @@ Public MustInherit Class CMoneyZoneIndicator
     End Sub
 
     ''' <summary>
+    ''' The money zone's bands and the value line over the price bars, from the first bar that has
+    ''' them; the volume at price in its own pane.
+    ''' </summary>
+    Public Overrides Sub Plot(ByVal oDP As DravoNo.CNSDPBase, ByVal oIndicators As DravoNo.CIndicatorLibBase, ByVal oPlot As DravoNo.CSystemPlotExBase, ByVal oSignals As DravoNo.CVoteLineBase)
+        Dim afUpper() As Single = Nothing, afLower() As Single = Nothing
+        Dim bSeperateArrays As Boolean
+
+        If Not GetEntryFilterData(oDP, oIndicators, afUpper, afLower, bSeperateArrays) Then Exit Sub
+
+        If mnOutput = enuMZOutput.enuMZVolumeAtPrice Then
+            oPlot.PlotFullIndicator(0, oDP.NumRec - 1, afUpper, System.Drawing.ColorTranslator.ToWin32(LineColor(0)), LineStyle(0), LineWidth(0), afUpper, afUpper)
+            Exit Sub
+        End If
+
+        Dim nStart As Integer = Array.FindIndex(afUpper, Function(f) f <> 0)
+        If nStart < 0 Then Exit Sub
+        oPlot.PlotPriceIndicator(nStart, oDP.NumRec - 1, afUpper, System.Drawing.ColorTranslator.ToWin32(LineColor(0)), LineStyle(0), LineWidth(0))
+        If bSeperateArrays Then
+            oPlot.PlotPriceIndicator(nStart, oDP.NumRec - 1, afLower, System.Drawing.ColorTranslator.ToWin32(LineColor(1)), LineStyle(1), LineWidth(1))
+        End If
+    End Sub
+
+    ''' <summary>
     ''' The money zone's upper band goes to longs and its lower band to shorts; the single-line
     ''' indicators give the same values to both.
     ''' </summary>
