@@ -10,8 +10,9 @@ Imports VTMoneyZone100.modMoneyZone
 ''' at price, the edges of its money zone, where the volume at price thins out). A level with at
 ''' least nMinConfluence gathered levels (itself included) within fConfluenceBuffer times the
 ''' average true range of nATRPeriods bars is a confluence; their mean is its price. It holds for
-''' nLevelDuration periods. Each bar's upper line is the nearest holding confluence at or above its
-''' close, its lower line the nearest at or below (0 where there is none).
+''' nLevelDuration periods from the last period it was found. Each bar's upper line is the
+''' nearest holding confluence at or above its close, its lower line the nearest at or below (0
+''' where there is none).
 ''' </summary>
 Public Module modConfluence
 
@@ -77,9 +78,9 @@ Public Module modConfluence
                     Dim oNear As List(Of Single) = oGathered.FindAll(Function(f) Math.Abs(f - fLevel) <= fBuffer)
                     If oNear.Count >= nMinConfluence And oNear.Count > 0 Then
                         Dim fPrice As Single = oNear.Average()
-                        If Not oHolding.Exists(Function(kv) kv.Key = fPrice) Then
-                            oHolding.Add(New KeyValuePair(Of Single, Integer)(fPrice, p + Math.Max(1, nLevelDuration) - 1))
-                        End If
+                        ' Found again, a level holds anew from this period.
+                        oHolding.RemoveAll(Function(kv) kv.Key = fPrice)
+                        oHolding.Add(New KeyValuePair(Of Single, Integer)(fPrice, p + Math.Max(1, nLevelDuration) - 1))
                     End If
                 Next
             End If
