@@ -46,4 +46,31 @@ Public Class CUtility
         End Using
     End Sub
 
+    ''' <summary>Opens sFile with the program the system gives it (the managed way of shell32's ShellExecute).</summary>
+    Public Shared Function ShellExecute(ByVal hWnd As Integer, ByVal sOperation As String, ByVal sFile As String, ByVal sParameters As String, ByVal sDirectory As String, ByVal nShowCmd As Integer) As Integer
+        Dim oInfo As New ProcessStartInfo(sFile, If(sParameters, String.Empty))
+        oInfo.UseShellExecute = True
+        If Not String.IsNullOrEmpty(sOperation) Then oInfo.Verb = sOperation
+        If Not String.IsNullOrEmpty(sDirectory) Then oInfo.WorkingDirectory = sDirectory
+        Process.Start(oInfo)
+        ' Values above 32 mean success, as ShellExecute answers.
+        Return 33
+    End Function
+
+    ''' <summary>
+    ''' Converts the point (fX, fY) from scale tFrom to scale tTo. A scale maps its origin to the
+    ''' other's origin and its width and height to the other's; a log scale (bFromLog/bToLog)
+    ''' works on the base-10 logarithm of its values.
+    ''' </summary>
+    Public Shared Sub ScaleCoordinates(ByVal tFrom As DravoNo.tScale, ByVal bFromLog As Boolean, ByVal tTo As DravoNo.tScale, ByVal bToLog As Boolean, ByVal fX As Single, ByVal fY As Single, ByRef fToX As Single, ByRef fToY As Single)
+        Dim dY As Double = If(bFromLog, Math.Log10(fY), fY)
+        Dim dFromOriginY As Double = If(bFromLog, Math.Log10(tFrom.fOriginY), tFrom.fOriginY)
+        Dim dFromHeight As Double = If(bFromLog, Math.Log10(tFrom.fOriginY + tFrom.fHeight) - dFromOriginY, tFrom.fHeight)
+        Dim dToOriginY As Double = If(bToLog, Math.Log10(tTo.fOriginY), tTo.fOriginY)
+        Dim dToHeight As Double = If(bToLog, Math.Log10(tTo.fOriginY + tTo.fHeight) - dToOriginY, tTo.fHeight)
+        fToX = CSng(tTo.fOriginX + (fX - tFrom.fOriginX) * tTo.fWidth / tFrom.fWidth)
+        Dim dToY As Double = dToOriginY + (dY - dFromOriginY) * dToHeight / dFromHeight
+        fToY = CSng(If(bToLog, 10 ^ dToY, dToY))
+    End Sub
+
 End Class
