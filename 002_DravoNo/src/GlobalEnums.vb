@@ -55,6 +55,36 @@ Public Enum enuSymbolType
     eFX = enuSymbolTypeForex
     ForexType = enuSymbolTypeForex
     enuNone = enuSymbolTypeInvalid
+    Market = enuSymbolTypeIndex
+    enuSpread = enuSymbolTypeStockSpread
+    GeneralSymbol = enuSymbolTypeStock
+    enuSingle = enuSymbolTypeStock
+    enuSecurity = enuSymbolTypeStock
+    enuClassification = enuSymbolTypeGroup
+    ' Members the other parts use that this list lacked
+    SYMBOL_BATS_ETFS = 15
+    SYMBOL_NYSE_EURONEXT_ETFS = 16
+    SYMBOL_INDEXOPTION = 17
+    CryptoCFD = 18
+    FutureCFD = 19
+    BUILDING_BLOCKS = 20
+    CASH_CONTRIBUTION = 21
+    enuOptionSpread = 22
+    enuCustom = 23
+    enuSynthetic = 24
+    enuContinuousContainer = 25
+    enuStockDividendAdjusted = 26
+    enuMergerAdjusted = 27
+    enuActive = 28
+    enuCombination = 29
+    enuFundDerivative = 30
+    SymbolType_OptionPointer = 31
+    enuImplVol = 32
+    enuOptionsModeled = 33
+    enuFundamental = 34
+    ' Names the other parts use for the members just added
+    IndexOption = SYMBOL_INDEXOPTION
+    eCUSTOM = enuCustom
 End Enum
 
 <System.Runtime.InteropServices.Guid("CE579D63-230F-4132-BF60-B4539626A882")> _
@@ -132,6 +162,8 @@ Public Enum enuZOrder
     enuZOrderMiddle
     enuZOrderFront
     enuZOrderFrontFront
+    ' Members the other parts use that this list lacked
+    genuZOrderChartAndDataPanel = 4
 End Enum
 <System.Runtime.InteropServices.Guid("070E4942-AB1E-4DCC-B3BC-A20D25C4D990")> _
 Public Enum enuService
@@ -312,6 +344,9 @@ Public Enum enuVBACompileProject
         ' Names the other parts use for the members above
         TradePlan = enuCompileTradePlans
         enuStrategyScript = enuCompileStrategies
+        ' Members the other parts use that this list lacked
+        TempProject = 24
+        Screen = 25
     End Enum
 
 
@@ -361,6 +396,7 @@ Public Enum enumVBAScriptType
         Strategy = enuSystem
         vbaScriptStrategy = enuSystem
         Formula = enuTechFormula
+        CAction = enuTradePlans
     End Enum
 
     ''' <summary>
@@ -436,6 +472,11 @@ Public Enum enumVBAScriptType
         enuBuySymbolSignal = enuSignalsLong
         enuSellSignal = enuSignalsShort
         enuExitSignal = enuSignalsExit
+        ' Members the other parts use that this list lacked
+        BuyEntrySoft = &H8
+        BuyReinforce1Soft = &H10
+        SellEntrySoft = &H20
+        SellReinforce1Soft = &H40
     End Enum
 
     <System.Runtime.InteropServices.Guid("5F39F379-8AAB-44b1-A253-5B1CF5B3BF7B")> _
@@ -762,6 +803,9 @@ Public Enum enuTerm
         ' Names the other parts use for the members above
         None = enuTermNone
         enuNone = enuTermNone
+        ' Members the other parts use that this list lacked
+        Any = 3
+        genuTermAverage = 4
     End Enum
 
     <System.Runtime.InteropServices.Guid("6079E2DD-823E-4C3B-92A0-15E9A0D07A99")> _
@@ -789,6 +833,8 @@ Public Enum enuTestPeriodType
  Public Enum enuUnitType
         enuUnitPrice = 1
         enuUnitReturn = 2
+        ' Names the other parts use for the members above
+        PointsValue = enuUnitPrice
     End Enum
 
     <System.Runtime.InteropServices.Guid("3BD46D47-44AF-43A3-9934-D7569493F305")> _
@@ -885,6 +931,9 @@ Public Enum enuSymbolClass
         enuStopTRADEPLAN = &H1B0
         enuStopGENERATED = &H1C0
         enuStopEndOfData = &H1F0
+        ' Members the other parts use that this list lacked
+        ' The code of a TypeExitInfo whose stop has not exited: nSigExit is never set then.
+        STOPS_NOT_USED = &H0
     End Enum
 
     <System.Runtime.InteropServices.Guid("51B4C819-B8DE-4388-92A9-D18D598BBE70")> _

@@ -42,6 +42,9 @@ Public Interface IFulcrum
         genuFulcTradeCondBoth = enuBoth
         genuFulcTradeCondAbove = enuLong
         genuFulcTradeCondBelow = enuShort
+        ' Members the other parts use that this list lacked
+        enuManual = 3
+        enuTemplate = 4
     End Enum
     <System.Runtime.InteropServices.Guid("3FD5862E-01B6-42B8-A927-D61F0F51BF4D")> _
     Enum enuFulcrumTradeRule

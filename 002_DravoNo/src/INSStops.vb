@@ -19,6 +19,17 @@ Public Interface INSStops
         ecHighLow = enuUseHighLow
         ecOpen = enuUseOpen
         CalculateAtTradeStepOpen = enuUseOpen
+        useDefault = enuUseEntry
+        ' Members the other parts use that this list lacked
+        UseSpecifiedStopPrice = 4
+    End Enum
+
+    ''' <summary>
+    ''' Exit codes beside the stop codes of DravoNo.enuStops that TypeExitInfo.nSigExit carries.
+    ''' STOPS_NO_TESTING takes the next code past them, so no stop is mistaken for it.
+    ''' </summary>
+    Enum enuStops
+        STOPS_NO_TESTING = &H200
     End Enum
 
     ''' <summary>
@@ -31,7 +42,7 @@ Public Interface INSStops
         Dim nActiveBar As Integer
         Dim bActive As Boolean
         Dim bDirection As Boolean
-        Dim nSigExit As enuStops
+        Dim nSigExit As DravoNo.enuStops
         Dim fThreshold As Single
         Dim fCurrentLossLevel As Single
         Dim fCurrentProfitLevel As Single

@@ -27,6 +27,8 @@ Public Interface IOptionFinderSettings
 		eRange = enuRange
 		[Double] = enuDoubleRange
 		TargetPointPriceTime = enuPoint
+		eTop = enuPoint
+		eOutside = enuDoubleRange
 	End Enum
 
 	<System.Runtime.InteropServices.Guid("7A9D1723-1024-40A8-89AA-755836C725A0")> _
@@ -48,6 +50,11 @@ Public Interface IOptionFinderSettings
 		Neutral = enuNeutral
 		LongOnly = enuBullish
 		ShortOnly = enuBearish
+		' Members the other parts use that this list lacked
+		enuBoth = 5
+		' Names the other parts use for the members just added
+		SentimentBoth = enuBoth
+		Both = enuBoth
 	End Enum
 
 	<System.Runtime.InteropServices.Guid("40B700E2-B085-436A-B5F8-5F522E0FDB78")> _

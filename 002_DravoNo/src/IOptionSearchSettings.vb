@@ -32,6 +32,8 @@ Public Interface IOptionSearchSettings
 		MaxProfit = enuGainDollar
 		MaxPercentGain = enuGainPercent
 		HighestTotalValue = enuTotalValue
+		BestRisk = enuRewardRisk
+		enuZeroToneGain1_6 = enuTotalValue
 	End Enum
 
 	Sub ToBinary(ByVal oWriter As System.IO.BinaryWriter)

@@ -23,6 +23,8 @@ Public Interface IOptionable
 		enuStrike
 		enuATR
 		enuPoints
+		' Members the other parts use that this list lacked
+		None = 3
 	End Enum
 
 	Enum enuSortingField

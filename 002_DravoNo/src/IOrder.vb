@@ -147,6 +147,30 @@ Public Interface IOrder
 		ORDER_CLASS_TRADEPLANSPREADLEGB = enuSpreadB
 		oc_OptionSpread = enuSpread
 		enuOptionStrategy = enuSpread
+		Symbol = enuStockFuture
+		' Members the other parts use that this list lacked
+		PreOrder = 6
+		SingleLegOrder = 7
+		OptionEntry = 8
+		OptionExit = 9
+		OptionOfSpot = 10
+		OptionOfConditionSpot = 11
+		ocOption = 12
+		OrderClass_SimulatedOption = 13
+		ocWork = 14
+		ocTradePlan = 15
+		oc_OptionSpreadActual = 16
+		oc_OffSetOptionSpreadActual = 17
+		oc_PrimaryCompareBenchmark = 18
+		oc_SecondaryCompareBenchmark = 19
+		enuSimulationOrder = 20
+		enuCondition = 21
+		Trading = 22
+		RiskManagement = 23
+		NonManagement = 24
+		' Names the other parts use for the members just added
+		enuOptionOrder = ocOption
+		OrderClass_Option = ocOption
 	End Enum
 
 	<System.Runtime.InteropServices.Guid("54346AEA-EF10-4D88-B41D-0426F6C89346")> _
@@ -184,6 +208,8 @@ Public Interface IOrder
 		enuRejected = enuOrderRejected
 		enuTrailedOrder = enuOrderPriceUpdate
 		enuSuggestedOrder = enuOrderNotSubmitted
+		' Members the other parts use that this list lacked
+		enuReinstatedOrder = 17
 	End Enum
 
 	<System.Runtime.InteropServices.Guid("3C400123-F7AC-4462-9B7B-8F5F626C3FB7")> _
@@ -247,6 +273,19 @@ Public Interface IOrder
 		StopLimitOrder = enuStopLimit
 		TrailingPercent = enuTrailingStop
 		MarketsNextBar = enuBarOpen
+		otVirtualStop = enuStopMarket
+		otVirtualLimit = enuLimit
+		DefaultSetting = enuNoOrder
+		MarketAuto = enuNoOrder
+		Generic = enuNoOrder
+		' Members the other parts use that this list lacked
+		relative = 34
+		ORD_FORCESTOP = 35
+		StopOnClose = 36
+		genuOrderContingentAlgo = 37
+		GoodFillOrKill = 38
+		Spread = 39
+		enuOption = 40
 	End Enum
 
 	' CASH ORDER
@@ -308,6 +347,15 @@ Public Interface IOrder
 		NotApplicable = enuOffsetUnitNone
 		Unknown = enuOffsetUnitNone
 		ouVirtual = enuOffsetVirtualLevel
+		OFFSET_VALUE = enuOffsetVirtualLevel
+		BasedOn = enuOffsetVirtualLevel
+		' Members the other parts use that this list lacked
+		OFFSET_UNIT_SPECIFIC_PRICE = 5
+		Broker = 6
+		' Names the other parts use for the members just added
+		Price = OFFSET_UNIT_SPECIFIC_PRICE
+		SetPrice = OFFSET_UNIT_SPECIFIC_PRICE
+		enuAbsolute = OFFSET_UNIT_SPECIFIC_PRICE
 	End Enum
 
 	<System.Runtime.InteropServices.Guid("E7B8FE86-6752-4716-BE66-9692604F19AF")> _
@@ -328,6 +376,12 @@ Public Interface IOrder
 		enuBelowLowPrior
 		enuBelowOpen
 		enuAboveOpen
+		' Members the other parts use that this list lacked
+		enuAbove = 12
+		enuBelow = 13
+		OFFSET_DIRECTION_UNSPECIFIED = 14
+		OFFSET_DIRECTION_AT_MARKET = 15
+		OneHundredPercent = 16
 	End Enum
 
 	Property Periodicity() As enuPeriodicity

@@ -153,6 +153,23 @@ Public Interface ITradeCondition
         enuStopCondition = enuVirtual
         enuStopOnlyCondition = enuVirtual
         ConditionType_VirtualStopAndOrder = enuBoth
+        enuTimerCondition = enuVirtual
+        enuIfThenCondition = enuBoth
+        enuOrderBlock = enuOrder
+        ' Members the other parts use that this list lacked
+        EntryCondition = 4
+        ExitCondition = 5
+        VBAFormula = 6
+        VBAAction = 7
+        Loose = 8
+        [Default] = 9
+        conditionOR = 10
+        MARKET = 11
+        enuPreCondition = 12
+        enuPositionSize = 13
+        enuConfirmation = 14
+        enuObservation = 15
+        enuBarData = 16
     End Enum
     ''' <summary>
     ''' enuNone is -1, which makes enuStop 0. An uninitialized field therefore reads as enuStop,
@@ -183,5 +200,11 @@ Public Interface ITradeCondition
         OmniScriptCondition = enuVBA
         vtOmniScript = enuVBA
         VirtualType_OmniScript = enuVBA
+        Condition = enuStop
+        ' Members the other parts use that this list lacked
+        Scale = 4
+        VirtualType_Custom = 5
+        TradePlan = 6
+        enuVirtualPreTradeEntryCondition = 7
     End Enum
 End Interface

@@ -30,6 +30,16 @@ Public Interface ITradePlanTemplate
         OptionSpread = enuOptionSpread
         eFUTURES_SPREAD = enuFuturesSpread
         Multi = enuMulti
+        ' Members the other parts use that this list lacked
+        Leg = 8
+        Symbol = 9
+        ttOrder = 10
+        Instrument = 11
+        Trades = 12
+        RiskManagement = 13
+        enuTradePlan = 14
+        enuPreTradeAnalysis = 15
+        enuManualOrder = 16
     End Enum
 
     <Guid(enuOptionsClass_GUID)> _

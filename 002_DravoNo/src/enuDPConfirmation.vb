@@ -9,4 +9,12 @@ Public Enum enuDPConfirmation
     enuDPConfirmationSector '11/98 added for confirmation marks
     enuDPConfirmationGroup '11/98 added for confirmation marks VT-4360
     enuDPConfirmationSubGroup '11/98 added for confirmation marks
+    ' Members the other parts use that this list lacked
+    Confirmed = 5
+    Unconfirmed = 6
+    genuDPTraded = 7
+    ' Names the other parts use for the members just added
+    DPConfirmation_Confirmed = Confirmed
+    enuConfirmed = Confirmed
+    UCNF = Unconfirmed
 End Enum

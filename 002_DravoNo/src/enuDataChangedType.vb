@@ -11,4 +11,6 @@ Public Enum enuDataChangedType
     enuRTData_ReduceBarsPC
     enuRTData_StatusChanged
     enuRTData_StatusChangedPC
+    ' Names the other parts use for the members above
+    RealTimeUpdate = enuRTData_DPChanged
 End Enum

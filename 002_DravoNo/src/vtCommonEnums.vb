@@ -40,6 +40,23 @@ Public Enum enuMode
     RealTimeRemoteMode = REMOTE_MODE
     Redirected = REMOTE_MODE
     MarketView = MARKET_MODE
+    ' Members the other parts use that this list lacked
+    enuModeServer = 12
+    enuConnected = 13
+    CREATORMODE = 14
+    ProfitCurve = 15
+    DUMODE = 16
+    enuModeDashboard = 17
+    enuModeTrainingBroker = 18
+    enuModeReviewBroker = 19
+    Offline = 20
+    TestAccount = 21
+    tMPdata = 22
+    tMPtradeplan = 23
+    EndOfDay = 24
+    FiveMin = 25
+    eOptionFinderExcel = 26
+    enuEODExplorer = 27
 End Enum
 
 <Guid("04C0C4BE-0991-41AA-8EDF-0C27F8B7EEB0")> _
@@ -88,6 +105,13 @@ Public Enum enuPatternDirection
     enuBoth = -8
     ' Names the other parts use for the members above
     None = enuNone
+    ' Members the other parts use that this list lacked
+    Up = -9
+    Down = -10
+    Neutral = -11
+    ' Names the other parts use for the members just added
+    Bullish = Up
+    Bearish = Down
 End Enum
 
 <Guid("C1C348AE-A82D-443F-9E90-A2D2075532D4")> _
@@ -149,6 +173,14 @@ Public Enum enuPeriodicity
     Unspecified = enuPeriodInvalid
     genu3LineBreak = enuPeriodThreeLineBreak
     genuTick = enuPeriodTicks
+    AllDaily = enuPeriodDaily
+    ' Members the other parts use that this list lacked
+    Pivot = -8
+    genuVariablePeriodicity = -9
+    genuVariableDayPeriodicity = -10
+    genuRangeKagi = -11
+    genuAutomatic = 7
+    PERIODICITY_SECONDS = 8
 End Enum
 
 <Guid("FC8C5C81-BDD9-4A76-AF49-57F4B8E5913A")> _
@@ -259,6 +291,9 @@ Public Enum enuFieldType
     ' Names the other parts use for the members above
     ftBoolean = enuFieldTypeBoolean
     ftNumber = enuFieldTypeDouble
+    ' Members the other parts use that this list lacked
+    ftStopParameter = 7
+    Order = 8
 End Enum
 
 <Guid("3E6D0A2C-D5FB-4EBA-8994-2657E5B97F3A")> _
@@ -386,6 +421,10 @@ Public Enum enuLineStyle
     ' Names the other parts use for the members above
     Solid = enuLineStyleSolid
     genuLineSolid = enuLineStyleSolid
+    ' Members the other parts use that this list lacked
+    genuLineRaised = 5
+    genuLineInset = 6
+    None = 7
 End Enum
 
 <Guid("8418DA2D-3812-440A-B009-96014E03FBDA")> _
@@ -714,6 +753,8 @@ Public Enum enuPCDChartZone
     enuChartZoneFibMT = 50
     enuChartZoneFibLT = 51
     enuChartZoneChevron = 52      ' 5/17/05
+    ' Names the other parts use for the members above
+    eData = enuChartZonePricePlot
 End Enum
 
 <Guid("0863B9CA-81D9-4EA9-B9B8-273018AF9DA7")> _
@@ -836,6 +877,8 @@ Public Enum enuParamType
     ' Names the other parts use for the members above
     enuString = enuParamTypeString
     enuEnum = enuParamTypeEnum
+    ' Members the other parts use that this list lacked
+    PRICE = 7
 End Enum
 
 <Guid("2274DDD9-EDCB-4C5A-8F45-B6492ED32A7C")> _
@@ -902,6 +945,8 @@ Public Enum enuPlotType
     ''' enuNumPlotTypes is 8 by position, counting None through Measurement. Keep it last.
     ''' </summary>
     enuNumPlotTypes
+    ' Members the other parts use that this list lacked
+    genuPlotTypeLine = 9
 End Enum
 
 <Guid("5252000A-AC7A-4609-8CC1-D14FD9196249")> _
@@ -1000,6 +1045,12 @@ Public Enum enuPriceUnit
     ATR = enuPriceUnitATR
     PERCENT = enuPriceUnitPercent
     POINTS = enuPriceUnitPoints
+    ' Members the other parts use that this list lacked
+    ePrice = 4
+    ' Names the other parts use for the members just added
+    UnitCurrency = ePrice
+    VBPRICE = ePrice
+    enuDollars = ePrice
 End Enum
 
 <Guid("65D39A87-9505-49E9-BB7F-E5723CE200B9")> _
