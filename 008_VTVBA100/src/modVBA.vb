@@ -1,7 +1,7 @@
 Imports System.Windows.Forms
 Imports DravoNo
 Imports DravoNo.enuIde
-Module modVBA
+Public Module modVBA
 
     ''' <summary>
     ''' Replaces both reference arrays with copies of the arguments. A Nothing argument raises, and
