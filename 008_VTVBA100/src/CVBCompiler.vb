@@ -72,7 +72,8 @@ Public Class CVBCompiler
             Dim sFound As String = FindReference(sReference.Trim, asReferencePaths)
             If sFound IsNot Nothing Then aoReferences.Add(MetadataReference.CreateFromFile(sFound))
         Next
-        ' The formula base classes live here.
+        ' mscorlib always, as the framework's own compilers do; the formula base classes live here.
+        aoReferences.Add(MetadataReference.CreateFromFile(GetType(Object).Assembly.Location))
         aoReferences.Add(MetadataReference.CreateFromFile(GetType(CVBCompiler).Assembly.Location))
 
         For Each sImport As String In sImports.Split(","c)

@@ -76,6 +76,18 @@ ErrHandler:
     End Sub
 
     ''' <summary>
+    ''' Logs the error in Err through modOTError, naming the procedure, and raises it again when
+    ''' bRaise.
+    ''' </summary>
+    Friend Sub HandleError(ByVal bRaise As Boolean, Optional ByVal sProc As String = "")
+        Dim nNumber As Integer = Err.Number
+        Dim sSource As String = Err.Source
+        Dim sDescription As String = Err.Description
+        DravoNo.modOTError.LogError(Err.GetException, nNumber, sDescription, sProc & vbCrLf & Environment.StackTrace)
+        If bRaise Then Err.Raise(nNumber, sSource, sDescription)
+    End Sub
+
+    ''' <summary>
     ''' True only when nParamID is below NumParameters, sName is non-empty, and the parameter at
     ''' that index has exactly that name.
     ''' </summary>

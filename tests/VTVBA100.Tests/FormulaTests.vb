@@ -1,0 +1,115 @@
+Imports System.IO
+Imports DravoNo
+Imports VTVBA100
+Imports VTUtility100
+Imports Xunit
+
+''' <summary>
+''' Bars the tests make: the formula engine reads them as a symbol's series.
+''' </summary>
+Friend Class CTestDP
+    Inherits CNSDPBase
+
+    Private mafClose() As Single
+
+    Public Sub New(ByVal afClose() As Single)
+        mafClose = afClose
+    End Sub
+
+    Public ReadOnly Property NumRec() As Integer
+        Get
+            Return mafClose.Length
+        End Get
+    End Property
+
+    Public ReadOnly Property ArrOpen() As Single()
+        Get
+            Return mafClose
+        End Get
+    End Property
+
+    Public ReadOnly Property ArrHigh() As Single()
+        Get
+            Return mafClose
+        End Get
+    End Property
+
+    Public ReadOnly Property ArrLow() As Single()
+        Get
+            Return mafClose
+        End Get
+    End Property
+
+    Public ReadOnly Property ArrClose() As Single()
+        Get
+            Return mafClose
+        End Get
+    End Property
+
+    Public ReadOnly Property ArrVolume() As Single()
+        Get
+            Return mafClose
+        End Get
+    End Property
+End Class
+
+Public Class FormulaTests
+
+    <Fact>
+    Public Sub MovingAverageCrossoverIsTrueOnTheBarsWhereTheFastAverageIsAbove()
+        Dim sErrors As String = Nothing
+        Dim abResult() As Boolean = Nothing
+        Dim oDP As New CTestDP(New Single() {10, 10, 10, 10, 12, 14, 16, 14, 12, 10})
+
+        CIDE.SaveScript(enumVBAScriptType.enuTradePlans, "TestPlan", "Cross", "Return AVG(C, 2) > AVG(C, 4)", True)
+        Assert.True(CIDE.GetInstance.Compile(enuVBACompileProject.enuCompileTradePlans, "TestPlan", False, False, False, False, Nothing, sErrors), sErrors)
+
+        Dim oFunction As New CVBAFuncBool(AppPath & "\VBA" & CIDE.GetScriptDirectory(enumVBAScriptType.enuTradePlans, "TestPlan") & "\Cross")
+        Assert.True(oFunction.GetBooleanData(oDP, 3, 9, Nothing, Nothing, Nothing, abResult))
+        Assert.Equal(New Boolean() {False, False, False, False, True, True, True, True, False, False}, abResult)
+
+        ' The last bar decides a scan rule; a sort rule gives a value per bar.
+        Assert.False(New CVBATechnicalFormula("Cross").Evaluate(oDP, Nothing))
+        CIDE.SaveScript(enumVBAScriptType.enuTechFormula, "TestList", "Sort", "Return AVG(C, 2) * 2", True)
+        Assert.True(CIDE.GetInstance.Compile(enuVBACompileProject.enuCompileLists, "TestList", False, False, False, False, Nothing, sErrors), sErrors)
+        Dim afValues() As Single = Nothing
+        Assert.True(New CVBAFuncFloat("Sort").GetFloatData(oDP, Nothing, afValues))
+        Assert.Equal(22.0F, afValues(9))
+    End Sub
+
+    <Fact>
+    Public Sub FormulaWithASyntaxErrorGivesItsMessageAndIsDeleted()
+        Dim sErrors As String = Nothing
+
+        Dim sFile As String = CIDE.SaveScript(enumVBAScriptType.enuTradePlans, "BadPlan", "Bad", "Return C >", True)
+        Assert.False(CIDE.GetInstance.Compile(enuVBACompileProject.enuCompileTradePlans, "BadPlan", False, False, False, False, Nothing, sErrors))
+        Assert.StartsWith("FileName: Bad.TXT; Line 1: ", sErrors)
+
+        Dim aErrors() As CIDE.VBAErrorMsg = CIDE.GetFailedFileVBAErrorMsg(sErrors)
+        Assert.Equal("Bad.TXT", aErrors(0).FileName)
+        Assert.StartsWith("Trade Plans: Line 1: ", CIDE.ConvertErrorMsgIntoString(aErrors, False, True, "Trade Plans"))
+        CIDE.DeleteFailedScripts(aErrors, enumVBAScriptType.enuTradePlans, "BadPlan")
+        Assert.False(File.Exists(sFile))
+        Assert.False(New CVBAFuncBool("Bad").Compiled)
+    End Sub
+
+    <Fact>
+    Public Sub DllIsOutdatedUntilCompiledFromTheSameSources()
+        Dim sDll As String = Nothing
+        Dim nSize As Long
+        Dim nLines As Integer
+        Dim sDependency As String = Nothing
+        Dim sErrors As String = Nothing
+        Dim asProgIds() As String = {"Test.CThing;"}
+        Dim sNamespace As String = "TestWrapper" & Guid.NewGuid.ToString("N")
+
+        Assert.True(CIDE.IsOutdatedDLL(sNamespace, False, False, asProgIds, 100, sDll, nSize, nLines, sDependency))
+        Assert.True(New CVBCompiler(sNamespace, enuVBACompileProject.enuCompileUserDefined).Compile(False, New String() {"Public Module M" & vbCrLf & "End Module"}, True, False, "Microsoft.VisualBasic.dll,System.dll", "System", Nothing, sDll, sErrors, Nothing, Nothing), sErrors)
+        CIDE.SetCompiledStats(sNamespace, sDll, Now, nSize, nLines, sDependency)
+
+        Assert.False(CIDE.IsOutdatedDLL(sNamespace, False, False, asProgIds, 100, sDll, nSize, nLines, sDependency))
+        ' A source modified later makes it outdated again.
+        Assert.True(CIDE.IsOutdatedDLL(sNamespace, False, False, asProgIds, 200, sDll, nSize, nLines, sDependency))
+    End Sub
+
+End Class
