@@ -332,7 +332,7 @@ Partial Public Module _modIndicators
         Dim Indi As CIndicatorBase
         Dim SetArrays As Boolean, AsSeries As Boolean
         Dim afData() As Single, afParam() As Single
-        Dim Dates() As Date, bPriceCol As Boolean
+        Dim Dates() As Single, bPriceCol As Boolean
         Dim arrParams() As Single
 
         ' ReDim with an upper bound of 6 gives seven slots, indices 0 to 6. Only 0 to 3 are
@@ -352,7 +352,7 @@ Partial Public Module _modIndicators
         If CLanguageLib.mcolIndicators.Contains(sIndicatorName) = True Then
             strIndi = CType(CLanguageLib.mcolIndicators(sIndicatorName), String)
 
-            Indi = gdelCreatePlottable(Nothing, Nothing, strIndi)
+            Indi = gdelCreatePlottable(strIndi)
             ' The indicator must declare no more than seven parameters. A larger NumParameters
             ' would index past the end of afParam.
             For i = 0 To Indi.NumParameters - 1

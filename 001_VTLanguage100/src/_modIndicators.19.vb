@@ -293,7 +293,7 @@ Partial Public Module _modIndicators
 #End Region
 
 #Region "SDK Indicators"
-    Private Function PluginData(ByVal sIndicatorName As String, ByVal bLong As Boolean, ByVal afParam As Single()) As Single()
+    Private Function PluginData(ByVal sIndicatorName As String, ByVal bLong As Boolean, ByVal ParamArray afParam() As Single) As Single()
         ' Lookup is by the indicator's display name, such as "Money Flow", not by the script
         ' function name. The collection maps that name to the ProgID that is created.
         If CLanguageLib.mcolIndicators.Contains(sIndicatorName) Then
@@ -310,7 +310,7 @@ Partial Public Module _modIndicators
         End If
     End Function
 
-    Private Function IndicatorData(ByVal sProgID As String, ByVal bLong As Boolean, ByVal afParam As Single()) As Single()
+    Private Function IndicatorData(ByVal sProgID As String, ByVal bLong As Boolean, ByVal ParamArray afParam() As Single) As Single()
         'This should be an existing user library value (plot) or an indicator
 
         Dim pIndicator As CIndicatorBase

@@ -1,13 +1,6 @@
 #If Not IsNotProject Then
 Partial Public Module _modIndicators
 
-#Region " Variable declarations "
-    '===========================================================================================
-    '   CLASS VARIABLES
-    '===========================================================================================
-    Private moIndicators As DravoNo.CIndicatorLibBase
-
-#End Region
 
 #Region " Functions "
 

@@ -14,15 +14,6 @@ Imports VTIndi100
 '           more than 200 different 'user calls'.
 '---------------------------------------------------------------------------------------
 Partial Public Module _modIndicators
-#If Not VTTOA_INDI_ONLY Then
-    ''' <summary>
-    ''' Shared by every array overload in this module. Each one calls it directly with no Nothing
-    ''' check, so it has to be assigned before the first indicator is evaluated. It and the imports
-    ''' exist only when VTTOA_INDI_ONLY is not defined. When that symbol is defined, every function
-    ''' body reduces to Return Nothing.
-    ''' </summary>
-    Private moIndicators As CIndicatorLibBase 'DravoNo.CIndicatorLibBase
-#End If
 
 #Region "indRelStrengthIndex Function"
     ''' <summary>
