@@ -110,7 +110,7 @@ Partial Class frmSymbolsInput
         Me.Controls.Add(Me.cmdOK)
         Me.Controls.Add(Me.cmdCancel)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
-        Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
+        Me.Icon = New System.Drawing.Icon(GetType(frmSymbolsInput), "Blank.ico")
         Me.MaximizeBox = False
         Me.MinimizeBox = False
         Me.Name = "frmSymbolsInput"

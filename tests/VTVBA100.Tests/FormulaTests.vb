@@ -10,47 +10,9 @@ Imports Xunit
 Friend Class CTestDP
     Inherits CNSDPBase
 
-    Private mafClose() As Single
-
     Public Sub New(ByVal afClose() As Single)
-        mafClose = afClose
+        SetBars(New Date(afClose.Length - 1) {}, afClose, afClose, afClose, afClose, afClose)
     End Sub
-
-    Public ReadOnly Property NumRec() As Integer
-        Get
-            Return mafClose.Length
-        End Get
-    End Property
-
-    Public ReadOnly Property ArrOpen() As Single()
-        Get
-            Return mafClose
-        End Get
-    End Property
-
-    Public ReadOnly Property ArrHigh() As Single()
-        Get
-            Return mafClose
-        End Get
-    End Property
-
-    Public ReadOnly Property ArrLow() As Single()
-        Get
-            Return mafClose
-        End Get
-    End Property
-
-    Public ReadOnly Property ArrClose() As Single()
-        Get
-            Return mafClose
-        End Get
-    End Property
-
-    Public ReadOnly Property ArrVolume() As Single()
-        Get
-            Return mafClose
-        End Get
-    End Property
 End Class
 
 Public Class FormulaTests

@@ -26,15 +26,14 @@ Namespace VBABase
         ''' Evaluates the formula on the bars of oDP; a constant result stands for every bar.
         ''' </summary>
         Friend Function Evaluate(ByVal oDP As CNSDPBase, ByVal oIndicators As CIndicatorLibBase, ByVal anLongScore() As Short, ByVal anShortScore() As Short) As CSeries
-            Dim oData As Object = oDP
             Dim oResult As CSeries
 
-            mnNumRec = oData.NumRec
-            moOpen = New CSeries(CType(oData.ArrOpen, Single()))
-            moHigh = New CSeries(CType(oData.ArrHigh, Single()))
-            moLow = New CSeries(CType(oData.ArrLow, Single()))
-            moClose = New CSeries(CType(oData.ArrClose, Single()))
-            moVolume = New CSeries(CType(oData.ArrVolume, Single()))
+            mnNumRec = oDP.NumRec
+            moOpen = New CSeries(oDP.ArrOpen)
+            moHigh = New CSeries(oDP.ArrHigh)
+            moLow = New CSeries(oDP.ArrLow)
+            moClose = New CSeries(oDP.ArrClose)
+            moVolume = New CSeries(oDP.ArrVolume)
             moLongScore = New CSeries(ToSingles(anLongScore))
             moShortScore = New CSeries(ToSingles(anShortScore))
 
