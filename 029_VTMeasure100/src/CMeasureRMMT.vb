@@ -17,7 +17,6 @@ Public Class CMeasureRMMT
     Inherits CMeasurementBase
     'local variable(s) to hold property value(s)
 
-    Private Bars_Back As Integer
     ''' <summary>
     ''' Lookback in bars, set through Parameter(0). It is also the first bar that gets a value.
     ''' </summary>
