@@ -197,7 +197,7 @@ Public Class CIDE
     Private Shared Function WrapScript(ByVal sName As String, ByVal sScript As String) As String
         Return "Public Class [" & sName & "]" & vbCrLf & _
                "Inherits VTVBA100.VBABase.CFormulaBase" & vbCrLf & _
-               "Protected Overrides Function Formula() As Object" & vbCrLf & _
+               "Protected Overrides Function Formula() As VTVBA100.VBABase.CSeries" & vbCrLf & _
                sScript & vbCrLf & _
                "End Function" & vbCrLf & _
                "End Class" & vbCrLf

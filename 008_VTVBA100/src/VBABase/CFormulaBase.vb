@@ -18,9 +18,9 @@ Namespace VBABase
         Private moShortScore As CSeries
 
         ''' <summary>
-        ''' The formula text: returns a series, a number or a Boolean.
+        ''' The formula text: returns a series, or a number or Boolean that stands for every bar.
         ''' </summary>
-        Protected MustOverride Function Formula() As Object
+        Protected MustOverride Function Formula() As CSeries
 
         ''' <summary>
         ''' Evaluates the formula on the bars of oDP; a constant result stands for every bar.
@@ -37,7 +37,7 @@ Namespace VBABase
             moLongScore = New CSeries(ToSingles(anLongScore))
             moShortScore = New CSeries(ToSingles(anShortScore))
 
-            oResult = CType(Formula(), CSeries)
+            oResult = Formula()
             If oResult.IsConstant Then
                 Dim afAll(mnNumRec - 1) As Single
                 For i As Integer = 0 To mnNumRec - 1
