@@ -49,8 +49,9 @@ Public Class CVBCompiler
     ''' <summary>
     ''' sReferences and sImports are comma-separated lists ("System.dll,DravoNo.dll"); a reference
     ''' is looked for by path, then in asReferencePaths, then among the assemblies this process has
-    ''' loaded, then in the framework folder. asFileNames names each source in the messages and
-    ''' gives the number of lines before each script's own first line (nHeaderLines).
+    ''' loaded, then in the framework folder, then beside the program. asFileNames names each
+    ''' source in the messages; nHeaderLines, the lines before a script's own first line, is taken
+    ''' off the line numbers.
     ''' </summary>
     Public Function Compile(ByVal bDebug As Boolean, ByVal asSources() As String, ByVal bOptionExplicit As Boolean, ByVal bOptionStrict As Boolean, _
                             ByVal sReferences As String, ByVal sImports As String, ByVal asReferencePaths() As String, _
@@ -133,6 +134,11 @@ Public Class CVBCompiler
         Next
         Dim sFramework As String = Path.Combine(Runtime.InteropServices.RuntimeEnvironment.GetRuntimeDirectory, sReference)
         If File.Exists(sFramework) Then Return sFramework
-        Return Nothing
+        ' One of the program's own assemblies that is not loaded yet.
+        Try
+            Return [Assembly].Load(sName).Location
+        Catch ex As IOException
+            Return Nothing
+        End Try
     End Function
 End Class
