@@ -189,28 +189,28 @@ Public Class CIndicatorLib
 
 #Region "Averages"
 
-    Public Overrides Function indSimpleMovAvg(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData() As Single, ByVal nPeriods As Integer, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indSimpleMovAvg(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByVal nPeriods As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If Not Range(afData, nStart, nEnd, nPeriods, nFirst, nLast) Then Return False
         afResult = SMA(afData, nFirst, nLast, nPeriods)
         Return True
     End Function
 
-    Public Overrides Function indExpMovAvg(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData() As Single, ByVal nPeriods As Integer, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indExpMovAvg(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByVal nPeriods As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If Not Range(afData, nStart, nEnd, nPeriods, nFirst, nLast) Then Return False
         afResult = EMA(afData, nFirst, nLast, nPeriods)
         Return True
     End Function
 
-    Public Overrides Function indWeightedMovAvg(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData() As Single, ByVal nPeriods As Integer, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indWeightedMovAvg(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByVal nPeriods As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If Not Range(afData, nStart, nEnd, nPeriods, nFirst, nLast) Then Return False
         afResult = WMA(afData, nFirst, nLast, nPeriods)
         Return True
     End Function
 
-    Public Overrides Function indTriangularMovingAverage(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData() As Single, ByVal nPeriods As Integer, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indTriangularMovingAverage(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByVal nPeriods As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If Not Range(afData, nStart, nEnd, nPeriods, nFirst, nLast) Then Return False
         Dim n1 As Integer = (nPeriods + 1) \ 2
@@ -221,7 +221,7 @@ Public Class CIndicatorLib
         Return True
     End Function
 
-    Public Overrides Function indZeroLagExponentialMovingAverage(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData() As Single, ByVal nPeriods As Integer, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indZeroLagExponentialMovingAverage(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByVal nPeriods As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If Not Range(afData, nStart, nEnd, nPeriods, nFirst, nLast) Then Return False
         Dim nLag As Integer = (nPeriods - 1) \ 2
@@ -234,7 +234,7 @@ Public Class CIndicatorLib
         Return True
     End Function
 
-    Public Overrides Function indMovingAverageAdaptive(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData() As Single, ByVal nFastPeriods As Integer, ByVal nSlowPeriods As Integer, ByVal nEffPeriods As Integer, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indMovingAverageAdaptive(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByVal nFastPeriods As Integer, ByVal nSlowPeriods As Integer, ByVal nEffPeriods As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If nFastPeriods < 1 OrElse nSlowPeriods < 1 Then Return False
         If Not Range(afData, nStart, nEnd, nEffPeriods + 1, nFirst, nLast) Then Return False
@@ -254,7 +254,7 @@ Public Class CIndicatorLib
         Return True
     End Function
 
-    Public Overrides Function indMovingAverageEnvelope(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal nPeriods As Integer, ByVal nOffset As Integer, ByVal fPctAbove As Single, ByVal fPctBelow As Single, ByRef afUpper() As Single, ByRef afLower() As Single) As Boolean
+    Public Overrides Function indMovingAverageEnvelope(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afHigh As Single(), ByRef afLow As Single(), ByVal nPeriods As Integer, ByVal nOffset As Integer, ByVal fPctAbove As Single, ByVal fPctBelow As Single, ByRef afUpper As Single(), ByRef afLower As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If afLow Is Nothing OrElse Not Range(afHigh, nStart, nEnd, nPeriods, nFirst, nLast) Then Return False
         Dim afH As Single() = SMA(afHigh, nFirst, nLast, nPeriods)
@@ -270,11 +270,11 @@ Public Class CIndicatorLib
         Return True
     End Function
 
-    Public Overrides Function indPriceEnvelopes(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal nPeriods As Integer, ByVal fPercent As Integer, ByRef afUpper() As Single, ByRef afLower() As Single) As Boolean
+    Public Overrides Function indPriceEnvelopes(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afHigh As Single(), ByRef afLow As Single(), ByVal nPeriods As Integer, ByVal fPercent As Single, ByRef afUpper As Single(), ByRef afLower As Single()) As Boolean
         Return indMovingAverageEnvelope(nStart, nEnd, afHigh, afLow, nPeriods, 0, fPercent, fPercent, afUpper, afLower)
     End Function
 
-    Public Overrides Function indRunningAveragePrice(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData() As Single, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indRunningAveragePrice(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If Not Range(afData, nStart, nEnd, nFirst, nLast) Then Return False
         afResult = NewOut(afData.Length)
@@ -290,7 +290,7 @@ Public Class CIndicatorLib
 
 #Region "Prices"
 
-    Public Overrides Function indTypicalPrice(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indTypicalPrice(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afHigh As Single(), ByRef afLow As Single(), ByRef afClose As Single(), ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If Not AllSet(afLow, afClose) OrElse Not Range(afHigh, nStart, nEnd, nFirst, nLast) Then Return False
         afResult = NewOut(afHigh.Length)
@@ -300,7 +300,7 @@ Public Class CIndicatorLib
         Return True
     End Function
 
-    Public Overrides Function indWeightedClose(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indWeightedClose(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afHigh As Single(), ByRef afLow As Single(), ByRef afClose As Single(), ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If Not AllSet(afLow, afClose) OrElse Not Range(afHigh, nStart, nEnd, nFirst, nLast) Then Return False
         afResult = NewOut(afHigh.Length)
@@ -310,7 +310,7 @@ Public Class CIndicatorLib
         Return True
     End Function
 
-    Public Overrides Function indMedianPrice(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indMedianPrice(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afHigh As Single(), ByRef afLow As Single(), ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If Not AllSet(afLow) OrElse Not Range(afHigh, nStart, nEnd, nFirst, nLast) Then Return False
         afResult = NewOut(afHigh.Length)
@@ -320,7 +320,7 @@ Public Class CIndicatorLib
         Return True
     End Function
 
-    Public Overrides Function indTradingRange(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indTradingRange(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afHigh As Single(), ByRef afLow As Single(), ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If Not AllSet(afLow) OrElse Not Range(afHigh, nStart, nEnd, nFirst, nLast) Then Return False
         afResult = NewOut(afHigh.Length)
@@ -331,7 +331,7 @@ Public Class CIndicatorLib
     End Function
 
     ''' <summary>Where the close sits in the bar's range, in percent (0 at the low, 100 at the high).</summary>
-    Public Overrides Function indTradingRangeToClose(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indTradingRangeToClose(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afHigh As Single(), ByRef afLow As Single(), ByRef afClose As Single(), ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If Not AllSet(afLow, afClose) OrElse Not Range(afHigh, nStart, nEnd, nFirst, nLast) Then Return False
         afResult = NewOut(afHigh.Length)
@@ -341,7 +341,7 @@ Public Class CIndicatorLib
         Return True
     End Function
 
-    Public Overrides Function indHighestHigh(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData() As Single, ByVal nPeriods As Integer, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indHighestHigh(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByVal nPeriods As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If Not Range(afData, nStart, nEnd, nPeriods, nFirst, nLast) Then Return False
         afResult = NewOut(afData.Length)
@@ -351,7 +351,7 @@ Public Class CIndicatorLib
         Return True
     End Function
 
-    Public Overrides Function indLowestLow(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData() As Single, ByVal nPeriods As Integer, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indLowestLow(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByVal nPeriods As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If Not Range(afData, nStart, nEnd, nPeriods, nFirst, nLast) Then Return False
         afResult = NewOut(afData.Length)
@@ -361,29 +361,37 @@ Public Class CIndicatorLib
         Return True
     End Function
 
-    ''' <summary>Highest value of the last nDaysBack bars (fewer at the start); Nothing on failure.</summary>
-    Public Overrides Function indMovingMaximum(ByVal nStart As Integer, ByVal nCount As Integer, ByVal nDaysBack As Integer, ByVal afData() As Single) As Single()
+    ''' <summary>
+    ''' Highest value of the last nDaysBack bars (fewer at the start), written over afData. As
+    ''' CIndicatorLibBase declares it, the series comes back in afData; False on failure.
+    ''' </summary>
+    Public Overrides Function indMovingMaximum(ByVal nStart As Integer, ByVal nCount As Integer, ByVal nDaysBack As Integer, ByRef afData As Single()) As Boolean
         Dim nFirst, nLast As Integer
-        If nDaysBack < 1 OrElse Not Range(afData, nStart, nCount, nFirst, nLast) Then Return Nothing
+        If nDaysBack < 1 OrElse Not Range(afData, nStart, nCount, nFirst, nLast) Then Return False
         Dim afResult(afData.Length - 1) As Single
         For i As Integer = nFirst To nLast
             afResult(i) = HHV(afData, i, Math.Min(nDaysBack, i - nFirst + 1))
         Next
-        Return afResult
+        afData = afResult
+        Return True
     End Function
 
-    ''' <summary>Lowest value of the last nDaysBack bars (fewer at the start); Nothing on failure.</summary>
-    Public Overrides Function indMovingMinimum(ByVal nStart As Integer, ByVal nCount As Integer, ByVal nDaysBack As Integer, ByVal afData() As Single) As Single()
+    ''' <summary>
+    ''' Lowest value of the last nDaysBack bars (fewer at the start), written over afData. As
+    ''' CIndicatorLibBase declares it, the series comes back in afData; False on failure.
+    ''' </summary>
+    Public Overrides Function indMovingMinimum(ByVal nStart As Integer, ByVal nCount As Integer, ByVal nDaysBack As Integer, ByRef afData As Single()) As Boolean
         Dim nFirst, nLast As Integer
-        If nDaysBack < 1 OrElse Not Range(afData, nStart, nCount, nFirst, nLast) Then Return Nothing
+        If nDaysBack < 1 OrElse Not Range(afData, nStart, nCount, nFirst, nLast) Then Return False
         Dim afResult(afData.Length - 1) As Single
         For i As Integer = nFirst To nLast
             afResult(i) = LLV(afData, i, Math.Min(nDaysBack, i - nFirst + 1))
         Next
-        Return afResult
+        afData = afResult
+        Return True
     End Function
 
-    Public Overrides Function indDonchianChannels(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal nPeriods As Integer, ByVal nOffset As Integer, ByRef afUpper() As Single, ByRef afLower() As Single) As Boolean
+    Public Overrides Function indDonchianChannels(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afHigh As Single(), ByRef afLow As Single(), ByVal nPeriods As Integer, ByVal nOffset As Integer, ByRef afUpper As Single(), ByRef afLower As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If Not AllSet(afLow) OrElse Not Range(afHigh, nStart, nEnd, nPeriods, nFirst, nLast) Then Return False
         afUpper = NewOut(afHigh.Length) : afLower = NewOut(afHigh.Length)
@@ -401,7 +409,7 @@ Public Class CIndicatorLib
 
 #Region "Momentum and oscillators"
 
-    Public Overrides Function indMomentum(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData() As Single, ByVal nPeriods As Integer, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indMomentum(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByVal nPeriods As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If Not Range(afData, nStart, nEnd, nPeriods + 1, nFirst, nLast) Then Return False
         afResult = NewOut(afData.Length)
@@ -411,7 +419,7 @@ Public Class CIndicatorLib
         Return True
     End Function
 
-    Public Overrides Function indPriceRateOfChange(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData() As Single, ByVal nPeriods As Integer, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indPriceRateOfChange(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByVal nPeriods As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If Not Range(afData, nStart, nEnd, nPeriods + 1, nFirst, nLast) Then Return False
         afResult = NewOut(afData.Length)
@@ -422,7 +430,7 @@ Public Class CIndicatorLib
     End Function
 
     ''' <summary>Wilder's RSI: 100 - 100/(1 + average gain/average loss), Wilder smoothing.</summary>
-    Public Overrides Function indRelStrengthIndex(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData() As Single, ByVal nPeriods As Integer, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indRelStrengthIndex(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByVal nPeriods As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If Not Range(afData, nStart, nEnd, nPeriods + 1, nFirst, nLast) Then Return False
         Dim afUp(afData.Length - 1), afDn(afData.Length - 1) As Single
@@ -440,7 +448,7 @@ Public Class CIndicatorLib
     End Function
 
     ''' <summary>RSI computed on the standard deviation of up and down closes (Dorsey).</summary>
-    Public Overrides Function indRelativeVolatilityIndex(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData() As Single, ByVal nPeriods As Integer, ByVal nStdDevPeriods As Integer, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indRelativeVolatilityIndex(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByVal nPeriods As Integer, ByVal nStdDevPeriods As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If nStdDevPeriods < 1 OrElse Not Range(afData, nStart, nEnd, nStdDevPeriods + nPeriods - 1, nFirst, nLast) Then Return False
         Dim nFrom As Integer = nFirst + nStdDevPeriods - 1
@@ -459,7 +467,7 @@ Public Class CIndicatorLib
         Return True
     End Function
 
-    Public Overrides Function indChandeMomentumOscillator(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal nPeriods As Integer, ByVal afData() As Single, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indChandeMomentumOscillator(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal nPeriods As Integer, ByRef afData As Single(), ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If Not Range(afData, nStart, nEnd, nPeriods + 1, nFirst, nLast) Then Return False
         afResult = NewOut(afData.Length)
@@ -475,7 +483,7 @@ Public Class CIndicatorLib
     End Function
 
     ''' <summary>Williams %R: -100 × (highest high - close)/(highest high - lowest low) over nPeriods.</summary>
-    Public Overrides Function indWillR(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nPeriods As Integer, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indWillR(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afHigh As Single(), ByRef afLow As Single(), ByRef afClose As Single(), ByVal nPeriods As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If Not AllSet(afLow, afClose) OrElse Not Range(afHigh, nStart, nEnd, nPeriods, nFirst, nLast) Then Return False
         afResult = NewOut(afHigh.Length)
@@ -487,7 +495,7 @@ Public Class CIndicatorLib
     End Function
 
     ''' <summary>%K (slowed by an SMA of nPeriodKslow) into the first output, %D (SMA of %K) into the second.</summary>
-    Public Overrides Function indStochastic(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nPeriodK As Integer, ByVal nPeriodKslow As Integer, ByVal nPeriodD As Integer, ByRef afK() As Single, ByRef afD() As Single) As Boolean
+    Public Overrides Function indStochastic(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afHigh As Single(), ByRef afLow As Single(), ByRef afClose As Single(), ByVal nPeriodK As Integer, ByVal nPeriodKslow As Integer, ByVal nPeriodD As Integer, ByRef afK As Single(), ByRef afD As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If nPeriodKslow < 1 OrElse nPeriodD < 1 Then Return False
         If Not AllSet(afLow, afClose) OrElse Not Range(afHigh, nStart, nEnd, nPeriodK + nPeriodKslow + nPeriodD - 2, nFirst, nLast) Then Return False
@@ -501,7 +509,7 @@ Public Class CIndicatorLib
         Return True
     End Function
 
-    Public Overrides Function indCCI(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nPeriods As Integer, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indCCI(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afHigh As Single(), ByRef afLow As Single(), ByRef afClose As Single(), ByVal nPeriods As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         Dim afTP As Single() = Nothing
         If Not indTypicalPrice(nStart, nEnd, afHigh, afLow, afClose, afTP) Then Return False
@@ -518,7 +526,7 @@ Public Class CIndicatorLib
         Return True
     End Function
 
-    Public Overrides Function indMACD(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData() As Single, ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indMACD(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If nPeriods1 < 1 OrElse Not Range(afData, nStart, nEnd, Math.Max(nPeriods1, nPeriods2), nFirst, nLast) Then Return False
         Dim af1 As Single() = EMA(afData, nFirst, nLast, nPeriods1), af2 As Single() = EMA(afData, nFirst, nLast, nPeriods2)
@@ -530,7 +538,7 @@ Public Class CIndicatorLib
     End Function
 
     ''' <summary>MACD minus its signal line (EMA of the MACD over nPeriods3).</summary>
-    Public Overrides Function indMACDHistogram(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData() As Single, ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer, ByVal nPeriods3 As Integer, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indMACDHistogram(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer, ByVal nPeriods3 As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         Dim afMACD As Single() = Nothing
         If Not indMACD(nStart, nEnd, afData, nPeriods1, nPeriods2, afMACD) Then Return False
@@ -545,7 +553,7 @@ Public Class CIndicatorLib
         Return True
     End Function
 
-    Public Overrides Function indPriceOscillator(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData() As Single, ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indPriceOscillator(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If nPeriods1 < 1 OrElse Not Range(afData, nStart, nEnd, Math.Max(nPeriods1, nPeriods2), nFirst, nLast) Then Return False
         Dim af1 As Single() = SMA(afData, nFirst, nLast, nPeriods1), af2 As Single() = SMA(afData, nFirst, nLast, nPeriods2)
@@ -556,7 +564,7 @@ Public Class CIndicatorLib
         Return True
     End Function
 
-    Public Overrides Function indDetrendedPriceOscillator(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData() As Single, ByVal nPeriods As Integer, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indDetrendedPriceOscillator(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByVal nPeriods As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If Not Range(afData, nStart, nEnd, nPeriods, nFirst, nLast) Then Return False
         Dim afMA As Single() = SMA(afData, nFirst, nLast, nPeriods)
@@ -569,7 +577,7 @@ Public Class CIndicatorLib
     End Function
 
     ''' <summary>One-bar percent change of the triple EMA.</summary>
-    Public Overrides Function indTrix(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData() As Single, ByVal nPeriods As Integer, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indTrix(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByVal nPeriods As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If Not Range(afData, nStart, nEnd, 3 * nPeriods - 1, nFirst, nLast) Then Return False
         Dim afE As Single() = TripleEMA(afData, nFirst, nLast, nPeriods)
@@ -587,7 +595,7 @@ Public Class CIndicatorLib
     End Function
 
     ''' <summary>One-bar change of the triple EMA.</summary>
-    Public Overrides Function indTrixMomentum(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData() As Single, ByVal nPeriods As Integer, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indTrixMomentum(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByVal nPeriods As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If Not Range(afData, nStart, nEnd, 3 * nPeriods - 1, nFirst, nLast) Then Return False
         Dim afE As Single() = TripleEMA(afData, nFirst, nLast, nPeriods)
@@ -599,7 +607,7 @@ Public Class CIndicatorLib
     End Function
 
     ''' <summary>Weighted average (4:2:1) of buying pressure over true range on three periods.</summary>
-    Public Overrides Function indUltimateOscillator(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer, ByVal nPeriods3 As Integer, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indUltimateOscillator(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afHigh As Single(), ByRef afLow As Single(), ByRef afClose As Single(), ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer, ByVal nPeriods3 As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         Dim nMax As Integer = Math.Max(nPeriods1, Math.Max(nPeriods2, nPeriods3))
         If Math.Min(nPeriods1, Math.Min(nPeriods2, nPeriods3)) < 1 Then Return False
@@ -627,7 +635,7 @@ Public Class CIndicatorLib
     End Function
 
     ''' <summary>Oscillator 100 × (data - forecast)/data, and its SMA over nPeriods2 as trigger.</summary>
-    Public Overrides Function indForecastOscillator(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer, ByVal afData() As Single, ByRef afOsc() As Single, ByRef afTrigger() As Single) As Boolean
+    Public Overrides Function indForecastOscillator(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer, ByRef afData As Single(), ByRef afOsc As Single(), ByRef afTrigger As Single()) As Boolean
         Dim nFirst, nLast As Integer
         Dim afTSF As Single() = Nothing
         If nPeriods2 < 1 OrElse Not indTimeSeriesForecast(nStart, nEnd, nPeriods1, afData, afTSF) Then Return False
@@ -645,7 +653,7 @@ Public Class CIndicatorLib
     End Function
 
     ''' <summary>Percent of the last nPeriods2 closes above the SMA of nPeriods1.</summary>
-    Public Overrides Function indTrendIntensityIndex(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData() As Single, ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indTrendIntensityIndex(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If nPeriods2 < 1 OrElse Not Range(afData, nStart, nEnd, nPeriods1 + nPeriods2 - 1, nFirst, nLast) Then Return False
         Dim afMA As Single() = SMA(afData, nFirst, nLast, nPeriods1)
@@ -662,7 +670,7 @@ Public Class CIndicatorLib
     End Function
 
     ''' <summary>Linear regression (over nMovAvgPeriods) of the RVI.</summary>
-    Public Overrides Function indInertia(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal nRVIPeriods As Integer, ByVal nStdDevs As Integer, ByVal nMovAvgPeriods As Integer, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indInertia(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afHigh As Single(), ByRef afLow As Single(), ByVal nRVIPeriods As Integer, ByVal nStdDevs As Integer, ByVal nMovAvgPeriods As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If Not AllSet(afLow) OrElse Not Range(afHigh, nStart, nEnd, nFirst, nLast) Then Return False
         Dim afMid As Single() = Nothing, afRVI As Single() = Nothing
@@ -680,7 +688,7 @@ Public Class CIndicatorLib
     End Function
 
     ''' <summary>(close - open)/(high - low), averaged over nPeriods.</summary>
-    Public Overrides Function indBalanceOfPower(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afOpen() As Single, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nPeriods As Integer, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indBalanceOfPower(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afOpen As Single(), ByRef afHigh As Single(), ByRef afLow As Single(), ByRef afClose As Single(), ByVal nPeriods As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If Not AllSet(afHigh, afLow, afClose) OrElse Not Range(afOpen, nStart, nEnd, nPeriods, nFirst, nLast) Then Return False
         Dim afRaw(afOpen.Length - 1) As Single
@@ -691,11 +699,11 @@ Public Class CIndicatorLib
         Return True
     End Function
 
-    Public Overrides Function indBullPower(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afHigh() As Single, ByVal afClose() As Single, ByVal nPeriods As Integer, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indBullPower(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afHigh As Single(), ByRef afClose As Single(), ByVal nPeriods As Integer, ByRef afResult As Single()) As Boolean
         Return PowerAgainstEMA(nStart, nEnd, afHigh, afClose, nPeriods, afResult)
     End Function
 
-    Public Overrides Function indBearPower(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nPeriods As Integer, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indBearPower(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afLow As Single(), ByRef afClose As Single(), ByVal nPeriods As Integer, ByRef afResult As Single()) As Boolean
         Return PowerAgainstEMA(nStart, nEnd, afLow, afClose, nPeriods, afResult)
     End Function
 
@@ -711,7 +719,7 @@ Public Class CIndicatorLib
     End Function
 
     ''' <summary>Sum over nPeriods2 of EMA(H-L, nPeriods1)/EMA(EMA(H-L)).</summary>
-    Public Overrides Function indMassIndex(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indMassIndex(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afHigh As Single(), ByRef afLow As Single(), ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If nPeriods2 < 1 OrElse Not AllSet(afLow) OrElse Not Range(afHigh, nStart, nEnd, 2 * nPeriods1 + nPeriods2 - 2, nFirst, nLast) Then Return False
         Dim afR As Single() = Nothing
@@ -731,7 +739,7 @@ Public Class CIndicatorLib
     End Function
 
     ''' <summary>Aroon up/down: 100 × (n - bars since the n-bar high/low)/n; the oscillator is up - down.</summary>
-    Public Overrides Function indAroonOscillator(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData() As Single, ByVal nPeriods As Integer, ByRef afUp() As Single, ByRef afDown() As Single, ByRef afOscillator() As Single) As Boolean
+    Public Overrides Function indAroonOscillator(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByVal nPeriods As Integer, ByRef afUp As Single(), ByRef afDown As Single(), ByRef afOscillator As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If Not Range(afData, nStart, nEnd, nPeriods + 1, nFirst, nLast) Then Return False
         afUp = NewOut(afData.Length) : afDown = NewOut(afData.Length) : afOscillator = NewOut(afData.Length)
@@ -748,7 +756,7 @@ Public Class CIndicatorLib
         Return True
     End Function
 
-    Public Overrides Function indMACrossOverCount(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData() As Single, ByVal nPeriods As Integer, ByVal nLookBack As Integer, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indMACrossOverCount(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByVal nPeriods As Integer, ByVal nLookBack As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If nLookBack < 1 OrElse Not Range(afData, nStart, nEnd, nPeriods, nFirst, nLast) Then Return False
         Dim afMA As Single() = SMA(afData, nFirst, nLast, nPeriods)
@@ -769,7 +777,7 @@ Public Class CIndicatorLib
 #Region "Trend"
 
     ''' <summary>Outputs: ADX, ADXR, +DI, -DI (Wilder).</summary>
-    Public Overrides Function indADX(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nPeriods As Integer, ByRef afADX() As Single, ByRef afADXR() As Single, ByRef afPlusDI() As Single, ByRef afMinusDI() As Single) As Boolean
+    Public Overrides Function indADX(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afHigh As Single(), ByRef afLow As Single(), ByRef afClose As Single(), ByVal nPeriods As Integer, ByRef afADX As Single(), ByRef afADXR As Single(), ByRef afPlusDI As Single(), ByRef afMinusDI As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If Not AllSet(afLow, afClose) OrElse Not Range(afHigh, nStart, nEnd, 2 * nPeriods, nFirst, nLast) Then Return False
         DirectionalIndex(afHigh, afLow, afClose, nFirst, nLast, nPeriods, afPlusDI, afMinusDI)
@@ -802,7 +810,7 @@ Public Class CIndicatorLib
         Next
     End Sub
 
-    Public Overrides Function indDirectionalIndexPlus(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal nPeriods As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indDirectionalIndexPlus(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal nPeriods As Integer, ByRef afHigh As Single(), ByRef afLow As Single(), ByRef afClose As Single(), ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         Dim afMinus As Single() = Nothing
         If Not AllSet(afLow, afClose) OrElse Not Range(afHigh, nStart, nEnd, nPeriods + 1, nFirst, nLast) Then Return False
@@ -810,7 +818,7 @@ Public Class CIndicatorLib
         Return True
     End Function
 
-    Public Overrides Function indDirectionalIndexMinus(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal nPeriods As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indDirectionalIndexMinus(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal nPeriods As Integer, ByRef afHigh As Single(), ByRef afLow As Single(), ByRef afClose As Single(), ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         Dim afPlus As Single() = Nothing
         If Not AllSet(afLow, afClose) OrElse Not Range(afHigh, nStart, nEnd, nPeriods + 1, nFirst, nLast) Then Return False
@@ -819,7 +827,7 @@ Public Class CIndicatorLib
     End Function
 
     ''' <summary>Parabolic SAR with acceleration step fSARStep up to fSARMax.</summary>
-    Public Overrides Function indParabolicSAR(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal fSARStep As Single, ByVal fSARMax As Single, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indParabolicSAR(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afHigh As Single(), ByRef afLow As Single(), ByRef afClose As Single(), ByVal fSARStep As Single, ByVal fSARMax As Single, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If Not AllSet(afLow, afClose) OrElse Not Range(afHigh, nStart, nEnd, 2, nFirst, nLast) Then Return False
         afResult = NewOut(afHigh.Length)
@@ -850,7 +858,7 @@ Public Class CIndicatorLib
     End Function
 
     ''' <summary>|HHV - LLV| over n divided by the sum of absolute one-bar changes.</summary>
-    Public Overrides Function indVerticalHorizontalFilter(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData() As Single, ByVal nPeriods As Integer, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indVerticalHorizontalFilter(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByVal nPeriods As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If Not Range(afData, nStart, nEnd, nPeriods + 1, nFirst, nLast) Then Return False
         afResult = NewOut(afData.Length)
@@ -864,7 +872,7 @@ Public Class CIndicatorLib
         Return True
     End Function
 
-    Public Overrides Function indChoppiness(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nPeriods As Integer, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indChoppiness(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afHigh As Single(), ByRef afLow As Single(), ByRef afClose As Single(), ByVal nPeriods As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If nPeriods < 2 OrElse Not AllSet(afLow, afClose) OrElse Not Range(afHigh, nStart, nEnd, nPeriods, nFirst, nLast) Then Return False
         Dim afTR As Single() = TrueRange(afHigh, afLow, afClose, nFirst, nLast)
@@ -880,11 +888,11 @@ Public Class CIndicatorLib
         Return True
     End Function
 
-    Public Overrides Function indLinearRegressionCurve(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData() As Single, ByVal nPeriods As Integer, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indLinearRegressionCurve(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByVal nPeriods As Integer, ByRef afResult As Single()) As Boolean
         Return Regression(nStart, nEnd, afData, nPeriods, afResult, 0)
     End Function
 
-    Public Overrides Function indLinearRegressionLine(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData() As Single, ByVal nPeriods As Integer, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indLinearRegressionLine(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByVal nPeriods As Integer, ByRef afResult As Single()) As Boolean
         Return Regression(nStart, nEnd, afData, nPeriods, afResult, 0)
     End Function
 
@@ -902,14 +910,14 @@ Public Class CIndicatorLib
     End Function
 
     ''' <summary>Slope of the rolling regression into the first output; the second gets the same values.</summary>
-    Public Overrides Function indLinearRegressionSlope(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal nPeriods As Integer, ByVal afData() As Single, ByRef afSlope() As Single, ByRef afOutputData() As Single) As Boolean
+    Public Overrides Function indLinearRegressionSlope(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal nPeriods As Integer, ByRef afData As Single(), ByRef afSlope As Single(), ByRef afOutputData As Single()) As Boolean
         If Not Regression(nStart, nEnd, afData, nPeriods, afSlope, 1) Then Return False
         afOutputData = CType(afSlope.Clone(), Single())
         Return True
     End Function
 
     ''' <summary>Regression slope's SMA over nMAPeriods1 minus its SMA over nMAPeriods2.</summary>
-    Public Overrides Function indLinearRegressionSlopeHistogram(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData() As Single, ByVal nPeriods As Integer, ByVal nMAPeriods1 As Integer, ByVal nMAPeriods2 As Integer, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indLinearRegressionSlopeHistogram(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByVal nPeriods As Integer, ByVal nMAPeriods1 As Integer, ByVal nMAPeriods2 As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         Dim afSlope As Single() = Nothing
         If nMAPeriods1 < 1 OrElse nMAPeriods2 < 1 OrElse Not Regression(nStart, nEnd, afData, nPeriods, afSlope, 1) Then Return False
@@ -926,12 +934,12 @@ Public Class CIndicatorLib
     End Function
 
     ''' <summary>Time series forecast: the regression line over nPeriods projected one bar ahead.</summary>
-    Public Overrides Function indTimeSeriesForecast(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal nPeriods As Integer, ByVal afData() As Single, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indTimeSeriesForecast(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal nPeriods As Integer, ByRef afData As Single(), ByRef afResult As Single()) As Boolean
         Return Regression(nStart, nEnd, afData, nPeriods, afResult, 2)
     End Function
 
     ''' <summary>Position of the close in the nPeriods1 channel (percent, 0 low … 100 high), SMA over nPeriods2.</summary>
-    Public Overrides Function indTradingChannelIndex(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indTradingChannelIndex(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afHigh As Single(), ByRef afLow As Single(), ByRef afClose As Single(), ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If nPeriods2 < 1 OrElse Not AllSet(afLow, afClose) OrElse Not Range(afHigh, nStart, nEnd, nPeriods1 + nPeriods2 - 1, nFirst, nLast) Then Return False
         Dim afRaw(afHigh.Length - 1) As Single
@@ -947,7 +955,7 @@ Public Class CIndicatorLib
 
 #Region "Volatility"
 
-    Public Overrides Function indStdDev(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData() As Single, ByVal nPeriods As Integer, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indStdDev(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByVal nPeriods As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If Not Range(afData, nStart, nEnd, nPeriods, nFirst, nLast) Then Return False
         afResult = NewOut(afData.Length)
@@ -958,7 +966,7 @@ Public Class CIndicatorLib
     End Function
 
     ''' <summary>Annualised (252 bars) standard deviation of 20-bar log returns, as a fraction.</summary>
-    Public Overrides Function indHistoricalVolatility(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData() As Single, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indHistoricalVolatility(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByRef afResult As Single()) As Boolean
         Const PERIODS As Integer = 20
         Dim nFirst, nLast As Integer
         If Not Range(afData, nStart, nEnd, PERIODS + 1, nFirst, nLast) Then Return False
@@ -974,7 +982,7 @@ Public Class CIndicatorLib
     End Function
 
     ''' <summary>Outputs: upper, middle (SMA), bandwidth (upper - lower)/middle, lower.</summary>
-    Public Overrides Function indBollingerBands(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData() As Single, ByVal nPeriods As Integer, ByVal fDeviations As Single, ByRef afUpper() As Single, ByRef afMiddle() As Single, ByRef afBandWidth() As Single, ByRef afLower() As Single) As Boolean
+    Public Overrides Function indBollingerBands(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByVal nPeriods As Integer, ByVal fDeviations As Single, ByRef afUpper As Single(), ByRef afMiddle As Single(), ByRef afBandWidth As Single(), ByRef afLower As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If Not Range(afData, nStart, nEnd, nPeriods, nFirst, nLast) Then Return False
         afMiddle = SMA(afData, nFirst, nLast, nPeriods)
@@ -989,7 +997,7 @@ Public Class CIndicatorLib
     End Function
 
     ''' <summary>Outputs: lower, middle, upper. Middle = SMA(regression value, smoothing); bands ± 2 standard errors.</summary>
-    Public Overrides Function indStandardErrorBands(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData() As Single, ByVal nLRPeriods As Integer, ByVal nSmoothingPeriods As Integer, ByVal nOffset As Integer, ByRef afLower() As Single, ByRef afMiddle() As Single, ByRef afUpper() As Single) As Boolean
+    Public Overrides Function indStandardErrorBands(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByVal nLRPeriods As Integer, ByVal nSmoothingPeriods As Integer, ByVal nOffset As Integer, ByRef afLower As Single(), ByRef afMiddle As Single(), ByRef afUpper As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If nLRPeriods < 3 OrElse nSmoothingPeriods < 1 OrElse Not Range(afData, nStart, nEnd, nLRPeriods + nSmoothingPeriods - 1, nFirst, nLast) Then Return False
         Dim afReg(afData.Length - 1), afErr(afData.Length - 1) As Single
@@ -1020,7 +1028,7 @@ Public Class CIndicatorLib
     End Function
 
     ''' <summary>SMA of the typical price ± SMA of the bar range.</summary>
-    Public Overrides Function indKeltnerChannel(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nPeriods As Integer, ByRef afUpper() As Single, ByRef afLower() As Single) As Boolean
+    Public Overrides Function indKeltnerChannel(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afHigh As Single(), ByRef afLow As Single(), ByRef afClose As Single(), ByVal nPeriods As Integer, ByRef afUpper As Single(), ByRef afLower As Single()) As Boolean
         Dim nFirst, nLast As Integer
         Dim afTP As Single() = Nothing, afR As Single() = Nothing
         If Not indTypicalPrice(nStart, nEnd, afHigh, afLow, afClose, afTP) Then Return False
@@ -1036,7 +1044,7 @@ Public Class CIndicatorLib
     End Function
 
     ''' <summary>Wilder's average true range.</summary>
-    Public Overrides Function indWildersVolatility(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nPeriods As Integer, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indWildersVolatility(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afHigh As Single(), ByRef afLow As Single(), ByRef afClose As Single(), ByVal nPeriods As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If Not AllSet(afLow, afClose) OrElse Not Range(afHigh, nStart, nEnd, nPeriods, nFirst, nLast) Then Return False
         afResult = Wilder(TrueRange(afHigh, afLow, afClose, nFirst, nLast), nFirst, nLast, nPeriods)
@@ -1044,7 +1052,7 @@ Public Class CIndicatorLib
     End Function
 
     ''' <summary>Percent change over nPeriods of the EMA(nPeriods) of the bar range.</summary>
-    Public Overrides Function indChaikinVolatility(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal nPeriods As Integer, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indChaikinVolatility(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afHigh As Single(), ByRef afLow As Single(), ByVal nPeriods As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         Dim afR As Single() = Nothing
         If Not AllSet(afLow) OrElse Not Range(afHigh, nStart, nEnd, 2 * nPeriods, nFirst, nLast) Then Return False
@@ -1058,7 +1066,7 @@ Public Class CIndicatorLib
     End Function
 
     ''' <summary>True range over the Wilder ATR of nPeriods.</summary>
-    Public Overrides Function indVolatilityRatio(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nPeriods As Integer, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indVolatilityRatio(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afHigh As Single(), ByRef afLow As Single(), ByRef afClose As Single(), ByVal nPeriods As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If Not AllSet(afLow, afClose) OrElse Not Range(afHigh, nStart, nEnd, nPeriods, nFirst, nLast) Then Return False
         Dim afTR As Single() = TrueRange(afHigh, afLow, afClose, nFirst, nLast)
@@ -1071,7 +1079,7 @@ Public Class CIndicatorLib
     End Function
 
     ''' <summary>ATR(nPeriods1) as a percent of the SMA(nPeriods2) of the close.</summary>
-    Public Overrides Function indVolatilityPriceRatio(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indVolatilityPriceRatio(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afHigh As Single(), ByRef afLow As Single(), ByRef afClose As Single(), ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If nPeriods2 < 1 OrElse Not AllSet(afLow, afClose) OrElse Not Range(afHigh, nStart, nEnd, Math.Max(nPeriods1, nPeriods2), nFirst, nLast) Then Return False
         Dim afATR As Single() = Wilder(TrueRange(afHigh, afLow, afClose, nFirst, nLast), nFirst, nLast, nPeriods1)
@@ -1084,7 +1092,7 @@ Public Class CIndicatorLib
     End Function
 
     ''' <summary>Breakout level: the open plus nPeriods2 percent of the prior bar's ATR(nPeriods1).</summary>
-    Public Overrides Function indVolatilityBreakout(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afOpen() As Single, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indVolatilityBreakout(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afOpen As Single(), ByRef afHigh As Single(), ByRef afLow As Single(), ByRef afClose As Single(), ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If Not AllSet(afHigh, afLow, afClose) OrElse Not Range(afOpen, nStart, nEnd, nPeriods1 + 1, nFirst, nLast) Then Return False
         Dim afATR As Single() = Wilder(TrueRange(afHigh, afLow, afClose, nFirst, nLast), nFirst, nLast, nPeriods1)
@@ -1096,7 +1104,7 @@ Public Class CIndicatorLib
     End Function
 
     ''' <summary>Prior close ± fRange × ATR(nPeriods) of the prior bar; the third output is not used.</summary>
-    Public Overrides Function indVolatilityBreakoutRange(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nPeriods As Integer, ByVal fRange As Single, ByRef afUpper() As Single, ByRef afLower() As Single, ByRef afUnused() As Single) As Boolean
+    Public Overrides Function indVolatilityBreakoutRange(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afHigh As Single(), ByRef afLow As Single(), ByRef afClose As Single(), ByVal nPeriods As Integer, ByVal fRange As Single, ByRef afUpper As Single(), ByRef afLower As Single(), ByRef afUnused As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If Not AllSet(afLow, afClose) OrElse Not Range(afHigh, nStart, nEnd, nPeriods + 1, nFirst, nLast) Then Return False
         Dim afATR As Single() = Wilder(TrueRange(afHigh, afLow, afClose, nFirst, nLast), nFirst, nLast, nPeriods)
@@ -1109,7 +1117,7 @@ Public Class CIndicatorLib
     End Function
 
     ''' <summary>Random walk index: outputs high, low and their difference.</summary>
-    Public Overrides Function indRandomWalk(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nLBMin As Integer, ByVal nLBMax As Integer, ByRef afRWHigh() As Single, ByRef afRWLow() As Single, ByRef afValues() As Single) As Boolean
+    Public Overrides Function indRandomWalk(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afHigh As Single(), ByRef afLow As Single(), ByRef afClose As Single(), ByVal nLBMin As Integer, ByVal nLBMax As Integer, ByRef afRWHigh As Single(), ByRef afRWLow As Single(), ByRef afValues As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If nLBMin < 1 OrElse nLBMax < nLBMin Then Return False
         If Not AllSet(afLow, afClose) OrElse Not Range(afHigh, nStart, nEnd, nLBMax + 1, nFirst, nLast) Then Return False
@@ -1134,7 +1142,7 @@ Public Class CIndicatorLib
     End Function
 
     ''' <summary>Counts, over the last nPeriods bars, gaps up (bBull) and/or down (bBear) larger than fValue in the given units.</summary>
-    Public Overrides Function indGapCounter(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afOpen() As Single, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nPeriods As Integer, ByVal fValue As Single, ByVal enuUnits As enuPriceUnit, ByVal nATRPeriods As Integer, ByVal bBull As Boolean, ByVal bBear As Boolean, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indGapCounter(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afOpen As Single(), ByRef afHigh As Single(), ByRef afLow As Single(), ByRef afClose As Single(), ByVal nPeriods As Integer, ByVal fValue As Single, ByVal enuUnits As enuPriceUnit, ByVal nATRPeriods As Integer, ByVal bBull As Boolean, ByVal bBear As Boolean, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If nPeriods < 1 OrElse Not AllSet(afHigh, afLow, afClose) OrElse Not Range(afOpen, nStart, nEnd, 2, nFirst, nLast) Then Return False
         Dim afATR As Single() = Nothing
@@ -1168,7 +1176,7 @@ Public Class CIndicatorLib
 
 #Region "Volume"
 
-    Public Overrides Function indOnBalanceVol(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afClose() As Single, ByVal afVolume() As Single, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indOnBalanceVol(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afClose As Single(), ByRef afVolume As Single(), ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If Not AllSet(afVolume) OrElse Not Range(afClose, nStart, nEnd, nFirst, nLast) Then Return False
         afResult = NewOut(afClose.Length)
@@ -1178,7 +1186,7 @@ Public Class CIndicatorLib
         Return True
     End Function
 
-    Public Overrides Function indAccumDist(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal afVolume() As Single, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indAccumDist(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afHigh As Single(), ByRef afLow As Single(), ByRef afClose As Single(), ByRef afVolume As Single(), ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If Not AllSet(afLow, afClose, afVolume) OrElse Not Range(afHigh, nStart, nEnd, nFirst, nLast) Then Return False
         afResult = NewOut(afHigh.Length)
@@ -1191,7 +1199,7 @@ Public Class CIndicatorLib
     End Function
 
     ''' <summary>EMA(3) - EMA(10) of the accumulation/distribution line.</summary>
-    Public Overrides Function indChaikinOsc(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal afVolume() As Single, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indChaikinOsc(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afHigh As Single(), ByRef afLow As Single(), ByRef afClose As Single(), ByRef afVolume As Single(), ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         Dim afAD As Single() = Nothing
         If Not indAccumDist(nStart, nEnd, afHigh, afLow, afClose, afVolume, afAD) Then Return False
@@ -1204,7 +1212,7 @@ Public Class CIndicatorLib
         Return True
     End Function
 
-    Public Overrides Function indChaikinMoneyFlow(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal nPeriods As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal afVolume() As Single, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indChaikinMoneyFlow(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal nPeriods As Integer, ByRef afHigh As Single(), ByRef afLow As Single(), ByRef afClose As Single(), ByRef afVolume As Single(), ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If Not AllSet(afLow, afClose, afVolume) OrElse Not Range(afHigh, nStart, nEnd, nPeriods, nFirst, nLast) Then Return False
         Dim afMF(afHigh.Length - 1) As Single
@@ -1218,7 +1226,7 @@ Public Class CIndicatorLib
         Return True
     End Function
 
-    Public Overrides Function indMoneyFlowIndex(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal afVolume() As Single, ByVal nPeriods As Integer, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indMoneyFlowIndex(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afHigh As Single(), ByRef afLow As Single(), ByRef afClose As Single(), ByRef afVolume As Single(), ByVal nPeriods As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         Dim afTP As Single() = Nothing
         If Not AllSet(afVolume) OrElse Not indTypicalPrice(nStart, nEnd, afHigh, afLow, afClose, afTP) Then Return False
@@ -1235,11 +1243,11 @@ Public Class CIndicatorLib
         Return True
     End Function
 
-    Public Overrides Function indNegVolumeIndex(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afClose() As Single, ByVal afVolume() As Single, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indNegVolumeIndex(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afClose As Single(), ByRef afVolume As Single(), ByRef afResult As Single()) As Boolean
         Return VolumeIndex(nStart, nEnd, afClose, afVolume, afResult, False)
     End Function
 
-    Public Overrides Function indPosVolumeIndex(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afClose() As Single, ByVal afVolume() As Single, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indPosVolumeIndex(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afClose As Single(), ByRef afVolume As Single(), ByRef afResult As Single()) As Boolean
         Return VolumeIndex(nStart, nEnd, afClose, afVolume, afResult, True)
     End Function
 
@@ -1259,7 +1267,7 @@ Public Class CIndicatorLib
         Return True
     End Function
 
-    Public Overrides Function indForceIndex(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afClose() As Single, ByVal afVolume() As Single, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indForceIndex(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afClose As Single(), ByRef afVolume As Single(), ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If Not AllSet(afVolume) OrElse Not Range(afClose, nStart, nEnd, nFirst, nLast) Then Return False
         afResult = NewOut(afClose.Length)
@@ -1270,7 +1278,7 @@ Public Class CIndicatorLib
     End Function
 
     ''' <summary>Midpoint move over the box ratio (volume/10000 over range), SMA over nPeriods.</summary>
-    Public Overrides Function indEaseOfMovement(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afVolume() As Single, ByVal nPeriods As Integer, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indEaseOfMovement(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afHigh As Single(), ByRef afLow As Single(), ByRef afVolume As Single(), ByVal nPeriods As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If Not AllSet(afLow, afVolume) OrElse Not Range(afHigh, nStart, nEnd, nPeriods + 1, nFirst, nLast) Then Return False
         Dim afRaw(afHigh.Length - 1) As Single
@@ -1282,12 +1290,12 @@ Public Class CIndicatorLib
         Return True
     End Function
 
-    Public Overrides Function indVolOsc(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData() As Single, ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indVolOsc(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer, ByRef afResult As Single()) As Boolean
         Return indPriceOscillator(nStart, nEnd, afData, nPeriods1, nPeriods2, afResult)
     End Function
 
     ''' <summary>100 × (EMA(n1) - EMA(n2))/EMA(n2) of the volume.</summary>
-    Public Overrides Function indPercentageVolumeOscillator(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afVolume() As Single, ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indPercentageVolumeOscillator(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afVolume As Single(), ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If nPeriods1 < 1 OrElse Not Range(afVolume, nStart, nEnd, Math.Max(nPeriods1, nPeriods2), nFirst, nLast) Then Return False
         Dim af1 As Single() = EMA(afVolume, nFirst, nLast, nPeriods1), af2 As Single() = EMA(afVolume, nFirst, nLast, nPeriods2)
@@ -1299,7 +1307,7 @@ Public Class CIndicatorLib
     End Function
 
     ''' <summary>Running sum of volume × percent change of the close, SMA over nPeriods when above 1.</summary>
-    Public Overrides Function indVolumePriceTrend(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afClose() As Single, ByVal afVolume() As Single, ByVal nPeriods As Integer, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indVolumePriceTrend(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afClose As Single(), ByRef afVolume As Single(), ByVal nPeriods As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If Not AllSet(afVolume) OrElse Not Range(afClose, nStart, nEnd, nPeriods, nFirst, nLast) Then Return False
         Dim afRaw(afClose.Length - 1) As Single
@@ -1311,7 +1319,7 @@ Public Class CIndicatorLib
     End Function
 
     ''' <summary>Volume accumulation: running sum of volume × close location in the bar (source 0), or × sign of close - open (other).</summary>
-    Public Overrides Function indVolAccumulation(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afOpen() As Single, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal afVolume() As Single, ByVal nPeriods As Integer, ByVal nCalculationSource As Integer, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indVolAccumulation(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afOpen As Single(), ByRef afHigh As Single(), ByRef afLow As Single(), ByRef afClose As Single(), ByRef afVolume As Single(), ByVal nPeriods As Integer, ByVal nCalculationSource As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If Not AllSet(afHigh, afLow, afClose, afVolume) OrElse Not Range(afOpen, nStart, nEnd, nPeriods, nFirst, nLast) Then Return False
         Dim afRaw(afOpen.Length - 1) As Single
@@ -1329,7 +1337,7 @@ Public Class CIndicatorLib
     End Function
 
     ''' <summary>Klinger volume oscillator EMA(34) - EMA(55) of volume force, trigger EMA(nPeriods) (13 when below 1).</summary>
-    Public Overrides Function indKlingerOscillator(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal nPeriods As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal afVolume() As Single, ByRef afKVO() As Single, ByRef afTrigger() As Single) As Boolean
+    Public Overrides Function indKlingerOscillator(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal nPeriods As Integer, ByRef afHigh As Single(), ByRef afLow As Single(), ByRef afClose As Single(), ByRef afVolume As Single(), ByRef afKVO As Single(), ByRef afTrigger As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If nPeriods < 1 Then nPeriods = 13
         If Not AllSet(afLow, afClose, afVolume) OrElse Not Range(afHigh, nStart, nEnd, 56, nFirst, nLast) Then Return False
@@ -1352,7 +1360,7 @@ Public Class CIndicatorLib
     End Function
 
     ''' <summary>Bill Williams' market facilitation index: range over volume.</summary>
-    Public Overrides Function indMarketFacilitationIndex(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afVolume() As Single, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indMarketFacilitationIndex(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afHigh As Single(), ByRef afLow As Single(), ByRef afVolume As Single(), ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If Not AllSet(afLow, afVolume) OrElse Not Range(afHigh, nStart, nEnd, nFirst, nLast) Then Return False
         afResult = NewOut(afHigh.Length)
@@ -1363,7 +1371,7 @@ Public Class CIndicatorLib
     End Function
 
     ''' <summary>Wilder's accumulation swing index: running sum of the swing index with limit move fLimitMove.</summary>
-    Public Overrides Function indAccumulationSwingIndex(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afOpen() As Single, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nPeriods As Integer, ByVal fLimitMove As Single, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indAccumulationSwingIndex(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afOpen As Single(), ByRef afHigh As Single(), ByRef afLow As Single(), ByRef afClose As Single(), ByVal nPeriods As Integer, ByVal fLimitMove As Single, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If Not AllSet(afHigh, afLow, afClose) OrElse Not Range(afOpen, nStart, nEnd, nFirst, nLast) Then Return False
         afResult = NewOut(afOpen.Length)
@@ -1418,7 +1426,7 @@ Public Class CIndicatorLib
     End Function
 
     ''' <summary>Beta of afData's returns against afRef's returns over nPeriods.</summary>
-    Public Overrides Function indBeta(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal nPeriods As Integer, ByVal afData() As Single, ByVal afRef() As Single, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indBeta(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal nPeriods As Integer, ByRef afData As Single(), ByRef afRef As Single(), ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If afRef Is Nothing OrElse Not Range(afData, nStart, nEnd, nPeriods + 1, nFirst, nLast) OrElse afRef.Length <= nLast Then Return False
         Dim afR1 As Single() = Returns(afData, nFirst, nLast), afR2 As Single() = Returns(afRef, nFirst, nLast)
@@ -1431,7 +1439,7 @@ Public Class CIndicatorLib
     End Function
 
     ''' <summary>enuUnitPrice: afData/afRef; enuUnitReturn: nPeriods-bar percent return of afData minus that of afRef.</summary>
-    Public Overrides Function indRelativeStrength(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal nPeriods As Integer, ByVal enuUnit As enuUnitType, ByVal afData() As Single, ByVal afRef() As Single, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indRelativeStrength(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal nPeriods As Integer, ByVal enuUnit As enuUnitType, ByRef afData As Single(), ByRef afRef As Single(), ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If afRef Is Nothing OrElse Not Range(afData, nStart, nEnd, nFirst, nLast) OrElse afRef.Length <= nLast Then Return False
         afResult = NewOut(afData.Length)
@@ -1448,7 +1456,7 @@ Public Class CIndicatorLib
         Return True
     End Function
 
-    Public Overrides Function indCorrelation(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData1() As Single, ByVal afData2() As Single, ByVal nPeriods As Integer, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indCorrelation(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData1 As Single(), ByRef afData2 As Single(), ByVal nPeriods As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If afData2 Is Nothing OrElse Not Range(afData1, nStart, nEnd, nPeriods, nFirst, nLast) OrElse afData2.Length <= nLast Then Return False
         afResult = NewOut(afData1.Length)
@@ -1461,7 +1469,7 @@ Public Class CIndicatorLib
     End Function
 
     ''' <summary>Correlation of the two series' one-bar returns.</summary>
-    Public Overrides Function indCorrelationNormalized(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData1() As Single, ByVal afData2() As Single, ByVal nPeriods As Integer, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indCorrelationNormalized(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData1 As Single(), ByRef afData2 As Single(), ByVal nPeriods As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If afData2 Is Nothing OrElse Not Range(afData1, nStart, nEnd, nPeriods + 1, nFirst, nLast) OrElse afData2.Length <= nLast Then Return False
         Dim afR1 As Single() = Returns(afData1, nFirst, nLast), afR2 As Single() = Returns(afData2, nFirst, nLast)
@@ -1473,7 +1481,7 @@ Public Class CIndicatorLib
         Return True
     End Function
 
-    Public Overrides Function indCoVariance(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData1() As Single, ByVal afData2() As Single, ByVal nPeriods As Integer, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indCoVariance(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData1 As Single(), ByRef afData2 As Single(), ByVal nPeriods As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If afData2 Is Nothing OrElse Not Range(afData1, nStart, nEnd, nPeriods, nFirst, nLast) OrElse afData2.Length <= nLast Then Return False
         afResult = NewOut(afData1.Length)
@@ -1485,7 +1493,7 @@ Public Class CIndicatorLib
     End Function
 
     ''' <summary>Wilder's commodity selection index: ADXR × ATR × (V/√M) × 1/(150 + C) × 100, V = big-point value, M = margin.</summary>
-    Public Overrides Function indCommoditySelectionIndex(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal fMargin As Single, ByVal fPriceFactor As Single, ByVal nPeriods As Integer, ByVal fCommission As Single, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indCommoditySelectionIndex(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afHigh As Single(), ByRef afLow As Single(), ByRef afClose As Single(), ByVal fMargin As Double, ByVal fPriceFactor As Double, ByVal nPeriods As Integer, ByVal fCommission As Single, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         Dim afADX As Single() = Nothing, afADXR As Single() = Nothing, afP As Single() = Nothing, afM As Single() = Nothing
         If fMargin <= 0 OrElse Not indADX(nStart, nEnd, afHigh, afLow, afClose, nPeriods, afADX, afADXR, afP, afM) Then Return False
@@ -1503,23 +1511,23 @@ Public Class CIndicatorLib
 
 #Region "Math"
 
-    Public Overrides Function indAbsoluteValue(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData() As Single, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indAbsoluteValue(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByRef afResult As Single()) As Boolean
         Return Map(nStart, nEnd, afData, afResult, AddressOf Math.Abs)
     End Function
 
-    Public Overrides Function indACoSine(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData() As Single, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indACoSine(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByRef afResult As Single()) As Boolean
         Return Map(nStart, nEnd, afData, afResult, AddressOf Math.Acos)
     End Function
 
-    Public Overrides Function indASine(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData() As Single, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indASine(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByRef afResult As Single()) As Boolean
         Return Map(nStart, nEnd, afData, afResult, AddressOf Math.Asin)
     End Function
 
-    Public Overrides Function indATan(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData() As Single, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indATan(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByRef afResult As Single()) As Boolean
         Return Map(nStart, nEnd, afData, afResult, AddressOf Math.Atan)
     End Function
 
-    Public Overrides Function indATan2(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData1() As Single, ByVal afData2() As Single, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indATan2(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData1 As Single(), ByRef afData2 As Single(), ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If afData2 Is Nothing OrElse Not Range(afData1, nStart, nEnd, nFirst, nLast) OrElse afData2.Length <= nLast Then Return False
         afResult = NewOut(afData1.Length)
@@ -1529,59 +1537,59 @@ Public Class CIndicatorLib
         Return True
     End Function
 
-    Public Overrides Function indCoSine(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData() As Single, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indCoSine(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByRef afResult As Single()) As Boolean
         Return Map(nStart, nEnd, afData, afResult, AddressOf Math.Cos)
     End Function
 
-    Public Overrides Function indCoSineH(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData() As Single, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indCoSineH(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByRef afResult As Single()) As Boolean
         Return Map(nStart, nEnd, afData, afResult, AddressOf Math.Cosh)
     End Function
 
-    Public Overrides Function indSine(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData() As Single, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indSine(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByRef afResult As Single()) As Boolean
         Return Map(nStart, nEnd, afData, afResult, AddressOf Math.Sin)
     End Function
 
-    Public Overrides Function indSineH(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData() As Single, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indSineH(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByRef afResult As Single()) As Boolean
         Return Map(nStart, nEnd, afData, afResult, AddressOf Math.Sinh)
     End Function
 
-    Public Overrides Function indTan(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData() As Single, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indTan(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByRef afResult As Single()) As Boolean
         Return Map(nStart, nEnd, afData, afResult, AddressOf Math.Tan)
     End Function
 
-    Public Overrides Function indTanH(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData() As Single, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indTanH(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByRef afResult As Single()) As Boolean
         Return Map(nStart, nEnd, afData, afResult, AddressOf Math.Tanh)
     End Function
 
-    Public Overrides Function indExponential(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData() As Single, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indExponential(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByRef afResult As Single()) As Boolean
         Return Map(nStart, nEnd, afData, afResult, AddressOf Math.Exp)
     End Function
 
-    Public Overrides Function indLog(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData() As Single, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indLog(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByRef afResult As Single()) As Boolean
         Return Map(nStart, nEnd, afData, afResult, Function(d As Double) Math.Log(d))
     End Function
 
-    Public Overrides Function indLog10(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData() As Single, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indLog10(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByRef afResult As Single()) As Boolean
         Return Map(nStart, nEnd, afData, afResult, AddressOf Math.Log10)
     End Function
 
-    Public Overrides Function indSquareRoot(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData() As Single, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indSquareRoot(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByRef afResult As Single()) As Boolean
         Return Map(nStart, nEnd, afData, afResult, AddressOf Math.Sqrt)
     End Function
 
-    Public Overrides Function indRoundTheArray(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData() As Single, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indRoundTheArray(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByRef afResult As Single()) As Boolean
         Return Map(nStart, nEnd, afData, afResult, Function(d As Double) Math.Round(d, MidpointRounding.AwayFromZero))
     End Function
 
-    Public Overrides Function indFracPortion(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData() As Single, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indFracPortion(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByRef afResult As Single()) As Boolean
         Return Map(nStart, nEnd, afData, afResult, Function(d As Double) d - Math.Truncate(d))
     End Function
 
-    Public Overrides Function indRaiseToPower(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal dblExponent As Double, ByVal afData() As Single, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indRaiseToPower(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal dblExponent As Double, ByRef afData As Single(), ByRef afResult As Single()) As Boolean
         Return Map(nStart, nEnd, afData, afResult, Function(d As Double) Math.Pow(d, dblExponent))
     End Function
 
-    Public Overrides Function indInteger(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData() As Single, ByRef anResult() As Integer) As Boolean
+    Public Overrides Function indInteger(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByRef anResult As Integer()) As Boolean
         Dim nFirst, nLast As Integer
         If Not Range(afData, nStart, nEnd, nFirst, nLast) Then Return False
         ReDim anResult(afData.Length - 1)
@@ -1591,7 +1599,7 @@ Public Class CIndicatorLib
         Return True
     End Function
 
-    Public Overrides Function indCumulativeSum(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData() As Single, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indCumulativeSum(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If Not Range(afData, nStart, nEnd, nFirst, nLast) Then Return False
         afResult = NewOut(afData.Length)
@@ -1603,7 +1611,7 @@ Public Class CIndicatorLib
         Return True
     End Function
 
-    Public Overrides Function indSummation(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal nPeriods As Integer, ByVal afData() As Single, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indSummation(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal nPeriods As Integer, ByRef afData As Single(), ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If Not Range(afData, nStart, nEnd, nPeriods, nFirst, nLast) Then Return False
         afResult = SMA(afData, nFirst, nLast, nPeriods)
@@ -1614,7 +1622,7 @@ Public Class CIndicatorLib
     End Function
 
     ''' <summary>(highest + lowest)/2 of the last nPeriods values.</summary>
-    Public Overrides Function indMidPoint(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal nPeriods As Integer, ByVal afData() As Single, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indMidPoint(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal nPeriods As Integer, ByRef afData As Single(), ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If Not Range(afData, nStart, nEnd, nPeriods, nFirst, nLast) Then Return False
         afResult = NewOut(afData.Length)
@@ -1625,7 +1633,7 @@ Public Class CIndicatorLib
     End Function
 
     ''' <summary>Most frequent value of the last nPeriods; on a tie nType 0 takes the lowest such value, other types the highest.</summary>
-    Public Overrides Function indMode(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal nPeriods As Integer, ByVal nType As Integer, ByVal afData() As Single, ByRef afResult() As Single) As Boolean
+    Public Overrides Function indMode(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal nPeriods As Integer, ByVal nType As Integer, ByRef afData As Single(), ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If Not Range(afData, nStart, nEnd, nPeriods, nFirst, nLast) Then Return False
         afResult = NewOut(afData.Length)
@@ -1654,7 +1662,7 @@ Public Class CIndicatorLib
     ''' data that the program has no source for, so this reports False and the caller falls back
     ''' to zeros.
     ''' </summary>
-    Public Overrides Function indMarketBreadth(ByVal nIndicator As enuMarketBreadthIndicator, ByVal nExchange As enuMarketBreadthExchange, ByVal oDP As CNSDPBase, ByRef afResult() As Single, ByRef nStart As Integer, ByRef nCount As Integer) As Boolean
+    Public Overrides Function indMarketBreadth(ByVal nIndicator As enuMarketBreadthIndicator, ByVal nExchange As enuMarketBreadthExchange, ByVal oDP As CNSDPBase, ByRef afResult As Single(), ByRef nStart As Integer, ByRef nCount As Integer) As Boolean
         afResult = Nothing
         nStart = 0
         nCount = 0
