@@ -7,7 +7,7 @@ Imports DravoNo
 ''' What the host hands the script functions: the bars of the symbol a script runs on, and the
 ''' flag that the functions raise when an indicator could not be computed.
 ''' </summary>
-Public Module _modMain
+Partial Public Module _modMain
 
     Private moSymbolData As CNSDPBase
     Private mbVBAFailure As Boolean
@@ -32,17 +32,6 @@ Public Module _modMain
     Public Function _GetVBAFailure() As Boolean
         Return mbVBAFailure
     End Function
-
-    ''' <summary>
-    ''' Closes of another symbol, one per bar of SymbolData and aligned to its dates. A symbol
-    ''' starting with "$" is an index.
-    ''' </summary>
-    Public Function GetClose(ByVal sSymbol As String) As Single()
-        Dim nType As enuSymbolType = If(sSymbol.StartsWith("$"), enuSymbolType.enuSymbolTypeIndex, SymbolData.SymbolType)
-        Return moDataCache.GetData(SymbolData, sSymbol, SymbolData.Country, String.Empty, nType, VTUtility100.CCustomDataCache.enuField.enuFieldLast)
-    End Function
-
-    Private ReadOnly moDataCache As New VTUtility100.CCustomDataCache
 
     ''' <summary>A copy of the array, so later changes by the caller do not reach the cached descriptions.</summary>
     Public Function CopyParamInfo(ByVal atInfo() As ParameterInfo) As ParameterInfo()
