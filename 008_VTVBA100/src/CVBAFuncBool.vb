@@ -26,7 +26,7 @@ Public Class CVBAFuncBool
 
     ''' <summary>
     ''' abResult gets one flag per bar of oDP (NumRec), set for the bars nStart to nEnd; False when
-    ''' the formula is not compiled.
+    ''' the formula is not compiled or a language function it calls failed.
     ''' </summary>
     Public Function GetBooleanData(ByVal oDP As CNSDPBase, ByVal nStart As Integer, ByVal nEnd As Integer, ByVal oIndicators As CIndicatorLibBase, _
                                    ByVal anLongScore() As Short, ByVal anShortScore() As Short, ByRef abResult() As Boolean) As Boolean
@@ -36,7 +36,7 @@ Public Class CVBAFuncBool
         For nBar As Integer = nStart To nEnd
             abResult(nBar) = oSeries(nBar) <> 0
         Next
-        Return True
+        Return Not VTLanguage100._modMain._GetVBAFailure()
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose

@@ -21,12 +21,13 @@ Public Class CVBAFuncFloat
     End Property
 
     ''' <summary>
-    ''' afResult gets one value per bar of oDP; False when the formula is not compiled.
+    ''' afResult gets one value per bar of oDP; False when the formula is not compiled or a language
+    ''' function it calls failed.
     ''' </summary>
     Public Function GetFloatData(ByVal oDP As CNSDPBase, ByVal oIndicators As CIndicatorLibBase, ByRef afResult() As Single) As Boolean
         If moFormula Is Nothing Then Return False
         afResult = moFormula.Evaluate(oDP, oIndicators, Nothing, Nothing).Values
-        Return True
+        Return Not VTLanguage100._modMain._GetVBAFailure()
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose

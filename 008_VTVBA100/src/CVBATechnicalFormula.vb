@@ -22,12 +22,13 @@ Public Class CVBATechnicalFormula
     End Property
 
     ''' <summary>
-    ''' True when the formula is compiled and holds on the last bar of oDP.
+    ''' True when the formula is compiled and holds on the last bar of oDP (and no language function
+    ''' it calls failed).
     ''' </summary>
     Public Function Evaluate(ByVal oDP As CNSDPBase, ByVal oIndicators As CIndicatorLibBase) As Boolean
         If moFormula Is Nothing Then Return False
         Dim oSeries As CSeries = moFormula.Evaluate(oDP, oIndicators, Nothing, Nothing)
-        Return oSeries.Count > 0 AndAlso oSeries(oSeries.Count - 1) <> 0
+        Return oSeries.Count > 0 AndAlso oSeries(oSeries.Count - 1) <> 0 AndAlso Not VTLanguage100._modMain._GetVBAFailure()
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose

@@ -23,7 +23,8 @@ Namespace VBABase
         Protected MustOverride Function Formula() As CSeries
 
         ''' <summary>
-        ''' Evaluates the formula on the bars of oDP; a constant result stands for every bar.
+        ''' Evaluates the formula on the bars of oDP; a constant result stands for every bar. A language
+        ''' function that failed leaves VTLanguage100._modMain._GetVBAFailure set.
         ''' </summary>
         Friend Function Evaluate(ByVal oDP As CNSDPBase, ByVal oIndicators As CIndicatorLibBase, ByVal anLongScore() As Short, ByVal anShortScore() As Short) As CSeries
             Dim oResult As CSeries
@@ -37,6 +38,10 @@ Namespace VBABase
             moLongScore = New CSeries(ToSingles(anLongScore))
             moShortScore = New CSeries(ToSingles(anShortScore))
 
+            ' The language functions a formula calls read the same bars, and raise the failure
+            ' flag when they cannot compute.
+            VTLanguage100._modMain.SymbolData = oDP
+            VTLanguage100._modMain._SetVBAFailure(False)
             oResult = Formula()
             If oResult.IsConstant Then
                 Dim afAll(mnNumRec - 1) As Single
