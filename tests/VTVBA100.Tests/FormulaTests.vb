@@ -56,22 +56,26 @@ Public Class FormulaTests
     End Sub
 
     <Fact>
-    Public Sub DllIsOutdatedUntilCompiledFromTheSameSources()
+    Public Sub SDKWrapperIsBuiltWhenOutdatedAndFormulasCallIt()
         Dim sDll As String = Nothing
         Dim nSize As Long
         Dim nLines As Integer
         Dim sDependency As String = Nothing
         Dim sErrors As String = Nothing
-        Dim asProgIds() As String = {"Test.CThing;"}
-        Dim sNamespace As String = "TestWrapper" & Guid.NewGuid.ToString("N")
+        Dim abResult() As Boolean = Nothing
+        Dim dModified As Date = Now
 
-        Assert.True(CIDE.IsOutdatedDLL(sNamespace, False, False, asProgIds, 100, sDll, nSize, nLines, sDependency))
-        Assert.True(New CVBCompiler(sNamespace, enuVBACompileProject.enuCompileUserDefined).Compile(False, New String() {"Public Module M" & vbCrLf & "End Module"}, True, False, "Microsoft.VisualBasic.dll,System.dll", "System", Nothing, sDll, sErrors, Nothing, Nothing), sErrors)
-        CIDE.SetCompiledStats(sNamespace, sDll, Now, nSize, nLines, sDependency)
+        CIDE.GetInstance()
+        modSDKWrapper.AddToModule("Public Function TwiceOf(ByVal f As Single) As Single" & vbCrLf & "Return f * 2" & vbCrLf & "End Function", "Test.CTwice", dModified)
+        Assert.True(CIDE.IsOutdatedDLL(SDK_NAMESPACE, False, False, New String() {"Test.CTwice;"}, dModified.Ticks, sDll, nSize, nLines, sDependency))
+        modSDKWrapper.Compile()
+        Assert.True(modSDKWrapper.SDKCompiled)
+        Assert.False(CIDE.IsOutdatedDLL(SDK_NAMESPACE, False, False, New String() {"Test.CTwice;"}, dModified.Ticks, sDll, nSize, nLines, sDependency))
 
-        Assert.False(CIDE.IsOutdatedDLL(sNamespace, False, False, asProgIds, 100, sDll, nSize, nLines, sDependency))
-        ' A source modified later makes it outdated again.
-        Assert.True(CIDE.IsOutdatedDLL(sNamespace, False, False, asProgIds, 200, sDll, nSize, nLines, sDependency))
+        CIDE.SaveScript(enumVBAScriptType.enuTradePlans, "SDKPlan", "Twice", "Return C > TwiceOf(5)", True)
+        Assert.True(CIDE.GetInstance.Compile(enuVBACompileProject.enuCompileTradePlans, "SDKPlan", False, False, False, False, Nothing, sErrors), sErrors)
+        Assert.True(New CVBAFuncBool("Twice").GetBooleanData(New CTestDP(New Single() {9, 11}), 0, 1, Nothing, Nothing, Nothing, abResult))
+        Assert.Equal(New Boolean() {False, True}, abResult)
     End Sub
 
 End Class
