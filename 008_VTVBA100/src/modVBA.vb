@@ -1,7 +1,7 @@
 Imports System.Windows.Forms
 Imports DravoNo
 Imports DravoNo.enuIde
-Module modVBA
+Public Module modVBA
 
     ''' <summary>
     ''' Replaces both reference arrays with copies of the arguments. A Nothing argument raises, and
@@ -73,6 +73,18 @@ ErrHandler:
         Exit Sub
 ErrHandler:
         HandleError(False, "AddFilterException") : Exit Sub
+    End Sub
+
+    ''' <summary>
+    ''' Logs the error in Err through modOTError, naming the procedure, and raises it again when
+    ''' bRaise.
+    ''' </summary>
+    Friend Sub HandleError(ByVal bRaise As Boolean, Optional ByVal sProc As String = "")
+        Dim nNumber As Integer = Err.Number
+        Dim sSource As String = Err.Source
+        Dim sDescription As String = Err.Description
+        DravoNo.modOTError.LogError(Err.GetException, nNumber, sDescription, sProc & vbCrLf & Environment.StackTrace)
+        If bRaise Then Err.Raise(nNumber, sSource, sDescription)
     End Sub
 
     ''' <summary>
