@@ -6,7 +6,7 @@ Public Module modAppUtils
     ''' <summary>The folder of the running program, without a closing separator.</summary>
     Public ReadOnly Property AppPath() As String
         Get
-            Return System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetEntryAssembly().Location)
+            Return AppDomain.CurrentDomain.BaseDirectory.TrimEnd(System.IO.Path.DirectorySeparatorChar)
         End Get
     End Property
 
