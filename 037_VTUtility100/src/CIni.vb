@@ -7,10 +7,8 @@ Imports System.IO
 ''' open database); values come back in the type of the default that the caller gives. The shared
 ''' and *IniVB6 members read and write plain INI text files.
 ''' </summary>
-#Disable Warning BC40000 ' INSINI is marked obsolete for new callers; CIni is what it stands for.
 Public Class CIni
     Implements DravoNo.INSINI
-#Enable Warning BC40000
 
     Private moDB As dao.Database
     Private msTable As String = "INI"
