@@ -320,6 +320,14 @@ Public MustInherit Class CNSDPBase
     End Function
 
     ''' <summary>
+    ''' Another symbol's series in the given periodicity and compression, from the data source that
+    ''' fills this series (a derived class). This base has none, so it gives Nothing.
+    ''' </summary>
+    Public Overridable Function GetDPExEx(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short, ByVal bKeepReference As Boolean) As COTDPBase
+        Return Nothing
+    End Function
+
+    ''' <summary>
     ''' The series in another periodicity and compression: this one when they are the same; made from
     ''' this one's bars when the other is coarser (minutes into days, days into weeks …); otherwise Nothing.
     ''' </summary>

@@ -130,6 +130,17 @@ Public Module modOTError
         End SyncLock
     End Sub
 
+    ''' <summary>Closes the error windows: LogError writes to the log only, so none are open.</summary>
+    Public Sub CloseAllErrorForms()
+    End Sub
+
+    ''' <summary>Starts the program anew and ends this one; True when the restart was started.</summary>
+    Public Function RestartApp() As Boolean
+        gbKillingApplication = True
+        System.Windows.Forms.Application.Restart()
+        Return True
+    End Function
+
     Public Function ErrorOccurred() As Boolean
         Return mbErrorOccurred
     End Function

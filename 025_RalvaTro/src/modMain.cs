@@ -2,6 +2,7 @@ using System;
 using System.IO;
 using System.Windows.Forms;
 using DravoNo;
+using VTUtility100;
 
 namespace RalvaTro
 {
@@ -16,6 +17,8 @@ namespace RalvaTro
             modOTError.InitError(Path.GetDirectoryName(Application.ExecutablePath), modGlobalConstants.PRODUCT_NAME + ".log");
             // Plug-ins are created by ProgId ("Assembly.Class"): the assembly is the ProgId's first part.
             DravoNo.modMain.gdelCreatePlottable = sProgId => (CPlottableBase)Activator.CreateInstance(sProgId.Substring(0, sProgId.IndexOf('.')), sProgId).Unwrap();
+            DravoNo.modMain.goMouse = new CBusy();
+            VTUtility100.modUtilityMain.goGlobals = new CGlobals();
             goConverted = new CMainController();
             Application.Run(new mdiMain());
         }

@@ -230,6 +230,7 @@ Public Class CIni
         If abData Is Nothing Then Return oBlob
         Using oStream As New MemoryStream(abData)
             Dim oFormatter As New Runtime.Serialization.Formatters.Binary.BinaryFormatter
+            oFormatter.Binder = New CDeserializationBinder
             Return oFormatter.Deserialize(oStream)
         End Using
     End Function
