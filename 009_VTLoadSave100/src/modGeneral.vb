@@ -5,7 +5,7 @@ Imports ADODB
 Imports System
 Imports DravoNo
 
-Module modGeneral
+Public Module modGeneral
     Public gsPath As String
 
     Public goMouse As DravoNo.INSMouse

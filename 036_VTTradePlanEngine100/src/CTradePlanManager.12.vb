@@ -382,13 +382,13 @@ Partial Public Class CTradePlanManager
         ' This match has no AccountName term, so it removes the rows for every account on this
         ' broker, symbol and chart.
         Dim sSQL As String = "Delete From [TradePlans] Where " & _
-            "[Brokerage] = '" & SQLFixup(sBroker) & "' AND " & _
+            "[Brokerage] = '" & VTLoadSave100.modGeneral.SQLFixup(sBroker) & "' AND " & _
             "      [Symbol] = '" & _
-            SQLFixup(oTradePlan.Symbol) & "' AND " & _
+            VTLoadSave100.modGeneral.SQLFixup(oTradePlan.Symbol) & "' AND " & _
             "      [Country] = '" & _
-            SQLFixup(oTradePlan.Country) & "' AND " & _
+            VTLoadSave100.modGeneral.SQLFixup(oTradePlan.Country) & "' AND " & _
             "      [Exchange] = '" & _
-            SQLFixup(oTradePlan.Exchange) & "' AND " & _
+            VTLoadSave100.modGeneral.SQLFixup(oTradePlan.Exchange) & "' AND " & _
             "      [SymbolType] = " & _
             CInt(oTradePlan.SymbolType) & " AND " & _
             "      [Periodicity] = " & _
@@ -416,14 +416,14 @@ Partial Public Class CTradePlanManager
             ' The row key includes AccountName, so each account keeps its own row for the same
             ' symbol and chart.
             sSQL = "Select * From [TradePlans] Where " & _
-                "[Brokerage] = '" & SQLFixup(sBroker) & "' AND " & _
-                "      [Symbol] = '" & SQLFixup(oTradePlan.Symbol) & "' AND " & _
-                "      [Country] = '" & SQLFixup(oTradePlan.Country) & "' AND " & _
-                "      [Exchange] = '" & SQLFixup(oTradePlan.Exchange) & "' AND " & _
+                "[Brokerage] = '" & VTLoadSave100.modGeneral.SQLFixup(sBroker) & "' AND " & _
+                "      [Symbol] = '" & VTLoadSave100.modGeneral.SQLFixup(oTradePlan.Symbol) & "' AND " & _
+                "      [Country] = '" & VTLoadSave100.modGeneral.SQLFixup(oTradePlan.Country) & "' AND " & _
+                "      [Exchange] = '" & VTLoadSave100.modGeneral.SQLFixup(oTradePlan.Exchange) & "' AND " & _
                 "      [SymbolType] = " & CInt(oTradePlan.SymbolType) & " AND " & _
                 "      [Periodicity] = " & CInt(oTradePlan.Periodicity) & " AND " & _
                 "      [Compression] = " & CInt(oTradePlan.Compression) & " AND " & _
-                "      [AccountName] = '" & SQLFixup(oTradePlan.AccountName) & "'"
+                "      [AccountName] = '" & VTLoadSave100.modGeneral.SQLFixup(oTradePlan.AccountName) & "'"
 
             oRS = moBrokerageDB.OpenRecordset( _
                 sSQL, _

@@ -58,7 +58,7 @@ Partial Public Class CTradePlanManager
             'grab all the plans for this client
             sSQL = "Select [AccountName], [Symbol], [Country], [Exchange], [SymbolType],        " & _
                         "[Periodicity], [Compression], [TPExchange], [TradePlanData] From [TradePlans] Where " & _
-                        "[TradePlans].[Brokerage] = '" & VTUtility100.modDBUtils.SQLFixup(moClient.Name) & "' AND       " & _
+                        "[TradePlans].[Brokerage] = '" & VTLoadSave100.modGeneral.SQLFixup(moClient.Name) & "' AND       " & _
                        "[TradePlans].[Active] = True"
             rs = moBrokerageDB.OpenRecordset(sSQL, dao.RecordsetTypeEnum.dbOpenDynaset)
 
@@ -127,7 +127,7 @@ Partial Public Class CTradePlanManager
             rs.Close()
 
             'remove any INACTIVE trade plans
-            sSQL = "Delete From [TradePlans] Where [Brokerage] = '" & VTUtility100.modDBUtils.SQLFixup(moClient.Name) & "' AND       " & _
+            sSQL = "Delete From [TradePlans] Where [Brokerage] = '" & VTLoadSave100.modGeneral.SQLFixup(moClient.Name) & "' AND       " & _
                             "[Active] = False"
             moBrokerageDB.Execute(sSQL)
 

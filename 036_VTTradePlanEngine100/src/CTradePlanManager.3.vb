@@ -336,8 +336,8 @@ Partial Public Class CTradePlanManager
 
     asSQL = "Select [AccountName], [Symbol], [Country], [Exchange], [SymbolType]," & _
             "        [Periodicity], [Compression], [TPExchange], [TradePlanData] From [TradePlans]" & _
-            " Where [TradePlans].[Brokerage] = '" & VTUtility100.modDBUtils.SQLFixup(moClient.Name) & _
-            "' AND       [TradePlans].[AccountName] = '" & VTUtility100.modDBUtils.SQLFixup(sAccountName) & _
+            " Where [TradePlans].[Brokerage] = '" & VTLoadSave100.modGeneral.SQLFixup(moClient.Name) & _
+            "' AND       [TradePlans].[AccountName] = '" & VTLoadSave100.modGeneral.SQLFixup(sAccountName) & _
             "' AND       [TradePlans].[Active] = False"
 
     oData = moBrokerageDB.OpenRecordset(asSQL, dao.RecordsetTypeEnum.dbOpenDynaset)

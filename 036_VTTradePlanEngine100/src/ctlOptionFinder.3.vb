@@ -379,7 +379,7 @@ Partial Public Class ctlOptionFinder
 
             sTemplate = CStr(Me.mdvPlans(nSel)("Template"))
             ' Limit the position view to the legs of the selected plan's template.
-            Me.mdvPositions.RowFilter = "[Template] = '" & SQLFixup(sTemplate) & "'"
+            Me.mdvPositions.RowFilter = "[Template] = '" & VTLoadSave100.modGeneral.SQLFixup(sTemplate) & "'"
             If Me.mdvPositions.Count > 0 Then
                 Me.UpdatePositionGridRowSize()
 

@@ -292,7 +292,7 @@ Partial Public Class ctlOptionFinder
 					For Each oTradePlanTemplate In mlistTemplates
 						' The template name sits inside single quotes in the filter expression, so
 						' it goes through SQLFixup first.
-						dv.RowFilter = "[Template] = '" & SQLFixup(oTradePlanTemplate.TemplateName) & "'"
+						dv.RowFilter = "[Template] = '" & VTLoadSave100.modGeneral.SQLFixup(oTradePlanTemplate.TemplateName) & "'"
 						' Only the first matching row is read. A template with no row in the plans
 						' table is never tested.
 						If (dv.Count > 0) AndAlso CBool(dv(0)("Test")) Then

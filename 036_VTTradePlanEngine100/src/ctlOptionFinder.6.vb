@@ -326,7 +326,7 @@ Partial Public Class ctlOptionFinder
         For Each oRow As DataRowView In Me.mdvPlans
             ' SQLFixup is applied to the template name before it is placed inside the quoted
             ' filter literal.
-            oView.RowFilter = "[Template] = '" & SQLFixup(oRow("Template")) & "'"
+            oView.RowFilter = "[Template] = '" & VTLoadSave100.modGeneral.SQLFixup(oRow("Template")) & "'"
 
             If oView.Count > 0 Then
                 Dim oSubRow As DataRowView = oView.Item(0)

@@ -235,7 +235,7 @@ Partial Public Class ctlTradePlanEditor
             End If
             ' The stop name goes through SQLFixup because it is placed inside a quoted RowFilter
             ' literal.
-            dv.RowFilter = "[StopName] = '" & SQLFixup(oCondition.StopInfo.sName) & "'"
+            dv.RowFilter = "[StopName] = '" & VTLoadSave100.modGeneral.SQLFixup(oCondition.StopInfo.sName) & "'"
             If dv.Count > 0 Then
                 ' StopLossType decides the order kind: a virtual stop when true, a virtual limit
                 ' when false.

@@ -366,7 +366,7 @@ Partial Public Class ctlTradePlanEditor
         End If
 
         If sDisplayCondition IsNot Nothing Then
-            oDV.RowFilter = "[Condition] = '" & SQLFixup(sDisplayCondition) & "'"
+            oDV.RowFilter = "[Condition] = '" & VTLoadSave100.modGeneral.SQLFixup(sDisplayCondition) & "'"
             ' When the grid has no row for this condition's name, one is added. The count is then
             ' checked again before enabling it.
             If oDV.Count <= 0 Then AddVirtualCondition(sDisplayCondition)
@@ -423,8 +423,8 @@ Partial Public Class ctlTradePlanEditor
             sStopName = "No Condition"
         End If
 
-        mdvStopParams.RowFilter = "[StopName] = '" & SQLFixup(sStopName) & "'"
-        mdvStopOptions.RowFilter = "[StopName] = '" & SQLFixup(sStopName) & "'"
+        mdvStopParams.RowFilter = "[StopName] = '" & VTLoadSave100.modGeneral.SQLFixup(sStopName) & "'"
+        mdvStopOptions.RowFilter = "[StopName] = '" & VTLoadSave100.modGeneral.SQLFixup(sStopName) & "'"
 
         If oStop IsNot Nothing Then
             If mdvStopParams.Count > 0 Then
@@ -464,8 +464,8 @@ Partial Public Class ctlTradePlanEditor
             sStopName = "No Condition"
         End If
 
-        mdvStopParams.RowFilter = "[StopName] = '" & SQLFixup(sStopName) & "'"
-        mdvStopOptions.RowFilter = "[StopName] = '" & SQLFixup(sStopName) & "'"
+        mdvStopParams.RowFilter = "[StopName] = '" & VTLoadSave100.modGeneral.SQLFixup(sStopName) & "'"
+        mdvStopOptions.RowFilter = "[StopName] = '" & VTLoadSave100.modGeneral.SQLFixup(sStopName) & "'"
 
         If mdvStopOptions.Count > 0 Then
             If oCondition.VirtualType = ITradeCondition.enuVirtualType.enuStandardStop Then
@@ -513,8 +513,8 @@ Partial Public Class ctlTradePlanEditor
     Private Sub ShowVirtualParameters(ByVal oCondition As ITradeCondition, ByVal sCondition As String)
         Dim nUnderlyerLegID As Integer = moTradePlan.UnderlyerLegID()
 
-        mdvStopParams.RowFilter = "[StopName] = '" & SQLFixup(sCondition) & "'"
-        mdvStopOptions.RowFilter = "[StopName] = '" & SQLFixup(sCondition) & "'"
+        mdvStopParams.RowFilter = "[StopName] = '" & VTLoadSave100.modGeneral.SQLFixup(sCondition) & "'"
+        mdvStopOptions.RowFilter = "[StopName] = '" & VTLoadSave100.modGeneral.SQLFixup(sCondition) & "'"
 
         If mdvStopOptions.Count > 0 Then
             ' The match is case-insensitive. "OmniScript" shows the script editor, and any other
