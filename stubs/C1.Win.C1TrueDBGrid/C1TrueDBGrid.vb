@@ -1,0 +1,315 @@
+' Stand-in for ComponentOne True DBGrid for WinForms (C1.Win.C1TrueDBGrid.C1TrueDBGrid), outside
+' code that can't be had here: a WinForms DataGridView that shows and edits the rows it is bound to,
+' with the True DBGrid members that the program calls on it. Rows are addressed by index in the
+' bound view, as the True DBGrid does; SelectedRows holds those indexes.
+Namespace C1.Win.C1TrueDBGrid
+
+    Public Class C1TrueDBGrid
+        Inherits DataGridView
+
+        Private moSelectedRows As SelectedRowCollection
+        Private moSplits As SplitCollection
+
+        ''' <summary>Raised before an edited cell value is kept; Cancel keeps the old value.</summary>
+        Public Event BeforeColUpdate As BeforeColUpdateEventHandler
+
+        Public Sub New()
+            SelectionMode = DataGridViewSelectionMode.FullRowSelect
+            MultiSelect = True
+            AllowUserToAddRows = False
+            AllowUserToDeleteRows = False
+            moSelectedRows = New SelectedRowCollection(Me)
+            moSplits = New SplitCollection(Me)
+        End Sub
+
+        ''' <summary>Binds the grid to a data source; holdFields keeps the columns the grid already has.</summary>
+        Public Sub SetDataBinding(ByVal dataSource As Object, ByVal dataMember As String, Optional ByVal holdFields As Boolean = False)
+            AutoGenerateColumns = Not (holdFields AndAlso ColumnCount > 0)
+            Me.DataMember = dataMember
+            Me.DataSource = dataSource
+            ClearSelection()
+        End Sub
+
+        ''' <summary>The rows the user has selected, as row indexes.</summary>
+        Public Shadows ReadOnly Property SelectedRows() As SelectedRowCollection
+            Get
+                Return moSelectedRows
+            End Get
+        End Property
+
+        Public ReadOnly Property Splits() As SplitCollection
+            Get
+                Return moSplits
+            End Get
+        End Property
+
+        ''' <summary>The current row (-1 for none).</summary>
+        Public Property Bookmark() As Integer
+            Get
+                If CurrentCell Is Nothing Then Return -1
+                Return CurrentCell.RowIndex
+            End Get
+            Set(ByVal value As Integer)
+                If value < 0 OrElse value >= RowCount Then Return
+                Dim nCol As Integer = If(CurrentCell Is Nothing, FirstDisplayedColumn(), CurrentCell.ColumnIndex)
+                If nCol >= 0 Then CurrentCell = Rows(value).Cells(nCol)
+            End Set
+        End Property
+
+        Public Property AllowUpdate() As Boolean
+            Get
+                Return Not [ReadOnly]
+            End Get
+            Set(ByVal value As Boolean)
+                [ReadOnly] = Not value
+            End Set
+        End Property
+
+        Public Property AllowAddNew() As Boolean
+            Get
+                Return AllowUserToAddRows
+            End Get
+            Set(ByVal value As Boolean)
+                AllowUserToAddRows = value
+            End Set
+        End Property
+
+        Public Property AllowDelete() As Boolean
+            Get
+                Return AllowUserToDeleteRows
+            End Get
+            Set(ByVal value As Boolean)
+                AllowUserToDeleteRows = value
+            End Set
+        End Property
+
+        ''' <summary>The row at client y, or -1.</summary>
+        Public Function RowContaining(ByVal y As Integer) As Integer
+            Return HitTest(1, y).RowIndex
+        End Function
+
+        ''' <summary>The display column at client x, or -1.</summary>
+        Public Function ColContaining(ByVal x As Integer) As Integer
+            Return HitTest(x, ColumnHeadersHeight + 1).ColumnIndex
+        End Function
+
+        Private Function FirstDisplayedColumn() As Integer
+            For Each oCol As DataGridViewColumn In MyBase.Columns
+                If oCol.Visible Then Return oCol.Index
+            Next
+            Return -1
+        End Function
+
+        Protected Overrides Sub OnCellValidating(ByVal e As DataGridViewCellValidatingEventArgs)
+            MyBase.OnCellValidating(e)
+            If e.Cancel OrElse Not IsCurrentCellDirty Then Return
+            Dim oArgs As New BeforeColUpdateEventArgs(e.ColumnIndex, Rows(e.RowIndex).Cells(e.ColumnIndex).Value)
+            RaiseEvent BeforeColUpdate(Me, oArgs)
+            If oArgs.Cancel Then
+                CancelEdit()
+                e.Cancel = True
+            End If
+        End Sub
+
+    End Class
+
+    Public Delegate Sub BeforeColUpdateEventHandler(ByVal sender As Object, ByVal e As BeforeColUpdateEventArgs)
+
+    Public Class BeforeColUpdateEventArgs
+        Inherits EventArgs
+
+        Private mnColIndex As Integer
+        Private moOldValue As Object
+        Private mbCancel As Boolean
+
+        Public Sub New(ByVal colIndex As Integer, ByVal oldValue As Object)
+            mnColIndex = colIndex
+            moOldValue = oldValue
+        End Sub
+
+        Public ReadOnly Property ColIndex() As Integer
+            Get
+                Return mnColIndex
+            End Get
+        End Property
+
+        Public ReadOnly Property OldValue() As Object
+            Get
+                Return moOldValue
+            End Get
+        End Property
+
+        Public Property Cancel() As Boolean
+            Get
+                Return mbCancel
+            End Get
+            Set(ByVal value As Boolean)
+                mbCancel = value
+            End Set
+        End Property
+    End Class
+
+    ''' <summary>Indexes of the selected rows, in row order.</summary>
+    Public Class SelectedRowCollection
+        Implements IEnumerable
+
+        Private moGrid As C1TrueDBGrid
+
+        Friend Sub New(ByVal oGrid As C1TrueDBGrid)
+            moGrid = oGrid
+        End Sub
+
+        Private Function Indexes() As List(Of Integer)
+            Dim anRows As New List(Of Integer)
+            For Each oRow As DataGridViewRow In moGrid.Rows
+                If oRow.Selected Then anRows.Add(oRow.Index)
+            Next
+            Return anRows
+        End Function
+
+        Public ReadOnly Property Count() As Integer
+            Get
+                Return Indexes().Count
+            End Get
+        End Property
+
+        Default Public ReadOnly Property Item(ByVal index As Integer) As Integer
+            Get
+                Return Indexes()(index)
+            End Get
+        End Property
+
+        Public Function Add(ByVal row As Integer) As Integer
+            moGrid.Rows(row).Selected = True
+            Return Indexes().IndexOf(row)
+        End Function
+
+        Public Sub Clear()
+            moGrid.ClearSelection()
+        End Sub
+
+        Public Function Contains(ByVal row As Integer) As Boolean
+            Return row >= 0 AndAlso row < moGrid.RowCount AndAlso moGrid.Rows(row).Selected
+        End Function
+
+        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return Indexes().GetEnumerator()
+        End Function
+    End Class
+
+    ''' <summary>The grid's one split (the stand-in has no split views).</summary>
+    Public Class SplitCollection
+        Private moSplit As Split
+
+        Friend Sub New(ByVal oGrid As C1TrueDBGrid)
+            moSplit = New Split(oGrid)
+        End Sub
+
+        Default Public ReadOnly Property Item(ByVal index As Integer) As Split
+            Get
+                If index <> 0 Then Throw New ArgumentOutOfRangeException("index")
+                Return moSplit
+            End Get
+        End Property
+    End Class
+
+    Public Class Split
+        Private moGrid As C1TrueDBGrid
+
+        Friend Sub New(ByVal oGrid As C1TrueDBGrid)
+            moGrid = oGrid
+        End Sub
+
+        Public ReadOnly Property DisplayColumns() As C1DisplayColumnCollection
+            Get
+                Return New C1DisplayColumnCollection(moGrid)
+            End Get
+        End Property
+    End Class
+
+    ''' <summary>The grid's columns as shown, in display order.</summary>
+    Public Class C1DisplayColumnCollection
+        Implements IEnumerable
+
+        Private moGrid As C1TrueDBGrid
+
+        Friend Sub New(ByVal oGrid As C1TrueDBGrid)
+            moGrid = oGrid
+        End Sub
+
+        Private Function Ordered() As List(Of C1DisplayColumn)
+            Dim aoCols As New List(Of DataGridViewColumn)
+            For Each oCol As DataGridViewColumn In moGrid.Columns
+                aoCols.Add(oCol)
+            Next
+            aoCols.Sort(Function(a, b) a.DisplayIndex.CompareTo(b.DisplayIndex))
+            Return aoCols.ConvertAll(Function(c) New C1DisplayColumn(c))
+        End Function
+
+        Public ReadOnly Property Count() As Integer
+            Get
+                Return moGrid.ColumnCount
+            End Get
+        End Property
+
+        Default Public ReadOnly Property Item(ByVal index As Integer) As C1DisplayColumn
+            Get
+                Return Ordered()(index)
+            End Get
+        End Property
+
+        ''' <summary>The column shown under this caption.</summary>
+        Default Public ReadOnly Property Item(ByVal name As String) As C1DisplayColumn
+            Get
+                For Each oCol As C1DisplayColumn In Ordered()
+                    If String.Equals(oCol.Name, name, StringComparison.OrdinalIgnoreCase) Then Return oCol
+                Next
+                Throw New ArgumentException("No such column: " & name, "name")
+            End Get
+        End Property
+
+        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return Ordered().GetEnumerator()
+        End Function
+    End Class
+
+    ''' <summary>How one column is shown: caption, width, visibility.</summary>
+    Public Class C1DisplayColumn
+        Private moColumn As DataGridViewColumn
+
+        Friend Sub New(ByVal oColumn As DataGridViewColumn)
+            moColumn = oColumn
+        End Sub
+
+        Public ReadOnly Property Name() As String
+            Get
+                Return moColumn.HeaderText
+            End Get
+        End Property
+
+        ''' <summary>0 for a hidden column: a DataGridView column cannot be 0 wide, so 0 hides it.</summary>
+        Public Property Width() As Integer
+            Get
+                If Not moColumn.Visible Then Return 0
+                Return moColumn.Width
+            End Get
+            Set(ByVal value As Integer)
+                If value <= 0 Then
+                    moColumn.Visible = False
+                Else
+                    moColumn.Width = value
+                End If
+            End Set
+        End Property
+
+        Public Property Visible() As Boolean
+            Get
+                Return moColumn.Visible
+            End Get
+            Set(ByVal value As Boolean)
+                moColumn.Visible = value
+            End Set
+        End Property
+    End Class
+
+End Namespace
