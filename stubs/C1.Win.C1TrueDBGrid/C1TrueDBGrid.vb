@@ -27,6 +27,16 @@ Namespace C1.Win.C1TrueDBGrid
             AutoGenerateColumns = Not (holdFields AndAlso ColumnCount > 0)
             Me.DataMember = dataMember
             Me.DataSource = dataSource
+        End Sub
+
+        ''' <summary>A newly bound True DBGrid has no selected rows (a DataGridView selects its first row).</summary>
+        Protected Overrides Sub OnDataBindingComplete(ByVal e As DataGridViewBindingCompleteEventArgs)
+            MyBase.OnDataBindingComplete(e)
+            ClearSelection()
+        End Sub
+
+        Protected Overrides Sub OnHandleCreated(ByVal e As EventArgs)
+            MyBase.OnHandleCreated(e)
             ClearSelection()
         End Sub
 
