@@ -13,6 +13,8 @@ Public Class CSymbolMgr
     ''' </summary>
     Private mcolFields As SortedList(Of String, String)
 
+    Private mcolSymbols As List(Of CSymbol)
+
 
     ''' <summary>
     ''' Count, SymbolStackTrace, DumpAllSymbols and the focus methods use mcolSymbols without a
@@ -117,7 +119,7 @@ Public Class CSymbolMgr
                 ' Matches already equal sSymbol, so this warning fires for every match whenever
                 ' sSymbol is non-empty.
                 If oSymbol.Symbol <> String.Empty Then
-                    Log("CSymbolsMgr.RemoveAllSymbolObjectReferences: Symbol {0} still open.", sSymbol)
+                    modOTError.Log(String.Format("CSymbolsMgr.RemoveAllSymbolObjectReferences: Symbol {0} still open.", sSymbol))
                 End If
                 ' Dispose runs before removal. List.Remove returns False without throwing if the
                 ' item is already gone.
@@ -329,8 +331,8 @@ Public Class CSymbolMgr
             sMsg &= oSymbol.Client & "." & oSymbol.Symbol & "|"
         Next oSymbol
 
-        Log("SymbolsManager usage: {0} symbol objects. {1}", _
-            mcolSymbols.Count, sMsg)
+        modOTError.Log(String.Format("SymbolsManager usage: {0} symbol objects. {1}", _
+            mcolSymbols.Count, sMsg))
 
     End Sub
 
