@@ -1,19 +1,25 @@
 Imports System.IO
+Imports DravoNo
 Imports Xunit
 
 Public Class GraphsTests
 
     <Fact>
-    Public Sub DrawingObjectKeepsThePropertiesSetOnIt()
-        Dim oGraph As CDrawBase = New CDrawRectangle
+    Public Sub DrawingObjectKeepsThePropertiesSetOnIt_AndGivesThemBackThroughItsSettings()
+        Dim oGraph As IOTGraph = New CDrawRectangle
+        Assert.True(oGraph.IsEmpty)
         oGraph.GraphScale = 1
-        oGraph.SetProperties(3, #1/2/2026#)
-        oGraph.SetProperties(4, 101.5F)
-        oGraph.SetProperties(4, 102.5F)
+        oGraph.SetProperties(enuOPProperties.Date1, #1/2/2026#)
+        oGraph.SetProperties(enuOPProperties.Value1, 101.5F)
+        oGraph.SetProperties(enuOPProperties.Value1, 102.5F)
+        Assert.False(oGraph.IsEmpty)
         Assert.Equal(1, oGraph.GraphScale)
-        Assert.Equal(#1/2/2026#, oGraph.GetProperties(3))
-        Assert.Equal(102.5F, oGraph.GetProperties(4))
-        Assert.Null(oGraph.GetProperties(5))
+        Assert.Equal(102.5F, oGraph.GetProperties(enuOPProperties.Value1))
+        Assert.Null(oGraph.GetProperties(enuOPProperties.Value2))
+
+        Dim oCopy As IOTGraph = New CDrawRectangle
+        oCopy.SetSettings(oGraph.GetSettings())
+        Assert.Equal(#1/2/2026#, oCopy.GetProperties(enuOPProperties.Date1))
     End Sub
 
     <Fact>
