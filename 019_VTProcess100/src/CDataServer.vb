@@ -1,4 +1,5 @@
 Imports DravoNo
+Imports VTUtility100
 
 ''' <summary>
 ''' Hands out one CRTData per symbol to every client that asks for it, counting the references:
@@ -18,6 +19,14 @@ Public Class CDataServer
             Return True
         End Get
     End Property
+
+    ''' <summary>
+    ''' True when the server holds data of the period: an end-of-day server holds the daily and
+    ''' longer periods, not the intraday ones.
+    ''' </summary>
+    Public Function PCLoaded(ByVal oPeriod As CPeriod) As Boolean
+        Return EOD AndAlso Not oPeriod.Intraday
+    End Function
 
     Public Function GetReference(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, _
             ByVal nSymbolType As enuSymbolType, ByVal oClient As Object) As CRTData

@@ -14,6 +14,10 @@ Public Class ProcessTests
         oServer.FreeReference(oFirst, Nothing)
         oServer.FreeReference(oFirst, Nothing)
         Assert.NotSame(oFirst, oServer.GetReference("IBM", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, Nothing))
+
+        ' an end-of-day server holds the daily data, not the intraday
+        Assert.True(oServer.PCLoaded(New VTUtility100.CPeriod(enuPeriodicity.enuPeriodDaily, 1)))
+        Assert.False(oServer.PCLoaded(New VTUtility100.CPeriod(enuPeriodicity.enuPeriodMinutes, 5)))
     End Sub
 
 End Class
