@@ -208,7 +208,7 @@ Imports VTDataStoreAPI100.api
 	''' stores each answer in its flag. Every flag reads False until its event has been answered.
 	''' The events are raised synchronously, so all handlers have run when this returns.
 	''' </summary>
-	Friend Sub Initialize()
+	Public Sub Initialize()
 		Dim abKey(127) As Byte
 		Dim oSecurityDescriptor As VTUtility100.CSecurityDescriptor
 		Dim i As Integer
@@ -744,7 +744,7 @@ Imports VTDataStoreAPI100.api
 	''' means the events below and the array resize in InitializeSystem always happen on that one
 	''' thread.
 	''' </summary>
-	Friend Sub SystemsAuthorization(ByVal oLibrary As DravoNo.CLibraryBase, ByVal nLibraryID As Integer, ByVal sSysFile As String)
+	Public Sub SystemsAuthorization(ByVal oLibrary As DravoNo.CLibraryBase, ByVal nLibraryID As Integer, ByVal sSysFile As String)
 		If VTUtility100.modUtilityMain.gfrmThreadSynch.InvokeRequired Then
 			' The argument array must match DelegateSystemsAuthorization in count and order, or
 			' Invoke fails at run time.
@@ -809,10 +809,23 @@ Imports VTDataStoreAPI100.api
 	End Sub
 	
 	''' <summary>
+	''' The settings file that CustomerNumber, UserName and Company are read from; the program sets it
+	''' when it creates the broker.
+	''' </summary>
+	Public Property Path() As String
+		Get
+			Path = msPath
+		End Get
+		Set(ByVal Value As String)
+			msPath = Value
+		End Set
+	End Property
+	
+	''' <summary>
 	''' Read from the settings file on every access, with no caching. A missing entry gives the
 	''' default "0", and text that IsNumeric rejects also gives 0.
 	''' </summary>
-	Friend ReadOnly Property CustomerNumber() As Integer
+	Public ReadOnly Property CustomerNumber() As Integer
 		Get
 			Dim sTemp As String
 			
@@ -831,7 +844,7 @@ Imports VTDataStoreAPI100.api
 	''' <summary>
 	''' Read on every access. An absent entry gives an empty string.
 	''' </summary>
-	Friend ReadOnly Property UserName() As String
+	Public ReadOnly Property UserName() As String
 		Get
 			UserName = VTUtility100.CIni.LoadStringFromIni(msPath, "KEYS_STR", "2", "")
 		End Get
@@ -840,7 +853,7 @@ Imports VTDataStoreAPI100.api
 	''' <summary>
 	''' Read on every access. An absent entry gives an empty string.
 	''' </summary>
-	Friend ReadOnly Property Company() As String
+	Public ReadOnly Property Company() As String
 		Get
 			Company = VTUtility100.CIni.LoadStringFromIni(msPath, "KEYS_STR", "1", "")
 		End Get
@@ -849,7 +862,7 @@ Imports VTDataStoreAPI100.api
 	''' <summary>
 	''' Editing flowcharts depends on the StrategyBuilder licence alone.
 	''' </summary>
-	Friend Function AuthorizedEditFlowchart() As Boolean
+	Public Function AuthorizedEditFlowchart() As Boolean
 		AuthorizedEditFlowchart = mbAuthorizedStrategyBuilder
 	End Function
 	
@@ -857,63 +870,63 @@ Imports VTDataStoreAPI100.api
 	''' Running advanced strategies is allowed by StrategyBuilder or by any ARM3 or ARM4 market
 	''' licence, but not by ARM2.
 	''' </summary>
-	Friend Function AuthorizedRunAdvancedStrategies() As Boolean
+	Public Function AuthorizedRunAdvancedStrategies() As Boolean
 		AuthorizedRunAdvancedStrategies = mbAuthorizedStrategyBuilder Or mbAuthorizedARM3Stocks Or mbAuthorizedARM3Futures Or mbAuthorizedARM3Funds Or mbAuthorizedARM4Stocks Or mbAuthorizedARM4Futures Or mbAuthorizedARM4Funds
 	End Function
 	
-	Friend Function AuthorizedPatterns() As Boolean
+	Public Function AuthorizedPatterns() As Boolean
 		AuthorizedPatterns = mbAuthorizedPatterns
 	End Function
 	
-	Friend Function AuthorizedCPRM3() As Boolean
+	Public Function AuthorizedCPRM3() As Boolean
 		AuthorizedCPRM3 = mbAuthorizedCPRM3
 	End Function
 	
-	Friend Function AuthorizedCPRM4() As Boolean
+	Public Function AuthorizedCPRM4() As Boolean
 		AuthorizedCPRM4 = mbAuthorizedCPRM4
 	End Function
 	
-	Friend Function AuthorizedCPRM5() As Boolean
+	Public Function AuthorizedCPRM5() As Boolean
 		AuthorizedCPRM5 = mbAuthorizedCPRM5
 	End Function
 	
-	Friend Function AuthorizedAdvancedCycleTrader() As Boolean
+	Public Function AuthorizedAdvancedCycleTrader() As Boolean
 		AuthorizedAdvancedCycleTrader = mbAuthorizedAdvancedCycleTrader
 	End Function
 	
-	Friend Function AuthorizedARM2Stocks() As Boolean
+	Public Function AuthorizedARM2Stocks() As Boolean
 		AuthorizedARM2Stocks = mbAuthorizedARM2Stocks
 	End Function
 	
-	Friend Function AuthorizedARM2Futures() As Boolean
+	Public Function AuthorizedARM2Futures() As Boolean
 		AuthorizedARM2Futures = mbAuthorizedARM2Futures
 	End Function
 	
-	Friend Function AuthorizedARM2Funds() As Boolean
+	Public Function AuthorizedARM2Funds() As Boolean
 		AuthorizedARM2Funds = mbAuthorizedARM2Funds
 	End Function
 	
-	Friend Function AuthorizedARM3Stocks() As Boolean
+	Public Function AuthorizedARM3Stocks() As Boolean
 		AuthorizedARM3Stocks = mbAuthorizedARM3Stocks
 	End Function
 	
-	Friend Function AuthorizedARM3Futures() As Boolean
+	Public Function AuthorizedARM3Futures() As Boolean
 		AuthorizedARM3Futures = mbAuthorizedARM3Futures
 	End Function
 	
-	Friend Function AuthorizedARM3Funds() As Boolean
+	Public Function AuthorizedARM3Funds() As Boolean
 		AuthorizedARM3Funds = mbAuthorizedARM3Funds
 	End Function
 	
-	Friend Function AuthorizedARM4Stocks() As Boolean
+	Public Function AuthorizedARM4Stocks() As Boolean
 		AuthorizedARM4Stocks = mbAuthorizedARM4Stocks
 	End Function
 	
-	Friend Function AuthorizedARM4Futures() As Boolean
+	Public Function AuthorizedARM4Futures() As Boolean
 		AuthorizedARM4Futures = mbAuthorizedARM4Futures
 	End Function
 	
-	Friend Function AuthorizedARM4Funds() As Boolean
+	Public Function AuthorizedARM4Funds() As Boolean
 		AuthorizedARM4Funds = mbAuthorizedARM4Funds
 	End Function
 	
@@ -923,7 +936,7 @@ Imports VTDataStoreAPI100.api
 	''' DTW_SYMBOL_SPREAD has an empty Case, so it returns the Boolean default False, as do unlisted
 	''' types.
 	''' </summary>
-	Friend Function AuthorizedARM2(ByVal nSymbolType As DravoNo.enuSymbolType) As Boolean
+	Public Function AuthorizedARM2(ByVal nSymbolType As DravoNo.enuSymbolType) As Boolean
 		Select Case nSymbolType
 			Case DTW_SYMBOL_STOCK
 				AuthorizedARM2 = AuthorizedARM2Stocks
@@ -963,7 +976,7 @@ Imports VTDataStoreAPI100.api
 	''' Same symbol-to-market mapping as AuthorizedARM2, applied to the ARM3 flags.
 	''' DTW_SYMBOL_SPREAD again returns False.
 	''' </summary>
-	Friend Function AuthorizedARM3(ByVal nSymbolType As DravoNo.enuSymbolType) As Boolean
+	Public Function AuthorizedARM3(ByVal nSymbolType As DravoNo.enuSymbolType) As Boolean
 		Select Case nSymbolType
 			Case DTW_SYMBOL_STOCK
 				AuthorizedARM3 = AuthorizedARM3Stocks
@@ -1003,7 +1016,7 @@ Imports VTDataStoreAPI100.api
 	''' Same symbol-to-market mapping as AuthorizedARM2, applied to the ARM4 flags.
 	''' DTW_SYMBOL_SPREAD again returns False.
 	''' </summary>
-	Friend Function AuthorizedARM4(ByVal nSymbolType As DravoNo.enuSymbolType) As Boolean
+	Public Function AuthorizedARM4(ByVal nSymbolType As DravoNo.enuSymbolType) As Boolean
 		Select Case nSymbolType
 			Case DTW_SYMBOL_STOCK
 				AuthorizedARM4 = AuthorizedARM4Stocks
@@ -1043,7 +1056,7 @@ Imports VTDataStoreAPI100.api
 	''' The futures check comes first and applies to every mode, including history. After that, only
 	''' the two realtime modes also need the RT licence, and any other mode is allowed.
 	''' </summary>
-	Friend Function AuthorizedProfile(ByVal nProfileType As DravoNo.enuProfileType, ByVal nProfileMode As DravoNo.enuProfileMode) As Boolean
+	Public Function AuthorizedProfile(ByVal nProfileType As DravoNo.enuProfileType, ByVal nProfileMode As DravoNo.enuProfileMode) As Boolean
 		' Futures data for Profiles is not authorized for all customers
 		If (nProfileType = DP_PRO_FUTURES) AndAlso (Not AuthorizedFutures) Then
 			AuthorizedProfile = False
@@ -1069,174 +1082,174 @@ Imports VTDataStoreAPI100.api
 		AuthorizedProfile = True
 	End Function
 	
-	Friend Function AuthorizedFutures() As Boolean
+	Public Function AuthorizedFutures() As Boolean
 		AuthorizedFutures = mbAuthorizedFutures
 	End Function
 	
-	Friend Function AuthorizedRT() As Boolean
+	Public Function AuthorizedRT() As Boolean
 		AuthorizedRT = mbAuthorizedRT
 	End Function
 	
-	Friend Function AuthorizedPRO() As Boolean
+	Public Function AuthorizedPRO() As Boolean
 		AuthorizedPRO = mbAuthorizedPRO
 	End Function
 	
-	Friend Function AuthorizedGXTrader() As Boolean
+	Public Function AuthorizedGXTrader() As Boolean
 		AuthorizedGXTrader = mbAuthorizedGXTrader
 	End Function
 	
-	Friend Function AuthorizedTradeKing() As Boolean
+	Public Function AuthorizedTradeKing() As Boolean
 		AuthorizedTradeKing = mbAuthorizedTradeKing
 	End Function
 	
-	Friend Function AuthorizedGroupTrader() As Boolean
+	Public Function AuthorizedGroupTrader() As Boolean
 		AuthorizedGroupTrader = mbAuthorizedGroupTrader
 	End Function
 	
-	Friend Function AuthorizedGroupTrader3() As Boolean
+	Public Function AuthorizedGroupTrader3() As Boolean
 		AuthorizedGroupTrader3 = mbAuthorizedGroupTrader3
 	End Function
 	
-	Friend Function AuthorizedBrokerage() As Boolean
+	Public Function AuthorizedBrokerage() As Boolean
 		AuthorizedBrokerage = mbAuthorizedBrokerage
 	End Function
 	
-	Friend Function AuthorizedFuturesTradeCalculator() As Boolean
+	Public Function AuthorizedFuturesTradeCalculator() As Boolean
 		AuthorizedFuturesTradeCalculator = mbAuthorizedFuturesTradeCalculator
 	End Function
 	
-	Friend Function AuthorizedTradeScope() As Boolean
+	Public Function AuthorizedTradeScope() As Boolean
 		AuthorizedTradeScope = mbAuthorizedTradeScope
 	End Function
 	
-	Friend Function AuthorizedTradeScope2() As Boolean
+	Public Function AuthorizedTradeScope2() As Boolean
 		AuthorizedTradeScope2 = mbAuthorizedTradeScope2
 	End Function
 	
-	Friend Function AuthorizedTradeOnAdvancedChartTypes() As Boolean
+	Public Function AuthorizedTradeOnAdvancedChartTypes() As Boolean
 		AuthorizedTradeOnAdvancedChartTypes = mbAuthorizedTradeOnAdvancedChartTypes
 	End Function
 	
-	Friend Function AuthorizedTradeProcessorClient() As Boolean
+	Public Function AuthorizedTradeProcessorClient() As Boolean
 		AuthorizedTradeProcessorClient = mbAuthorizedTradeProcessorClient
 	End Function
 	
-	Friend Function AuthorizedTradeProcessorServer() As Boolean
+	Public Function AuthorizedTradeProcessorServer() As Boolean
 		AuthorizedTradeProcessorServer = mbAuthorizedTradeProcessorServer
 	End Function
 	
-	Friend Function AuthorizedEliteTrader() As Boolean
+	Public Function AuthorizedEliteTrader() As Boolean
 		AuthorizedEliteTrader = mbAuthorizedEliteTrader
 	End Function
 	
-	Friend Function AuthorizedFOLIOfn() As Boolean
+	Public Function AuthorizedFOLIOfn() As Boolean
 		AuthorizedFOLIOfn = mbAuthorizedFOLIOfn
 	End Function
 	
-	Friend Function AuthorizedFulcrum() As Boolean
+	Public Function AuthorizedFulcrum() As Boolean
 		AuthorizedFulcrum = mbAuthorizedFulcrum
 	End Function
 	
-	Friend Function AuthorizedFulcrumBlock() As Boolean
+	Public Function AuthorizedFulcrumBlock() As Boolean
 		AuthorizedFulcrumBlock = mbAuthorizedFulcrumBlock
 	End Function
 	
-	Friend Function AuthorizedNSP31() As Boolean
+	Public Function AuthorizedNSP31() As Boolean
 		AuthorizedNSP31 = mbAuthorizedNSP31
 	End Function
 	
-	Friend Function AuthorizedNSP33() As Boolean
+	Public Function AuthorizedNSP33() As Boolean
 		AuthorizedNSP33 = mbAuthorizedNSP33
 	End Function
 	
-	Friend Function AuthorizedNSP35() As Boolean
+	Public Function AuthorizedNSP35() As Boolean
 		AuthorizedNSP35 = mbAuthorizedNSP35
 	End Function
 	
-	Friend Function AuthorizedNSP41() As Boolean
+	Public Function AuthorizedNSP41() As Boolean
 		AuthorizedNSP41 = mbAuthorizedNSP41
 	End Function
 	
-	Friend Function AuthorizedHotStrategyFinder() As Boolean
+	Public Function AuthorizedHotStrategyFinder() As Boolean
 		AuthorizedHotStrategyFinder = mbAuthorizedHotStrategyFinder
 	End Function
 	
-	Friend Function AuthorizedSeasonality() As Boolean
+	Public Function AuthorizedSeasonality() As Boolean
 		AuthorizedSeasonality = mbAuthorizedSeasonality
 	End Function
 	
-	Friend Function AuthorizedSeasonality2() As Boolean
+	Public Function AuthorizedSeasonality2() As Boolean
 		AuthorizedSeasonality2 = mbAuthorizedSeasonality2
 	End Function
 	
-	Friend Function AuthorizedRTM7() As Boolean
+	Public Function AuthorizedRTM7() As Boolean
 		AuthorizedRTM7 = mbAuthorizedRTM7
 	End Function
 	
-	Friend Function AuthorizedRTX3() As Boolean
+	Public Function AuthorizedRTX3() As Boolean
 		AuthorizedRTX3 = mbAuthorizedRTX3
 	End Function
 	
-	Friend Function AuthorizedStrategyWizard3() As Boolean
+	Public Function AuthorizedStrategyWizard3() As Boolean
 		AuthorizedStrategyWizard3 = mbAuthorizedStrategyWizard3
 	End Function
 	
-	Friend Function AuthorizedMoneyZone() As Boolean
+	Public Function AuthorizedMoneyZone() As Boolean
 		AuthorizedMoneyZone = mbAuthorizedMoneyZone
 	End Function
 	
-	Friend Function AuthorizedMoneyZone2() As Boolean
+	Public Function AuthorizedMoneyZone2() As Boolean
 		AuthorizedMoneyZone2 = mbAuthorizedMoneyZone2
 	End Function
 	
-	Friend Function AuthorizedOptionsModule() As Boolean
+	Public Function AuthorizedOptionsModule() As Boolean
 		AuthorizedOptionsModule = mbAuthorizedOptionsModule
 	End Function
 	
-	Friend Function AuthorizedOptionsModule2() As Boolean
+	Public Function AuthorizedOptionsModule2() As Boolean
 		AuthorizedOptionsModule2 = mbAuthorizedOptionsModule2
 	End Function
 	
-	Friend Function AuthorizedOptionsModule3() As Boolean
+	Public Function AuthorizedOptionsModule3() As Boolean
 		AuthorizedOptionsModule3 = mbAuthorizedOptionsModule3
 	End Function
 	
-	Friend Function AuthorizedNirvanaInternal() As Boolean
+	Public Function AuthorizedNirvanaInternal() As Boolean
 		AuthorizedNirvanaInternal = mbAuthorizedNirvanaInternal
 	End Function
 	
-	Friend Function AuthorizedDynamicTarget() As Boolean
+	Public Function AuthorizedDynamicTarget() As Boolean
 		AuthorizedDynamicTarget = mbAuthorizedDynamicTarget
 	End Function
 	
-	Friend Function AuthorizedPairTrader() As Boolean
+	Public Function AuthorizedPairTrader() As Boolean
 		AuthorizedPairTrader = mbAuthorizedPairTrader
 	End Function
 	
-	Friend Function AuthorizedProfitView() As Boolean
+	Public Function AuthorizedProfitView() As Boolean
 		AuthorizedProfitView = mbAuthorizedProfitView
 	End Function
 	
-	Friend Function AuthorizedRecurring() As Boolean
+	Public Function AuthorizedRecurring() As Boolean
 		AuthorizedRecurring = mbAuthorizedRecurring
 	End Function
 	
 	''' <summary>
 	''' Reflects the AuthorizeXPress answer.
 	''' </summary>
-	Friend Function OTXpress() As Boolean
+	Public Function OTXpress() As Boolean
 		Return mbOTXpress
 	End Function
 	
-	Friend Function AuthorizedVT105EOD() As Boolean
+	Public Function AuthorizedVT105EOD() As Boolean
 		Return mbAuthorizedVT105EOD
 	End Function
 	
-	Friend Function AuthorizedVT105RT() As Boolean
+	Public Function AuthorizedVT105RT() As Boolean
 		AuthorizedVT105RT = mbAuthorizedVT105RT
 	End Function
 	
-	Friend Function AuthorizedVT105PRO() As Boolean
+	Public Function AuthorizedVT105PRO() As Boolean
 		AuthorizedVT105PRO = mbAuthorizedVT105PRO
 	End Function
 	
@@ -1245,7 +1258,7 @@ Imports VTDataStoreAPI100.api
 	''' the array is Nothing. An ID at or beyond its length throws IndexOutOfRangeException rather
 	''' than returning False.
 	''' </summary>
-	Friend Function AuthorizedSystem(ByVal nLibraryID As Integer) As Boolean
+	Public Function AuthorizedSystem(ByVal nLibraryID As Integer) As Boolean
 		' ARM2 is decided only by its three per-market flags, and its array slot is ignored.
 		If nLibraryID = DTW_LIBRARY_ARM2 Then
 			AuthorizedSystem = AuthorizedARM2Stocks Or AuthorizedARM2Futures Or AuthorizedARM2Funds

@@ -1,0 +1,13 @@
+Partial Public Class ctlNNSettings
+    Inherits DravoNo.ctlBase
+
+    ''' <summary>
+    ''' Creates the panel's controls (InitializeComponent in ctlNNSettings.2.designer.vb); the host
+    ''' then calls Initialize with the two networks.
+    ''' </summary>
+    Public Sub New()
+        MyBase.New()
+        InitializeComponent()
+    End Sub
+
+End Class
