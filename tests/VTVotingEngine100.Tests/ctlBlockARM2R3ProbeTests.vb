@@ -8,16 +8,10 @@ Public Class ctlBlockARM2R3ProbeTests
 
     Private Class DailyDP
         Inherits DravoNo.CNSDPBase
-        Public Overrides ReadOnly Property Periodicity() As DravoNo.enuPeriodicity
-            Get
-                Return DravoNo.enuPeriodicity.enuPeriodDaily
-            End Get
-        End Property
-        Public Overrides ReadOnly Property Compression() As Short
-            Get
-                Return 1
-            End Get
-        End Property
+        Public Sub New()
+            Periodicity = DravoNo.enuPeriodicity.enuPeriodDaily
+            Compression = 1
+        End Sub
     End Class
 
     Private Shared Function HostProbe() As ctlBlockARM2R3Probe
