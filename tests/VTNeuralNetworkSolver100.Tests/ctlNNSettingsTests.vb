@@ -62,6 +62,25 @@ Public Class ctlNNSettingsTests
     End Sub
 
     <Fact>
+    Public Sub ValidEditsAreSavedAsTheyHappen()
+        Dim ctl = Host(NewNetwork(4), NewNetwork(5), Nothing)
+        Dim lstShowSettings = DirectCast(GetType(ctlNNSettings).GetProperty("lstShowSettings", _
+            Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(ctl), ComboBox)
+
+        ctl.txtIterations.Text = "450"
+        ctl.txtNumIndividuals.Text = "1"
+        ctl.txtMomentum.Text = "0.5"
+        ' Switching to the short network shows its copy: the valid shared edit is already in it,
+        ' the refused one (fewer than 2 individuals) and the long network's momentum are not.
+        lstShowSettings.SelectedIndex = 1
+
+        Assert.Equal("5", ctl.txtInputs.Text)
+        Assert.Equal("450", ctl.txtIterations.Text)
+        Assert.Equal("10", ctl.txtNumIndividuals.Text)
+        Assert.Equal("0.75", ctl.txtMomentum.Text)
+    End Sub
+
+    <Fact>
     Public Sub OutOfRangeValuesAreRefused()
         Dim ctl = Host(NewNetwork(4), NewNetwork(4), Nothing)
         Assert.True(ctl.ValidateInput(False))
