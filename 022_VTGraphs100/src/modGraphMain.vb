@@ -5,7 +5,7 @@ Imports DravoNo
 Imports DravoNo.modOTError
 Imports VTUtility100.modAppUtils
 
-Friend Module modGraphMain
+Public Module modGraphMain
 
   Friend Const PROJECT_NAME As String = "Graph Library"
   Public Const BOX_DIM As Short = 3

@@ -168,10 +168,12 @@ namespace RalvaTro
 
         public void mnuTestErrorHandlingControlsSolvedClick()
         {
+            new VTControls100.CVTControlsLib().TestErrorHandling(true);
         }
 
         public void mnuTestErrorHandlingControlsUnsolvedClick()
         {
+            new VTControls100.CVTControlsLib().TestErrorHandling(false);
         }
 
         public void mnuTestErrorHandlingExchangeMgrSolvedClick()
@@ -184,10 +186,12 @@ namespace RalvaTro
 
         public void mnuTestErrorHandlingGraphsSolvedClick()
         {
+            new VTGraphs100.COTGraphsLib().TestErrorHandling(true);
         }
 
         public void mnuTestErrorHandlingGraphsUnsolvedClick()
         {
+            new VTGraphs100.COTGraphsLib().TestErrorHandling(false);
         }
 
         public void mnuTestErrorHandlingIndicatorSolvedClick()

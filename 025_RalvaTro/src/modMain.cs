@@ -19,6 +19,10 @@ namespace RalvaTro
             DravoNo.modMain.gdelCreatePlottable = sProgId => (CPlottableBase)Activator.CreateInstance(sProgId.Substring(0, sProgId.IndexOf('.')), sProgId).Unwrap();
             DravoNo.modMain.goMouse = new CBusy();
             VTUtility100.modUtilityMain.goGlobals = new CGlobals();
+            // The licence and entitlement broker: nothing in the program answers its requests, so every Authorized… reads False.
+            VTVotingEngine100.modVotingEngine.goSecurity = new VTVotingEngine100.CSecurity();
+            VTVotingEngine100.modVotingEngine.goSecurity.Path = Path.Combine(modAppUtils.AppPath, modGlobalConstants.LICENSE_FILE);
+            VTVotingEngine100.modVotingEngine.goSecurity.Initialize();
             goConverted = new CMainController();
             Application.Run(new mdiMain());
         }

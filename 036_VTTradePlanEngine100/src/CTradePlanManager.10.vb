@@ -11,7 +11,7 @@ Imports DravoNo.modLocalize
 Imports DravoNo.modOTError
 Imports DravoNo.enuTradePlanNames
 Imports DravoNo.enuPointFigureTPSubTypes
-Imports VTGraphs100.modGraphsMain
+Imports VTGraphs100.modGraphMain
 Imports VTUtility100.modUtility
 Imports VTUtility100.modAppUtils
 Imports VTUtility100.CPeriod

@@ -13,7 +13,7 @@ Imports DravoNo.modINISettings
 Imports VTCore100.modState
 
 
-Imports VTGraphs100.modGraphs
+Imports VTGraphs100.modGraphMain
 
 Imports System.ComponentModel
 Imports System.Runtime.InteropServices

@@ -7,7 +7,7 @@ Imports DravoNo
 ''' Module-wide settings and shared objects for the voting engine. Its members are visible across
 ''' the assembly without qualification.
 ''' </summary>
-Friend Module modMain
+Public Module modVotingEngine
 
 	''' <summary>
 	''' This equals the default value of Date, so a Date that was never assigned compares equal to

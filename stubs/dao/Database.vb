@@ -46,7 +46,7 @@ Namespace dao
             If Not Regex.IsMatch(sSQL, "^\s*(SELECT|TRANSFORM|PARAMETERS)\b", RegexOptions.IgnoreCase) Then
                 sSQL = "SELECT * FROM [" & sSQL.Trim("[]".ToCharArray()) & "]"
             End If
-            Return New Recordset(Me, JetToSqlite(sSQL))
+            Return New Recordset(Me, JetToSqlite(sSQL), Name)
         End Function
 
         Public ReadOnly Property TableDefs() As TableDefs

@@ -42,6 +42,7 @@ Namespace dao
 
         Private moDB As Database
         Private msTable As String
+        Private ReadOnly msName As String
         Private ReadOnly mcolNames As New List(Of String)
         Private ReadOnly mcolRows As New List(Of Object())
         Private ReadOnly mcolRowIds As New List(Of Long)
@@ -51,8 +52,16 @@ Namespace dao
         Private mabChanged() As Boolean
         Private ReadOnly moFields As Fields
 
-        Friend Sub New(ByVal oDB As Database, ByVal sSQL As String)
+        ''' <summary>The table name or SQL statement that the recordset was opened with.</summary>
+        Public ReadOnly Property Name() As String
+            Get
+                Return msName
+            End Get
+        End Property
+
+        Friend Sub New(ByVal oDB As Database, ByVal sSQL As String, ByVal sName As String)
             moDB = oDB
+            msName = sName
             moFields = New Fields(Me)
 
             ' A query over one table (no join, no DISTINCT, no grouping) can be written back.
