@@ -107,14 +107,14 @@ Public Module modOTError
     ''' <summary>
     ''' Appends the error to the log (time, number, description, exception type and stack) and marks
     ''' that an error occurred. An exception registered with AddFilterException is expected and is
-    ''' not logged. bShow asks for the error to be shown as well; the log line says so.
+    ''' not logged. bShow is the caller's wish that the user see the error: here every error goes to the log.
     ''' </summary>
     Public Sub LogError(ByVal ex As Exception, ByVal nErrorNr As Integer, ByVal sDescription As String, ByVal sStack As String, ByVal bShow As Boolean)
         SyncLock moLock
             If IsFiltered(ex, nErrorNr) Then Exit Sub
             mbErrorOccurred = True
             WriteLog("ERROR " & nErrorNr & ": " & sDescription & _
-                If(ex Is Nothing, "", " [" & ex.GetType.FullName & "]") & If(bShow, " (shown)", "") & _
+                If(ex Is Nothing, "", " [" & ex.GetType.FullName & "]") & _
                 vbCrLf & sStack)
         End SyncLock
     End Sub

@@ -1,3 +1,4 @@
+using Microsoft.VisualBasic;
 using System.Windows.Forms;
 using DravoNo;
 
@@ -196,10 +197,12 @@ namespace RalvaTro
 
         public void mnuTestErrorHandlingIndicatorSolvedClick()
         {
+            new VTPatterns100.CPatternsLib().TestErrorHandling(true);
         }
 
         public void mnuTestErrorHandlingIndicatorUnsolvedClick()
         {
+            new VTPatterns100.CPatternsLib().TestErrorHandling(false);
         }
 
         public void mnuTestErrorHandlingLoadSaveSolvedClick()
@@ -228,10 +231,12 @@ namespace RalvaTro
 
         public void mnuTestErrorHandlingSolvedClick()
         {
+            Information.Err().Raise(-1, "CMainController.mnuTestErrorHandlingSolvedClick", "Testing error handling");
         }
 
         public void mnuTestErrorHandlingUnsolvedClick()
         {
+            Information.Err().Raise(-2, "CMainController.mnuTestErrorHandlingUnsolvedClick", "Testing error handling");
         }
 
         public void mnuTestExchangeInfoClick()
