@@ -362,33 +362,29 @@ Public Class CIndicatorLib
     End Function
 
     ''' <summary>
-    ''' Highest value of the last nDaysBack bars (fewer at the start), written over afData. As
-    ''' CIndicatorLibBase declares it, the series comes back in afData; False on failure.
+    ''' Highest value of the last nDaysBack bars (fewer at the start); Nothing on failure.
     ''' </summary>
-    Public Overrides Function indMovingMaximum(ByVal nStart As Integer, ByVal nCount As Integer, ByVal nDaysBack As Integer, ByRef afData As Single()) As Boolean
+    Public Overrides Function indMovingMaximum(ByVal nStart As Integer, ByVal nCount As Integer, ByVal nDaysBack As Integer, ByRef afData As Single()) As Single()
         Dim nFirst, nLast As Integer
-        If nDaysBack < 1 OrElse Not Range(afData, nStart, nCount, nFirst, nLast) Then Return False
+        If nDaysBack < 1 OrElse Not Range(afData, nStart, nCount, nFirst, nLast) Then Return Nothing
         Dim afResult(afData.Length - 1) As Single
         For i As Integer = nFirst To nLast
             afResult(i) = HHV(afData, i, Math.Min(nDaysBack, i - nFirst + 1))
         Next
-        afData = afResult
-        Return True
+        Return afResult
     End Function
 
     ''' <summary>
-    ''' Lowest value of the last nDaysBack bars (fewer at the start), written over afData. As
-    ''' CIndicatorLibBase declares it, the series comes back in afData; False on failure.
+    ''' Lowest value of the last nDaysBack bars (fewer at the start); Nothing on failure.
     ''' </summary>
-    Public Overrides Function indMovingMinimum(ByVal nStart As Integer, ByVal nCount As Integer, ByVal nDaysBack As Integer, ByRef afData As Single()) As Boolean
+    Public Overrides Function indMovingMinimum(ByVal nStart As Integer, ByVal nCount As Integer, ByVal nDaysBack As Integer, ByRef afData As Single()) As Single()
         Dim nFirst, nLast As Integer
-        If nDaysBack < 1 OrElse Not Range(afData, nStart, nCount, nFirst, nLast) Then Return False
+        If nDaysBack < 1 OrElse Not Range(afData, nStart, nCount, nFirst, nLast) Then Return Nothing
         Dim afResult(afData.Length - 1) As Single
         For i As Integer = nFirst To nLast
             afResult(i) = LLV(afData, i, Math.Min(nDaysBack, i - nFirst + 1))
         Next
-        afData = afResult
-        Return True
+        Return afResult
     End Function
 
     Public Overrides Function indDonchianChannels(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afHigh As Single(), ByRef afLow As Single(), ByVal nPeriods As Integer, ByVal nOffset As Integer, ByRef afUpper As Single(), ByRef afLower As Single()) As Boolean
