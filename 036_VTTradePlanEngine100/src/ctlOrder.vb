@@ -1073,7 +1073,7 @@ Public Class ctlOrder
         ' ATRMultiplier.
         txtLimitATRPeriods.Enabled = mbLimitVisible AndAlso (oTPOrder.LimitOffsetUnit = DravoNo.IOrder.enuOffsetUnit.ATRMultiplier OrElse (oTPOrder.OrderType = DravoNo.IOrder.enuOrderType.TrailingPercent AndAlso oTPOrder.StopOffsetUnit = DravoNo.IOrder.enuOffsetUnit.ATRMultiplier)) AndAlso mdelAddParam Is Nothing
         ' Time limits on the limit row need brokerage time-trigger support.
-        txtLimitTimeLimit.Enabled = mbLimitVisible AndAlso moOrderSupport.SupportsTimeTrigger AndAlso mdelAddParam Is Nothing
+        txtLimitTimeLimit.Enabled = mbLimitVisible AndAlso moOrderSupport.IsTimeTriggerSupported(moTradePlan.SymbolType, oTPOrder.OrderType) AndAlso mdelAddParam Is Nothing
 
         ' Set the values of the limit controls.
         txtLimitLevel.Text = oTPOrder.LimitOffset.ToString
