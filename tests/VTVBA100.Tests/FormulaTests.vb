@@ -40,6 +40,25 @@ Public Class FormulaTests
     End Sub
 
     <Fact>
+    Public Sub LanguageFunctionsInAFormulaGiveTheIndicatorLibrarySeries()
+        Dim sErrors As String = Nothing
+        Dim afClose() As Single = {10, 10, 10, 10, 12, 14, 16, 14, 12, 10}
+        Dim afExpected() As Single = Nothing
+        Dim afValues() As Single = Nothing
+        Assert.True(New VTIndi100.CIndicatorLib().indSimpleMovAvg(0, afClose.Length, afClose, 3, afExpected))
+
+        ' AVG is the short name; Average is the language function under its own name.
+        CIDE.SaveScript(enumVBAScriptType.enuTechFormula, "LangList", "Avg3", "Return AVG(C, 3)", True)
+        CIDE.SaveScript(enumVBAScriptType.enuTechFormula, "LangList", "Average3", "Return Average(3)", True)
+        Assert.True(CIDE.GetInstance.Compile(enuVBACompileProject.enuCompileLists, "LangList", False, False, False, False, Nothing, sErrors), sErrors)
+        For Each sName As String In New String() {"Avg3", "Average3"}
+            Assert.True(New CVBAFuncFloat(sName).GetFloatData(New CTestDP(afClose), Nothing, afValues))
+            Assert.Equal(afExpected, afValues)
+            Assert.False(VTLanguage100._modMain._GetVBAFailure())
+        Next
+    End Sub
+
+    <Fact>
     Public Sub FormulaWithASyntaxErrorGivesItsMessageAndIsDeleted()
         Dim sErrors As String = Nothing
 

@@ -38,9 +38,11 @@ Namespace VBABase
             moLongScore = New CSeries(ToSingles(anLongScore))
             moShortScore = New CSeries(ToSingles(anShortScore))
 
-            ' The language functions a formula calls read the same bars, and raise the failure
-            ' flag when they cannot compute.
+            ' The language functions a formula calls read the same bars, compute through the
+            ' caller's indicator library (or the program's own), and raise the failure flag when
+            ' they cannot compute.
             VTLanguage100._modMain.SymbolData = oDP
+            VTLanguage100._modIndicators._Initialize(If(oIndicators, New VTIndi100.CIndicatorLib))
             VTLanguage100._modMain._SetVBAFailure(False)
             oResult = Formula()
             If oResult.IsConstant Then
@@ -141,10 +143,10 @@ Namespace VBABase
         End Property
 
         ''' <summary>
-        ''' AVG(C, 10): the simple moving average, the short name the scan rules use.
+        ''' AVG(C, 10): the short name the scan rules use for the language's Average (VTLanguage100).
         ''' </summary>
         Protected Function AVG(ByVal oData As CSeries, ByVal nPeriods As Integer) As CSeries
-            Return oData.Average(nPeriods)
+            Return VTLanguage100._modIndicators.Average(oData, nPeriods)
         End Function
     End Class
 

@@ -51,21 +51,6 @@ Namespace VBABase
             End Get
         End Property
 
-        ''' <summary>
-        ''' Simple moving average over nPeriods bars; the bars before the first full window are 0.
-        ''' </summary>
-        Public Function Average(ByVal nPeriods As Integer) As CSeries
-            If mbConstant Then Return Me
-            Dim afOut(mafValues.Length - 1) As Single
-            Dim dSum As Double
-            For i As Integer = 0 To mafValues.Length - 1
-                dSum += mafValues(i)
-                If i >= nPeriods Then dSum -= mafValues(i - nPeriods)
-                If i >= nPeriods - 1 Then afOut(i) = CSng(dSum / nPeriods)
-            Next
-            Return New CSeries(afOut)
-        End Function
-
         Private Delegate Function BinaryOp(ByVal a As Single, ByVal b As Single) As Single
 
         Private Shared Function Apply(ByVal a As CSeries, ByVal b As CSeries, ByVal fn As BinaryOp) As CSeries
