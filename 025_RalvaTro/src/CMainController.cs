@@ -215,10 +215,12 @@ namespace RalvaTro
 
         public void mnuTestErrorHandlingMeasureSolvedClick()
         {
+            new VTMeasure100.CMeasureLib().TestErrorHandling(true);
         }
 
         public void mnuTestErrorHandlingMeasureUnsolvedClick()
         {
+            new VTMeasure100.CMeasureLib().TestErrorHandling(false);
         }
 
         public void mnuTestErrorHandlingReportingEngineSolvedClick()
