@@ -83,6 +83,16 @@ Public Module modMoneyZone
         Return anPeriod
     End Function
 
+    ''' <summary>The first bar of each period that PeriodOfBars gave, with nNumRec after the last.</summary>
+    Public Function PeriodStarts(ByVal anPeriod() As Integer, ByVal nNumRec As Integer) As Integer()
+        Dim anStart(anPeriod(nNumRec - 1) + 1) As Integer
+        For i As Integer = nNumRec - 1 To 0 Step -1
+            anStart(anPeriod(i)) = i
+        Next
+        anStart(anStart.Length - 1) = nNumRec
+        Return anStart
+    End Function
+
     ''' <summary>
     ''' Volume by price increment of bars nFrom..nTo: each bar's volume is shared evenly among
     ''' the increments its low-high range covers.
@@ -193,11 +203,7 @@ Public Module modMoneyZone
         ReDim afLower(nNumRec - 1)
 
         anPeriod = PeriodOfBars(adDate, nNumRec, nLookbackEOD, nLookbackRT, nBoundary)
-        ReDim anStart(anPeriod(nNumRec - 1) + 1)
-        For i = nNumRec - 1 To 0 Step -1
-            anStart(anPeriod(i)) = i
-        Next
-        anStart(anStart.Length - 1) = nNumRec
+        anStart = PeriodStarts(anPeriod, nNumRec)
 
         For i = Math.Max(0, nStartRec) To nNumRec - 1
             p = anPeriod(i)

@@ -44,11 +44,7 @@ Public Module modConfluence
         ReDim afLower(nNumRec - 1)
 
         anPeriod = PeriodOfBars(adDate, nNumRec, nLookbackEOD, nLookbackRT, nBoundary)
-        ReDim anStart(anPeriod(nNumRec - 1) + 1)
-        For i = nNumRec - 1 To 0 Step -1
-            anStart(anPeriod(i)) = i
-        Next
-        anStart(anStart.Length - 1) = nNumRec
+        anStart = PeriodStarts(anPeriod, nNumRec)
 
         ' The levels of each period.
         ReDim aoLevels(anPeriod(nNumRec - 1))
