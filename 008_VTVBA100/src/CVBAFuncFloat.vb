@@ -14,12 +14,6 @@ Public Class CVBAFuncFloat
         If oType IsNot Nothing Then moFormula = CType(Activator.CreateInstance(oType), CFormulaBase)
     End Sub
 
-    Public ReadOnly Property Compiled() As Boolean
-        Get
-            Return moFormula IsNot Nothing
-        End Get
-    End Property
-
     ''' <summary>
     ''' afResult gets one value per bar of oDP; False when the formula is not compiled or a language
     ''' function it calls failed.

@@ -15,12 +15,6 @@ Public Class CVBATechnicalFormula
         If oType IsNot Nothing Then moFormula = CType(Activator.CreateInstance(oType), CFormulaBase)
     End Sub
 
-    Public ReadOnly Property Compiled() As Boolean
-        Get
-            Return moFormula IsNot Nothing
-        End Get
-    End Property
-
     ''' <summary>
     ''' True when the formula is compiled and holds on the last bar of oDP (and no language function
     ''' it calls failed).
