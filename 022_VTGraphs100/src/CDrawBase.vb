@@ -20,8 +20,8 @@ Public MustInherit Class CDrawBase
     Protected moPicture As IOTPicture
     Protected moDP As COTDPBase
 
-    ''' <summary>The lines of the drawing, as (date, value) pairs from one corner to the next.</summary>
-    Protected MustOverride Function Lines() As List(Of Tuple(Of Date, Single, Date, Single))
+    ''' <summary>The lines of the drawing, as (bar, value) pairs from one corner to the next.</summary>
+    Protected MustOverride Function Lines() As List(Of Tuple(Of Single, Single, Single, Single))
 
     Public Overrides Sub Initialize(ByVal oPicture As IOTPicture, ByVal oGraphManager As IOTGraphManager, ByVal oDP As COTDPBase)
         moPicture = oPicture
@@ -104,9 +104,8 @@ Public MustInherit Class CDrawBase
         If mcolProperties.ContainsKey(enuOPProperties.AllowChanged) Then
             moPicture.LineStyle = CType(mcolProperties(enuOPProperties.AllowChanged), enuLineStyle)
         End If
-        For Each tLine As Tuple(Of Date, Single, Date, Single) In Lines()
-            moPicture.Line(0, ConvertDateToTBO(tLine.Item1, oDP, False, oDP.Periodicity, oDP.Compression), tLine.Item2, _
-                ConvertDateToTBO(tLine.Item3, oDP, False, oDP.Periodicity, oDP.Compression), tLine.Item4, nColor)
+        For Each tLine As Tuple(Of Single, Single, Single, Single) In Lines()
+            moPicture.Line(0, tLine.Item1, tLine.Item2, tLine.Item3, tLine.Item4, nColor)
         Next
     End Sub
 
@@ -122,16 +121,18 @@ Public MustInherit Class CDrawBase
         Return False
     End Function
 
-    Protected Function DateProperty(ByVal nPropID As enuOPProperties) As Date
-        Return CDate(GetProperties(nPropID))
+    ''' <summary>The bar of the chart's data at the date set under nPropID.</summary>
+    Protected Function BarProperty(ByVal nPropID As enuOPProperties) As Single
+        Dim oDP As IOTDP = CType(moDP, IOTDP)
+        Return ConvertDateToTBO(CDate(GetProperties(nPropID)), oDP, False, oDP.Periodicity, oDP.Compression)
     End Function
 
     Protected Function ValueProperty(ByVal nPropID As enuOPProperties) As Single
         Return CSng(GetProperties(nPropID))
     End Function
 
-    Protected Shared Function Segment(ByVal d1 As Date, ByVal f1 As Single, ByVal d2 As Date, ByVal f2 As Single) As Tuple(Of Date, Single, Date, Single)
-        Return Tuple.Create(d1, f1, d2, f2)
+    Protected Shared Function Segment(ByVal fX1 As Single, ByVal f1 As Single, ByVal fX2 As Single, ByVal f2 As Single) As Tuple(Of Single, Single, Single, Single)
+        Return Tuple.Create(fX1, f1, fX2, f2)
     End Function
 
 End Class

@@ -20,11 +20,11 @@ Public Class CDrawOutsideRange
         End Get
     End Property
 
-    Protected Overrides Function Lines() As List(Of Tuple(Of Date, Single, Date, Single))
-        Dim d1 As Date = DateProperty(enuOPProperties.Date1), d2 As Date = DateProperty(enuOPProperties.Date2)
-        Lines = New List(Of Tuple(Of Date, Single, Date, Single))
+    Protected Overrides Function Lines() As List(Of Tuple(Of Single, Single, Single, Single))
+        Dim fX1 As Single = BarProperty(enuOPProperties.Date1), fX2 As Single = BarProperty(enuOPProperties.Date2)
+        Lines = New List(Of Tuple(Of Single, Single, Single, Single))
         For Each nLevel As enuOPProperties In {enuOPProperties.Value1, enuOPProperties.Value2, enuOPProperties.Value3, enuOPProperties.Value4}
-            If GetProperties(nLevel) IsNot Nothing Then Lines.Add(Segment(d1, ValueProperty(nLevel), d2, ValueProperty(nLevel)))
+            If GetProperties(nLevel) IsNot Nothing Then Lines.Add(Segment(fX1, ValueProperty(nLevel), fX2, ValueProperty(nLevel)))
         Next
     End Function
 

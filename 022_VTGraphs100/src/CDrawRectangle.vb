@@ -20,11 +20,11 @@ Public Class CDrawRectangle
         End Get
     End Property
 
-    Protected Overrides Function Lines() As List(Of Tuple(Of Date, Single, Date, Single))
-        Dim d1 As Date = DateProperty(enuOPProperties.Date1), d2 As Date = DateProperty(enuOPProperties.Date2)
+    Protected Overrides Function Lines() As List(Of Tuple(Of Single, Single, Single, Single))
+        Dim fX1 As Single = BarProperty(enuOPProperties.Date1), fX2 As Single = BarProperty(enuOPProperties.Date2)
         Dim f1 As Single = ValueProperty(enuOPProperties.Value1), f2 As Single = ValueProperty(enuOPProperties.Value2)
-        Return New List(Of Tuple(Of Date, Single, Date, Single)) From { _
-            Segment(d1, f1, d2, f1), Segment(d2, f1, d2, f2), Segment(d2, f2, d1, f2), Segment(d1, f2, d1, f1)}
+        Return New List(Of Tuple(Of Single, Single, Single, Single)) From { _
+            Segment(fX1, f1, fX2, f1), Segment(fX2, f1, fX2, f2), Segment(fX2, f2, fX1, f2), Segment(fX1, f2, fX1, f1)}
     End Function
 
 End Class

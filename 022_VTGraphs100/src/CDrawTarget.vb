@@ -20,18 +20,16 @@ Public Class CDrawTarget
         End Get
     End Property
 
-    Protected Overrides Function Lines() As List(Of Tuple(Of Date, Single, Date, Single))
-        Dim oDP As IOTDP = CType(moDP, IOTDP)
-        Dim nTBO As Integer = oDP.ConvertDateToTBO(DateProperty(enuOPProperties.Date1), oDP.Periodicity, oDP.Compression)
-        Dim dLeft As Date = oDP.ConvertTBOToDate(nTBO - 1, oDP.Periodicity, oDP.Compression)
-        Dim dRight As Date = oDP.ConvertTBOToDate(nTBO + 1, oDP.Periodicity, oDP.Compression)
+    Protected Overrides Function Lines() As List(Of Tuple(Of Single, Single, Single, Single))
+        Dim fBar As Single = BarProperty(enuOPProperties.Date1)
+        Dim fLeft As Single = fBar - 1, fRight As Single = fBar + 1
         Dim fValue As Single = ValueProperty(enuOPProperties.Value1)
         Dim fHalf As Single = BOX_DIM * moPicture.OnePixelSizeY
-        Return New List(Of Tuple(Of Date, Single, Date, Single)) From { _
-            Segment(dLeft, fValue + fHalf, dRight, fValue + fHalf), _
-            Segment(dRight, fValue + fHalf, dRight, fValue - fHalf), _
-            Segment(dRight, fValue - fHalf, dLeft, fValue - fHalf), _
-            Segment(dLeft, fValue - fHalf, dLeft, fValue + fHalf)}
+        Return New List(Of Tuple(Of Single, Single, Single, Single)) From { _
+            Segment(fLeft, fValue + fHalf, fRight, fValue + fHalf), _
+            Segment(fRight, fValue + fHalf, fRight, fValue - fHalf), _
+            Segment(fRight, fValue - fHalf, fLeft, fValue - fHalf), _
+            Segment(fLeft, fValue - fHalf, fLeft, fValue + fHalf)}
     End Function
 
 End Class
