@@ -123,8 +123,9 @@ Public Module modOTError
         LogError(ex, Information.Err.Number, ex.Message, ex.ToString, bShow)
     End Sub
 
-    ''' <summary>Appends a line of information to the log.</summary>
-    Public Sub Log(ByVal sMessage As String)
+    ''' <summary>Appends a line of information to the log; with aArgs, sMessage is their format.</summary>
+    Public Sub Log(ByVal sMessage As String, ByVal ParamArray aArgs() As Object)
+        If aArgs.Length > 0 Then sMessage = String.Format(sMessage, aArgs)
         SyncLock moLock
             WriteLog(sMessage)
         End SyncLock

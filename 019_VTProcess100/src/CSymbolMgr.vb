@@ -119,7 +119,7 @@ Public Class CSymbolMgr
                 ' Matches already equal sSymbol, so this warning fires for every match whenever
                 ' sSymbol is non-empty.
                 If oSymbol.Symbol <> String.Empty Then
-                    modOTError.Log(String.Format("CSymbolsMgr.RemoveAllSymbolObjectReferences: Symbol {0} still open.", sSymbol))
+                    Log("CSymbolsMgr.RemoveAllSymbolObjectReferences: Symbol {0} still open.", sSymbol)
                 End If
                 ' Dispose runs before removal. List.Remove returns False without throwing if the
                 ' item is already gone.
@@ -331,8 +331,8 @@ Public Class CSymbolMgr
             sMsg &= oSymbol.Client & "." & oSymbol.Symbol & "|"
         Next oSymbol
 
-        modOTError.Log(String.Format("SymbolsManager usage: {0} symbol objects. {1}", _
-            mcolSymbols.Count, sMsg))
+        Log("SymbolsManager usage: {0} symbol objects. {1}", _
+            mcolSymbols.Count, sMsg)
 
     End Sub
 
