@@ -69,7 +69,7 @@ Public Module modOTError
             Else
                 Dim pRecord As IntPtr = Marshal.ReadIntPtr(pExceptionPointers)
                 sNativeInfo = "Exception code: 0x" & Hex(Marshal.ReadInt32(pRecord)) & _
-                    ", address: 0x" & Hex(Marshal.ReadIntPtr(pRecord, 8 + 2 * IntPtr.Size).ToInt64)
+                    ", address: 0x" & Hex(Marshal.ReadIntPtr(pRecord, 8 + IntPtr.Size).ToInt64)
             End If
         Catch ex As Exception
             sNativeInfo = "(native exception information could not be read: " & ex.Message & ")"
