@@ -8,7 +8,7 @@ Public Class CAnalyzeServer
 
     Public Function GetReference(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, _
             ByVal nSymbolType As enuSymbolType, ByVal oClient As Object) As CAnalyze
-        Dim sKey As String = sSymbol & "|" & sCountry & "|" & sExchange & "|" & CInt(nSymbolType)
+        Dim sKey As String = CDataServer.SymbolKey(sSymbol, sCountry, sExchange, nSymbolType)
         Dim oAnalyze As CAnalyze = Nothing
         SyncLock mcolAnalyses
             If Not mcolAnalyses.TryGetValue(sKey, oAnalyze) Then

@@ -11,7 +11,6 @@ Imports VTUtility100
 Public Class CDataServer
 
     Private ReadOnly mcolRecords As New Dictionary(Of String, CRTData)(StringComparer.OrdinalIgnoreCase)
-    Private ReadOnly mcolReferences As New Dictionary(Of CRTData, Integer)
 
     ''' <summary>True when the server has end-of-day data only (no real-time feed).</summary>
     Public ReadOnly Property EOD() As Boolean
@@ -28,30 +27,32 @@ Public Class CDataServer
         Return EOD AndAlso Not oPeriod.Intraday
     End Function
 
+    ''' <summary>The key under which the servers keep what they hand out for one symbol.</summary>
+    Friend Shared Function SymbolKey(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType) As String
+        Return sSymbol & "|" & sCountry & "|" & sExchange & "|" & CInt(nSymbolType)
+    End Function
+
     Public Function GetReference(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, _
             ByVal nSymbolType As enuSymbolType, ByVal oClient As Object) As CRTData
-        Dim sKey As String = sSymbol & "|" & sCountry & "|" & sExchange & "|" & CInt(nSymbolType)
+        Dim sKey As String = SymbolKey(sSymbol, sCountry, sExchange, nSymbolType)
         Dim oRec As CRTData = Nothing
         SyncLock mcolRecords
             If Not mcolRecords.TryGetValue(sKey, oRec) Then
                 oRec = New CRTData(sSymbol, sCountry, sExchange, nSymbolType)
                 mcolRecords.Add(sKey, oRec)
-                mcolReferences.Add(oRec, 0)
             End If
-            mcolReferences(oRec) += 1
+            oRec.mnReferences += 1
         End SyncLock
         Return oRec
     End Function
 
     Public Sub FreeReference(ByVal oRec As CRTData, ByVal oClient As Object)
         If oRec Is Nothing Then Exit Sub
+        Dim sKey As String = SymbolKey(oRec.Symbol, oRec.Country, oRec.Exchange, oRec.SymbolType)
         SyncLock mcolRecords
-            If Not mcolReferences.ContainsKey(oRec) Then Exit Sub
-            mcolReferences(oRec) -= 1
-            If mcolReferences(oRec) <= 0 Then
-                mcolReferences.Remove(oRec)
-                mcolRecords.Remove(oRec.Symbol & "|" & oRec.Country & "|" & oRec.Exchange & "|" & CInt(oRec.SymbolType))
-            End If
+            If oRec.mnReferences <= 0 OrElse Not mcolRecords.ContainsKey(sKey) Then Exit Sub
+            oRec.mnReferences -= 1
+            If oRec.mnReferences = 0 Then mcolRecords.Remove(sKey)
         End SyncLock
     End Sub
 

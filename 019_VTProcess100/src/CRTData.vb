@@ -1,22 +1,18 @@
 Imports DravoNo
 
 ''' <summary>
-''' The real-time record of one symbol, handed out by CDataServer. A field that no quote has
-''' filled reads 0.
+''' The real-time record of one symbol, handed out by CDataServer. There is no feed here (README),
+''' so no quote fills a field and every field reads 0.
 ''' </summary>
 <ComClass(CRTDataClassID, CRTDataInterfaceID)> _
 Public Class CRTData
-
-    Public Enum enuField
-        rtBid
-        rtAsk
-    End Enum
 
     Private ReadOnly msSymbol As String
     Private ReadOnly msCountry As String
     Private ReadOnly msExchange As String
     Private ReadOnly mnSymbolType As enuSymbolType
-    Private ReadOnly mcolFields As New Dictionary(Of enuField, Double)
+    ''' <summary>How many clients hold this record (CDataServer counts them).</summary>
+    Friend mnReferences As Integer
 
     Public Sub New()
         Me.New(String.Empty, String.Empty, String.Empty, enuSymbolType.enuSymbolTypeInvalid)
@@ -54,11 +50,7 @@ Public Class CRTData
     End Property
 
     Public Function GetRTFieldDouble(ByVal nField As enuField) As Double
-        Dim fValue As Double
-        SyncLock mcolFields
-            mcolFields.TryGetValue(nField, fValue)
-        End SyncLock
-        Return fValue
+        Return 0
     End Function
 
 End Class
