@@ -189,18 +189,13 @@ Namespace C1.Win.C1TrueDBGrid
             End Get
         End Property
 
-        Public Function Add(ByVal row As Integer) As Integer
+        Public Sub Add(ByVal row As Integer)
             moGrid.Rows(row).Selected = True
-            Return Indexes().IndexOf(row)
-        End Function
+        End Sub
 
         Public Sub Clear()
             moGrid.ClearSelection()
         End Sub
-
-        Public Function Contains(ByVal row As Integer) As Boolean
-            Return row >= 0 AndAlso row < moGrid.RowCount AndAlso moGrid.Rows(row).Selected
-        End Function
 
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
             Return Indexes().GetEnumerator()

@@ -1,12 +1,10 @@
-Imports System.IO
 Imports System.Reflection
-Imports System.Text
 Imports CrystalDecisions.Shared
 
 ' Stand-in for CrystalDecisions.CrystalReports.Engine (SAP Crystal Reports for .NET, Windows
 ' only). The report's .rpt layout is not to be had: a ReportClass builds its sections and
 ' parameter fields from the properties that the report class declares (SectionN and
-' Parameter_NAME, in the order declared), and its export lays them out as text.
+' Parameter_NAME, in the order declared). Nothing in the repository shows or exports the report.
 Namespace CrystalDecisions.CrystalReports.Engine
 
     Public Class Section
@@ -49,7 +47,6 @@ Namespace CrystalDecisions.CrystalReports.Engine
         Implements IParameterField
 
         Private ReadOnly msName As String
-        Friend Value As Object
 
         Friend Sub New(ByVal sName As String)
             msName = sName
@@ -68,15 +65,6 @@ Namespace CrystalDecisions.CrystalReports.Engine
         Friend Sub New(ByVal colFields As IList(Of ParameterFieldDefinition))
             MyBase.New(colFields)
         End Sub
-
-        Default Public Overloads ReadOnly Property Item(ByVal sName As String) As ParameterFieldDefinition
-            Get
-                For Each oField As ParameterFieldDefinition In Me
-                    If String.Equals(oField.Name, sName, StringComparison.OrdinalIgnoreCase) Then Return oField
-                Next
-                Throw New ArgumentException("No parameter field " & sName & " in the report.")
-            End Get
-        End Property
     End Class
 
     Public Class DataDefinition
@@ -119,33 +107,6 @@ Namespace CrystalDecisions.CrystalReports.Engine
                 Return Me.GetType.Name
             End Get
         End Property
-
-        Public Sub SetParameterValue(ByVal sName As String, ByVal oValue As Object)
-            DataDefinition.ParameterFields(sName).Value = oValue
-        End Sub
-
-        Public Sub SetParameterValue(ByVal nIndex As Integer, ByVal oValue As Object)
-            DataDefinition.ParameterFields(nIndex).Value = oValue
-        End Sub
-
-        ''' <summary>The report as text: its name, each section, then each parameter with its value.</summary>
-        Public Function ExportToStream(ByVal nFormat As ExportFormatType) As Stream
-            Dim oText As New StringBuilder
-            oText.AppendLine(Name)
-            For Each oSection As Section In ReportDefinition.Sections
-                oText.AppendLine("[" & oSection.Name & "]")
-            Next
-            For Each oField As ParameterFieldDefinition In DataDefinition.ParameterFields
-                oText.AppendLine(oField.Name & ": " & If(oField.Value Is Nothing, String.Empty, Convert.ToString(oField.Value)))
-            Next
-            Return New MemoryStream(Encoding.UTF8.GetBytes(oText.ToString))
-        End Function
-
-        Public Sub ExportToDisk(ByVal nFormat As ExportFormatType, ByVal sFileName As String)
-            Using oReport As Stream = ExportToStream(nFormat), oFile As FileStream = File.Create(sFileName)
-                oReport.CopyTo(oFile)
-            End Using
-        End Sub
 
         Public Sub Close()
         End Sub

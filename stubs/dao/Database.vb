@@ -49,20 +49,6 @@ Namespace dao
             Return New Recordset(Me, JetToSqlite(sSQL), Name)
         End Function
 
-        Public ReadOnly Property TableDefs() As TableDefs
-            Get
-                Dim colNames As New List(Of String)
-                Using oCmd As New SqliteCommand("SELECT name FROM sqlite_master WHERE type='table' ORDER BY name", Connection)
-                    Using oReader = oCmd.ExecuteReader()
-                        While oReader.Read()
-                            colNames.Add(oReader.GetString(0))
-                        End While
-                    End Using
-                End Using
-                Return New TableDefs(colNames)
-            End Get
-        End Property
-
         Public Sub Close()
             If Not moConnection Is Nothing Then
                 moConnection.Close()
@@ -76,64 +62,17 @@ Namespace dao
         End Sub
 
         ''' <summary>
-        ''' The Jet forms that the program's statements use and SQLite does not read:
-        ''' "DELETE * FROM" and the IMAGE/MEMO/YESNO/CURRENCY column types (kept as their SQLite
-        ''' affinities).
+        ''' The Jet forms that the program's statements use and SQLite would refuse or misread:
+        ''' "DELETE * FROM", and the IMAGE and MEMO column types, which SQLite would give numeric
+        ''' affinity (the other Jet types get the right one from their names).
         ''' </summary>
         Friend Shared Function JetToSqlite(ByVal sSQL As String) As String
             sSQL = Regex.Replace(sSQL, "^\s*DELETE\s+\*\s+FROM\b", "DELETE FROM", RegexOptions.IgnoreCase)
             sSQL = Regex.Replace(sSQL, "\bIMAGE\b(?=\s*[,)])", "BLOB", RegexOptions.IgnoreCase)
-            sSQL = Regex.Replace(sSQL, "\b(MEMO|LONGTEXT)\b(?=\s*[,)])", "TEXT", RegexOptions.IgnoreCase)
+            sSQL = Regex.Replace(sSQL, "\bMEMO\b(?=\s*[,)])", "TEXT", RegexOptions.IgnoreCase)
             Return sSQL
         End Function
 
-    End Class
-
-    Public Class TableDef
-        Private ReadOnly msName As String
-        Friend Sub New(ByVal sName As String)
-            msName = sName
-        End Sub
-        Public ReadOnly Property Name() As String
-            Get
-                Return msName
-            End Get
-        End Property
-    End Class
-
-    Public Class TableDefs
-        Implements IEnumerable
-
-        Private ReadOnly mcolTables As New List(Of TableDef)
-
-        Friend Sub New(ByVal colNames As List(Of String))
-            For Each sName As String In colNames
-                mcolTables.Add(New TableDef(sName))
-            Next
-        End Sub
-
-        Public ReadOnly Property Count() As Integer
-            Get
-                Return mcolTables.Count
-            End Get
-        End Property
-
-        ''' <summary>By position or by name (names ignore case, as in Jet).</summary>
-        Default Public ReadOnly Property Item(ByVal Index As Object) As TableDef
-            Get
-                If TypeOf Index Is String Then
-                    For Each oTable As TableDef In mcolTables
-                        If String.Compare(oTable.Name, CStr(Index), StringComparison.OrdinalIgnoreCase) = 0 Then Return oTable
-                    Next
-                    Throw New IndexOutOfRangeException("Item not found in this collection: " & CStr(Index))
-                End If
-                Return mcolTables(CInt(Index))
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return mcolTables.GetEnumerator()
-        End Function
     End Class
 
 End Namespace

@@ -65,7 +65,7 @@ Namespace dao
             moFields = New Fields(Me)
 
             ' A query over one table (no join, no DISTINCT, no grouping) can be written back.
-            Dim oMatch As Match = Regex.Match(sSQL, "^\s*SELECT\s+(?!DISTINCT\b)(?<cols>.*?)\s+FROM\s+\[?(?<table>[^\],\s]+)\]?(?<rest>.*)$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
+            Dim oMatch As Match = Regex.Match(sSQL, "^\s*SELECT\s+(?!DISTINCT\b)(?<cols>.*?)\s+FROM\s+(?:\[(?<table>[^\]]+)\]|(?<table>[^\s,]+))(?<rest>.*)$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
             If oMatch.Success AndAlso Not Regex.IsMatch(oMatch.Groups("rest").Value, "\bJOIN\b|\bGROUP\s+BY\b|^\s*,|\bUNION\b", RegexOptions.IgnoreCase) Then
                 msTable = oMatch.Groups("table").Value
                 sSQL = Regex.Replace(sSQL, "^\s*SELECT\s+", "SELECT [" & msTable & "].rowid AS " & ROWID_COLUMN & ", ", RegexOptions.IgnoreCase)
@@ -101,32 +101,15 @@ Namespace dao
             End Get
         End Property
 
-        Public ReadOnly Property BOF() As Boolean
-            Get
-                Return mnPos < 0 OrElse mcolRows.Count = 0
-            End Get
-        End Property
-
         Public ReadOnly Property RecordCount() As Integer
             Get
                 Return mcolRows.Count
             End Get
         End Property
 
-        Public ReadOnly Property EditMode() As EditModeEnum
-            Get
-                Return mnEditMode
-            End Get
-        End Property
-
         Public Sub MoveNext()
             If EOF Then Throw New InvalidOperationException("No current record.")
             mnPos += 1
-        End Sub
-
-        Public Sub MovePrevious()
-            If BOF Then Throw New InvalidOperationException("No current record.")
-            mnPos -= 1
         End Sub
 
         Public Sub MoveFirst()
@@ -155,13 +138,9 @@ Namespace dao
             ReDim mabChanged(mcolNames.Count - 1)
         End Sub
 
-        Public Sub CancelUpdate()
-            mnEditMode = EditModeEnum.dbEditNone
-        End Sub
-
         ''' <summary>Writes the record begun by AddNew or Edit to the table.</summary>
         Public Sub Update(Optional ByVal UpdateType As Integer = 1, Optional ByVal Force As Boolean = False)
-            If mnEditMode = EditModeEnum.dbEditNone Then Throw New InvalidOperationException("Update or CancelUpdate without AddNew or Edit.")
+            If mnEditMode = EditModeEnum.dbEditNone Then Throw New InvalidOperationException("Update without AddNew or Edit.")
             Using oCmd As New SqliteCommand(moDB.Connection)
                 Dim colSet As New List(Of String)
                 For i As Integer = 0 To mcolNames.Count - 1
@@ -232,7 +211,7 @@ Namespace dao
         End Function
 
         Friend Sub SetValue(ByVal nIndex As Integer, ByVal oValue As Object)
-            If mnEditMode = EditModeEnum.dbEditNone Then Throw New InvalidOperationException("Update or CancelUpdate without AddNew or Edit.")
+            If mnEditMode = EditModeEnum.dbEditNone Then Throw New InvalidOperationException("Update without AddNew or Edit.")
             maoBuffer(nIndex) = If(oValue Is Nothing, DBNull.Value, oValue)
             mabChanged(nIndex) = True
         End Sub
