@@ -14,7 +14,7 @@ namespace RalvaTro
         [STAThread]
         static void Main()
         {
-            modOTError.InitError(Path.GetDirectoryName(Application.ExecutablePath), modGlobalConstants.PRODUCT_NAME + ".log");
+            modOTError.InitError(modAppUtils.AppPath, modGlobalConstants.PRODUCT_NAME + ".log");
             // Plug-ins are created by ProgId ("Assembly.Class"): the assembly is the ProgId's first part.
             DravoNo.modMain.gdelCreatePlottable = sProgId => (CPlottableBase)Activator.CreateInstance(sProgId.Substring(0, sProgId.IndexOf('.')), sProgId).Unwrap();
             DravoNo.modMain.goMouse = new CBusy();
