@@ -223,11 +223,12 @@ Public Class CIDE
 
     ''' <summary>
     ''' Adds a compiled DLL (path under AppPath, e.g. "\VBA\Temp\tmpVBA_SDKWrapper.dll") to the
-    ''' references of every later formula compile.
+    ''' references of every later formula compile, and loads it for those formulas to run.
     ''' </summary>
     Public Sub UpdateEditorCollection(ByVal sDll As String)
         Dim sPath As String = AppPath() & sDll
         If Not mcolEditorDlls.Contains(sPath) Then mcolEditorDlls.Add(sPath)
+        CVBCompiler.LoadCompiled(sPath)
     End Sub
 #End Region
 

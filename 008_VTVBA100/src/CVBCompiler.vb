@@ -15,8 +15,8 @@ Public Class CVBCompiler
     Private moAssembly As [Assembly]
 
     ''' <summary>
-    ''' Every assembly compiled in this process, by name, so that formulas compiled later against
-    ''' one of them (the SDK wrapper) find it when they run.
+    ''' Every assembly compiled in this process or loaded by LoadCompiled, by name, so that
+    ''' formulas compiled later against one of them (the SDK wrapper) find it when they run.
     ''' </summary>
     Private Shared mcolLoaded As New Dictionary(Of String, [Assembly])(StringComparer.OrdinalIgnoreCase)
 
@@ -31,6 +31,17 @@ Public Class CVBCompiler
         End SyncLock
         Return oAssembly
     End Function
+
+    ''' <summary>
+    ''' Loads a DLL that an earlier start compiled (found current, so not compiled again) for the
+    ''' formulas that call it; one this process has compiled or loaded already is kept.
+    ''' </summary>
+    Friend Shared Sub LoadCompiled(ByVal sDll As String)
+        Dim sAssemblyName As String = Path.GetFileNameWithoutExtension(sDll)
+        SyncLock mcolLoaded
+            If Not mcolLoaded.ContainsKey(sAssemblyName) Then mcolLoaded(sAssemblyName) = [Assembly].Load(File.ReadAllBytes(sDll))
+        End SyncLock
+    End Sub
 
     Public Sub New(ByVal sNamespace As String, ByVal nProject As enuVBACompileProject)
         msNamespace = sNamespace

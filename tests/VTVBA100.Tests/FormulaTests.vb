@@ -97,4 +97,35 @@ Public Class FormulaTests
         Assert.Equal(New Boolean() {False, True}, abResult)
     End Sub
 
+    ''' <summary>
+    ''' Two starts of the program, each in its own AppDomain: the second finds the wrapper DLL
+    ''' current and does not compile it, and its formulas must still find it.
+    ''' </summary>
+    <Fact>
+    Public Sub SDKWrapperFromAnEarlierStartIsFoundByFormulasThatCallIt()
+        Dim dModified As Date = Now
+        For i As Integer = 1 To 2
+            Dim oDomain As AppDomain = AppDomain.CreateDomain("Start" & i, Nothing, AppDomain.CurrentDomain.SetupInformation)
+            Try
+                oDomain.SetData("Modified", dModified)
+                oDomain.DoCallBack(AddressOf StartAndRunWrapperFormula)
+            Finally
+                AppDomain.Unload(oDomain)
+            End Try
+        Next
+    End Sub
+
+    Private Shared Sub StartAndRunWrapperFormula()
+        Dim sErrors As String = Nothing
+        Dim abResult() As Boolean = Nothing
+
+        CIDE.GetInstance()
+        modSDKWrapper.AddToModule("Public Function ThriceOf(ByVal f As Single) As Single" & vbCrLf & "Return f * 3" & vbCrLf & "End Function", "Test.CThrice", CDate(AppDomain.CurrentDomain.GetData("Modified")))
+        modSDKWrapper.Compile()
+        CIDE.SaveScript(enumVBAScriptType.enuTradePlans, "SDKPlan3", "Thrice", "Return C > ThriceOf(5)", True)
+        Assert.True(CIDE.GetInstance.Compile(enuVBACompileProject.enuCompileTradePlans, "SDKPlan3", False, False, False, False, Nothing, sErrors), sErrors)
+        Assert.True(New CVBAFuncBool("Thrice").GetBooleanData(New CTestDP(New Single() {9, 16}), 0, 1, Nothing, Nothing, Nothing, abResult))
+        Assert.Equal(New Boolean() {False, True}, abResult)
+    End Sub
+
 End Class
