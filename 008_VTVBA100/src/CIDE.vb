@@ -145,6 +145,14 @@ Public Class CIDE
 
 #Region "Compile"
     ''' <summary>
+    ''' The DLL a project (or the SDK wrapper) compiles to, \VBA\Temp\tmpVBA_NAME.dll; callers put
+    ''' AppPath() in front.
+    ''' </summary>
+    Friend Shared Function TempDll(ByVal sName As String) As String
+        Return TEMP_DIR & "\tmpVBA_" & sName & ".dll"
+    End Function
+
+    ''' <summary>
     ''' Compiles every script of the project into one DLL. sErrors gets the compiler messages,
     ''' one line per message, "FileName: NAME.TXT; Line N: message"; on success the scripts can be
     ''' evaluated by path or name. A project with no scripts compiles to nothing and succeeds.
@@ -172,7 +180,7 @@ Public Class CIDE
             Dim oCompiler As New CVBCompiler(ScriptNameFix(sProject), nProject)
             Dim sReferences As String = msReferences & "," & String.Join(",", mcolEditorDlls.ToArray)
             bRet = oCompiler.Compile(bDebug, colSources.ToArray, True, OPTIONSTRICT, sReferences, msImports, New String() {AppPath() & "\Dlls"}, _
-                                     AppPath() & TEMP_DIR & "\tmpVBA_" & ScriptNameFix(sProject) & ".dll", sErrors, colFiles.ToArray, oNotify, HEADER_LINES)
+                                     AppPath() & TempDll(ScriptNameFix(sProject)), sErrors, colFiles.ToArray, oNotify, HEADER_LINES)
             If bRet Then
                 SyncLock mcolFormulas
                     For i As Integer = 0 To colKeys.Count - 1
@@ -295,7 +303,7 @@ Public Class CIDE
     Public Shared Function IsOutdatedDLL(ByVal sNamespace As String, ByVal bForce As Boolean, ByVal bDebug As Boolean, ByVal sProgIds() As String, ByVal nLastModified As Long, _
                                          ByRef sOutputDll As String, ByRef nSize As Long, ByRef nLines As Integer, ByRef sCurrDependency As String) As Boolean
         Dim sRecorded As String = Nothing
-        sOutputDll = AppPath() & TEMP_DIR & "\tmpVBA_" & sNamespace & ".dll"
+        sOutputDll = AppPath() & TempDll(sNamespace)
         sCurrDependency = String.Join(";", sProgIds) & "|" & nLastModified.ToString
         nLines = sProgIds.Length
         nSize = 0

@@ -72,7 +72,7 @@ ErrHandler:
         ' No sources have been added, so there is nothing to compile and mbCompiled is left as it
         ' was.
         If String.IsNullOrEmpty(msProgIds) Then Exit Sub
-        Dim sTempDll As String = "\VBA\Temp\tmpVBA_SDKWrapper.dll"
+        Dim sTempDll As String = CIDE.TempDll(SDK_NAMESPACE)
         sProgIds(0) = msProgIds
 
         'Get paths of current Visual Basic Editors to compute their date stamps
