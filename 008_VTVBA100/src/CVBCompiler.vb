@@ -115,9 +115,10 @@ Public Class CVBCompiler
 
             If Not oResult.Success Then Return False
 
+            Dim abDll() As Byte = oStream.ToArray
             Directory.CreateDirectory(Path.GetDirectoryName(sOutputDll))
-            File.WriteAllBytes(sOutputDll, oStream.ToArray)
-            moAssembly = [Assembly].Load(oStream.ToArray)
+            File.WriteAllBytes(sOutputDll, abDll)
+            moAssembly = [Assembly].Load(abDll)
             SyncLock mcolLoaded
                 mcolLoaded(sAssemblyName) = moAssembly
             End SyncLock
