@@ -31,18 +31,34 @@ Public Class CSeasonalityIndicator
             If fFirst > 0 Then afYTD(i) = 100 * (afClose(i) - fFirst) / fFirst
         Next
 
+        ' For each year, the last bar of that year on or before each day of the year (-1 for none),
+        ' carried forward over the days without a bar. A bar counts for a day only when it and every
+        ' bar of the year before it fall on or before that day, as if the dates were in order.
+        Dim colLastByDay As New Dictionary(Of Integer, Integer())
+        For Each nYear As Integer In colYearStart.Keys
+            Dim anLast(366) As Integer
+            For d As Integer = 0 To 366
+                anLast(d) = -1
+            Next
+            Dim nMaxDay As Integer = 0
+            For k As Integer = colYearStart(nYear) To oDP.NumRec - 1
+                If adDate(k).Year <> nYear Then Exit For
+                nMaxDay = Math.Max(nMaxDay, adDate(k).DayOfYear)
+                anLast(nMaxDay) = k
+            Next
+            For d As Integer = 1 To 366
+                If anLast(d) < 0 Then anLast(d) = anLast(d - 1)
+            Next
+            colLastByDay.Add(nYear, anLast)
+        Next
+
         ReDim afLongIndicator(oDP.NumRec - 1)
         For i As Integer = 0 To oDP.NumRec - 1
             Dim dSum As Double = 0
             Dim nYears As Integer = 0
             For Each nYear As Integer In colYearStart.Keys
                 If nYear >= adDate(i).Year Then Continue For
-                ' The last bar of that year on or before the same day of the year.
-                Dim nRec As Integer = -1
-                For k As Integer = colYearStart(nYear) To oDP.NumRec - 1
-                    If adDate(k).Year <> nYear OrElse adDate(k).DayOfYear > adDate(i).DayOfYear Then Exit For
-                    nRec = k
-                Next
+                Dim nRec As Integer = colLastByDay(nYear)(adDate(i).DayOfYear)
                 If nRec >= 0 Then
                     dSum += afYTD(nRec)
                     nYears += 1
