@@ -171,6 +171,11 @@ Public Class CIndicatorLib
         Return af
     End Function
 
+    ' Wilder's average true range over n bars from nFirst on; first value at nFirst + n - 1.
+    Private Shared Function ATR(ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nFirst As Integer, ByVal nLast As Integer, ByVal n As Integer) As Single()
+        Return Wilder(TrueRange(afHigh, afLow, afClose, nFirst, nLast), nFirst, nLast, n)
+    End Function
+
     Private Shared Function Map(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afData() As Single, ByRef afResult() As Single, ByVal fn As Func(Of Double, Double)) As Boolean
         Dim nFirst, nLast As Integer
         If Not Range(afData, nStart, nEnd, nFirst, nLast) Then Return False
@@ -1043,7 +1048,7 @@ Public Class CIndicatorLib
     Public Overrides Function indWildersVolatility(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afHigh As Single(), ByRef afLow As Single(), ByRef afClose As Single(), ByVal nPeriods As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If Not AllSet(afLow, afClose) OrElse Not Range(afHigh, nStart, nEnd, nPeriods, nFirst, nLast) Then Return False
-        afResult = Wilder(TrueRange(afHigh, afLow, afClose, nFirst, nLast), nFirst, nLast, nPeriods)
+        afResult = ATR(afHigh, afLow, afClose, nFirst, nLast, nPeriods)
         Return True
     End Function
 
@@ -1078,7 +1083,7 @@ Public Class CIndicatorLib
     Public Overrides Function indVolatilityPriceRatio(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afHigh As Single(), ByRef afLow As Single(), ByRef afClose As Single(), ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If nPeriods2 < 1 OrElse Not AllSet(afLow, afClose) OrElse Not Range(afHigh, nStart, nEnd, Math.Max(nPeriods1, nPeriods2), nFirst, nLast) Then Return False
-        Dim afATR As Single() = Wilder(TrueRange(afHigh, afLow, afClose, nFirst, nLast), nFirst, nLast, nPeriods1)
+        Dim afATR As Single() = ATR(afHigh, afLow, afClose, nFirst, nLast, nPeriods1)
         Dim afMA As Single() = SMA(afClose, nFirst, nLast, nPeriods2)
         afResult = NewOut(afHigh.Length)
         For i As Integer = nFirst + Math.Max(nPeriods1, nPeriods2) - 1 To nLast
@@ -1091,7 +1096,7 @@ Public Class CIndicatorLib
     Public Overrides Function indVolatilityBreakout(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afOpen As Single(), ByRef afHigh As Single(), ByRef afLow As Single(), ByRef afClose As Single(), ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If Not AllSet(afHigh, afLow, afClose) OrElse Not Range(afOpen, nStart, nEnd, nPeriods1 + 1, nFirst, nLast) Then Return False
-        Dim afATR As Single() = Wilder(TrueRange(afHigh, afLow, afClose, nFirst, nLast), nFirst, nLast, nPeriods1)
+        Dim afATR As Single() = ATR(afHigh, afLow, afClose, nFirst, nLast, nPeriods1)
         afResult = NewOut(afOpen.Length)
         For i As Integer = nFirst + nPeriods1 To nLast
             afResult(i) = afOpen(i) + afATR(i - 1) * nPeriods2 / 100.0F
@@ -1103,7 +1108,7 @@ Public Class CIndicatorLib
     Public Overrides Function indVolatilityBreakoutRange(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afHigh As Single(), ByRef afLow As Single(), ByRef afClose As Single(), ByVal nPeriods As Integer, ByVal fRange As Single, ByRef afUpper As Single(), ByRef afLower As Single(), ByRef afUnused As Single()) As Boolean
         Dim nFirst, nLast As Integer
         If Not AllSet(afLow, afClose) OrElse Not Range(afHigh, nStart, nEnd, nPeriods + 1, nFirst, nLast) Then Return False
-        Dim afATR As Single() = Wilder(TrueRange(afHigh, afLow, afClose, nFirst, nLast), nFirst, nLast, nPeriods)
+        Dim afATR As Single() = ATR(afHigh, afLow, afClose, nFirst, nLast, nPeriods)
         afUpper = NewOut(afHigh.Length) : afLower = NewOut(afHigh.Length)
         For i As Integer = nFirst + nPeriods To nLast
             afUpper(i) = afClose(i - 1) + fRange * afATR(i - 1)
@@ -1144,7 +1149,7 @@ Public Class CIndicatorLib
         Dim afATR As Single() = Nothing
         If enuUnits = enuPriceUnit.enuPriceUnitATR Then
             If nATRPeriods < 1 OrElse nLast - nFirst + 1 < nATRPeriods Then Return False
-            afATR = Wilder(TrueRange(afHigh, afLow, afClose, nFirst, nLast), nFirst, nLast, nATRPeriods)
+            afATR = ATR(afHigh, afLow, afClose, nFirst, nLast, nATRPeriods)
         End If
         Dim abGap(afOpen.Length - 1) As Boolean
         For i As Integer = nFirst + 1 To nLast
@@ -1494,7 +1499,7 @@ Public Class CIndicatorLib
         Dim afADX As Single() = Nothing, afADXR As Single() = Nothing, afP As Single() = Nothing, afM As Single() = Nothing
         If fMargin <= 0 OrElse Not indADX(nStart, nEnd, afHigh, afLow, afClose, nPeriods, afADX, afADXR, afP, afM) Then Return False
         Range(afHigh, nStart, nEnd, nFirst, nLast)
-        Dim afATR As Single() = Wilder(TrueRange(afHigh, afLow, afClose, nFirst, nLast), nFirst, nLast, nPeriods)
+        Dim afATR As Single() = ATR(afHigh, afLow, afClose, nFirst, nLast, nPeriods)
         Dim dK As Double = fPriceFactor / Math.Sqrt(fMargin) / (150 + fCommission) * 100
         afResult = NewOut(afHigh.Length)
         For i As Integer = nFirst To nLast
