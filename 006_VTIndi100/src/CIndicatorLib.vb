@@ -529,7 +529,7 @@ Public Class CIndicatorLib
 
     Public Overrides Function indMACD(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
-        If nPeriods1 < 1 OrElse Not Range(afData, nStart, nEnd, Math.Max(nPeriods1, nPeriods2), nFirst, nLast) Then Return False
+        If nPeriods1 < 1 OrElse nPeriods2 < 1 OrElse Not Range(afData, nStart, nEnd, Math.Max(nPeriods1, nPeriods2), nFirst, nLast) Then Return False
         Dim af1 As Single() = EMA(afData, nFirst, nLast, nPeriods1), af2 As Single() = EMA(afData, nFirst, nLast, nPeriods2)
         afResult = NewOut(afData.Length)
         For i As Integer = nFirst + Math.Max(nPeriods1, nPeriods2) - 1 To nLast
@@ -556,7 +556,7 @@ Public Class CIndicatorLib
 
     Public Overrides Function indPriceOscillator(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
-        If nPeriods1 < 1 OrElse Not Range(afData, nStart, nEnd, Math.Max(nPeriods1, nPeriods2), nFirst, nLast) Then Return False
+        If nPeriods1 < 1 OrElse nPeriods2 < 1 OrElse Not Range(afData, nStart, nEnd, Math.Max(nPeriods1, nPeriods2), nFirst, nLast) Then Return False
         Dim af1 As Single() = SMA(afData, nFirst, nLast, nPeriods1), af2 As Single() = SMA(afData, nFirst, nLast, nPeriods2)
         afResult = NewOut(afData.Length)
         For i As Integer = nFirst + Math.Max(nPeriods1, nPeriods2) - 1 To nLast
@@ -656,7 +656,7 @@ Public Class CIndicatorLib
     ''' <summary>Percent of the last nPeriods2 closes above the SMA of nPeriods1.</summary>
     Public Overrides Function indTrendIntensityIndex(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
-        If nPeriods2 < 1 OrElse Not Range(afData, nStart, nEnd, nPeriods1 + nPeriods2 - 1, nFirst, nLast) Then Return False
+        If nPeriods1 < 1 OrElse nPeriods2 < 1 OrElse Not Range(afData, nStart, nEnd, nPeriods1 + nPeriods2 - 1, nFirst, nLast) Then Return False
         Dim afMA As Single() = SMA(afData, nFirst, nLast, nPeriods1)
         afResult = NewOut(afData.Length)
         For i As Integer = nFirst + nPeriods1 + nPeriods2 - 2 To nLast
@@ -1298,7 +1298,7 @@ Public Class CIndicatorLib
     ''' <summary>100 × (EMA(n1) - EMA(n2))/EMA(n2) of the volume.</summary>
     Public Overrides Function indPercentageVolumeOscillator(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afVolume As Single(), ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
-        If nPeriods1 < 1 OrElse Not Range(afVolume, nStart, nEnd, Math.Max(nPeriods1, nPeriods2), nFirst, nLast) Then Return False
+        If nPeriods1 < 1 OrElse nPeriods2 < 1 OrElse Not Range(afVolume, nStart, nEnd, Math.Max(nPeriods1, nPeriods2), nFirst, nLast) Then Return False
         Dim af1 As Single() = EMA(afVolume, nFirst, nLast, nPeriods1), af2 As Single() = EMA(afVolume, nFirst, nLast, nPeriods2)
         afResult = NewOut(afVolume.Length)
         For i As Integer = nFirst + Math.Max(nPeriods1, nPeriods2) - 1 To nLast

@@ -50,6 +50,16 @@ Public Class IndicatorLibTests
     End Sub
 
     <Fact>
+    Public Sub TwoPeriodFunctions_FalseForAZeroPeriod()
+        Dim af() As Single = Nothing
+        Dim afData() As Single = {1, 2, 3, 4, 5}
+        Assert.False(moLib.indMACD(0, 5, afData, 2, 0, af))
+        Assert.False(moLib.indPriceOscillator(0, 5, afData, 2, 0, af))
+        Assert.False(moLib.indPercentageVolumeOscillator(0, 5, afData, 2, 0, af))
+        Assert.False(moLib.indTrendIntensityIndex(0, 5, afData, 0, 2, af))
+    End Sub
+
+    <Fact>
     Public Sub CleanData_ReplacesGapsWithZeroAndReportsThem()
         Dim af() As Single = {1, Single.NaN, CIndicatorLib.FLT_FLOOR, Single.PositiveInfinity, 5}
         Assert.False(CIndicatorLib.CleanData(af))
