@@ -146,18 +146,13 @@ Namespace Global.Editor
         Public Event DocumentChanged(ByVal sender As Object, ByVal e As Document.DocumentEventArgs)
 
         Private WithEvents mtxtText As New TextBox
-        Private ReadOnly mbLanguageSyntax As Boolean
-        Private ReadOnly msAppPath As String
-        Private ReadOnly masLanguageDll() As String
         Private mbShowLineNumbers As Boolean = True
 
         ''' <param name="bLanguageSyntax">Whether the text is a script of the formula language.</param>
         ''' <param name="sAppPath">The program's folder, which the language assemblies are found under.</param>
         ''' <param name="asLanguageDll">The language assemblies (relative to sAppPath) whose functions scripts call.</param>
+        ''' <remarks>The plain text box uses none of the three; they stay for the callers, which pass them.</remarks>
         Public Sub New(ByVal bLanguageSyntax As Boolean, ByVal sAppPath As String, ByVal asLanguageDll() As String)
-            mbLanguageSyntax = bLanguageSyntax
-            msAppPath = sAppPath
-            masLanguageDll = asLanguageDll
             mtxtText.Multiline = True
             mtxtText.AcceptsReturn = True
             mtxtText.AcceptsTab = True
