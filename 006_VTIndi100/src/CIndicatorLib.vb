@@ -722,7 +722,7 @@ Public Class CIndicatorLib
     ''' <summary>Sum over nPeriods2 of EMA(H-L, nPeriods1)/EMA(EMA(H-L)).</summary>
     Public Overrides Function indMassIndex(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afHigh As Single(), ByRef afLow As Single(), ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
-        If nPeriods2 < 1 OrElse Not AllSet(afLow) OrElse Not Range(afHigh, nStart, nEnd, 2 * nPeriods1 + nPeriods2 - 2, nFirst, nLast) Then Return False
+        If nPeriods1 < 1 OrElse nPeriods2 < 1 OrElse Not AllSet(afLow) OrElse Not Range(afHigh, nStart, nEnd, 2 * nPeriods1 + nPeriods2 - 2, nFirst, nLast) Then Return False
         Dim afR As Single() = Nothing
         indTradingRange(nStart, nEnd, afHigh, afLow, afR)
         Dim af1 As Single() = EMA(afR, nFirst, nLast, nPeriods1)
@@ -942,7 +942,7 @@ Public Class CIndicatorLib
     ''' <summary>Position of the close in the nPeriods1 channel (percent, 0 low … 100 high), SMA over nPeriods2.</summary>
     Public Overrides Function indTradingChannelIndex(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afHigh As Single(), ByRef afLow As Single(), ByRef afClose As Single(), ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
-        If nPeriods2 < 1 OrElse Not AllSet(afLow, afClose) OrElse Not Range(afHigh, nStart, nEnd, nPeriods1 + nPeriods2 - 1, nFirst, nLast) Then Return False
+        If nPeriods1 < 1 OrElse nPeriods2 < 1 OrElse Not AllSet(afLow, afClose) OrElse Not Range(afHigh, nStart, nEnd, nPeriods1 + nPeriods2 - 1, nFirst, nLast) Then Return False
         Dim afRaw(afHigh.Length - 1) As Single
         For i As Integer = nFirst + nPeriods1 - 1 To nLast
             Dim fHH As Single = HHV(afHigh, i, nPeriods1), fLL As Single = LLV(afLow, i, nPeriods1)
@@ -1082,7 +1082,7 @@ Public Class CIndicatorLib
     ''' <summary>ATR(nPeriods1) as a percent of the SMA(nPeriods2) of the close.</summary>
     Public Overrides Function indVolatilityPriceRatio(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afHigh As Single(), ByRef afLow As Single(), ByRef afClose As Single(), ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
-        If nPeriods2 < 1 OrElse Not AllSet(afLow, afClose) OrElse Not Range(afHigh, nStart, nEnd, Math.Max(nPeriods1, nPeriods2), nFirst, nLast) Then Return False
+        If nPeriods1 < 1 OrElse nPeriods2 < 1 OrElse Not AllSet(afLow, afClose) OrElse Not Range(afHigh, nStart, nEnd, Math.Max(nPeriods1, nPeriods2), nFirst, nLast) Then Return False
         Dim afATR As Single() = ATR(afHigh, afLow, afClose, nFirst, nLast, nPeriods1)
         Dim afMA As Single() = SMA(afClose, nFirst, nLast, nPeriods2)
         afResult = NewOut(afHigh.Length)
@@ -1095,7 +1095,7 @@ Public Class CIndicatorLib
     ''' <summary>Breakout level: the open plus nPeriods2 percent of the prior bar's ATR(nPeriods1).</summary>
     Public Overrides Function indVolatilityBreakout(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afOpen As Single(), ByRef afHigh As Single(), ByRef afLow As Single(), ByRef afClose As Single(), ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
-        If Not AllSet(afHigh, afLow, afClose) OrElse Not Range(afOpen, nStart, nEnd, nPeriods1 + 1, nFirst, nLast) Then Return False
+        If nPeriods1 < 1 OrElse Not AllSet(afHigh, afLow, afClose) OrElse Not Range(afOpen, nStart, nEnd, nPeriods1 + 1, nFirst, nLast) Then Return False
         Dim afATR As Single() = ATR(afHigh, afLow, afClose, nFirst, nLast, nPeriods1)
         afResult = NewOut(afOpen.Length)
         For i As Integer = nFirst + nPeriods1 To nLast

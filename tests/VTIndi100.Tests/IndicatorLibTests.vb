@@ -57,6 +57,10 @@ Public Class IndicatorLibTests
         Assert.False(moLib.indPriceOscillator(0, 5, afData, 2, 0, af))
         Assert.False(moLib.indPercentageVolumeOscillator(0, 5, afData, 2, 0, af))
         Assert.False(moLib.indTrendIntensityIndex(0, 5, afData, 0, 2, af))
+        Assert.False(moLib.indVolatilityPriceRatio(0, 5, afData, afData, afData, 0, 2, af))
+        Assert.False(moLib.indVolatilityBreakout(0, 5, afData, afData, afData, afData, 0, 2, af))
+        Assert.False(moLib.indMassIndex(0, 5, afData, afData, 0, 2, af))
+        Assert.False(moLib.indTradingChannelIndex(0, 5, afData, afData, afData, 0, 2, af))
     End Sub
 
     <Fact>
