@@ -44,40 +44,43 @@ Public Class CIni
 
     ' ---- the table ----
 
+    ''' <summary>
+    ''' Moves rs forward, starting at its current row, to the first row of section sSection whose
+    ''' item is sItem (any item with bAnyItem), both compared case-insensitively. False, with rs at
+    ''' EOF, when there is none.
+    ''' </summary>
+    Private Shared Function MoveToRow(ByVal rs As dao.Recordset, ByVal sSection As String, ByVal sItem As String, Optional ByVal bAnyItem As Boolean = False) As Boolean
+        Do While Not rs.EOF
+            If String.Equals(CStr(rs.Fields("Section").Value), sSection, StringComparison.OrdinalIgnoreCase) AndAlso _
+               (bAnyItem OrElse String.Equals(CStr(rs.Fields("Item").Value), sItem, StringComparison.OrdinalIgnoreCase)) Then Return True
+            rs.MoveNext()
+        Loop
+        Return False
+    End Function
+
     ''' <summary>The stored value, or Nothing when the section has no such item.</summary>
     Private Function ReadValue(ByVal sSection As String, ByVal sItem As String) As Object
         Dim rs As dao.Recordset = moDB.OpenRecordset("SELECT [Section], [Item], [Value] FROM [" & msTable & "]", dao.RecordsetTypeEnum.dbOpenSnapshot)
         Try
-            Do While Not rs.EOF
-                If String.Equals(CStr(rs.Fields("Section").Value), sSection, StringComparison.OrdinalIgnoreCase) AndAlso _
-                   String.Equals(CStr(rs.Fields("Item").Value), sItem, StringComparison.OrdinalIgnoreCase) Then
-                    Dim oValue As Object = rs.Fields("Value").Value
-                    Return If(IsDBNull(oValue), Nothing, oValue)
-                End If
-                rs.MoveNext()
-            Loop
-            Return Nothing
+            If Not MoveToRow(rs, sSection, sItem) Then Return Nothing
+            Dim oValue As Object = rs.Fields("Value").Value
+            Return If(IsDBNull(oValue), Nothing, oValue)
         Finally
             rs.Close()
         End Try
     End Function
 
+    ''' <summary>Sets the value in the item's first row; adds a row when the section has no such item.</summary>
     Private Sub WriteValue(ByVal sSection As String, ByVal sItem As String, ByVal oValue As Object)
         Dim rs As dao.Recordset = moDB.OpenRecordset("SELECT [Section], [Item], [Value] FROM [" & msTable & "]", dao.RecordsetTypeEnum.dbOpenDynaset)
         Try
-            Do While Not rs.EOF
-                If String.Equals(CStr(rs.Fields("Section").Value), sSection, StringComparison.OrdinalIgnoreCase) AndAlso _
-                   String.Equals(CStr(rs.Fields("Item").Value), sItem, StringComparison.OrdinalIgnoreCase) Then
-                    rs.Edit()
-                    rs.Fields("Value").Value = oValue
-                    rs.Update()
-                    Return
-                End If
-                rs.MoveNext()
-            Loop
-            rs.AddNew()
-            rs.Fields("Section").Value = sSection
-            rs.Fields("Item").Value = sItem
+            If MoveToRow(rs, sSection, sItem) Then
+                rs.Edit()
+            Else
+                rs.AddNew()
+                rs.Fields("Section").Value = sSection
+                rs.Fields("Item").Value = sItem
+            End If
             rs.Fields("Value").Value = oValue
             rs.Update()
         Finally
@@ -85,14 +88,12 @@ Public Class CIni
         End Try
     End Sub
 
+    ''' <summary>Deletes every row of the item (of the whole section when sItem is Nothing).</summary>
     Private Sub DeleteRows(ByVal sSection As String, ByVal sItem As String)
         Dim rs As dao.Recordset = moDB.OpenRecordset("SELECT [Section], [Item] FROM [" & msTable & "]", dao.RecordsetTypeEnum.dbOpenDynaset)
         Try
-            Do While Not rs.EOF
-                If String.Equals(CStr(rs.Fields("Section").Value), sSection, StringComparison.OrdinalIgnoreCase) AndAlso _
-                   (sItem Is Nothing OrElse String.Equals(CStr(rs.Fields("Item").Value), sItem, StringComparison.OrdinalIgnoreCase)) Then
-                    rs.Delete()
-                End If
+            Do While MoveToRow(rs, sSection, sItem, sItem Is Nothing)
+                rs.Delete()
                 rs.MoveNext()
             Loop
         Finally
