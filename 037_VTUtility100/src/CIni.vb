@@ -266,18 +266,30 @@ Public Class CIni
 
     ' ---- plain INI files ----
 
+    ''' <summary>The section that the INI line "[section]" heads, or Nothing when sLine heads none.</summary>
+    Private Shared Function IniSectionOf(ByVal sLine As String) As String
+        Dim sTrim As String = sLine.Trim()
+        If Not (sTrim.StartsWith("[") AndAlso sTrim.EndsWith("]")) Then Return Nothing
+        Return sTrim.Substring(1, sTrim.Length - 2).Trim()
+    End Function
+
+    ''' <summary>True when sLine is the INI line "sItem=value" (the item compared case-insensitively).</summary>
+    Private Shared Function IsIniItem(ByVal sLine As String, ByVal sItem As String) As Boolean
+        Dim nEq As Integer = sLine.IndexOf("="c)
+        Return nEq >= 0 AndAlso String.Equals(sLine.Substring(0, nEq).Trim(), sItem, StringComparison.OrdinalIgnoreCase)
+    End Function
+
     ''' <summary>The value of sItem in [sSection] of the INI file sPath; sDefault when missing.</summary>
     Public Shared Function LoadStringFromIni(ByVal sPath As String, ByVal sSection As String, ByVal sItem As String, ByVal sDefault As String) As String
         Dim sLocal As String = sPath.Replace("\"c, Path.DirectorySeparatorChar)
         If Not File.Exists(sLocal) Then Return sDefault
         Dim bInSection As Boolean
         For Each sLine As String In File.ReadAllLines(sLocal)
-            Dim sTrim As String = sLine.Trim()
-            If sTrim.StartsWith("[") AndAlso sTrim.EndsWith("]") Then
-                bInSection = String.Equals(sTrim.Substring(1, sTrim.Length - 2).Trim(), sSection, StringComparison.OrdinalIgnoreCase)
-            ElseIf bInSection AndAlso sTrim.Contains("=") Then
-                Dim nEq As Integer = sTrim.IndexOf("="c)
-                If String.Equals(sTrim.Substring(0, nEq).Trim(), sItem, StringComparison.OrdinalIgnoreCase) Then Return sTrim.Substring(nEq + 1).Trim()
+            Dim sLineSection As String = IniSectionOf(sLine)
+            If sLineSection IsNot Nothing Then
+                bInSection = String.Equals(sLineSection, sSection, StringComparison.OrdinalIgnoreCase)
+            ElseIf bInSection AndAlso IsIniItem(sLine, sItem) Then
+                Return sLine.Substring(sLine.IndexOf("="c) + 1).Trim()
             End If
         Next
         Return sDefault
@@ -291,14 +303,14 @@ Public Class CIni
         Dim nSection As Integer = -1
         Dim nEnd As Integer = colLines.Count
         For i As Integer = 0 To colLines.Count - 1
-            Dim sTrim As String = colLines(i).Trim()
-            If sTrim.StartsWith("[") AndAlso sTrim.EndsWith("]") Then
+            Dim sLineSection As String = IniSectionOf(colLines(i))
+            If sLineSection IsNot Nothing Then
                 If nSection >= 0 Then
                     nEnd = i
                     Exit For
                 End If
-                If String.Equals(sTrim.Substring(1, sTrim.Length - 2).Trim(), sSection, StringComparison.OrdinalIgnoreCase) Then nSection = i
-            ElseIf nSection >= 0 AndAlso sTrim.Contains("=") AndAlso String.Equals(sTrim.Substring(0, sTrim.IndexOf("="c)).Trim(), sItem, StringComparison.OrdinalIgnoreCase) Then
+                If String.Equals(sLineSection, sSection, StringComparison.OrdinalIgnoreCase) Then nSection = i
+            ElseIf nSection >= 0 AndAlso IsIniItem(colLines(i), sItem) Then
                 colLines(i) = sItem & "=" & sValue
                 File.WriteAllLines(sLocal, colLines.ToArray())
                 Return
