@@ -87,7 +87,7 @@ Imports DravoNo.modOTError
 		
 		Dim oItem As CMenuItem
 		
-		For Each oItem In oMenu.Items.Values
+		For Each oItem In oMenu.Items
 			Call AddItemClickHandlers(oItem)
 		Next
 	End Sub

@@ -10,7 +10,7 @@ Public Class CMenuItem
     Private msId As String = String.Empty
     Private msParentId As String = String.Empty
     Private WithEvents moMenu As MenuItem = New MenuItem
-    Private ReadOnly mcolItems As New Dictionary(Of String, CMenuItem)
+    Private ReadOnly mcolItems As New List(Of CMenuItem)
 
     Public Sub Initialize(ByVal sCaption As String, ByVal sId As String, ByVal bChecked As Boolean)
         msId = sId
@@ -23,12 +23,8 @@ Public Class CMenuItem
         Dim oItem As New CMenuItem
         oItem.Initialize(sCaption, sId, bChecked)
         oItem.msParentId = msId
-        Dim sKey As String = sId
-        ' The same id may be added twice (two items doing one thing); each keeps its own entry.
-        Do While mcolItems.ContainsKey(sKey)
-            sKey = sKey & "#"
-        Loop
-        mcolItems.Add(sKey, oItem)
+        ' The same id may be added twice (two items doing one thing); each is its own entry.
+        mcolItems.Add(oItem)
         moMenu.MenuItems.Add(oItem.Menu)
         Return oItem
     End Function
@@ -51,7 +47,8 @@ Public Class CMenuItem
         End Get
     End Property
 
-    Public ReadOnly Property Items() As Dictionary(Of String, CMenuItem)
+    ''' <summary>The sub-items in the order they were added.</summary>
+    Public ReadOnly Property Items() As List(Of CMenuItem)
         Get
             Return mcolItems
         End Get
@@ -62,7 +59,7 @@ Public Class CMenuItem
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        For Each oItem As CMenuItem In mcolItems.Values
+        For Each oItem As CMenuItem In mcolItems
             oItem.Dispose()
         Next
         mcolItems.Clear()
