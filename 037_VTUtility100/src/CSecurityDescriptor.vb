@@ -1,19 +1,16 @@
 ''' <summary>
-''' What one authorization request carries to the host's handler: the random key of the request.
-''' Authorized() answers only what an authorization handler marked on the descriptor; nothing in
-''' the program marks one, so the licence check stays in force (PLAN.md decided mend 3).
+''' Goes with one authorization request to the host's handler, beside the request's random key.
+''' Nothing marks a descriptor authorized, so Authorized() is always False and the licence check
+''' stays in force (PLAN.md decided mend 3).
 ''' </summary>
 Public Class CSecurityDescriptor
 
-    Private ReadOnly mabKey() As Byte
-    Private ReadOnly mbAuthorized As Boolean
-
+    ''' <summary>Takes the request's key, abKey, which the descriptor does not keep.</summary>
     Public Sub New(ByVal abKey() As Byte)
-        mabKey = abKey
     End Sub
 
     Public Function Authorized() As Boolean
-        Return mbAuthorized
+        Return False
     End Function
 
 End Class
