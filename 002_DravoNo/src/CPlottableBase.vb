@@ -33,12 +33,15 @@ Public MustInherit Class CPlottableBase
         End Get
     End Property
 
+    ''' <summary>
+    ''' Grows each of the four parameter arrays that cannot hold nParam; a plug-in may have sized
+    ''' mafParamValue alone.
+    ''' </summary>
     Private Sub EnsureParameter(ByVal nParam As Integer)
-        If nParam < mafParamValue.Length Then Exit Sub
-        ReDim Preserve mafParamValue(nParam)
-        ReDim Preserve masParamName(nParam)
-        ReDim Preserve manParamType(nParam)
-        ReDim Preserve masParamValueString(nParam)
+        EnsureIndex(mafParamValue, nParam)
+        EnsureIndex(masParamName, nParam)
+        EnsureIndex(manParamType, nParam)
+        EnsureIndex(masParamValueString, nParam)
     End Sub
 
     Public Overridable Property ParameterValue(ByVal nParam As Integer) As Single
@@ -100,8 +103,8 @@ Public MustInherit Class CPlottableBase
         End Set
     End Property
 
-    Private Shared Sub EnsureLine(Of T)(ByRef aValues() As T, ByVal nLine As Integer)
-        If nLine >= aValues.Length Then ReDim Preserve aValues(nLine)
+    Private Shared Sub EnsureIndex(Of T)(ByRef aValues() As T, ByVal nIndex As Integer)
+        If nIndex >= aValues.Length Then ReDim Preserve aValues(nIndex)
     End Sub
 
     Public Overridable Property LineColor(ByVal nLine As Integer) As System.Drawing.Color
@@ -110,7 +113,7 @@ Public MustInherit Class CPlottableBase
             Return System.Drawing.ColorTranslator.FromWin32(manLineColor(nLine))
         End Get
         Set(ByVal value As System.Drawing.Color)
-            EnsureLine(manLineColor, nLine)
+            EnsureIndex(manLineColor, nLine)
             manLineColor(nLine) = System.Drawing.ColorTranslator.ToWin32(value)
         End Set
     End Property
@@ -121,7 +124,7 @@ Public MustInherit Class CPlottableBase
             Return manLineStyle(nLine)
         End Get
         Set(ByVal value As enuLineStyle)
-            EnsureLine(manLineStyle, nLine)
+            EnsureIndex(manLineStyle, nLine)
             manLineStyle(nLine) = value
         End Set
     End Property
@@ -132,7 +135,7 @@ Public MustInherit Class CPlottableBase
             Return manLineWidth(nLine)
         End Get
         Set(ByVal value As Integer)
-            EnsureLine(manLineWidth, nLine)
+            EnsureIndex(manLineWidth, nLine)
             manLineWidth(nLine) = value
         End Set
     End Property
