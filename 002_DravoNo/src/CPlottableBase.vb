@@ -15,8 +15,6 @@ Public MustInherit Class CPlottableBase
     Protected manLineColor() As Integer = New Integer() {}
     Protected manLineStyle() As enuLineStyle = New enuLineStyle() {}
     Protected manLineWidth() As Integer = New Integer() {}
-    Protected manLineColorDefault() As Integer = New Integer() {}
-    Protected manLineStyleDefault() As enuLineStyle = New enuLineStyle() {}
 
     Public Overridable Property Name() As String
         Get
@@ -142,15 +140,13 @@ Public MustInherit Class CPlottableBase
 
     Public Overridable ReadOnly Property LineColorDefault(ByVal nLine As Integer) As System.Drawing.Color
         Get
-            If nLine < 0 OrElse nLine >= manLineColorDefault.Length Then Return System.Drawing.Color.Black
-            Return System.Drawing.ColorTranslator.FromWin32(manLineColorDefault(nLine))
+            Return System.Drawing.Color.Black
         End Get
     End Property
 
     Public Overridable ReadOnly Property LineStyleDefault(ByVal nLine As Integer) As enuLineStyle
         Get
-            If nLine < 0 OrElse nLine >= manLineStyleDefault.Length Then Return enuLineStyle.enuLineStyleSolid
-            Return manLineStyleDefault(nLine)
+            Return enuLineStyle.enuLineStyleSolid
         End Get
     End Property
 
