@@ -333,21 +333,22 @@ Public MustInherit Class CNSDPBase
     ''' </summary>
     Public Overridable Function GetDP(ByVal nConfirmation As enuDPConfirmation, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) As CNSDPBase
         Dim oDP As CNSDPBase
-        Dim anKey() As Integer
+        Dim nKey As Integer
+        Dim nPrevKey As Integer
         Dim nNum As Integer = -1
         Dim i As Integer
-        Dim adDate(madDate.Length - 1) As Date
-        Dim afOpen(madDate.Length - 1) As Single, afHigh(madDate.Length - 1) As Single, afLow(madDate.Length - 1) As Single
-        Dim afClose(madDate.Length - 1) As Single, afVolume(madDate.Length - 1) As Single
 
         If nPeriodicity = mnPeriodicity AndAlso nCompression = mnCompression Then Return Me
         If Not IsTimeBased(nPeriodicity) OrElse Not IsTimeBased(mnPeriodicity) OrElse nPeriodicity < mnPeriodicity Then Return Nothing
         If nPeriodicity = mnPeriodicity AndAlso (nCompression < mnCompression OrElse nCompression Mod mnCompression <> 0) Then Return Nothing
 
-        ReDim anKey(madDate.Length - 1)
+        Dim adDate(madDate.Length - 1) As Date
+        Dim afOpen(madDate.Length - 1) As Single, afHigh(madDate.Length - 1) As Single, afLow(madDate.Length - 1) As Single
+        Dim afClose(madDate.Length - 1) As Single, afVolume(madDate.Length - 1) As Single
+
         For i = 0 To madDate.Length - 1
-            anKey(i) = ConvertDateToTBO(madDate(i), nPeriodicity, nCompression)
-            If i = 0 OrElse anKey(i) <> anKey(i - 1) Then
+            nKey = ConvertDateToTBO(madDate(i), nPeriodicity, nCompression)
+            If i = 0 OrElse nKey <> nPrevKey Then
                 nNum += 1
                 afOpen(nNum) = mafOpen(i)
                 afHigh(nNum) = mafHigh(i)
@@ -360,6 +361,7 @@ Public MustInherit Class CNSDPBase
             adDate(nNum) = If(nPeriodicity = enuPeriodicity.enuPeriodMinutes, madDate(i), madDate(i).Date)
             afClose(nNum) = mafClose(i)
             afVolume(nNum) += mafVolume(i)
+            nPrevKey = nKey
         Next i
         ReDim Preserve adDate(nNum)
         ReDim Preserve afOpen(nNum)
@@ -368,10 +370,16 @@ Public MustInherit Class CNSDPBase
         ReDim Preserve afClose(nNum)
         ReDim Preserve afVolume(nNum)
 
+        ' The arrays were made here for the new series alone, so it takes them without SetBars' copy.
         oDP = CType(Me.MemberwiseClone(), CNSDPBase)
         oDP.mnPeriodicity = nPeriodicity
         oDP.mnCompression = nCompression
-        oDP.SetBars(adDate, afOpen, afHigh, afLow, afClose, afVolume)
+        oDP.madDate = adDate
+        oDP.mafOpen = afOpen
+        oDP.mafHigh = afHigh
+        oDP.mafLow = afLow
+        oDP.mafClose = afClose
+        oDP.mafVolume = afVolume
         Return oDP
     End Function
 
