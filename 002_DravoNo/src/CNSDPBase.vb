@@ -199,27 +199,22 @@ Public MustInherit Class CNSDPBase
     ''' The last record dated at or before dDate; -1 when dDate is before the first record.
     ''' </summary>
     Public Function FindRecordByDate(ByVal dDate As Date) As Integer Implements IOTDP.FindRecordByDate
-        Dim nLow As Integer = 0
-        Dim nHigh As Integer = madDate.Length - 1
-        Dim nMid As Integer
-        Dim nFound As Integer = -1
-
-        Do While nLow <= nHigh
-            nMid = (nLow + nHigh) \ 2
-            If madDate(nMid) <= dDate Then
-                nFound = nMid
-                nLow = nMid + 1
-            Else
-                nHigh = nMid - 1
-            End If
-        Loop
-        Return nFound
+        Return LastRecordAtOrBefore(Function(nRec) madDate(nRec) <= dDate)
     End Function
 
     ''' <summary>
     ''' The last record whose TBO is at or before nTBO; -1 when nTBO is before the first record.
     ''' </summary>
     Public Function FindRecordByTBO(ByVal nTBO As Integer) As Integer
+        Return LastRecordAtOrBefore(Function(nRec) TBO(nRec) <= nTBO)
+    End Function
+
+    ''' <summary>
+    ''' Binary search for the last record that fnAtOrBefore holds for; it must hold for a leading run
+    ''' of the records and for none after (true of any key that grows with the date). -1 when it
+    ''' holds for none.
+    ''' </summary>
+    Private Function LastRecordAtOrBefore(ByVal fnAtOrBefore As Func(Of Integer, Boolean)) As Integer
         Dim nLow As Integer = 0
         Dim nHigh As Integer = madDate.Length - 1
         Dim nMid As Integer
@@ -227,7 +222,7 @@ Public MustInherit Class CNSDPBase
 
         Do While nLow <= nHigh
             nMid = (nLow + nHigh) \ 2
-            If TBO(nMid) <= nTBO Then
+            If fnAtOrBefore(nMid) Then
                 nFound = nMid
                 nLow = nMid + 1
             Else
