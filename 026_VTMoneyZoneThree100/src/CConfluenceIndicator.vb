@@ -35,7 +35,7 @@ Public MustInherit Class CConfluenceIndicator
     End Sub
 
     Public Overrides Function GetEntryFilterData(ByVal oDP As DravoNo.CNSDPBase, ByVal oIndicators As DravoNo.CIndicatorLibBase, ByRef afLongIndicator() As Single, ByRef afShortIndicator() As Single, ByRef bSeperateArrays As Boolean) As Boolean
-        GetEntryFilterData = CalculateConfluence(mbVolumeAtPrice, oDP.NumRec, oDP.ArrHigh, oDP.ArrLow, oDP.ArrClose, oDP.ArrVolume, oDP.ArrDate, oDP.TickSize, _
+        GetEntryFilterData = CalculateConfluence(mbVolumeAtPrice, oDP, _
             mafParamValue(0), CInt(mafParamValue(1)), CInt(mafParamValue(2)), CInt(mafParamValue(3)), CInt(mafParamValue(4)), _
             CInt(mafParamValue(5)), CInt(mafParamValue(6)), mafParamValue(7), CInt(mafParamValue(8)), CInt(mafParamValue(9)), _
             afLongIndicator, afShortIndicator)

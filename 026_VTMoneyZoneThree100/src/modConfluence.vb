@@ -16,23 +16,11 @@ Imports VTMoneyZone100.modMoneyZone
 ''' </summary>
 Public Module modConfluence
 
-    Public Function AverageTrueRange(ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nRec As Integer, ByVal nPeriods As Integer) As Single
-        Dim i As Integer, n As Integer = 0
-        Dim fSum As Single = 0
-        For i = Math.Max(0, nRec - Math.Max(1, nPeriods) + 1) To nRec
-            Dim fRange As Single = afHigh(i) - afLow(i)
-            If i > 0 Then fRange = Math.Max(fRange, Math.Max(Math.Abs(afHigh(i) - afClose(i - 1)), Math.Abs(afLow(i) - afClose(i - 1))))
-            fSum += fRange
-            n += 1
-        Next
-        Return fSum / n
-    End Function
-
-    Public Function CalculateConfluence(ByVal bVolumeAtPrice As Boolean, _
-            ByVal nNumRec As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal afVol() As Single, ByVal adDate() As Date, ByVal fTickSize As Single, _
+    Public Function CalculateConfluence(ByVal bVolumeAtPrice As Boolean, ByVal oDP As CNSDPBase, _
             ByVal fSize As Single, ByVal nUnit As enuMoneyZoneUnit, ByVal nLookbackEOD As Integer, ByVal nLookbackRT As Integer, ByVal nBoundary As enuMoneyZoneBoundaries, _
             ByVal nATRPeriods As Integer, ByVal nConfluenceLookback As Integer, ByVal fConfluenceBuffer As Single, ByVal nMinConfluence As Integer, ByVal nLevelDuration As Integer, _
             ByRef afUpper() As Single, ByRef afLower() As Single) As Boolean
+        Dim nNumRec As Integer = oDP.NumRec
         Dim anPeriod() As Integer
         Dim anStart() As Integer
         Dim aoLevels() As List(Of Single)
@@ -43,13 +31,13 @@ Public Module modConfluence
         ReDim afUpper(nNumRec - 1)
         ReDim afLower(nNumRec - 1)
 
-        anPeriod = PeriodOfBars(adDate, nNumRec, nLookbackEOD, nLookbackRT, nBoundary)
+        anPeriod = PeriodOfBars(oDP.ArrDate, nNumRec, nLookbackEOD, nLookbackRT, nBoundary)
         anStart = PeriodStarts(anPeriod, nNumRec)
 
         ' The levels of each period.
         ReDim aoLevels(anPeriod(nNumRec - 1))
         For p = 0 To aoLevels.Length - 1
-            Dim oProfile As New CProfile(afHigh, afLow, afVol, anStart(p), anStart(p + 1) - 1, fSize, nUnit, fTickSize)
+            Dim oProfile As New CProfile(oDP.ArrHigh, oDP.ArrLow, oDP.ArrVolume, anStart(p), anStart(p + 1) - 1, fSize, nUnit, CSng(oDP.TickSize))
             aoLevels(p) = New List(Of Single)
             If bVolumeAtPrice Then
                 Dim fUpper As Single, fLower As Single
@@ -69,7 +57,7 @@ Public Module modConfluence
                 For q = Math.Max(0, p - Math.Max(1, nConfluenceLookback)) To p - 1
                     oGathered.AddRange(aoLevels(q))
                 Next
-                Dim fBuffer As Single = fConfluenceBuffer * AverageTrueRange(afHigh, afLow, afClose, i, nATRPeriods)
+                Dim fBuffer As Single = fConfluenceBuffer * oDP.ATREx(i, Math.Max(1, nATRPeriods))
                 For Each fLevel As Single In oGathered
                     Dim oNear As List(Of Single) = oGathered.FindAll(Function(f) Math.Abs(f - fLevel) <= fBuffer)
                     If oNear.Count >= nMinConfluence And oNear.Count > 0 Then
@@ -82,8 +70,8 @@ Public Module modConfluence
             End If
 
             For Each kv As KeyValuePair(Of Single, Integer) In oHolding
-                If kv.Key >= afClose(i) And (afUpper(i) = 0 Or kv.Key < afUpper(i)) Then afUpper(i) = kv.Key
-                If kv.Key <= afClose(i) And (afLower(i) = 0 Or kv.Key > afLower(i)) Then afLower(i) = kv.Key
+                If kv.Key >= oDP.Close(i) And (afUpper(i) = 0 Or kv.Key < afUpper(i)) Then afUpper(i) = kv.Key
+                If kv.Key <= oDP.Close(i) And (afLower(i) = 0 Or kv.Key > afLower(i)) Then afLower(i) = kv.Key
             Next
         Next
 
