@@ -34,8 +34,8 @@ Public Module modConfluence
         anPeriod = PeriodOfBars(oDP.ArrDate, nNumRec, nLookbackEOD, nLookbackRT, nBoundary)
         anStart = PeriodStarts(anPeriod, nNumRec)
 
-        ' The levels of each period.
-        ReDim aoLevels(anPeriod(nNumRec - 1))
+        ' The levels of each period but the last, which no later period gathers.
+        ReDim aoLevels(anPeriod(nNumRec - 1) - 1)
         For p = 0 To aoLevels.Length - 1
             Dim oProfile As New CProfile(oDP.ArrHigh, oDP.ArrLow, oDP.ArrVolume, anStart(p), anStart(p + 1) - 1, fSize, nUnit, CSng(oDP.TickSize))
             aoLevels(p) = New List(Of Single)
