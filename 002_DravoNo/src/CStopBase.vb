@@ -44,7 +44,11 @@ Public MustInherit Class CStopBase
         End Set
     End Property
 
-    ''' <summary>A stop that is always active tests from the entry bar on, not only once it is armed.</summary>
+    ''' <summary>
+    ''' The trade condition's StopAlwaysActive, which it sets before each CalculateExit: True to test
+    ''' the stop from the entry bar on, False to let a stop that arms (a trailing stop, past its
+    ''' threshold) wait until it is armed. The fixed stop of this base does not arm and ignores it.
+    ''' </summary>
     Public Overridable Property Active() As Boolean
         Get
             Return mbActive
