@@ -2,7 +2,8 @@
 ''' Base of the stop plug-ins. A stop keeps its unit (points, percent of price or ATRs), which price of
 ''' the entry bar it measures from (EntryCalcOption), whether it tests the close or the high/low, and
 ''' its parameters; ParameterValue(0) is the distance. CalculateExit works out the stop level from
-''' those and the first bar after the entry that reaches it; a plug-in with its own rule overrides it.
+''' those and the first bar after the entry, up to the bar the caller asks about, that reaches it; a
+''' plug-in with its own rule overrides it.
 ''' </summary>
 Public MustInherit Class CStopBase
     Inherits CPlottableBase
@@ -101,7 +102,8 @@ Public MustInherit Class CStopBase
     ''' <summary>
     ''' Works out the stop level for a trade entered on nEntryRec at fEntryPrice and the first later
     ''' bar whose low (high for a short; the close with UseClosePrice) reaches it. tExitInfo.nExitBar
-    ''' is that bar, or -1 while the stop has not been reached.
+    ''' comes in as the last bar to test and goes out as the bar that reached the level, with
+    ''' nSigExit set; when none up to it has, both stay as they came in.
     ''' </summary>
     Public Overridable Sub CalculateExit(ByVal bLong As Boolean, ByVal oDP As CNSDPBase, ByVal oIndicators As CIndicatorLibBase, _
                                          ByVal nEntryRec As Integer, ByVal fEntryPrice As Single, ByVal bFinal As Boolean, _
@@ -111,6 +113,7 @@ Public MustInherit Class CStopBase
         Dim fOffset As Single
         Dim fLevel As Single
         Dim bBelow As Boolean
+        Dim bReached As Boolean
         Dim nRec As Integer
 
         If oDP Is Nothing OrElse nEntryRec < 0 OrElse nEntryRec >= oDP.NumRec Then Exit Sub
@@ -151,14 +154,14 @@ Public MustInherit Class CStopBase
             tExitInfo.fNextProfitLevel = fLevel
         End If
 
-        tExitInfo.nExitBar = -1
-        For nRec = nEntryRec + 1 To oDP.NumRec - 1
+        For nRec = nEntryRec + 1 To Math.Min(tExitInfo.nExitBar, oDP.NumRec - 1)
             If bBelow Then
-                If If(mbUseClosePrice, oDP.Close(nRec), oDP.Low(nRec)) <= fLevel Then tExitInfo.nExitBar = nRec
+                bReached = (If(mbUseClosePrice, oDP.Close(nRec), oDP.Low(nRec)) <= fLevel)
             Else
-                If If(mbUseClosePrice, oDP.Close(nRec), oDP.High(nRec)) >= fLevel Then tExitInfo.nExitBar = nRec
+                bReached = (If(mbUseClosePrice, oDP.Close(nRec), oDP.High(nRec)) >= fLevel)
             End If
-            If tExitInfo.nExitBar >= 0 Then
+            If bReached Then
+                tExitInfo.nExitBar = nRec
                 tExitInfo.nSigExit = If(StopLossType, enuStops.enuStopFixedLoss, enuStops.enuStopFixedProfit)
                 Exit For
             End If

@@ -101,12 +101,19 @@ Public Class BaseClassTests
         Dim oStop As New CPointsStop
         Dim tExit As INSStops.TypeExitInfo
         oStop.ParameterValue(0) = 2.5F
+        tExit.nExitBar = 6                                           ' the bar to test up to
         oStop.CalculateExit(True, MakeSeries(), Nothing, 4, 14.5F, False, Nothing, Nothing, Nothing, tExit)
         Assert.Equal(12.0F, tExit.fCurrentLossLevel)
-        Assert.Equal(-1, tExit.nExitBar)                             ' lows 14 and 15 after the entry stay above
+        Assert.Equal(enuStops.STOPS_NOT_USED, tExit.nSigExit)        ' lows 14 and 15 after the entry stay above
+        Assert.Equal(6, tExit.nExitBar)
         oStop.UseClosePrice = True
+        tExit.nExitBar = 5
+        oStop.CalculateExit(True, MakeSeries(), Nothing, 5, 15.5F, False, Nothing, Nothing, Nothing, tExit)
+        Assert.Equal(5, tExit.nExitBar)                              ' 12 March is past the bar to test
+        tExit.nExitBar = 6
         oStop.CalculateExit(True, MakeSeries(), Nothing, 5, 15.5F, False, Nothing, Nothing, Nothing, tExit)
         Assert.Equal(6, tExit.nExitBar)                              ' close 12 on 12 March is below 13
+        Assert.Equal(enuStops.enuStopFixedLoss, tExit.nSigExit)
     End Sub
 
     <Fact>
