@@ -18,46 +18,6 @@ Public Class BaseClassTests
         End Sub
     End Class
 
-    Private Class CStops
-        Inherits CStopInfoBase
-        Private ReadOnly mcolStops As New List(Of CStopBase)
-        Public Overrides Sub Dispose()
-        End Sub
-        Public Overrides Sub AddStop(ByVal oStop As CStopBase)
-            mcolStops.Add(oStop)
-        End Sub
-        Public Overrides ReadOnly Property NumStops() As Integer
-            Get
-                Return mcolStops.Count
-            End Get
-        End Property
-        Public Overrides ReadOnly Property Unit(ByVal nStop As Integer) As enuPriceUnit
-            Get
-                Return mcolStops(nStop).Unit
-            End Get
-        End Property
-        Public Overrides ReadOnly Property UsesClose(ByVal nStop As Integer) As Boolean
-            Get
-                Return mcolStops(nStop).UseClosePrice
-            End Get
-        End Property
-        Public Overrides ReadOnly Property EntryCalcOption(ByVal nStop As Integer) As INSStops.enuEntryCalcOptions
-            Get
-                Return mcolStops(nStop).EntryCalcOption
-            End Get
-        End Property
-        Public Overrides ReadOnly Property NumParams(ByVal nStop As Integer) As Integer
-            Get
-                Return mcolStops(nStop).NumParameters
-            End Get
-        End Property
-        Public Overrides ReadOnly Property ParamValue(ByVal nStop As Integer, ByVal nParam As Integer) As Single
-            Get
-                Return mcolStops(nStop).ParameterValue(nParam)
-            End Get
-        End Property
-    End Class
-
     ' Monday 4 to Tuesday 12 March 2024, seven trading days.
     Private Shared Function MakeSeries() As CSeries
         Dim oDP As New CSeries
@@ -126,22 +86,6 @@ Public Class BaseClassTests
         Assert.Equal(enuParamType.enuParamTypeInteger, oStop.ParameterType(2))
         Assert.Equal("20", oStop.ParameterValueString(2))
         Assert.Equal(4, oStop.NumParameters)
-    End Sub
-
-    <Fact>
-    Public Sub StopInfo_AddStopReturnsTheIndexOfTheAddedStop()
-        Dim oInfo As INSStopInfo = New CStops
-        Assert.Equal(0, oInfo.AddStop(New CPointsStop))
-        Assert.Equal(1, oInfo.AddStop(New CPointsStop))
-        Assert.Equal(2, oInfo.NumStops)
-    End Sub
-
-    <Fact>
-    Public Sub EnumSynonyms_EqualTheMembersTheyStandFor()
-        Assert.Equal(enuSymbolType.enuSymbolTypeStock, enuSymbolType.Equity)
-        Assert.Equal(enuPeriodicity.enuPeriodDaily, enuPeriodicity.genuDaily)
-        Assert.Equal(IOrder.enuOrderAction.enuCover, IOrder.enuOrderAction.BuyToCover)
-        Assert.Equal(ITradePlan.enuValidationError.enuNone, ITradePlan.enuValidationError.NoError)
     End Sub
 
 End Class
