@@ -287,28 +287,47 @@ Public Class CCustomDataCache
                                          ByVal afData() As Single) As Single()
 
         Dim afStratData(oDPMainSymbol.NumRec - 1) As Single
+        Dim adStratDate() As Date = Nothing
         Dim i As Integer
         Dim nIndex As Integer
 
         Dim oDPMain As DravoNo.COTDPBase
         Dim oDP As DravoNo.COTDPBase
+        Dim bDatesAligned As Boolean
 
         'Present all data in terms of the SMC
         oDPMain = oDPMainSymbol
         oDP = oDPSymbol
+
+        ' Dates are only binary-searchable when both series share base periodicity and
+        ' compression.
+        bDatesAligned = (oDPMainSymbol.Period.BasePeriodicity = oDPSymbol.Period.BasePeriodicity AndAlso oDPMainSymbol.Period.BaseCompression = oDPSymbol.Period.BaseCompression)
 
         ' An empty source returns all zeros.
         If oDP.NumRec = 0 Then
             Return afStratData
         End If
 
+        If bDatesAligned Then
+            adStratDate = oDPSymbol.ArrDate
+        End If
+
         'Initialize date index
         For i = 0 To oDPMainSymbol.NumRec - 1
 
-            'Get date index: the source bar at the same place when its date agrees, else the last
-            'source bar at or before the date (-1, falling to fill-forward, before every bar)
+            'Get date index
             If (i < oDPSymbol.NumRec AndAlso oDPMainSymbol.Date(i) = oDPSymbol.Date(i)) Then
                 nIndex = i
+            ElseIf (bDatesAligned) Then
+                'Optimize for daily data
+                nIndex = Array.BinarySearch(adStratDate, 0, adStratDate.Length, oDPMainSymbol.Date(i))
+                If nIndex < 0 Then
+                    ' A miss returns the complement of the next larger index, and xor with -1
+                    ' undoes it. Subtracting 1 then picks the last earlier source bar. For
+                    ' example, searching d4 in [d1,d3,d5] gives -3, then 2, then 1, which is d3. A
+                    ' date before every bar ends at -1 and falls to fill-forward.
+                    nIndex = (nIndex xor &HFFFFFFFF) - 1
+                End If
             Else
                 nIndex = CStrategyBlockUtils.ConvertRecord(oDPMain, oDP, i, True, False)
             End If
