@@ -16,6 +16,7 @@ Public Module modOTError
     Private mbErrorOccurred As Boolean
     ''' <summary>Exception type names (with an error number, or any number) that are expected and not logged.</summary>
     Private ReadOnly mcolFilterExceptions As New List(Of KeyValuePair(Of String, Integer?))
+    Private ReadOnly mcolErrorForms As New List(Of frmError)
 
     ''' <summary>Opens the log: sLogFileName under sAppPath, created with the folder where missing.</summary>
     Public Sub InitError(ByVal sAppPath As String, ByVal sLogFileName As String)
@@ -107,7 +108,7 @@ Public Module modOTError
     ''' <summary>
     ''' Appends the error to the log (time, number, description, exception type and stack) and marks
     ''' that an error occurred. An exception registered with AddFilterException is expected and is
-    ''' not logged. bShow is the caller's wish that the user see the error: here every error goes to the log.
+    ''' not logged. With bShow the error is also shown in an error window, which does not wait for the user.
     ''' </summary>
     Public Sub LogError(ByVal ex As Exception, ByVal nErrorNr As Integer, ByVal sDescription As String, ByVal sStack As String, ByVal bShow As Boolean)
         SyncLock moLock
@@ -117,6 +118,20 @@ Public Module modOTError
                 If(ex Is Nothing, "", " [" & ex.GetType.FullName & "]") & _
                 vbCrLf & sStack)
         End SyncLock
+        If bShow Then ShowError(nErrorNr, sDescription)
+    End Sub
+
+    ''' <summary>Opens an error window on the program's UI thread; CloseAllErrorForms closes it.</summary>
+    Private Sub ShowError(ByVal nErrorNr As Integer, ByVal sDescription As String)
+        Dim colOpen As Windows.Forms.FormCollection = Windows.Forms.Application.OpenForms
+        If colOpen.Count > 0 AndAlso colOpen(0).InvokeRequired Then
+            colOpen(0).BeginInvoke(New Action(Of Integer, String)(AddressOf ShowError), nErrorNr, sDescription)
+            Exit Sub
+        End If
+        Dim frm As New frmError(nErrorNr, sDescription)
+        AddHandler frm.FormClosed, Sub() mcolErrorForms.Remove(frm)
+        mcolErrorForms.Add(frm)
+        frm.Show()
     End Sub
 
     Public Sub LogException(ByVal ex As Exception, ByVal bShow As Boolean)
@@ -131,8 +146,11 @@ Public Module modOTError
         End SyncLock
     End Sub
 
-    ''' <summary>Closes the error windows: LogError writes to the log only, so none are open.</summary>
+    ''' <summary>Closes the error windows that LogError opened.</summary>
     Public Sub CloseAllErrorForms()
+        For Each frm As frmError In mcolErrorForms.ToArray()
+            frm.Close()
+        Next
     End Sub
 
     ''' <summary>Starts the program anew and ends this one; True when the restart was started.</summary>

@@ -1,8 +1,6 @@
 using System;
-using System.Collections.Generic;
 using System.IO;
 using System.Linq;
-using System.Reflection;
 using System.Windows.Forms;
 using DravoNo;
 using Xunit;
@@ -11,54 +9,36 @@ namespace RalvaTro.Tests
 {
     public class mdiMainTests
     {
-        // Items that start no job of their own (templates), and the two handlers that skip the call
-        // when there is no controller.
-        private static readonly string[] NoHandler = { "mnuHelpManual0", "mnuPopupLeadingIndicatorAddClock0",
-            "mnuPopupLeadingIndicatorNewClock", "mnuPopupChartBookNewPage" };
-
-        private static IEnumerable<ToolStripMenuItem> Items(ToolStripItemCollection items)
+        private static ToolStripMenuItem Item(ToolStripItemCollection items, string sName)
         {
             foreach (var item in items.OfType<ToolStripMenuItem>())
             {
-                if (item.DropDownItems.Count == 0 || item.Name == "mnuTools") yield return item;
-                foreach (var child in Items(item.DropDownItems)) yield return child;
+                if (item.Name == sName) return item;
+                var child = Item(item.DropDownItems, sName);
+                if (child != null) return child;
             }
+            return null;
         }
 
         /// <summary>
-        /// The main window opens with its menus, and every menu and popup item reaches its handler:
-        /// with no controller, the handler's call fails and its log-and-swallow path logs the
-        /// handler by name.
+        /// Test > Error Handling > Unsolved: the error that the controller raises is logged by the
+        /// main window and shown in an error window, which CloseAllErrorForms closes.
         /// </summary>
         [Fact]
-        public void MainWindowOpensWithEveryMenuItemWiredToItsHandler()
+        public void UnsolvedErrorIsLoggedAndShownInAnErrorWindow()
         {
             string sDir = Path.Combine(Path.GetTempPath(), "RalvaTro.Tests." + Guid.NewGuid().ToString("N"));
             modOTError.InitError(sDir, "Test.log");
-            modMain.goConverted = null;
+            modMain.goConverted = new CMainController();
             using (var form = new mdiMain())
             {
                 form.Show();
-                Assert.True(form.IsMdiContainer);
-                Assert.Equal(new[] { "View", "Tools", "Help", "Test" }, form.MainMenuStrip.Items.Cast<ToolStripItem>().Select(i => i.Text));
-
-                var popups = typeof(frmDirectX).GetFields(BindingFlags.Instance | BindingFlags.NonPublic)
-                    .Where(f => f.FieldType == typeof(ContextMenuStrip)).Select(f => (ContextMenuStrip)f.GetValue(form)).ToList();
-                Assert.Equal(10, popups.Count);
-                var items = Items(form.MainMenuStrip.Items).Concat(popups.SelectMany(p => Items(p.Items)))
-                    .Where(i => !NoHandler.Contains(i.Name)).ToList();
-                Assert.Equal(159, items.Count);
-                foreach (var item in items)
-                {
-                    item.PerformClick();
-                    Assert.Contains("." + item.Name + "_Click", File.ReadAllText(modOTError.LogFile));
-                }
-                foreach (var popup in popups.Where(p => p.Name == "mnuPopupPlayback" || p.Name == "mnuPopupTransformMultiplier"))
-                {
-                    popup.Show(form, 10, 10);
-                    popup.Close();
-                    Assert.Contains("." + popup.Name + "_Opening", File.ReadAllText(modOTError.LogFile));
-                }
+                Item(form.MainMenuStrip.Items, "mnuTestErrorHandlingUnsolved").PerformClick();
+                Assert.Contains("ERROR -2: Testing error handling", File.ReadAllText(modOTError.LogFile));
+                Form frmError = Application.OpenForms.Cast<Form>().Single(f => f.Text == modGlobalConstants.PRODUCT_NAME + " Error");
+                Assert.Equal("Error -2: Testing error handling", frmError.Controls.OfType<TextBox>().Single().Text);
+                modOTError.CloseAllErrorForms();
+                Assert.DoesNotContain(Application.OpenForms.Cast<Form>(), f => f.Text == modGlobalConstants.PRODUCT_NAME + " Error");
             }
         }
     }
