@@ -369,6 +369,8 @@ Public MustInherit Class CNSDPBase
         oDP = CType(Me.MemberwiseClone(), CNSDPBase)
         oDP.mnPeriodicity = nPeriodicity
         oDP.mnCompression = nCompression
+        ' The copy's period is the new one, as the program's data server describes it.
+        oDP.moPeriod = If(goIDataServer Is Nothing, Nothing, goIDataServer(nPeriodicity, nCompression))
         oDP.madDate = adDate
         oDP.mafOpen = afOpen
         oDP.mafHigh = afHigh
