@@ -32,7 +32,6 @@ Public Enum enuMode
     omLIVE = REAL_MODE
     enuModeTrading = REAL_MODE
     RealTime = REAL_MODE
-    Paper = SIMULATION_MODE
     PaperTrading = SIMULATION_MODE
     TradingSimulation = SIMULATION_MODE
     enuSimulation = SIMULATION_MODE
@@ -57,6 +56,7 @@ Public Enum enuMode
     FiveMin = 25
     eOptionFinderExcel = 26
     enuEODExplorer = 27
+    Paper = 28
 End Enum
 
 <Guid("04C0C4BE-0991-41AA-8EDF-0C27F8B7EEB0")> _
@@ -165,9 +165,6 @@ Public Enum enuPeriodicity
     EndOfDay = enuPeriodDaily
     Minute = enuPeriodMinutes
     genu1Minute = enuPeriodMinutes
-    Intraday = enuPeriodMinutes
-    Hourly = enuPeriodMinutes
-    Quarter_Hour = enuPeriodMinutes
     NOTSET = enuPeriodInvalid
     None = enuPeriodInvalid
     Unspecified = enuPeriodInvalid
@@ -181,6 +178,9 @@ Public Enum enuPeriodicity
     genuRangeKagi = -11
     genuAutomatic = 7
     PERIODICITY_SECONDS = 8
+    Intraday = 9
+    Hourly = 10
+    Quarter_Hour = 11
 End Enum
 
 <Guid("FC8C5C81-BDD9-4A76-AF49-57F4B8E5913A")> _

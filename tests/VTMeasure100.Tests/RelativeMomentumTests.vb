@@ -59,4 +59,19 @@ Public Class RelativeMomentumTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' The full scale tells the periodicities apart that its Select Case names: minutes, hourly,
+    ''' intraday and quarter-hour bars each have their own case.
+    ''' </summary>
+    <Fact>
+    Public Sub RMST_FullScaleOfEachPeriodicityItsCasesName()
+        Dim oGetFullScale = GetType(CMeasureRMST).GetMethod("GetFullScale", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+        Dim oMeasure As New CMeasureRMST
+        Dim fnScale = Function(nPeriodicity As enuPeriodicity, nCompression As Short) CSng(oGetFullScale.Invoke(oMeasure, New Object() {New CPeriod(nPeriodicity, nCompression)}))
+        Assert.Equal(10.0F, fnScale(enuPeriodicity.Minute, 5))
+        Assert.Equal(0.5F, fnScale(enuPeriodicity.Intraday, 5))
+        Assert.Equal(0.5F, fnScale(enuPeriodicity.Quarter_Hour, 1))
+        Assert.Equal(2.0F, fnScale(enuPeriodicity.Quarter_Hour, 5))
+    End Sub
+
 End Class
