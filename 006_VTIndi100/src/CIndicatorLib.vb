@@ -412,7 +412,7 @@ Public Class CIndicatorLib
 
     Public Overrides Function indMomentum(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByVal nPeriods As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
-        If Not Range(afData, nStart, nEnd, nPeriods + 1, nFirst, nLast) Then Return False
+        If nPeriods < 1 OrElse Not Range(afData, nStart, nEnd, nPeriods + 1, nFirst, nLast) Then Return False
         afResult = NewOut(afData.Length)
         For i As Integer = nFirst + nPeriods To nLast
             afResult(i) = afData(i) - afData(i - nPeriods)
@@ -422,7 +422,7 @@ Public Class CIndicatorLib
 
     Public Overrides Function indPriceRateOfChange(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByVal nPeriods As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
-        If Not Range(afData, nStart, nEnd, nPeriods + 1, nFirst, nLast) Then Return False
+        If nPeriods < 1 OrElse Not Range(afData, nStart, nEnd, nPeriods + 1, nFirst, nLast) Then Return False
         afResult = NewOut(afData.Length)
         For i As Integer = nFirst + nPeriods To nLast
             afResult(i) = 100 * Div(afData(i) - afData(i - nPeriods), afData(i - nPeriods))
@@ -433,7 +433,7 @@ Public Class CIndicatorLib
     ''' <summary>Wilder's RSI: 100 - 100/(1 + average gain/average loss), Wilder smoothing.</summary>
     Public Overrides Function indRelStrengthIndex(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByVal nPeriods As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
-        If Not Range(afData, nStart, nEnd, nPeriods + 1, nFirst, nLast) Then Return False
+        If nPeriods < 1 OrElse Not Range(afData, nStart, nEnd, nPeriods + 1, nFirst, nLast) Then Return False
         Dim afUp(afData.Length - 1), afDn(afData.Length - 1) As Single
         For i As Integer = nFirst + 1 To nLast
             afUp(i) = Math.Max(0, afData(i) - afData(i - 1))
@@ -470,7 +470,7 @@ Public Class CIndicatorLib
 
     Public Overrides Function indChandeMomentumOscillator(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal nPeriods As Integer, ByRef afData As Single(), ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
-        If Not Range(afData, nStart, nEnd, nPeriods + 1, nFirst, nLast) Then Return False
+        If nPeriods < 1 OrElse Not Range(afData, nStart, nEnd, nPeriods + 1, nFirst, nLast) Then Return False
         afResult = NewOut(afData.Length)
         For i As Integer = nFirst + nPeriods To nLast
             Dim dUp As Double = 0, dDn As Double = 0
@@ -742,7 +742,7 @@ Public Class CIndicatorLib
     ''' <summary>Aroon up/down: 100 × (n - bars since the n-bar high/low)/n; the oscillator is up - down.</summary>
     Public Overrides Function indAroonOscillator(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByVal nPeriods As Integer, ByRef afUp As Single(), ByRef afDown As Single(), ByRef afOscillator As Single()) As Boolean
         Dim nFirst, nLast As Integer
-        If Not Range(afData, nStart, nEnd, nPeriods + 1, nFirst, nLast) Then Return False
+        If nPeriods < 1 OrElse Not Range(afData, nStart, nEnd, nPeriods + 1, nFirst, nLast) Then Return False
         afUp = NewOut(afData.Length) : afDown = NewOut(afData.Length) : afOscillator = NewOut(afData.Length)
         For i As Integer = nFirst + nPeriods To nLast
             Dim nHi As Integer = i, nLo As Integer = i
@@ -814,7 +814,7 @@ Public Class CIndicatorLib
     Public Overrides Function indDirectionalIndexPlus(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal nPeriods As Integer, ByRef afHigh As Single(), ByRef afLow As Single(), ByRef afClose As Single(), ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         Dim afMinus As Single() = Nothing
-        If Not AllSet(afLow, afClose) OrElse Not Range(afHigh, nStart, nEnd, nPeriods + 1, nFirst, nLast) Then Return False
+        If nPeriods < 1 OrElse Not AllSet(afLow, afClose) OrElse Not Range(afHigh, nStart, nEnd, nPeriods + 1, nFirst, nLast) Then Return False
         DirectionalIndex(afHigh, afLow, afClose, nFirst, nLast, nPeriods, afResult, afMinus)
         Return True
     End Function
@@ -822,7 +822,7 @@ Public Class CIndicatorLib
     Public Overrides Function indDirectionalIndexMinus(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal nPeriods As Integer, ByRef afHigh As Single(), ByRef afLow As Single(), ByRef afClose As Single(), ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
         Dim afPlus As Single() = Nothing
-        If Not AllSet(afLow, afClose) OrElse Not Range(afHigh, nStart, nEnd, nPeriods + 1, nFirst, nLast) Then Return False
+        If nPeriods < 1 OrElse Not AllSet(afLow, afClose) OrElse Not Range(afHigh, nStart, nEnd, nPeriods + 1, nFirst, nLast) Then Return False
         DirectionalIndex(afHigh, afLow, afClose, nFirst, nLast, nPeriods, afPlus, afResult)
         Return True
     End Function
@@ -861,7 +861,7 @@ Public Class CIndicatorLib
     ''' <summary>|HHV - LLV| over n divided by the sum of absolute one-bar changes.</summary>
     Public Overrides Function indVerticalHorizontalFilter(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData As Single(), ByVal nPeriods As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
-        If Not Range(afData, nStart, nEnd, nPeriods + 1, nFirst, nLast) Then Return False
+        If nPeriods < 1 OrElse Not Range(afData, nStart, nEnd, nPeriods + 1, nFirst, nLast) Then Return False
         afResult = NewOut(afData.Length)
         For i As Integer = nFirst + nPeriods To nLast
             Dim dSum As Double = 0
@@ -1107,7 +1107,7 @@ Public Class CIndicatorLib
     ''' <summary>Prior close ± fRange × ATR(nPeriods) of the prior bar; the third output is not used.</summary>
     Public Overrides Function indVolatilityBreakoutRange(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afHigh As Single(), ByRef afLow As Single(), ByRef afClose As Single(), ByVal nPeriods As Integer, ByVal fRange As Single, ByRef afUpper As Single(), ByRef afLower As Single(), ByRef afUnused As Single()) As Boolean
         Dim nFirst, nLast As Integer
-        If Not AllSet(afLow, afClose) OrElse Not Range(afHigh, nStart, nEnd, nPeriods + 1, nFirst, nLast) Then Return False
+        If nPeriods < 1 OrElse Not AllSet(afLow, afClose) OrElse Not Range(afHigh, nStart, nEnd, nPeriods + 1, nFirst, nLast) Then Return False
         Dim afATR As Single() = ATR(afHigh, afLow, afClose, nFirst, nLast, nPeriods)
         afUpper = NewOut(afHigh.Length) : afLower = NewOut(afHigh.Length)
         For i As Integer = nFirst + nPeriods To nLast
@@ -1231,7 +1231,7 @@ Public Class CIndicatorLib
         Dim nFirst, nLast As Integer
         Dim afTP As Single() = Nothing
         If Not AllSet(afVolume) OrElse Not indTypicalPrice(nStart, nEnd, afHigh, afLow, afClose, afTP) Then Return False
-        If Not Range(afHigh, nStart, nEnd, nPeriods + 1, nFirst, nLast) Then Return False
+        If nPeriods < 1 OrElse Not Range(afHigh, nStart, nEnd, nPeriods + 1, nFirst, nLast) Then Return False
         afResult = NewOut(afHigh.Length)
         For i As Integer = nFirst + nPeriods To nLast
             Dim dPos As Double = 0, dNeg As Double = 0
@@ -1281,7 +1281,7 @@ Public Class CIndicatorLib
     ''' <summary>Midpoint move over the box ratio (volume/10000 over range), SMA over nPeriods.</summary>
     Public Overrides Function indEaseOfMovement(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afHigh As Single(), ByRef afLow As Single(), ByRef afVolume As Single(), ByVal nPeriods As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
-        If Not AllSet(afLow, afVolume) OrElse Not Range(afHigh, nStart, nEnd, nPeriods + 1, nFirst, nLast) Then Return False
+        If nPeriods < 1 OrElse Not AllSet(afLow, afVolume) OrElse Not Range(afHigh, nStart, nEnd, nPeriods + 1, nFirst, nLast) Then Return False
         Dim afRaw(afHigh.Length - 1) As Single
         For i As Integer = nFirst + 1 To nLast
             Dim dMove As Double = (afHigh(i) + afLow(i)) / 2 - (afHigh(i - 1) + afLow(i - 1)) / 2
@@ -1429,7 +1429,7 @@ Public Class CIndicatorLib
     ''' <summary>Beta of afData's returns against afRef's returns over nPeriods.</summary>
     Public Overrides Function indBeta(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal nPeriods As Integer, ByRef afData As Single(), ByRef afRef As Single(), ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
-        If afRef Is Nothing OrElse Not Range(afData, nStart, nEnd, nPeriods + 1, nFirst, nLast) OrElse afRef.Length <= nLast Then Return False
+        If nPeriods < 1 OrElse afRef Is Nothing OrElse Not Range(afData, nStart, nEnd, nPeriods + 1, nFirst, nLast) OrElse afRef.Length <= nLast Then Return False
         Dim afR1 As Single() = Returns(afData, nFirst, nLast), afR2 As Single() = Returns(afRef, nFirst, nLast)
         afResult = NewOut(afData.Length)
         For i As Integer = nFirst + nPeriods To nLast
@@ -1472,7 +1472,7 @@ Public Class CIndicatorLib
     ''' <summary>Correlation of the two series' one-bar returns.</summary>
     Public Overrides Function indCorrelationNormalized(ByVal nStart As Integer, ByVal nEnd As Integer, ByRef afData1 As Single(), ByRef afData2 As Single(), ByVal nPeriods As Integer, ByRef afResult As Single()) As Boolean
         Dim nFirst, nLast As Integer
-        If afData2 Is Nothing OrElse Not Range(afData1, nStart, nEnd, nPeriods + 1, nFirst, nLast) OrElse afData2.Length <= nLast Then Return False
+        If nPeriods < 1 OrElse afData2 Is Nothing OrElse Not Range(afData1, nStart, nEnd, nPeriods + 1, nFirst, nLast) OrElse afData2.Length <= nLast Then Return False
         Dim afR1 As Single() = Returns(afData1, nFirst, nLast), afR2 As Single() = Returns(afData2, nFirst, nLast)
         afResult = NewOut(afData1.Length)
         For i As Integer = nFirst + nPeriods To nLast

@@ -50,9 +50,18 @@ Public Class IndicatorLibTests
     End Sub
 
     <Fact>
-    Public Sub TwoPeriodFunctions_FalseForAZeroPeriod()
-        Dim af() As Single = Nothing
+    Public Sub PeriodFunctions_FalseForAZeroPeriod()
+        Dim af() As Single = Nothing, afDown() As Single = Nothing, afOsc() As Single = Nothing
         Dim afData() As Single = {1, 2, 3, 4, 5}
+        ' These need a bar more than their period, so the bar count alone lets a period of 0 through.
+        Assert.False(moLib.indRelStrengthIndex(0, 5, afData, 0, af))
+        Assert.False(moLib.indMomentum(0, 5, afData, 0, af))
+        Assert.False(moLib.indMoneyFlowIndex(0, 5, afData, afData, afData, afData, 0, af))
+        Assert.False(moLib.indChandeMomentumOscillator(0, 5, 0, afData, af))
+        Assert.False(moLib.indVerticalHorizontalFilter(0, 5, afData, 0, af))
+        Assert.False(moLib.indDirectionalIndexPlus(0, 5, 0, afData, afData, afData, af))
+        Assert.False(moLib.indEaseOfMovement(0, 5, afData, afData, afData, 0, af))
+        Assert.False(moLib.indAroonOscillator(0, 5, afData, 0, af, afDown, afOsc))
         Assert.False(moLib.indMACD(0, 5, afData, 2, 0, af))
         Assert.False(moLib.indPriceOscillator(0, 5, afData, 2, 0, af))
         Assert.False(moLib.indPercentageVolumeOscillator(0, 5, afData, 2, 0, af))
