@@ -5,7 +5,7 @@ Imports System.Globalization
 ''' </summary>
 Public Class CUtility
 
-    ''' <summary>Keeps the window of hWnd above the others (or not): Form.TopMost, PLAN.md decided mend 6.</summary>
+    ''' <summary>Keeps the window of hWnd above the others (or not) through Form.TopMost, which works where user32 is not to be had.</summary>
     Public Shared Sub MakeWindowStayOnTop(ByVal hWnd As IntPtr, ByVal bOnTop As Boolean)
         Dim oForm As Form = TryCast(Control.FromHandle(hWnd), Form)
         If Not oForm Is Nothing Then oForm.TopMost = bOnTop
@@ -52,10 +52,18 @@ Public Class CUtility
         oInfo.UseShellExecute = True
         If Not String.IsNullOrEmpty(sOperation) Then oInfo.Verb = sOperation
         If Not String.IsNullOrEmpty(sDirectory) Then oInfo.WorkingDirectory = sDirectory
-        Process.Start(oInfo)
-        ' Values above 32 mean success, as ShellExecute answers.
-        Return 33
+        ' As ShellExecute answers: above 32 is success (the opener's process id), 32 or below an error code.
+        Try
+            Using oProcess As Process = Process.Start(oInfo)
+                Return If(oProcess Is Nothing, 33, oProcess.Id)
+            End Using
+        Catch ex As ComponentModel.Win32Exception
+            Return If(ex.NativeErrorCode > 0 AndAlso ex.NativeErrorCode <= 32, ex.NativeErrorCode, SE_ERR_NOASSOC)
+        End Try
     End Function
+
+    ''' <summary>ShellExecute's answer when no program opens the file.</summary>
+    Private Const SE_ERR_NOASSOC As Integer = 31
 
     ''' <summary>
     ''' Converts the point (fX, fY) from scale tFrom to scale tTo. A scale maps its origin to the
