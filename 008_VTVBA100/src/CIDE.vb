@@ -156,8 +156,8 @@ Public Class CIDE
     ''' Compiles every script of the project into one DLL. sErrors gets the compiler messages,
     ''' one line per message, "FileName: NAME.TXT; Line N: message"; on success the scripts can be
     ''' evaluated by path or name. A project with no scripts compiles to nothing and succeeds.
-    ''' bShowProgress, bForce, bDebug and bOutsideOrganizer are taken as callers pass them; the
-    ''' compile is the same for all.
+    ''' bDebug is handed on to the compiler (a debug build); bShowProgress, bForce and
+    ''' bOutsideOrganizer are taken as callers pass them and change nothing in the compile.
     ''' </summary>
     Public Function Compile(ByVal nProject As enuVBACompileProject, ByVal sProject As String, ByVal bShowProgress As Boolean, ByVal bForce As Boolean, _
                             ByVal bDebug As Boolean, ByVal bOutsideOrganizer As Boolean, ByVal oNotify As Object, ByRef sErrors As String) As Boolean

@@ -1,7 +1,7 @@
 ''' <summary>
 ''' Goes with one authorization request to the host's handler, beside the request's random key.
 ''' Nothing marks a descriptor authorized, so Authorized() is always False and the licence check
-''' stays in force (PLAN.md decided mend 3).
+''' stays in force: the program grants no licence itself.
 ''' </summary>
 Public Class CSecurityDescriptor
 

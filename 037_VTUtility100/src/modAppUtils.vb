@@ -12,7 +12,7 @@ Public Module modAppUtils
 
     ''' <summary>
     ''' Makes hWndNewParent the parent window of hWndChild. Both must be windows of this program's
-    ''' controls: the managed way (PLAN.md decided mend 6) of user32's SetParent, which Mono lacks.
+    ''' controls: the managed way of user32's SetParent, which Mono lacks.
     ''' Returns the previous parent's handle, or IntPtr.Zero.
     ''' </summary>
     Public Function SetParent(ByVal hWndChild As IntPtr, ByVal hWndNewParent As IntPtr) As IntPtr
