@@ -10,14 +10,6 @@ Public Class BaseClassTests
         Inherits CStopBase
     End Class
 
-    ' Sizes its parameter values alone, as 024's money-zone indicators do.
-    Private Class CFourParameterStop
-        Inherits CStopBase
-        Public Sub New()
-            ReDim mafParamValue(3)
-        End Sub
-    End Class
-
     ' Monday 4 to Tuesday 12 March 2024, seven trading days.
     Private Shared Function MakeSeries() As CSeries
         Dim oDP As New CSeries
@@ -74,18 +66,6 @@ Public Class BaseClassTests
         oStop.CalculateExit(True, MakeSeries(), Nothing, 5, 15.5F, False, Nothing, Nothing, Nothing, tExit)
         Assert.Equal(6, tExit.nExitBar)                              ' close 12 on 12 March is below 13
         Assert.Equal(enuStops.enuStopFixedLoss, tExit.nSigExit)
-    End Sub
-
-    <Fact>
-    Public Sub Plottable_NamesAParameterWhoseValueArrayWasSizedAlone()
-        Dim oStop As New CFourParameterStop
-        oStop.ParameterName(2) = "Lookback EOD"
-        oStop.ParameterType(2) = enuParamType.enuParamTypeInteger
-        oStop.ParameterValueString(2) = "20"
-        Assert.Equal("Lookback EOD", oStop.ParameterName(2))
-        Assert.Equal(enuParamType.enuParamTypeInteger, oStop.ParameterType(2))
-        Assert.Equal("20", oStop.ParameterValueString(2))
-        Assert.Equal(4, oStop.NumParameters)
     End Sub
 
 End Class

@@ -16,7 +16,7 @@ Public Class GeneralTests
     End Sub
 
     <Fact>
-    Public Sub AddFieldAddsAColumnThatFieldExistsFinds()
+    Public Sub AddFieldAddsAColumnWithItsTypeAndDefault()
         Dim sFile As String = Path.GetTempFileName()
         Using oDb As New SqliteConnection("Data Source=" & sFile)
             oDb.Open()
@@ -34,6 +34,20 @@ Public Class GeneralTests
 
         Assert.True(modGeneral.FieldExists(oConnection, "Symbols", "lastupdate"))
         oConnection.Close()
+        ' A date column whose default, given as text, is kept in the US layout for new rows.
+        Using oDb As New SqliteConnection("Data Source=" & sFile)
+            oDb.Open()
+            Using cmd As New SqliteCommand("INSERT INTO Symbols (Symbol) VALUES ('IBM')", oDb)
+                cmd.ExecuteNonQuery()
+            End Using
+            Using cmd As New SqliteCommand("SELECT (SELECT type FROM pragma_table_info('Symbols') WHERE name = 'LastUpdate'), LastUpdate || '' FROM Symbols", oDb)
+                Using rs = cmd.ExecuteReader()
+                    Assert.True(rs.Read())
+                    Assert.Equal("DATETIME", rs.GetString(0))
+                    Assert.Equal("03/05/2024 00:00:00", rs.GetString(1))
+                End Using
+            End Using
+        End Using
         File.Delete(sFile)
     End Sub
 

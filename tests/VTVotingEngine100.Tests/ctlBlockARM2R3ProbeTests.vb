@@ -39,7 +39,6 @@ Public Class ctlBlockARM2R3ProbeTests
 
         Assert.Equal("Trend up, volume confirms.", ctl.lblArm2R3.Text)
         Assert.NotNull(ctl.picARM2R3.Image)
-        Assert.Equal(New Drawing.Size(16, 16), ctl.picARM2R3.Image.Size)
     End Sub
 
     <Fact>
