@@ -7,4 +7,7 @@ Public MustInherit Class CPatternBase
         Dim tPattern As TypePatternInfo
     End Structure
 
+    ''' <summary>The patterns of this kind that end on a record from nStartRec to nEndRec of oDP, in record order.</summary>
+    Public MustOverride Function FindPatterns(ByVal oDP As CNSDPBase, ByVal nStartRec As Integer, ByVal nEndRec As Integer) As TypePatternResult()
+
 End Class
