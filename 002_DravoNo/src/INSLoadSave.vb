@@ -4,6 +4,7 @@ Imports System.Runtime.InteropServices
 <Guid(INSLoadSaveGUID)> _
 Public Interface INSLoadSave
 
-    ReadOnly Property IsInstalled() As Boolean
+    ''' <summary>Whether the format's data of the symbol type is installed (with bCheckData: and holds data).</summary>
+    Function IsInstalled(ByVal nSymbolType As enuSymbolType, ByVal bCheckData As Boolean) As Boolean
 
 End Interface

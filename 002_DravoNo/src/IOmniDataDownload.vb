@@ -67,6 +67,9 @@ Public Interface IOmniDataDownload
 					ByRef tCallParams As TypeIVParamsDouble, ByRef tPutParams As TypeIVParamsDouble, _
 					ByRef fUnderlyingPrice As Single, ByRef fInterestRate As Single) As IList(Of IOptionContract)
 
+	' The earnings dates of a symbol (of every symbol when sSymbol is ""); returns their number
+	Function DownloadEarningsCalendar(ByVal sSymbol As String, ByRef asSymbols() As String, ByRef adDates() As Date) As Integer
+
 	ReadOnly Property Connected() As Boolean
 	ReadOnly Property VendorName() As String
 	ReadOnly Property QuotesSeperate() As Boolean

@@ -18,6 +18,10 @@ Public Interface IOptionsDataManager
 	''' </summary>
 	ReadOnly Property Busy() As Boolean
 
+	' Checks the options databases; Terminate releases what the manager holds
+	Sub Initialize(ByVal sDatabasePath As String)
+	Sub Terminate()
+
 	' Base entry point of this object. It will download the Options snapshot
 	Function UpdateOptionsData(ByVal hWnd As Integer, ByVal bShowProgress As Boolean, ByVal bForce As Boolean) As Boolean
 
