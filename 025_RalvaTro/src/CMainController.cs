@@ -57,14 +57,36 @@ namespace RalvaTro
         // Main menu: Tools (the data feed, the geometry server, the map's group layout, settings)
         public void mnuToolsClick()
         {
+            UpdateDatafeedItems();
         }
 
+        /// <summary>Tools &gt; Initialize Datafeed: connects the data feed, which then brings the trades of the open symbols.</summary>
         public void mnuToolsInitializeDatafeedClick()
         {
+            if (!VTProcess100.modMain.goDataServer.Connect())
+                MessageBox.Show(modLocalize.TL("The data folder %1 does not exist.", VTProcess100.modMain.goDataServer.DataFolder),
+                    modLocalize.TL("Initialize Datafeed"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+            UpdateDatafeedItems();
         }
 
+        /// <summary>Tools &gt; Disconnect: disconnects the data feed; the data ends with the bars it has.</summary>
         public void mnuToolsDisconnectClick()
         {
+            VTProcess100.modMain.goDataServer.Disconnect();
+            UpdateDatafeedItems();
+        }
+
+        /// <summary>Initialize Datafeed is enabled while the feed is disconnected, Disconnect while it is connected.</summary>
+        private static void UpdateDatafeedItems()
+        {
+            bool bConnected = VTProcess100.modMain.goDataServer.Connected;
+            foreach (Form oForm in Application.OpenForms)
+            {
+                mdiMain oMain = oForm as mdiMain;
+                if (oMain == null) continue;
+                oMain.mnuToolsInitializeDatafeed.Enabled = !bConnected;
+                oMain.mnuToolsDisconnect.Enabled = bConnected;
+            }
         }
 
         public void mnuToolsEnableGeometryServerClick()

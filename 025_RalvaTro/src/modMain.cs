@@ -23,6 +23,15 @@ namespace RalvaTro
             VTVotingEngine100.modVotingEngine.goSecurity = new VTVotingEngine100.CSecurity();
             VTVotingEngine100.modVotingEngine.goSecurity.Path = Path.Combine(modAppUtils.AppPath, modGlobalConstants.LICENSE_FILE);
             VTVotingEngine100.modVotingEngine.goSecurity.Initialize();
+            // The data services, one of each: the feed's data folder is a setting of VelmeVik.otd.
+            CIni oIni = new CIni(Path.Combine(modAppUtils.AppPath, "VelmeVik.otd"));
+            VTProcess100.modMain.goDataServer = new VTProcess100.CDataServer(VTProcess100.CDataServer.DataFolderSetting(oIni));
+            oIni.Dispose();
+            DravoNo.modMain.goIDataServer = VTProcess100.modMain.goDataServer;
+            VTProcess100.modMain.goSymbolMgr = new VTProcess100.CSymbolMgr();
+            VTProcess100.modMain.goDPMgr = new VTProcess100.CDPMgr(VTProcess100.modMain.goDataServer, VTProcess100.modMain.goSymbolMgr);
+            VTPatternEngine100.modMain.goPatternMgr = new VTPatternEngine100.CPatternManager();
+            VTProcess100.modMain.goAnalyzeServer = new VTProcess100.CAnalyzeServer(VTProcess100.modMain.goDataServer, VTPatternEngine100.modMain.goPatternMgr);
             goConverted = new CMainController();
             Application.Run(new mdiMain());
         }
