@@ -79,8 +79,11 @@ namespace RalvaTro
         {
         }
 
+        /// <summary>Tools &gt; Options: the Map Properties dialog, on the live map.</summary>
         public void mnuToolsOptionsClick()
         {
+            using (var oForm = new VTCore100.frmEditMapProperties())
+                oForm.ShowDialog();
         }
 
         public void mnuEditBackupGroupsLocationClick()

@@ -23,6 +23,18 @@ namespace RalvaTro
             VTVotingEngine100.modVotingEngine.goSecurity = new VTVotingEngine100.CSecurity();
             VTVotingEngine100.modVotingEngine.goSecurity.Path = Path.Combine(modAppUtils.AppPath, modGlobalConstants.LICENSE_FILE);
             VTVotingEngine100.modVotingEngine.goSecurity.Initialize();
+            // The world map: its colours, its look and its sectors as saved, drawn by the main window.
+            VTCore100.modCore.goTransform = new VTCore100.CTransform();
+            VTCore100.modCore.goTransform.LoadUserPreferences(VTVotingEngine100.modVotingEngine.goSecurity.AuthorizedRT());
+            VTCore100.modCore.goUserInterface = new VTCore100.CUserInterface();
+            VTCore100.modCore.goUserInterface.LoadUserPreferences();
+            int[] anColors = null;
+            VTCore100.modCore.goTransform.CalculateContinuousColorBar(true, ref anColors);
+            VTCore100.modCore.goUserInterface.SetTranslateColors(anColors);
+            var oWorld = new VTCore100.CWorld();
+            oWorld.Load();
+            VTUtility100.modUtilityMain.goWorld = oWorld;
+            oWorld.UpdateWorld(false);
             goConverted = new CMainController();
             Application.Run(new mdiMain());
         }

@@ -244,6 +244,60 @@ Partial Public Class frmEditMapProperties
     End Sub
 
     ''' <summary>
+    ''' Lets the user pick a colour for a setting of the map (nColor, &amp;HAABBGGRR) like
+    ''' cmdTextColor does: on OK the swatch shows it, the setting takes it fully opaque and the
+    ''' form is dirty.
+    ''' </summary>
+    Private Sub PickSettingColor(ByRef nColor As Integer, ByVal lblSwatch As System.Windows.Forms.Label)
+        Dim cColor As Color = Color.FromArgb(ReverseColor(nColor And &HFFFFFF))
+        If PickColor(cColor) = True Then
+            mbDirty = True
+            lblSwatch.BackColor = cColor
+            nColor = ReverseColor(cColor.ToArgb()) Or &HFF000000
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The numbers typed in must be numbers: the blink seconds 0 or more, the row and column limits
+    ''' 1 or more. The first that isn't is named to the user and gets the focus.
+    ''' </summary>
+    Private Function ValidateForm() As Boolean
+        For Each txtNumber As System.Windows.Forms.TextBox In New System.Windows.Forms.TextBox() {txtNumBlinkSeconds, txtMaxRows, txtMaxColumns}
+            Dim fLeast As Single = If(txtNumber Is txtNumBlinkSeconds, 0.0F, 1.0F)
+            If Not IsNumeric(txtNumber.Text) OrElse CType(txtNumber.Text, Single) < fLeast Then
+                MsgBox(TL("Please enter a number of %1 or more.", fLeast), MsgBoxStyle.Exclamation, Me.Text)
+                txtNumber.Focus()
+                Return False
+            End If
+        Next
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Takes the choices that have no handler of their own (the shapes, the control look, the
+    ''' background image and the sectors' placement) and keeps every setting of the map for the
+    ''' next start, the transform colours under the licence's real-time answer as the reload on
+    ''' Cancel reads them.
+    ''' </summary>
+    Private Sub SaveSettings()
+        goUserInterface.CylinderShape = GetShapeFromText(cmbCylinderShape.Text)
+        goUserInterface.GroupShape = GetShapeFromText(cmbGroupShape.Text)
+        goUserInterface.ControlTexture = "\" & cmbControlLook.Text
+        goUserInterface.BackgroundImageEnabled = optBackgroundImageFixed.Checked
+        If optSectorPlacementMaxColumns.Checked Then
+            goUserInterface.SectorPlacement = enuSectorPlacementMaxColumns
+        ElseIf optSectorPlacementMaxRows.Checked Then
+            goUserInterface.SectorPlacement = enuSectorPlacementMaxRows
+        Else
+            goUserInterface.SectorPlacement = enuSectorPlacementAuto
+        End If
+
+        goUserInterface.SaveUserPreferences()
+        goTransform.SaveUserPreferences(goSecurity.AuthorizedRT)
+        goWorld.UpdateWorld(True)
+    End Sub
+
+    ''' <summary>
     ''' Every caption and tooltip goes through TL. An ampersand in a caption marks its access key,
     ''' so translated strings need to keep one.
     ''' </summary>

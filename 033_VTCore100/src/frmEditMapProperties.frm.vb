@@ -562,6 +562,133 @@ Partial Public Class frmEditMapProperties
         End Try
     End Sub
 
+
+    ''' <summary>
+    ''' The colour buttons of the map's settings, each like cmdTextColor: the picked colour goes to
+    ''' its setting and swatch, and the map is drawn again.
+    ''' </summary>
+    Private Sub cmdSettingColor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdBackgroundColor.Click, cmdControlColor.Click, cmdControlTextColor.Click, cmdGridColor.Click, cmdSectorBodyColor.Click, cmdSectorColor.Click, cmdSectorTextColor.Click
+        Dim gsSTACK_TRACE As String = String.Empty
+
+        Try
+            Select Case True
+                Case sender Is Me.cmdBackgroundColor : PickSettingColor(goUserInterface.BackgroundColor, Me.lblBackgroundColor)
+                Case sender Is Me.cmdControlColor : PickSettingColor(goUserInterface.ControlColor, Me.lblControlColor)
+                Case sender Is Me.cmdControlTextColor : PickSettingColor(goUserInterface.ControlTextColor, Me.lblControlTextColor)
+                Case sender Is Me.cmdGridColor : PickSettingColor(goUserInterface.GridColor, Me.lblGridColor)
+                Case sender Is Me.cmdSectorBodyColor : PickSettingColor(goUserInterface.SectorBodyColor, Me.lblSectorBodyColor)
+                Case sender Is Me.cmdSectorColor : PickSettingColor(goUserInterface.SectorColor, Me.lblSectorColor)
+                Case sender Is Me.cmdSectorTextColor : PickSettingColor(goUserInterface.SectorTextColor, Me.lblSectorTextColor)
+            End Select
+            goUserInterface.Render()
+
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), gsSTACK_TRACE)
+            modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & gsSTACK_TRACE, True)
+        End Try
+    End Sub
+    ''' <summary>OpenFileDialog1 picks the background image, which the map shows from then on.</summary>
+    Private Sub cmdBackgroundImage_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdBackgroundImage.Click
+        Dim gsSTACK_TRACE As String = String.Empty
+
+        Try
+            Me.OpenFileDialog1.FileName = goUserInterface.BackgroundImage
+            If Me.OpenFileDialog1.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                mbDirty = True
+                goUserInterface.BackgroundImage = Me.OpenFileDialog1.FileName
+                goUserInterface.BackgroundImageEnabled = True
+                Me.optBackgroundImageFixed.Checked = True
+                Me.lblBackgroundImage.Text = System.IO.Path.GetFileName(goUserInterface.BackgroundImage)
+                Me.ToolTip1.SetToolTip(Me.lblBackgroundImage, goUserInterface.BackgroundImage)
+                goUserInterface.Render()
+            End If
+
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), gsSTACK_TRACE)
+            modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & gsSTACK_TRACE, True)
+        End Try
+    End Sub
+    ''' <summary>
+    ''' The spacing of the groups changes the layout, so the world is laid out again. Inside Scroll
+    ''' the bar's Value has not yet taken e.NewValue, so that is the value taken.
+    ''' </summary>
+    Private Sub hscGroupSpacing_Scroll(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ScrollEventArgs) Handles hscGroupSpacingX.Scroll, hscGroupSpacingY.Scroll
+        Dim gsSTACK_TRACE As String = String.Empty
+
+        Try
+            'Initializing, don't respond
+            If mbInitializing = True Then
+                Exit Sub
+            End If
+
+            mbDirty = True
+            If sender Is Me.hscGroupSpacingX Then
+                goUserInterface.GroupSpacingX = e.NewValue
+            Else
+                goUserInterface.GroupSpacingY = e.NewValue
+            End If
+
+            goWorld.UpdateWorld(True)
+            goUserInterface.Render()
+
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), gsSTACK_TRACE)
+            modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & gsSTACK_TRACE, True)
+        End Try
+    End Sub
+    Private Sub hscMaxRadius_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles hscMaxRadius.ValueChanged
+        Dim gsSTACK_TRACE As String = String.Empty
+
+        Try
+            'Initializing, don't respond
+            If mbInitializing = True Then
+                Exit Sub
+            End If
+
+            mbDirty = True
+            goUserInterface.MaxRadius = Me.hscMaxRadius.Value
+
+            goWorld.UpdateWorld(True)
+            goUserInterface.Render()
+
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), gsSTACK_TRACE)
+            modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & gsSTACK_TRACE, True)
+        End Try
+    End Sub
+    ''' <summary>The limits of the sectors' rows and columns, taken only when they are a number of 1 or more.</summary>
+    Private Sub txtMaxRowsColumns_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtMaxRows.TextChanged, txtMaxColumns.TextChanged
+        Dim gsSTACK_TRACE As String = String.Empty
+
+        Try
+            Dim txtLimit As System.Windows.Forms.TextBox = CType(sender, System.Windows.Forms.TextBox)
+            'Initializing, don't respond
+            If mbInitializing = True Then
+                Exit Sub
+            End If
+
+            'If not numeric - exit
+            If Not IsNumeric(txtLimit.Text) Then
+                Exit Sub
+            End If
+
+            'changes are only recorded when the value is numeric
+            If CType(txtLimit.Text, Single) < 1.0F Then
+                'cannot be less than 1
+                Exit Sub
+            End If
+
+            mbDirty = True
+            If txtLimit Is Me.txtMaxRows Then
+                goUserInterface.SectorMaxRows = CType(txtLimit.Text, Integer)
+            Else
+                goUserInterface.SectorMaxCols = CType(txtLimit.Text, Integer)
+            End If
+
+            goWorld.UpdateWorld(True)
+            goUserInterface.Render()
+
+        Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), gsSTACK_TRACE)
+            modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & gsSTACK_TRACE, True)
+        End Try
+    End Sub
+
 #End Region
 
 End Class

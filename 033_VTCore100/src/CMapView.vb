@@ -1,0 +1,166 @@
+' STAND-IN: this file stands in for the world map's Direct3D renderer, which is not rebuilt (there
+' is no Direct3D here). It draws a plain 2-D view of the map into a window of the program: the
+' background colour or image, the floor, the grid, the sectors and the groups as labelled boxes in
+' the map's colours (a group's label names its shape), each symbol as its text on a flat cylinder of
+' the cylinders' shape, and a colour legend as the map's control.
+Imports System.Drawing
+Imports DravoNo
+Imports VTUtility100
+
+''' <summary>The map drawn flat into a window (CUserInterface.Initialize); Render draws it again.</summary>
+Friend Class CMapView
+
+    Private Const GRID_STEP As Integer = 50
+
+    Private WithEvents moWindow As Control
+    Private ReadOnly moToolTip As New ToolTip
+    Private msToolTip As String = String.Empty
+    Private msImagePath As String = String.Empty
+    Private moImage As Image
+    Private ReadOnly moCentred As New StringFormat With {.Alignment = StringAlignment.Center, .LineAlignment = StringAlignment.Center}
+
+    Public Sub New(ByVal oWindow As Control)
+        moWindow = oWindow
+        moWindow.Invalidate()
+    End Sub
+
+    Public Sub Render()
+        moWindow.Invalidate()
+    End Sub
+
+    Private Sub moWindow_Resize(ByVal sender As Object, ByVal e As EventArgs) Handles moWindow.Resize
+        moWindow.Invalidate()
+    End Sub
+
+    ''' <summary>A colour of the settings (&amp;HAABBGGRR) at the opacity fOpacity (0 to 1).</summary>
+    Private Shared Function ToColor(ByVal nColor As Integer, Optional ByVal fOpacity As Single = 1.0!) As Color
+        Return Color.FromArgb(CInt(Math.Max(0.0!, Math.Min(1.0!, fOpacity)) * 255), Color.FromArgb(CUtility.ReverseColor(nColor) Or &HFF000000))
+    End Function
+
+    ''' <summary>oColor in the ambient light: from half its brightness (no light) to all of it.</summary>
+    Private Shared Function Lit(ByVal oColor As Color) As Color
+        Dim fLight As Double = 0.5 + (goUserInterface.D3DAmbientLight And &HFF) / 510.0
+        Return Color.FromArgb(oColor.A, CInt(oColor.R * fLight), CInt(oColor.G * fLight), CInt(oColor.B * fLight))
+    End Function
+
+    ''' <summary>Fills and outlines a shape of nSides sides (0: round) inside oBounds.</summary>
+    Private Shared Sub DrawShape(ByVal g As Graphics, ByVal oFill As Color, ByVal oEdge As Color, ByVal oBounds As Rectangle, ByVal nSides As Integer)
+        Using oBrush As New SolidBrush(oFill), oPen As New Pen(oEdge)
+            If nSides < 3 Then
+                g.FillEllipse(oBrush, oBounds)
+                g.DrawEllipse(oPen, oBounds)
+                Return
+            End If
+            Dim aoPoints(nSides - 1) As PointF
+            For i As Integer = 0 To nSides - 1
+                Dim fAngle As Double = 2 * Math.PI * i / nSides - Math.PI / 2 + If(nSides = 4, Math.PI / 4, 0)
+                aoPoints(i) = New PointF(CSng(oBounds.X + oBounds.Width / 2 * (1 + Math.Cos(fAngle))), CSng(oBounds.Y + oBounds.Height / 2 * (1 + Math.Sin(fAngle))))
+            Next
+            g.FillPolygon(oBrush, aoPoints)
+            g.DrawPolygon(oPen, aoPoints)
+        End Using
+    End Sub
+
+    Private Sub moWindow_Paint(ByVal sender As Object, ByVal e As PaintEventArgs) Handles moWindow.Paint
+        Dim g As Graphics = e.Graphics
+        Dim oUI As IVTUserInterface = goUserInterface
+        Dim oWorld As CWorld = TryCast(modUtilityMain.goWorld, CWorld)
+        Dim anBar() As Integer = CType(oUI, CUserInterface).TranslateColors
+        Dim oMedian As Color = If(anBar Is Nothing, ToColor(oUI.ControlColor), ToColor(anBar(anBar.Length \ 2)))
+        Dim oHighLight As Color = ToColor(goTransform.ColorHighLight)
+        Dim oFont As Font = moWindow.Font
+
+        g.Clear(ToColor(oUI.BackgroundColor))
+        If oUI.BackgroundImageEnabled AndAlso Not String.IsNullOrEmpty(oUI.BackgroundImage) Then
+            If oUI.BackgroundImage <> msImagePath Then
+                msImagePath = oUI.BackgroundImage
+                moImage = If(IO.File.Exists(msImagePath), Image.FromFile(msImagePath), Nothing)
+            End If
+            If Not moImage Is Nothing Then g.DrawImage(moImage, moWindow.ClientRectangle)
+        End If
+        If oWorld Is Nothing Then Return
+
+        Dim nRed, nGreen, nBlue As Byte
+        oUI.PlaneGetColor(nRed, nGreen, nBlue)
+        Using oFloor As New SolidBrush(Lit(Color.FromArgb(CInt(oUI.PlaneOpaqueness * 255), nRed, nGreen, nBlue)))
+            g.FillRectangle(oFloor, oWorld.Bounds)
+        End Using
+        If oUI.DisplayWorldGrid Then
+            Using oPen As New Pen(ToColor(oUI.GridColor))
+                For nX As Integer = 0 To moWindow.ClientSize.Width Step GRID_STEP
+                    g.DrawLine(oPen, nX, 0, nX, moWindow.ClientSize.Height)
+                Next
+                For nY As Integer = 0 To moWindow.ClientSize.Height Step GRID_STEP
+                    g.DrawLine(oPen, 0, nY, moWindow.ClientSize.Width, nY)
+                Next
+            End Using
+        End If
+
+        ' With the debug colours on, the groups show the colour bar from down to up, one step each.
+        Dim nGroups As Integer = oWorld.Sectors.Sum(Function(s) s.Groups.Count)
+        Dim nGroup As Integer = 0
+        For Each oSector As CSector In oWorld.Sectors
+            Using oFill As New SolidBrush(Lit(ToColor(oUI.SectorColor))), oEdge As New Pen(If(oSector Is oWorld.SelectedSector, oHighLight, ToColor(oUI.SectorBodyColor)), 2), oText As New SolidBrush(ToColor(oUI.SectorTextColor))
+                g.FillRectangle(oFill, oSector.Bounds)
+                g.DrawRectangle(oEdge, oSector.Bounds)
+                g.DrawString(oSector.Name, oFont, oText, oSector.Bounds.X + 4, oSector.Bounds.Y + 3)
+            End Using
+            For Each oGroup As CGroup In oSector.Groups
+                Dim oPlate As Color = oMedian
+                If oUI.DisplayDebugColors AndAlso Not anBar Is Nothing Then oPlate = ToColor(anBar((anBar.Length - 1) * nGroup \ Math.Max(1, nGroups - 1)))
+                nGroup += 1
+                Using oFill As New SolidBrush(Color.FromArgb(CInt(oUI.GroupOpaqueness * 255), oPlate)), oEdge As New Pen(If(oGroup Is oWorld.SelectedGroup, oHighLight, ToColor(oUI.TextColor))), oText As New SolidBrush(ToColor(oUI.TextColor))
+                    g.FillRectangle(oFill, oGroup.Bounds)
+                    g.DrawRectangle(oEdge, oGroup.Bounds)
+                    If oUI.TextVisible Then g.DrawString(oGroup.Name & " (" & GetShapeText(oUI.GroupShape) & ")", oFont, oText, oGroup.Bounds.Location)
+                    Dim asCylinders As List(Of String) = oGroup.Cylinders()
+                    For i As Integer = 0 To asCylinders.Count - 1
+                        Dim oCylinder As Rectangle = oGroup.CylinderBounds(i)
+                        oCylinder.Inflate(-2, -2)
+                        DrawShape(g, If(asCylinders(i) = oWorld.SelectedSymbol AndAlso oGroup Is oWorld.SelectedGroup, oHighLight, oMedian), ToColor(oUI.TextColor), oCylinder, oUI.CylinderShape)
+                        g.DrawString(asCylinders(i), oFont, oText, oCylinder, moCentred)
+                    Next
+                End Using
+            Next
+        Next
+        DrawLegend(g, anBar)
+    End Sub
+
+    ''' <summary>The map's control: the colour bar from down to up, in the control's colours.</summary>
+    Private Sub DrawLegend(ByVal g As Graphics, ByVal anBar() As Integer)
+        Dim oUI As IVTUserInterface = goUserInterface
+        Dim oBox As New Rectangle(8, moWindow.ClientSize.Height - 44, 2 * (If(anBar Is Nothing, 0, anBar.Length)) + 100, 36)
+        Using oFill As New SolidBrush(ToColor(oUI.ControlColor, oUI.Opaqueness)), oText As New SolidBrush(ToColor(oUI.ControlTextColor, oUI.Opaqueness))
+            g.FillRectangle(oFill, oBox)
+            g.DrawString(modLocalize.TL("Down"), moWindow.Font, oText, oBox.X + 4, oBox.Y + 10)
+            g.DrawString(modLocalize.TL("Up"), moWindow.Font, oText, oBox.Right - 30, oBox.Y + 10)
+        End Using
+        If anBar Is Nothing Then Return
+        For i As Integer = 0 To anBar.Length - 1
+            Using oPen As New Pen(ToColor(anBar(i)), 2)
+                g.DrawLine(oPen, oBox.X + 50 + 2 * i, oBox.Y + 6, oBox.X + 50 + 2 * i, oBox.Bottom - 6)
+            End Using
+        Next
+    End Sub
+
+    ''' <summary>The tooltip: a symbol's information (MouseInfoEnabled), else a group's or sector's name (DisplayTooltips).</summary>
+    Private Sub moWindow_MouseMove(ByVal sender As Object, ByVal e As MouseEventArgs) Handles moWindow.MouseMove
+        Dim oWorld As CWorld = TryCast(modUtilityMain.goWorld, CWorld)
+        If oWorld Is Nothing Then Return
+        Dim oSector As CSector = Nothing
+        Dim oGroup As CGroup = Nothing
+        Dim sSymbol As String = Nothing
+        Dim sToolTip As String = String.Empty
+        oWorld.Find(e.X, e.Y, oSector, oGroup, sSymbol)
+        If Not sSymbol Is Nothing AndAlso goUserInterface.MouseInfoEnabled Then
+            sToolTip = sSymbol & " (" & oGroup.Name & ", " & oSector.Name & ")"
+        ElseIf Not oSector Is Nothing AndAlso goUserInterface.DisplayTooltips Then
+            sToolTip = If(oGroup Is Nothing, oSector.Name, oGroup.Name)
+        End If
+        If sToolTip <> msToolTip Then
+            msToolTip = sToolTip
+            moToolTip.SetToolTip(moWindow, sToolTip)
+        End If
+    End Sub
+
+End Class
