@@ -32,6 +32,18 @@ namespace RalvaTro
             VTProcess100.modMain.goDPMgr = new VTProcess100.CDPMgr(VTProcess100.modMain.goDataServer, VTProcess100.modMain.goSymbolMgr);
             VTPatternEngine100.modMain.goPatternMgr = new VTPatternEngine100.CPatternManager();
             VTProcess100.modMain.goAnalyzeServer = new VTProcess100.CAnalyzeServer(VTProcess100.modMain.goDataServer, VTPatternEngine100.modMain.goPatternMgr);
+            // The world map: its colours, its look and its sectors as saved, drawn by the main window.
+            VTCore100.modCore.goTransform = new VTCore100.CTransform();
+            VTCore100.modCore.goTransform.LoadUserPreferences(VTVotingEngine100.modVotingEngine.goSecurity.AuthorizedRT());
+            VTCore100.modCore.goUserInterface = new VTCore100.CUserInterface();
+            VTCore100.modCore.goUserInterface.LoadUserPreferences();
+            int[] anColors = null;
+            VTCore100.modCore.goTransform.CalculateContinuousColorBar(true, ref anColors);
+            VTCore100.modCore.goUserInterface.SetTranslateColors(anColors);
+            var oWorld = new VTCore100.CWorld();
+            oWorld.Load();
+            VTUtility100.modUtilityMain.goWorld = oWorld;
+            oWorld.UpdateWorld(false);
             goConverted = new CMainController();
             Application.Run(new mdiMain());
         }
