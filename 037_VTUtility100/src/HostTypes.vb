@@ -11,6 +11,8 @@ End Interface
 
 ''' <summary>The host's process callback (modUtilityMain.goOTProcessCallback).</summary>
 Public Interface IOTProcessCallback
+    ''' <summary>Brings the web settings file (Database\VTWeb.INI) up to date from the web site.</summary>
+    Sub DownloadWEBIniFile(ByVal bForce As Boolean)
 End Interface
 
 ''' <summary>Queues the program's events for processing (modUtilityMain.goEventProcessingManager).</summary>
