@@ -5,7 +5,6 @@ using System.ServiceModel;
 using System.Xml.Serialization;
 using TELDAREL;
 using DravoNo;
-using VTGateway100;
 using VTUtility100;
 
 namespace StrategyRunner
@@ -391,7 +390,7 @@ namespace StrategyRunner
             // objects count as equal.
             try
             {
-                OrderInfo orderInfo = (OrderInfo)obj;
+                PublisherOrder orderInfo = (PublisherOrder)obj;
                 int result;
 
                 result = this.Symbol.CompareTo(orderInfo.Symbol);
@@ -456,7 +455,7 @@ namespace StrategyRunner
             // Math.Round throw, and the method then returns 0.
             try
             {
-                OrderInfo orderInfo = (OrderInfo)obj;
+                PublisherOrder orderInfo = (PublisherOrder)obj;
                 int result;
 
                 result = this.Symbol.CompareTo(orderInfo.Symbol);
@@ -517,7 +516,7 @@ namespace StrategyRunner
             // different order. A failed cast is logged and returns 0.
             try
             {
-                OrderInfo orderInfo = (OrderInfo)obj;
+                PublisherOrder orderInfo = (PublisherOrder)obj;
                 int result;
 
                 result = this.StrategyId.CompareTo(orderInfo.StrategyId);

@@ -441,9 +441,9 @@ namespace StrategyRunner
         {
             try
             {
-                // The argument must be a PositionInfo. Any other type is logged and compares as
+                // The argument must be a PublisherPosition. Any other type is logged and compares as
                 // equal (0).
-                PositionInfo oOtherPosition = (PositionInfo)obj;
+                PublisherPosition oOtherPosition = (PublisherPosition)obj;
                 int nCompare;
 
                 // Keys are compared in a fixed priority: symbol, strategy, entry date and price,
@@ -536,7 +536,7 @@ namespace StrategyRunner
             // supply. Current P/L, percentages, equity and last price are left out.
             try
             {
-                PositionInfo oOtherPosition = (PositionInfo)obj;
+                PublisherPosition oOtherPosition = (PublisherPosition)obj;
                 int nCompare;
 
                 nCompare = this.Symbol.CompareTo(oOtherPosition.Symbol);

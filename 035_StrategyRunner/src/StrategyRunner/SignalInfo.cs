@@ -4,7 +4,6 @@ using System.Runtime.Serialization;
 using System.ServiceModel;
 using TELDAREL;
 using DravoNo;
-using VTGateway100;
 using VTUtility100;
 
 namespace StrategyRunner

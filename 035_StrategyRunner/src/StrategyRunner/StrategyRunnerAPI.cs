@@ -1264,6 +1264,19 @@ namespace StrategyRunner
 
         public void StrategyRemoved(int strategyId)
         {
+            try
+            {
+                if (m_threadSync.InvokeRequired)
+                    m_threadSync.BeginInvoke(m_delegateStrategyRemoved, strategyId);
+                else
+                    HandleStrategyRemoved(strategyId);
+
+                m_lastConnectionActivityTime = DateTime.Now;
+            }
+            catch (Exception ex)
+            {
+                modOTError.LogError(ex, ex.GetHashCode(), ex.Message, ex.StackTrace);  
+            }
         }
 
         public void StrategyUpdated(StrategyInfo strategyInfo)
