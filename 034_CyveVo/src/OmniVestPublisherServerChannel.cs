@@ -8,7 +8,7 @@ namespace CyveVo
     /// Duplex WCF proxy: the InstanceContext passed to every constructor carries the object that
     /// receives server callbacks, so it must outlive the channel.
     /// </summary>
-    internal class OmniVestPublisherServerChannel : System.ServiceModel.DuplexClientBase<IOmniVestPublisherServer>
+    internal class OmniVestPublisherServerChannel : System.ServiceModel.DuplexClientBase<ICyveVoPublisherServer>
     {        
         internal OmniVestPublisherServerChannel(System.ServiceModel.InstanceContext callbackInstance) : 
                 base(callbackInstance)
@@ -45,7 +45,7 @@ namespace CyveVo
         /// <summary>
         /// Reading base.Channel opens the proxy on first use if it is not already open.
         /// </summary>
-        internal IOmniVestPublisherServer Server
+        internal ICyveVoPublisherServer Server
         {
             get
             {

@@ -2,7 +2,7 @@ using System.ServiceModel;
 
 namespace CyveVo
 {
-    internal class OmniVestServerChannel : DuplexClientBase<IOmniVestServer>
+    internal class OmniVestServerChannel : DuplexClientBase<ICyveVoServer>
     {
         internal OmniVestServerChannel(InstanceContext callbackInstance)
             : base(callbackInstance)
@@ -45,7 +45,7 @@ namespace CyveVo
         /// Gives the rest of the program the server's operations; callbacks arrive through the
         /// callback instance context.
         /// </summary>
-        internal IOmniVestServer Server
+        internal ICyveVoServer Server
         {
             get { return Channel; }
         }
