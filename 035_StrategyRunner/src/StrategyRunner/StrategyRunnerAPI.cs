@@ -71,6 +71,7 @@ namespace StrategyRunner
         private string m_password;
         private int m_customerNumber;
         private TimeSpan KEEP_ALIVE_INTERVAL = TimeSpan.FromSeconds(5);
+        private static readonly bool RUNNING_ON_MONO = Type.GetType("Mono.Runtime") != null;
         public List<StrategyInfo> m_strategiesSubscribed;
         public List<StrategyInfo> m_strategiesOwned;
         public List<AccountInfo> m_accounts;
@@ -1499,8 +1500,12 @@ namespace StrategyRunner
                 try
                 {
                     // Close can throw on a faulted channel or on a timeout. Abort is the fallback
-                    // that always tears the channel down locally.
-                    moProxy.Close();
+                    // that always tears the channel down locally. Under Mono, Close of a duplex
+                    // net.tcp channel waits out its whole timeout, so the channel is aborted there.
+                    if (RUNNING_ON_MONO)
+                        moProxy.Abort();
+                    else
+                        moProxy.Close();
                 }
                 catch
                 {
@@ -1508,7 +1513,10 @@ namespace StrategyRunner
                 }
                 finally
                 {
-                    moProxy.InnerChannel.Dispose();
+                    // Under Mono, disposing the inner channel also waits out the timeout, even after
+                    // Abort.
+                    if (!RUNNING_ON_MONO)
+                        moProxy.InnerChannel.Dispose();
                     moProxy = null;
                 }
             }
@@ -1565,12 +1573,13 @@ namespace StrategyRunner
                     moProxy.InnerDuplexChannel.Closed -= new EventHandler(InnerDuplexChannel_Closed);
                     moProxy.InnerDuplexChannel.Faulted -= new EventHandler(InnerDuplexChannel_Faulted);
 
-                    if (moProxy.State != CommunicationState.Faulted)
+                    if (moProxy.State != CommunicationState.Faulted && !RUNNING_ON_MONO)
                         moProxy.Close();
                     else
                         moProxy.Abort();
 
-                    moProxy.InnerChannel.Dispose();
+                    if (!RUNNING_ON_MONO)
+                        moProxy.InnerChannel.Dispose();
                     moProxy = null;
                 }
             }
@@ -1907,6 +1916,8 @@ namespace StrategyRunner
         /// </summary>
         private string MakeRelativePath(string filePath, string rootPath)
         {
+            // Paths built with Path.DirectorySeparatorChar are searched with backslashes as well.
+            filePath = filePath.Replace(Path.DirectorySeparatorChar, '\\');
             var i = filePath.IndexOf(rootPath);
             if (i < 0)
                 throw new ApplicationException(String.Format("Can't find the root path {0} inside the path {1}", rootPath, filePath));
