@@ -13,8 +13,6 @@ Friend Class CMapView
     Private Const GRID_STEP As Integer = 50
 
     Private WithEvents moWindow As Control
-    Private ReadOnly moToolTip As New ToolTip
-    Private msToolTip As String = String.Empty
     Private msImagePath As String = String.Empty
     Private moImage As Image
     Private ReadOnly moCentred As New StringFormat With {.Alignment = StringAlignment.Center, .LineAlignment = StringAlignment.Center}
@@ -141,26 +139,6 @@ Friend Class CMapView
                 g.DrawLine(oPen, oBox.X + 50 + 2 * i, oBox.Y + 6, oBox.X + 50 + 2 * i, oBox.Bottom - 6)
             End Using
         Next
-    End Sub
-
-    ''' <summary>The tooltip: a symbol's information (MouseInfoEnabled), else a group's or sector's name (DisplayTooltips).</summary>
-    Private Sub moWindow_MouseMove(ByVal sender As Object, ByVal e As MouseEventArgs) Handles moWindow.MouseMove
-        Dim oWorld As CWorld = TryCast(modUtilityMain.goWorld, CWorld)
-        If oWorld Is Nothing Then Return
-        Dim oSector As CSector = Nothing
-        Dim oGroup As CGroup = Nothing
-        Dim sSymbol As String = Nothing
-        Dim sToolTip As String = String.Empty
-        oWorld.Find(e.X, e.Y, oSector, oGroup, sSymbol)
-        If Not sSymbol Is Nothing AndAlso goUserInterface.MouseInfoEnabled Then
-            sToolTip = sSymbol & " (" & oGroup.Name & ", " & oSector.Name & ")"
-        ElseIf Not oSector Is Nothing AndAlso goUserInterface.DisplayTooltips Then
-            sToolTip = If(oGroup Is Nothing, oSector.Name, oGroup.Name)
-        End If
-        If sToolTip <> msToolTip Then
-            msToolTip = sToolTip
-            moToolTip.SetToolTip(moWindow, sToolTip)
-        End If
     End Sub
 
 End Class

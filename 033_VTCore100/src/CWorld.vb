@@ -92,24 +92,22 @@ Public Class CWorld
         Return Enumerable.Range(0, aoSizes.Count).Select(Function(i) New Point(anWidth.Take(i Mod nCols).Sum() + (i Mod nCols) * nSpaceX, anHeight.Take(i \ nCols).Sum() + (i \ nCols) * nSpaceY)).ToList()
     End Function
 
-    ''' <summary>The sector, group and symbol at (nX, nY); Nothing where there is none.</summary>
-    Public Sub Find(ByVal nX As Integer, ByVal nY As Integer, ByRef oSector As CSector, ByRef oGroup As CGroup, ByRef sSymbol As String)
-        oSector = Sectors.FirstOrDefault(Function(s) s.Bounds.Contains(nX, nY))
-        oGroup = Nothing
-        sSymbol = Nothing
-        If oSector Is Nothing Then Return
-        oGroup = oSector.Groups.FirstOrDefault(Function(g) g.Bounds.Contains(nX, nY))
-        If oGroup Is Nothing Then Return
-        Dim asCylinders As List(Of String) = oGroup.Cylinders()
-        For i As Integer = 0 To asCylinders.Count - 1
-            If oGroup.CylinderBounds(i).Contains(nX, nY) Then sSymbol = asCylinders(i)
-        Next
-    End Sub
-
-    ''' <summary>Selects what is at (nX, nY), for the map's popup menus; False where there is no sector.</summary>
+    ''' <summary>
+    ''' Selects the sector, group and symbol at (nX, nY) (Nothing where there is none), for the map's
+    ''' popup menus; False where there is no sector.
+    ''' </summary>
     Public Function HitTest(ByVal nX As Integer, ByVal nY As Integer) As Boolean
-        Find(nX, nY, SelectedSector, SelectedGroup, SelectedSymbol)
-        Return Not SelectedSector Is Nothing
+        SelectedSector = Sectors.FirstOrDefault(Function(s) s.Bounds.Contains(nX, nY))
+        SelectedGroup = Nothing
+        SelectedSymbol = Nothing
+        If SelectedSector Is Nothing Then Return False
+        SelectedGroup = SelectedSector.Groups.FirstOrDefault(Function(g) g.Bounds.Contains(nX, nY))
+        If SelectedGroup Is Nothing Then Return True
+        Dim asCylinders As List(Of String) = SelectedGroup.Cylinders()
+        For i As Integer = 0 To asCylinders.Count - 1
+            If SelectedGroup.CylinderBounds(i).Contains(nX, nY) Then SelectedSymbol = asCylinders(i)
+        Next
+        Return True
     End Function
 
     ''' <summary>Reads the saved map; a first start makes (and keeps) a world of one default sector.</summary>
