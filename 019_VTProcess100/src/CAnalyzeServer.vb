@@ -51,6 +51,13 @@ Public Class CAnalyzeServer
         Return oAnalyze
     End Function
 
+    ''' <summary>The analyses handed out so far.</summary>
+    Public Function Analyses() As List(Of CAnalyze)
+        SyncLock mcolAnalyses
+            Return New List(Of CAnalyze)(mcolAnalyses.Values)
+        End SyncLock
+    End Function
+
     Public Sub Notify(ByVal oNotify As INSAnalyzeNotify) Implements IAnalyzeManager.Notify
         SyncLock mcolNotify
             If Not mcolNotify.Contains(oNotify) Then mcolNotify.Add(oNotify)

@@ -155,6 +155,23 @@ Public Class CDataServer
         End SyncLock
     End Sub
 
+    ''' <summary>The periodicities and compressions of the series loaded for the records held; gives their number.</summary>
+    Public Function LoadedPCs(ByRef anPeriodicities() As enuPeriodicity, ByRef anCompressions() As Short) As Integer
+        Dim colPeriods As New SortedSet(Of Tuple(Of enuPeriodicity, Short))
+        Dim colRecords As List(Of CRTData)
+        SyncLock mcolRecords
+            colRecords = New List(Of CRTData)(mcolRecords.Values)
+        End SyncLock
+        For Each oRec As CRTData In colRecords
+            For Each oDP As CDP In oRec.LoadedDPs()
+                colPeriods.Add(Tuple.Create(oDP.Periodicity, oDP.Compression))
+            Next
+        Next
+        anPeriodicities = colPeriods.Select(Function(o) o.Item1).ToArray()
+        anCompressions = colPeriods.Select(Function(o) o.Item2).ToArray()
+        Return colPeriods.Count
+    End Function
+
     ''' <summary>A reference to the symbol's record, with the clients to notify of its bars and of its trades (either may be Nothing).</summary>
     Public Function GetDataReference(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType, ByVal oNotify As IOTDataNotify, ByVal oNotifyTicks As IOTDataNotifyTicks) As IOTRTData Implements IDataServer.GetDataReference
         Dim oRec As CRTData = GetReference(sSymbol, sCountry, sExchange, nSymbolType, If(CObj(oNotify), oNotifyTicks))

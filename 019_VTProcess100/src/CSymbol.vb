@@ -7,7 +7,7 @@ Imports DravoNo
 ''' </summary>
 <ComClass(CSymbolClassID, CSymbolInterfaceID)> _
 Public Class CSymbol
-    Implements IDisposable
+    Implements IDisposable, INSSymbol
 
     Public moStackTrace As StackTrace
 
@@ -32,27 +32,48 @@ Public Class CSymbol
         moStackTrace = New StackTrace(1, True)
     End Sub
 
-    Public ReadOnly Property Symbol() As String
+    Public ReadOnly Property Symbol() As String Implements INSSymbol.Symbol
         Get
             Return msSymbol
         End Get
     End Property
 
-    Public ReadOnly Property Country() As String
+    Public ReadOnly Property Country() As String Implements INSSymbol.Country
         Get
             Return msCountry
         End Get
     End Property
 
-    Public ReadOnly Property Exchange() As String
+    Public ReadOnly Property Exchange() As String Implements INSSymbol.Exchange
         Get
             Return msExchange
         End Get
     End Property
 
-    Public ReadOnly Property SymType() As enuSymbolType
+    Public ReadOnly Property SymType() As enuSymbolType Implements INSSymbol.SymbolType
         Get
             Return mnSymType
+        End Get
+    End Property
+
+    ''' <summary>The data feed serves no company names: a symbol is named by its ticker.</summary>
+    Public ReadOnly Property Name() As String Implements INSSymbol.Name
+        Get
+            Return msSymbol
+        End Get
+    End Property
+
+    ''' <summary>The data feed serves no contract details: no margin per contract.</summary>
+    Public ReadOnly Property Margin() As Double Implements INSSymbol.Margin
+        Get
+            Return 0
+        End Get
+    End Property
+
+    ''' <summary>The data feed serves no contract details: one point of price is worth one.</summary>
+    Public ReadOnly Property PriceFactor() As Double Implements INSSymbol.PriceFactor
+        Get
+            Return 1
         End Get
     End Property
 
@@ -79,7 +100,7 @@ Public Class CSymbol
     End Sub
 
     ''' <summary>Closes the symbol: it no longer has an opening stack to report.</summary>
-    Public Sub Dispose() Implements IDisposable.Dispose
+    Public Sub Dispose() Implements IDisposable.Dispose, INSSymbol.Dispose
         moStackTrace = Nothing
     End Sub
 

@@ -26,14 +26,19 @@ namespace RalvaTro
             // The data services, one of each: the feed's data folder is a setting of VelmeVik.otd.
             CIni oIni = new CIni(Path.Combine(modAppUtils.AppPath, "VelmeVik.otd"));
             VTProcess100.modMain.goDataServer = new VTProcess100.CDataServer(VTProcess100.CDataServer.DataFolderSetting(oIni));
+            // The utility object that plug-ins and the engines receive, for the profile that the settings name.
+            VTUtility100.modUtilityMain.goOTUtility = new VTCore100.CCoreLib(oIni.LoadString("Profile", "Name", "Default"));
             oIni.Dispose();
             DravoNo.modMain.goIDataServer = VTProcess100.modMain.goDataServer;
             VTProcess100.modMain.goSymbolMgr = new VTProcess100.CSymbolMgr();
             VTProcess100.modMain.goDPMgr = new VTProcess100.CDPMgr(VTProcess100.modMain.goDataServer, VTProcess100.modMain.goSymbolMgr);
             VTPatternEngine100.modMain.goPatternMgr = new VTPatternEngine100.CPatternManager();
             VTProcess100.modMain.goAnalyzeServer = new VTProcess100.CAnalyzeServer(VTProcess100.modMain.goDataServer, VTPatternEngine100.modMain.goPatternMgr);
+            VTProcess100.modMain.goAnalyzeServer.ProfileName = VTUtility100.modUtilityMain.goOTUtility.ProfileName;
             goConverted = new CMainController();
-            Application.Run(new mdiMain());
+            mdiMain oMain = new mdiMain();
+            VTUtility100.modUtilityMain.goMainWindow = new VTCore100.CWindowInfo(oMain);
+            Application.Run(oMain);
         }
     }
 }

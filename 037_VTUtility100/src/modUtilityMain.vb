@@ -39,6 +39,7 @@ Public Module modUtilityMain
     Public goAlertManager As IAlertManager
 
     Public goMainWindow As IWindowInfo
+    Public goOTUtility As IOTUtility
 
     Public goChartTemplateManager As IChartTemplateManager
     Public goEasySetupManager As IEasySetupManager
