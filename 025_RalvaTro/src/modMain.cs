@@ -35,6 +35,18 @@ namespace RalvaTro
             VTPatternEngine100.modMain.goPatternMgr = new VTPatternEngine100.CPatternManager();
             VTProcess100.modMain.goAnalyzeServer = new VTProcess100.CAnalyzeServer(VTProcess100.modMain.goDataServer, VTPatternEngine100.modMain.goPatternMgr);
             VTProcess100.modMain.goAnalyzeServer.ProfileName = VTUtility100.modUtilityMain.goOTUtility.ProfileName;
+            // The world map: its colours, its look and its sectors as saved, drawn by the main window.
+            VTCore100.modCore.goTransform = new VTCore100.CTransform();
+            VTCore100.modCore.goTransform.LoadUserPreferences(VTVotingEngine100.modVotingEngine.goSecurity.AuthorizedRT());
+            VTCore100.modCore.goUserInterface = new VTCore100.CUserInterface();
+            VTCore100.modCore.goUserInterface.LoadUserPreferences();
+            int[] anColors = null;
+            VTCore100.modCore.goTransform.CalculateContinuousColorBar(true, ref anColors);
+            VTCore100.modCore.goUserInterface.SetTranslateColors(anColors);
+            var oWorld = new VTCore100.CWorld();
+            oWorld.Load();
+            VTUtility100.modUtilityMain.goWorld = oWorld;
+            oWorld.UpdateWorld(false);
             goConverted = new CMainController();
             mdiMain oMain = new mdiMain();
             VTUtility100.modUtilityMain.goMainWindow = new VTCore100.CWindowInfo(oMain);

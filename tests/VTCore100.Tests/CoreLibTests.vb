@@ -11,7 +11,6 @@ Public Class CoreLibTests
 
     Public Sub New()
         Directory.CreateDirectory(msFolder)
-        modOTError.InitError(msFolder, "Core.log")
         ' Friday 12 January 2024 trades wholly above Thursday's high: a gap up.
         File.WriteAllLines(Path.Combine(msFolder, "IBM.csv"), {"2024-01-11,,100,101,99,100,1000", "2024-01-12,,103,104,102,104,1000"})
         VTUtility100.modUtilityMain.goGlobals = New VTUtility100.CGlobals
