@@ -32,6 +32,28 @@ Public Class COptionsDataManager
     End Class
     Private moQueuedRequests As Dictionary(Of String, OptionableRequestInfo)
 
+    ''' <summary>
+    ''' Background updates that may download at the same time; the others wait for a slot.
+    ''' </summary>
+    Private Const MAX_UPDATE_THREADS As Integer = 4
+
+    ''' <summary>
+    ''' Create the manager on the thread that runs the program's windows: the cache is merged on
+    ''' that thread (moThreadSynch, whose handle is made here).
+    ''' </summary>
+    Public Sub New()
+        maoOptionData = New Dictionary(Of String, COptionable)
+        moSemaphore = New System.Threading.Semaphore(1, 1)
+        moThreadSemaphore = New System.Threading.Semaphore(MAX_UPDATE_THREADS, MAX_UPDATE_THREADS)
+        moQueuedRequests = New Dictionary(Of String, OptionableRequestInfo)
+        ' Version 2 is the options database with the optionable flags ([UnderlyingSymbols]).
+        moDbVersionRequired = New Version(1, 0)
+        moDbVersionUnderlying = New Version(2, 0)
+        moUpdateOptionableInCache = AddressOf UpdateOptionableInCache
+        moThreadSynch = New UserControl
+        moThreadSynch.CreateControl()
+    End Sub
+
     Public Sub Initialize(ByVal sDatabasePath As String) Implements IOptionsDataManager.Initialize
         Dim osqlDB As CClientDatabase
         Dim sNativeStack As String = String.Empty

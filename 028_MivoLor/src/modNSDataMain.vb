@@ -65,6 +65,13 @@ Public Module modNSDataMain
     Public gnAdminMessageId As Integer
     Friend gbAdminMsgSaved As Boolean
 
+    ''' <summary>
+    ''' The installed data and the downloaded updates: symbol databases, history and chain files.
+    ''' </summary>
+    Public goDBCD As CFileDatabase
+    Public goDBUpdates As CFileDatabase
+    Public goTechnicalScans As CTechnicalScans
+    Public goFundamentalScans As CFundamentalScans
     Public goSymbolListManager As CSymbolListManager
     Public goGroupsManager As CCustomGroupManager
     Public goOmniVestManager As COmniVestAccountsManager
@@ -74,7 +81,7 @@ Public Module modNSDataMain
     Friend mnTranslation As Integer
     Friend gctlOmniScans As ctlOmniScans
 
-    Friend goSecurity As CSecurity
+    Public goSecurity As CSecurity
 
     ''' <summary>
     ''' With NoRecursion, a thread that already holds this lock and tries to take it again gets a
