@@ -40,6 +40,31 @@ Friend Class CTestLibrary
         File.WriteAllLines(Path.Combine(VendorPath, sSymbol & ".csv"), colLines)
     End Sub
 
+    ''' <summary>
+    ''' The program's US symbol database (installed data) with these rows: symbol, exchange,
+    ''' status ("A" active) and PE.
+    ''' </summary>
+    Public Sub WriteSymbols(ByVal aoRows()() As Object)
+        Dim sFile As String = goDBCD.GetSymbolsDatabaseName("US", enuSymbolType.enuSecurity)
+        Directory.CreateDirectory(Path.GetDirectoryName(sFile))
+        Dim oDB As dao.Database = New dao.DBEngineClass().CreateDatabase(sFile, "")
+        oDB.Execute("CREATE TABLE [Symbols] ([Symbol] TEXT, [Name] TEXT, [Country] TEXT, [Exchange] TEXT, [Type] INTEGER, [Status] TEXT, [StaticLists] TEXT, [PE] DOUBLE, [MG_IG3] INTEGER)")
+        oDB.Execute("CREATE TABLE [IndustryGroups] ([GroupId] INTEGER, [GroupName] TEXT)")
+        Dim oRS As dao.Recordset = oDB.OpenRecordset("Symbols")
+        For Each aoRow As Object() In aoRows
+            oRS.AddNew()
+            oRS.Fields("Symbol").Value = aoRow(0)
+            oRS.Fields("Name").Value = aoRow(0) & " Inc."
+            oRS.Fields("Country").Value = "US"
+            oRS.Fields("Exchange").Value = aoRow(1)
+            oRS.Fields("Type").Value = CInt(enuSymbolType.enuSecurity)
+            oRS.Fields("Status").Value = aoRow(2)
+            oRS.Fields("PE").Value = aoRow(3)
+            oRS.Update()
+        Next
+        oDB.Close()
+    End Sub
+
     ''' <summary>n closes alternating around fLevel (up and down by fSwing), so that the symbol has a volatility.</summary>
     Public Shared Function Closes(ByVal n As Integer, ByVal fLevel As Single, ByVal fSwing As Single) As Single()
         Dim afCloses(n - 1) As Single
@@ -48,4 +73,11 @@ Friend Class CTestLibrary
         Next
         Return afCloses
     End Function
+End Class
+
+''' <summary>The program's process status line, as the symbol lists write their progress to it.</summary>
+Friend Class CTestProcessStatus
+    Implements IOTProcessStatus
+    Public Property ProcessMajor As String Implements IOTProcessStatus.ProcessMajor
+    Public Property ProcessIsCancelable As Boolean Implements IOTProcessStatus.ProcessIsCancelable
 End Class
