@@ -32,6 +32,22 @@ namespace RalvaTro
             VTProcess100.modMain.goDPMgr = new VTProcess100.CDPMgr(VTProcess100.modMain.goDataServer, VTProcess100.modMain.goSymbolMgr);
             VTPatternEngine100.modMain.goPatternMgr = new VTPatternEngine100.CPatternManager();
             VTProcess100.modMain.goAnalyzeServer = new VTProcess100.CAnalyzeServer(VTProcess100.modMain.goDataServer, VTPatternEngine100.modMain.goPatternMgr);
+            // The data library (028): the vendor's downloads over the feed's files, its own data under Database, option data and symbol lists.
+            string sDatabase = Path.Combine(modAppUtils.AppPath, "Database");
+            VTUtility100.modUtilityMain.goOmniDataDownload = new OmniDataDownload.COmniDataDownload(VTProcess100.modMain.goDataServer.DataFolder);
+            var oBatchDownload = new MivoLor.CBatchDownload();
+            oBatchDownload.Initialize(sDatabase, "", "", false);
+            VTUtility100.modUtilityMain.goOmniDataBatchDownload = oBatchDownload;
+            VTUtility100.modUtilityMain.goGlobals.goLSNSData = new MivoLor.CLSNSData();
+            MivoLor.modNSDataMain.goSecurity = VTVotingEngine100.modVotingEngine.goSecurity;
+            MivoLor.modNSDataMain.goDPMgr = VTProcess100.modMain.goDPMgr;
+            VTUtility100.modUtilityMain.goOptionsDataTracing = new CTracing("OptionsData");
+            var oOptionsData = new MivoLor.COptionsDataManager();
+            oOptionsData.Initialize(sDatabase);
+            VTUtility100.modUtilityMain.goOptionsDataManager = oOptionsData;
+            MivoLor.modNSDataMain.goSymbolListManager = new MivoLor.CSymbolListManager(Path.Combine(sDatabase, "Lists.otd"));
+            MivoLor.modNSDataMain.goTechnicalScans = new MivoLor.CTechnicalScans(VTProcess100.modMain.goDPMgr);
+            MivoLor.modNSDataMain.goFundamentalScans = new MivoLor.CFundamentalScans();
             // The world map: its colours, its look and its sectors as saved, drawn by the main window.
             VTCore100.modCore.goTransform = new VTCore100.CTransform();
             VTCore100.modCore.goTransform.LoadUserPreferences(VTVotingEngine100.modVotingEngine.goSecurity.AuthorizedRT());
