@@ -45,7 +45,7 @@ namespace RalvaTro
             var oOptionsData = new MivoLor.COptionsDataManager();
             oOptionsData.Initialize(sDatabase);
             VTUtility100.modUtilityMain.goOptionsDataManager = oOptionsData;
-            MivoLor.modNSDataMain.goSymbolListManager = new MivoLor.CSymbolListManager(Path.Combine(sDatabase, "Lists.otd"));
+            MivoLor.modNSDataMain.goSymbolListManager = new MivoLor.CSymbolListManager();
             MivoLor.modNSDataMain.goTechnicalScans = new MivoLor.CTechnicalScans(VTProcess100.modMain.goDPMgr);
             MivoLor.modNSDataMain.goFundamentalScans = new MivoLor.CFundamentalScans();
             // The world map: its colours, its look and its sectors as saved, drawn by the main window.

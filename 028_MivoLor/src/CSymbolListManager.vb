@@ -4,37 +4,40 @@ Option Explicit On
 Imports DravoNo
 
 ''' <summary>
-''' What the symbol lists share: the lists database (DAOSystemLists: [Lists], one row per list
-''' with its TotalCount, and [ScanSortValues], each list's sort value per symbol), each list's
-''' membership column in the symbol database ([Symbols].[LIST_n]) and the values of a field of
-''' the symbol database, from which percentile rules take their limits.
+''' What the symbol lists share: the tables of the lists in the program's symbol database
+''' (DAOSystemLists: [Lists], one row per list with its TotalCount, and [ScanSortValues], each
+''' list's sort value per symbol, beside [Symbols], whose queries join them), each list's
+''' membership column in [Symbols] ([LIST_n]) and the values of a field of [Symbols], from
+''' which percentile rules take their limits.
 ''' </summary>
 <ComClass(COS_SymbolListMgrClassId, COS_SymbolListMgrInterfaceId, COS_SymbolListMgrEventID)>
 Public Class CSymbolListManager
 
     Private moSystemLists As dao.Database
 
-    Public Sub New()
-    End Sub
-
-    ''' <summary>Opens the lists database, creating it with its two tables when it does not exist yet.</summary>
-    Public Sub New(ByVal sListsDatabase As String)
-        Dim oEngine As New dao.DBEngineClass
-        If IO.File.Exists(sListsDatabase) Then
-            moSystemLists = oEngine.OpenDatabase(sListsDatabase)
-        Else
-            IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(sListsDatabase))
-            moSystemLists = oEngine.CreateDatabase(sListsDatabase, "")
-            moSystemLists.Execute("CREATE TABLE [Lists] ([ListID] INTEGER PRIMARY KEY, [ListName] TEXT, [TotalCount] INTEGER)")
-            moSystemLists.Execute("CREATE TABLE [ScanSortValues] ([ListId] INTEGER, [Symbol] TEXT, [Value] DOUBLE)")
-        End If
-    End Sub
-
+    ''' <summary>
+    ''' The program's symbol database, opened the first time it is asked for; the two tables of
+    ''' the lists are made there when it does not have them yet.
+    ''' </summary>
     Public ReadOnly Property DAOSystemLists() As dao.Database
         Get
+            If moSystemLists Is Nothing Then
+                Dim oDB As dao.Database = New dao.DBEngineClass().OpenDatabase(goDBCD.GetSymbolsDatabaseName(GlobalCountry(), enuSymbolType.enuSecurity))
+                CreateTable(oDB, "Lists", "[ListID] INTEGER PRIMARY KEY, [ListName] TEXT, [TotalCount] INTEGER")
+                CreateTable(oDB, "ScanSortValues", "[ListId] INTEGER, [Symbol] TEXT, [Value] DOUBLE")
+                moSystemLists = oDB
+            End If
             Return moSystemLists
         End Get
     End Property
+
+    Private Shared Sub CreateTable(ByVal oDB As dao.Database, ByVal sTable As String, ByVal sColumns As String)
+        Try
+            oDB.OpenRecordset("SELECT * FROM [" & sTable & "] WHERE 1=0").Close()
+        Catch ex As Exception
+            oDB.Execute("CREATE TABLE [" & sTable & "] (" & sColumns & ")")
+        End Try
+    End Sub
 
     ''' <summary>
     ''' Clears the list's membership column in the program's symbol database; with bCreate the

@@ -48,7 +48,7 @@ Friend Class CTestLibrary
         Dim sFile As String = goDBCD.GetSymbolsDatabaseName("US", enuSymbolType.enuSecurity)
         Directory.CreateDirectory(Path.GetDirectoryName(sFile))
         Dim oDB As dao.Database = New dao.DBEngineClass().CreateDatabase(sFile, "")
-        oDB.Execute("CREATE TABLE [Symbols] ([Symbol] TEXT, [Name] TEXT, [Country] TEXT, [Exchange] TEXT, [Type] INTEGER, [Status] TEXT, [StaticLists] TEXT, [PE] DOUBLE, [MG_IG3] INTEGER)")
+        oDB.Execute("CREATE TABLE [Symbols] ([Symbol] TEXT, [Name] TEXT, [Country] TEXT, [Exchange] TEXT, [Type] INTEGER, [Status] TEXT, [StaticLists] TEXT, [PE] DOUBLE, [Classification] TEXT, [OmniDataClass] TEXT, [MGSECT] TEXT, [MG_IG2] TEXT, [MG_IG3] INTEGER)")
         oDB.Execute("CREATE TABLE [IndustryGroups] ([GroupId] INTEGER, [GroupName] TEXT)")
         Dim oRS As dao.Recordset = oDB.OpenRecordset("Symbols")
         For Each aoRow As Object() In aoRows
