@@ -130,6 +130,13 @@ Public Class CAnalyze
         End SyncLock
     End Sub
 
+    ''' <summary>The strategies of the vote lines registered for the symbol.</summary>
+    Friend Function Strategies() As List(Of String)
+        SyncLock mcolVoteLines
+            Return mcolVoteLines.Select(Function(o) o.sStrategy).Distinct(StringComparer.OrdinalIgnoreCase).ToList()
+        End SyncLock
+    End Function
+
     Public Sub RemoveVoteLine(ByVal oVoteLine As CVoteLineBase)
         SyncLock mcolVoteLines
             mcolVoteLines.RemoveAll(Function(o) o.oVoteLine Is oVoteLine)

@@ -5,11 +5,12 @@ Imports DravoNo
 ''' of a symbol that the data server holds it analyses the bars that the new one completed: the
 ''' patterns of the pattern libraries (through the pattern manager) and the vote lines registered for
 ''' the symbol in that period; each registered INSAnalyzeNotify hears of the patterns found
-''' (NotifyPattern) and of the signal (NotifyVote).
+''' (NotifyPattern) and of the signal (NotifyVote). It is the program's strategy manager too
+''' (modUtilityMain.goVote): the strategies are those of the registered vote lines.
 ''' </summary>
 <ComClass(CAnalyzeServerClassID, CAnalyzeServerInterfaceID)> _
 Public Class CAnalyzeServer
-    Implements IAnalyzeManager, IOTDataNotify
+    Implements IAnalyzeManager, IOTDataNotify, VTUtility100.IStrategyManager
 
     Private ReadOnly mcolAnalyses As New Dictionary(Of String, CAnalyze)(StringComparer.OrdinalIgnoreCase)
     Private ReadOnly mcolNotify As New List(Of INSAnalyzeNotify)
@@ -56,6 +57,17 @@ Public Class CAnalyzeServer
         SyncLock mcolAnalyses
             Return New List(Of CAnalyze)(mcolAnalyses.Values)
         End SyncLock
+    End Function
+
+    ''' <summary>The strategies of the vote lines registered for any symbol, sorted by name.</summary>
+    Public Function GetStrategyNames(ByRef asStrategyNames() As String) As Integer Implements VTUtility100.IStrategyManager.GetStrategyNames
+        Dim colNames As New SortedSet(Of String)(StringComparer.OrdinalIgnoreCase)
+        For Each oAnalyze As CAnalyze In Analyses()
+            colNames.UnionWith(oAnalyze.Strategies())
+        Next
+        colNames.Remove(String.Empty)
+        asStrategyNames = colNames.ToArray()
+        Return asStrategyNames.Length
     End Function
 
     Public Sub Notify(ByVal oNotify As INSAnalyzeNotify) Implements IAnalyzeManager.Notify

@@ -23,6 +23,18 @@ Public Class CPatternManager
         Return colFound.ToArray()
     End Function
 
+    ''' <summary>
+    ''' The patterns that FindPatterns looks for, one for each pattern of the libraries; a pattern's
+    ''' name is its short name too, and the patterns it finds are named after it ("Gap" finds "Gap Up").
+    ''' </summary>
+    Public Function GetEnabledPatternInfo() As CPatternSettings()
+        Dim colSettings As New List(Of CPatternSettings)
+        For Each oPattern As DravoNo.CPatternBase In Patterns().Values
+            colSettings.Add(New CPatternSettings(New CPatternInfo(oPattern.Name, oPattern.Name), True))
+        Next
+        Return colSettings.ToArray()
+    End Function
+
     ''' <summary>gcolPatterns, created on first use; a pattern that cannot be created is logged and left out.</summary>
     Private Function Patterns() As SortedList
         SyncLock masPatternProgIds

@@ -290,7 +290,7 @@ Partial Class frmEditAlert
         '
         'cmdTestWAV
         '
-        Me.cmdTestWAV.Image = CType(resources.GetObject("cmdTestWAV.Image"), System.Drawing.Image)
+        Me.cmdTestWAV.Image = New System.Drawing.Bitmap(16, 16)
         Me.cmdTestWAV.Location = New System.Drawing.Point(300, 16)
         Me.cmdTestWAV.Name = "cmdTestWAV"
         Me.cmdTestWAV.Size = New System.Drawing.Size(20, 20)
@@ -421,7 +421,7 @@ Partial Class frmEditAlert
         '
         'ImageListShort
         '
-        Me.ImageListShort.ImageStream = CType(resources.GetObject("ImageListShort.ImageStream"), System.Windows.Forms.ImageListStreamer)
+        Me.ImageListShort.Images.AddRange(New System.Drawing.Image() {New System.Drawing.Bitmap(16, 16), New System.Drawing.Bitmap(16, 16), New System.Drawing.Bitmap(16, 16)})
         Me.ImageListShort.TransparentColor = System.Drawing.Color.Transparent
         Me.ImageListShort.Images.SetKeyName(0, "PendingShortControlBg.bmp")
         Me.ImageListShort.Images.SetKeyName(1, "shortControlBg.bmp")
@@ -438,7 +438,7 @@ Partial Class frmEditAlert
         '
         'ImageListLong
         '
-        Me.ImageListLong.ImageStream = CType(resources.GetObject("ImageListLong.ImageStream"), System.Windows.Forms.ImageListStreamer)
+        Me.ImageListLong.Images.AddRange(New System.Drawing.Image() {New System.Drawing.Bitmap(16, 16), New System.Drawing.Bitmap(16, 16), New System.Drawing.Bitmap(16, 16)})
         Me.ImageListLong.TransparentColor = System.Drawing.Color.Transparent
         Me.ImageListLong.Images.SetKeyName(0, "PendingLongControlBg.bmp")
         Me.ImageListLong.Images.SetKeyName(1, "longControlBg.bmp")
@@ -553,19 +553,17 @@ Partial Class frmEditAlert
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.tdbPatterns.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
         Me.tdbPatterns.GroupByCaption = "Drag a column header here to group by that column"
-        Me.tdbPatterns.Images.Add(CType(resources.GetObject("tdbPatterns.Images"), System.Drawing.Image))
+        Me.tdbPatterns.Images.Add(New System.Drawing.Bitmap(16, 16))
         Me.tdbPatterns.Location = New System.Drawing.Point(6, 16)
         Me.tdbPatterns.MarqueeStyle = C1.Win.C1TrueDBGrid.MarqueeEnum.DottedCellBorder
         Me.tdbPatterns.Name = "tdbPatterns"
         Me.tdbPatterns.PreviewInfo.Location = New System.Drawing.Point(0, 0)
         Me.tdbPatterns.PreviewInfo.Size = New System.Drawing.Size(0, 0)
         Me.tdbPatterns.PreviewInfo.ZoomFactor = 75
-        Me.tdbPatterns.PrintInfo.PageSettings = CType(resources.GetObject("tdbPatterns.PrintInfo.PageSettings"), System.Drawing.Printing.PageSettings)
         Me.tdbPatterns.RecordSelectors = False
         Me.tdbPatterns.Size = New System.Drawing.Size(266, 84)
         Me.tdbPatterns.TabIndex = 23
         Me.tdbPatterns.Text = "C1TrueDBGrid1"
-        Me.tdbPatterns.PropBag = resources.GetString("tdbPatterns.PropBag")
         '
         'cmdClearAllPatterns
         '

@@ -445,6 +445,10 @@ Friend Class frmEditAlert
                     Exit Sub
                 End If
             Next nItem
+            'Not in the list yet: add it and select it
+            mbLoaded = False
+            lstWAVFile.SelectedIndex = lstWAVFile.Items.Add(sValue)
+            mbLoaded = True
         Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
@@ -739,7 +743,7 @@ Friend Class frmEditAlert
     ''' <summary>
     ''' Call only after ValidateData has returned True.
     ''' </summary>
-    Friend Sub GetValues(ByVal oAlert As IAlert)
+    Friend Sub GetValues(ByRef oAlert As IAlert)
         Dim j As Integer
         Dim s() As String
         Dim nCount As Integer

@@ -1,8 +1,10 @@
 ' Types of this library that the host fills in and that the library only holds (modUtilityMain,
-' modGlobals, CGlobals): nothing here calls a member of them.
+' modGlobals, CGlobals).
 
 ''' <summary>The strategy manager of the host (modUtilityMain.goVote).</summary>
 Public Interface IStrategyManager
+    ''' <summary>The names of the strategies whose signals the program follows; the number of names.</summary>
+    Function GetStrategyNames(ByRef asStrategyNames() As String) As Integer
 End Interface
 
 ''' <summary>The host's trade-period manager (modUtilityMain.goTradePeriodMgr).</summary>
