@@ -1,5 +1,5 @@
 ''' <summary>The program's objects that this library's classes use.</summary>
-Friend Module modMain
+Friend Module modBrokerageEngine
 
     ''' <summary>The program's licence broker (created at the start).</summary>
     Friend ReadOnly Property goSecurity() As VTVotingEngine100.CSecurity
