@@ -416,8 +416,28 @@ namespace RalvaTro
         }
 
         // Map popup: alerts
+        /// <summary>
+        /// A new alert through the alert manager's dialog, on the symbol right-clicked on the map, else
+        /// on the symbols of the group right-clicked.
+        /// </summary>
         public void mnuPopupAddAlertClick(bool bFL)
         {
+            var oWorld = (VTCore100.CWorld)VTUtility100.modUtilityMain.goWorld;
+            int nAlertID = 0;
+            if (!string.IsNullOrEmpty(oWorld.SelectedSymbol))
+            {
+                INSSymbol oSymbol = null;
+                if (VTUtility100.modUtilityMain.goOTUtility.GetSymbolInfo(oWorld.SelectedSymbol, "", ref oSymbol))
+                    VTUtility100.modUtilityMain.goAlertManager.AddRegularAlert(oSymbol, 0, false, ref nAlertID);
+            }
+            else if (oWorld.SelectedGroup != null)
+            {
+                string[] asSymbols = oWorld.SelectedGroup.Symbols.ToArray();
+                string[] asCountries = new string[asSymbols.Length];
+                string[] asExchanges = new string[asSymbols.Length];
+                enuSymbolType[] anSymbolTypes = new enuSymbolType[asSymbols.Length];
+                VTUtility100.modUtilityMain.goAlertManager.AddGroupAlert(oWorld.SelectedGroup.Name, ref asSymbols, ref asCountries, ref asExchanges, ref anSymbolTypes, ref nAlertID);
+            }
         }
 
         public void mnuPopupAlertsDeleteAllAcknowledgedClick()

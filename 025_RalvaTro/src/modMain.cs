@@ -35,6 +35,9 @@ namespace RalvaTro
             VTPatternEngine100.modMain.goPatternMgr = new VTPatternEngine100.CPatternManager();
             VTProcess100.modMain.goAnalyzeServer = new VTProcess100.CAnalyzeServer(VTProcess100.modMain.goDataServer, VTPatternEngine100.modMain.goPatternMgr);
             VTProcess100.modMain.goAnalyzeServer.ProfileName = VTUtility100.modUtilityMain.goOTUtility.ProfileName;
+            // The strategies are those of the analysis server's vote lines; the alerts fire on what it and the data server find.
+            VTUtility100.modUtilityMain.goVote = VTProcess100.modMain.goAnalyzeServer;
+            VTUtility100.modUtilityMain.goAlertManager = new VTBrokerageEngine100.CAlertManager(VTUtility100.modUtilityMain.goOTUtility, VTProcess100.modMain.goDataServer, VTProcess100.modMain.goAnalyzeServer);
             // The data library (028): the vendor's downloads over the feed's files, its own data under Database, option data and symbol lists.
             string sDatabase = Path.Combine(modAppUtils.AppPath, "Database");
             VTUtility100.modUtilityMain.goOmniDataDownload = new OmniDataDownload.COmniDataDownload(VTProcess100.modMain.goDataServer.DataFolder);

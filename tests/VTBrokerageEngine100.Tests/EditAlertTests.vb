@@ -32,6 +32,7 @@ Public Class EditAlertTests
             oForm.Initialize("", "", {enuPeriodicity.enuPeriodDaily, enuPeriodicity.enuPeriodWeekly}, {1S, 1S}, Nothing)
             oForm.Show()
             oForm.optPattern.Checked = True
+            Assert.False(oForm.tdbPatterns.Splits(0).DisplayColumns("ShortName").Visible)
             CType(oForm.tdbPatterns.DataSource, DataView)(0)("Enabled") = True
             oForm.optDay.Checked = True
             oForm.chkPlaySound.Checked = False
