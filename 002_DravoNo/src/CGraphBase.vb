@@ -2,6 +2,9 @@
 Public MustInherit Class CGraphBase
     Implements IOTGraph
 
+    ''' <summary>The chart's data that the graph draws on, as Initialize gives it.</summary>
+    Protected moDP As COTDPBase
+
     Public MustOverride Sub Initialize(ByVal oPicture As IOTPicture, ByVal oGraphManager As IOTGraphManager, ByVal oDP As COTDPBase) Implements IOTGraph.Initialize
     Public MustOverride Sub Terminate() Implements IOTGraph.Terminate
     Public MustOverride ReadOnly Property Name() As String Implements IOTGraph.Name
