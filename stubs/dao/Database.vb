@@ -63,13 +63,16 @@ Namespace dao
 
         ''' <summary>
         ''' The Jet forms that the program's statements use and SQLite would refuse or misread:
-        ''' "DELETE * FROM", and the IMAGE and MEMO column types, which SQLite would give numeric
-        ''' affinity (the other Jet types get the right one from their names).
+        ''' "DELETE * FROM", the IMAGE and MEMO column types, which SQLite would give numeric
+        ''' affinity (the other Jet types get the right one from their names), and the wildcards of
+        ''' a Like pattern.
         ''' </summary>
         Friend Shared Function JetToSqlite(ByVal sSQL As String) As String
             sSQL = Regex.Replace(sSQL, "^\s*DELETE\s+\*\s+FROM\b", "DELETE FROM", RegexOptions.IgnoreCase)
             sSQL = Regex.Replace(sSQL, "\bIMAGE\b(?=\s*[,)])", "BLOB", RegexOptions.IgnoreCase)
             sSQL = Regex.Replace(sSQL, "\bMEMO\b(?=\s*[,)])", "TEXT", RegexOptions.IgnoreCase)
+            ' Jet's Like wildcards * and ? are SQLite's % and _.
+            sSQL = Regex.Replace(sSQL, "(\bLike\s+')([^']*)'", Function(m) m.Groups(1).Value & m.Groups(2).Value.Replace("*"c, "%"c).Replace("?"c, "_"c) & "'", RegexOptions.IgnoreCase)
             Return sSQL
         End Function
 
