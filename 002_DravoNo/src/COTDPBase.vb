@@ -29,8 +29,14 @@ Public MustInherit Class COTDPBase
     End Function
 
     ''' <summary>The calculation of the given type and term, kept under the number of the type.</summary>
-    Public Overridable Function GetDPCalculation(ByVal nType As enuDPCalculationType, ByVal nTerm As enuTerm, ByVal oParameters As Object) As Object
+    Public Overridable Function GetDPCalculation(ByVal nType As enuDPCalculationType, ByVal nTerm As enuTerm, Optional ByVal oParameters As Object = Nothing) As Object
         Return GetCalculation(CStr(CInt(nType)))
+    End Function
+
+    ''' <summary>Another symbol's series in the given periodicity and compression (GetDPExEx, no reference kept).</summary>
+    Public Overridable Function GetDPEx(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType, _
+                                        ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) As COTDPBase
+        Return GetDPExEx(sSymbol, sCountry, sExchange, nSymbolType, nPeriodicity, nCompression, False)
     End Function
 
 End Class

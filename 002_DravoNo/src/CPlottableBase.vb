@@ -150,6 +150,13 @@ Public MustInherit Class CPlottableBase
         End Get
     End Property
 
+    ''' <summary>True once the plug-in's rule is ready to run.</summary>
+    Public Overridable ReadOnly Property Compiled() As Boolean
+        Get
+            Return True
+        End Get
+    End Property
+
     Public Overridable Sub Dispose()
     End Sub
 

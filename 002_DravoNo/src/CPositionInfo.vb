@@ -11,7 +11,7 @@ Public Class CPositionInfo
     Public SymbolType As enuSymbolType
     Public OrderClass As IOrder.enuOrderClass
     Public LegID As Integer
-    Public Contract As IOptionContract
+    Public Contract As IOption
     Public Quantity As Single
     Public Open As Boolean
     Public EntryPrice As Double
@@ -26,4 +26,19 @@ Public Class CPositionInfo
     Public OptionExpiration As Integer
     Public OptionOffsetAmount As Single
     Public OptionRoll As Integer
+
+    Public Sub New()
+    End Sub
+
+    ''' <summary>
+    ''' A position that is open (bOpen) or planned, with its implied volatility and interest by
+    ''' record sized to the series oDP (none without one).
+    ''' </summary>
+    Public Sub New(ByVal oDP As CNSDPBase, ByVal bOpen As Boolean)
+        Open = bOpen
+        If oDP IsNot Nothing AndAlso oDP.NumRec > 0 Then
+            ReDim IV(oDP.NumRec - 1)
+            ReDim Interest(oDP.NumRec - 1)
+        End If
+    End Sub
 End Class

@@ -60,7 +60,7 @@ Public MustInherit Class CStopBase
     End Property
 
     ''' <summary>True once the stop's rule is ready to run.</summary>
-    Public Overridable ReadOnly Property Compiled() As Boolean
+    Public Overrides ReadOnly Property Compiled() As Boolean
         Get
             Return True
         End Get
@@ -166,6 +166,126 @@ Public MustInherit Class CStopBase
                 Exit For
             End If
         Next nRec
+    End Sub
+
+    ''' <summary>True for a stop that gives a profit level (this base: one that is not a stop loss).</summary>
+    Public Overridable ReadOnly Property ProfitLevelType() As Boolean
+        Get
+            Return Not StopLossType
+        End Get
+    End Property
+
+    ''' <summary>Whether the stop works its level out from the entry as EntryCalcOption says (this base does).</summary>
+    Public Overridable ReadOnly Property CalcOptionUsed() As Boolean
+        Get
+            Return True
+        End Get
+    End Property
+
+    ''' <summary>Whether the stop arms (Active, Threshold); this base's fixed stop does not.</summary>
+    Public Overridable ReadOnly Property ActiveOptionUsed() As Boolean
+        Get
+            Return False
+        End Get
+    End Property
+
+    ''' <summary>The number of lines the stop draws: its level.</summary>
+    Public Overridable ReadOnly Property NumLines() As Integer
+        Get
+            Return 1
+        End Get
+    End Property
+
+    ''' <summary>Parameter nParam as a number (this base's parameters are numbers).</summary>
+    Public Overridable ReadOnly Property ParameterFixedValue(ByVal nParam As Integer) As Single
+        Get
+            Return ParameterValue(nParam)
+        End Get
+    End Property
+
+    ''' <summary>The distance from the entry at which an arming stop arms, in the stop's unit.</summary>
+    Public Overridable Property Threshold() As Single
+
+    ''' <summary>
+    ''' Sets parameter 0 so that the stop's level for an entry of fEntry on nEntryRec is fLevel:
+    ''' their distance in the stop's unit (points, percent of the entry, ATRs of the entry bar).
+    ''' </summary>
+    Public Overridable Sub CalculateParam(ByVal fEntry As Single, ByVal fLevel As Single, ByVal oDP As CNSDPBase, ByVal oIndicators As CIndicatorLibBase, _
+                                          ByVal nEntryRec As Integer, ByVal nLastRec As Integer, ByVal bLong As Boolean, ByVal aoPositions() As CPositionInfo)
+        ParameterValue(0) = InUnit(Math.Abs(fEntry - fLevel), fEntry, oDP, nEntryRec)
+    End Sub
+
+    ''' <summary>Sets Threshold from a distance in points (fThreshold) for an entry of fEntry on nEntryRec.</summary>
+    Public Overridable Sub CalculateThreshold(ByVal fEntry As Single, ByVal fThreshold As Single, ByVal oDP As CNSDPBase, ByVal oIndicators As CIndicatorLibBase, _
+                                              ByVal nEntryRec As Integer, ByVal nLastRec As Integer, ByVal bLong As Boolean, ByVal aoPositions() As CPositionInfo)
+        Threshold = InUnit(Math.Abs(fThreshold), fEntry, oDP, nEntryRec)
+    End Sub
+
+    Private Function InUnit(ByVal fPoints As Single, ByVal fEntry As Single, ByVal oDP As CNSDPBase, ByVal nRec As Integer) As Single
+        Select Case mnUnit
+            Case enuPriceUnit.enuPriceUnitPercent
+                If fEntry <> 0 Then Return fPoints * 100 / fEntry
+            Case enuPriceUnit.enuPriceUnitATR
+                If oDP IsNot Nothing AndAlso nRec >= 0 AndAlso nRec < oDP.NumRec AndAlso oDP.ATR(nRec) <> 0 Then Return fPoints / oDP.ATR(nRec)
+        End Select
+        Return fPoints
+    End Function
+
+    ''' <summary>Orders stops by name, then by their parameters' values.</summary>
+    Public Overridable Function CompareTo(ByVal oStop As CStopBase) As Integer
+        Dim nResult As Integer
+        Dim nParam As Integer
+        If oStop Is Nothing Then Return 1
+        nResult = String.Compare(Name, oStop.Name, StringComparison.OrdinalIgnoreCase)
+        If nResult <> 0 Then Return nResult
+        nResult = NumParameters.CompareTo(oStop.NumParameters)
+        If nResult <> 0 Then Return nResult
+        For nParam = 0 To NumParameters - 1
+            nResult = ParameterValue(nParam).CompareTo(oStop.ParameterValue(nParam))
+            If nResult <> 0 Then Return nResult
+        Next nParam
+        Return 0
+    End Function
+
+    ''' <summary>
+    ''' Draws the stop's level over the price bars for each entry in oSignals, from the entry's
+    ''' record to the exit that follows it (or the last bar), in the stop's line colour, style and
+    ''' width.
+    ''' </summary>
+    Public Overridable Sub Plot(ByVal oDP As CNSDPBase, ByVal oSignals As CSignalsBase, ByVal oIndicators As CIndicatorLibBase, _
+                                ByVal oSystemPlot As CSystemPlotBase, ByVal anLongScore() As Short, ByVal anShortScore() As Short)
+        Dim nIndex As Integer
+        Dim nNext As Integer
+        Dim nEndRec As Integer
+        Dim tSignal As CSignalsBase.TypeSignal
+        Dim tExit As INSStops.TypeExitInfo
+        Dim bLong As Boolean
+        Dim fLevel As Single
+        Dim afValues() As Single
+
+        If oDP Is Nothing OrElse oSignals Is Nothing OrElse oSystemPlot Is Nothing OrElse oDP.NumRec <= 0 Then Exit Sub
+        For nIndex = 0 To oSignals.SignalCount - 1
+            tSignal = oSignals.SignalAt(nIndex)
+            If (tSignal.nSignal And (enuSignals.enuSignalsLong Or enuSignals.enuSignalsShort)) = 0 Then Continue For
+            If tSignal.nRec < 0 OrElse tSignal.nRec >= oDP.NumRec Then Continue For
+            bLong = (tSignal.nSignal And enuSignals.enuSignalsLong) <> 0
+            nEndRec = oDP.NumRec - 1
+            For nNext = nIndex + 1 To oSignals.SignalCount - 1
+                If (oSignals.SignalAt(nNext).nSignal And enuSignals.enuSignalsExit) <> 0 Then
+                    nEndRec = Math.Min(nEndRec, Math.Max(tSignal.nRec, oSignals.SignalAt(nNext).nRec))
+                    Exit For
+                End If
+            Next nNext
+            tExit = Nothing
+            tExit.nExitBar = nEndRec
+            CalculateExit(bLong, oDP, oIndicators, tSignal.nRec, tSignal.fPrice, True, anLongScore, anShortScore, tSignal.aoPositions, tExit)
+            fLevel = If(StopLossType, tExit.fCurrentLossLevel, tExit.fCurrentProfitLevel)
+            ReDim afValues(nEndRec - tSignal.nRec)
+            For nNext = 0 To afValues.Length - 1
+                afValues(nNext) = fLevel
+            Next nNext
+            oSystemPlot.PlotPriceIndicator(tSignal.nRec, nEndRec, afValues, System.Drawing.ColorTranslator.ToWin32(LineColor(0)), LineStyle(0), LineWidth(0))
+        Next nIndex
     End Sub
 
 End Class

@@ -33,7 +33,7 @@ Public Interface IOTPicture
     Sub Triangle(ByVal fX1 As Single, ByVal fY1 As Single, ByVal fX2 As Single, ByVal fY2 As Single, ByVal fX3 As Single, ByVal fY3 As Single, ByVal nBorderColor As Integer, ByVal nFillColor As Integer)
     Sub Polygon(ByVal afX() As Single, ByVal afY() As Single, ByVal nNumPoints As Integer, ByVal nBorderColor As Integer, ByVal nFillColor As Integer)
     Sub PolyLineIntoMargin(ByVal afY() As Single, ByVal afX() As Single, ByVal nNumPoints As Integer, ByVal nColor As Integer)
-    Sub Text(ByVal sText As String, ByVal fX As Single, ByVal fY As Single, ByVal fWidth As Single, ByVal fHeight As Single, ByVal nColor As Integer, ByVal oFont As Object, ByVal nFormat As enuTextFormat)
+    Sub Text(ByVal sText As String, ByVal fX As Single, ByVal fY As Single, ByVal fWidth As Single, ByVal fHeight As Single, ByVal nColor As Integer, ByVal oFont As Object, Optional ByVal nFormat As enuTextFormat = enuTextFormat.enuTextFormatLeftTop)
     Sub ClipText(ByVal fX As Single, ByVal fY As Single, ByVal nFormat As enuTextFormat, ByVal fLeft As Single, ByVal fRight As Single, ByVal fTop As Single, ByVal fBottom As Single, ByVal sText As String, ByVal nColor As Integer, ByVal oFont As Object)
     Function TextWidthEx(ByVal sText As String, ByVal oFont As Object) As Single
     Function TextHeightEx(ByVal sText As String, ByVal oFont As Object) As Single

@@ -171,6 +171,7 @@ Public Interface IOrder
 		' Names the other parts use for the members just added
 		enuOptionOrder = ocOption
 		OrderClass_Option = ocOption
+		[Short] = enuStockFuture
 	End Enum
 
 	<System.Runtime.InteropServices.Guid("54346AEA-EF10-4D88-B41D-0426F6C89346")> _
@@ -321,6 +322,7 @@ Public Interface IOrder
 		GoodTillCancel = enuGTC
 		enuGoodTillCancel = enuGTC
 		tifGoodUntilCanceled = enuGTC
+		[Day] = enuDay
 	End Enum
 
 	<System.Runtime.InteropServices.Guid("36FBA6AB-289F-4281-A3DA-CA896222B250")> _

@@ -156,20 +156,22 @@ Public Interface ITradeCondition
         enuTimerCondition = enuVirtual
         enuIfThenCondition = enuBoth
         enuOrderBlock = enuOrder
-        ' Members the other parts use that this list lacked
-        EntryCondition = 4
-        ExitCondition = 5
-        VBAFormula = 6
-        VBAAction = 7
-        Loose = 8
-        [Default] = 9
-        conditionOR = 10
-        MARKET = 11
-        enuPreCondition = 12
-        enuPositionSize = 13
-        enuConfirmation = 14
-        enuObservation = 15
-        enuBarData = 16
+        ' Names of the conditions that place orders: without a virtual condition (enuOrder), or
+        ' with one (enuBoth). Where a file tells two of them apart, they are the two members.
+        EntryCondition = enuOrder
+        ExitCondition = enuBoth
+        enuPreCondition = enuOrder
+        enuPositionSize = enuBoth
+        Loose = enuOrder
+        [Default] = enuBoth
+        conditionOR = enuOrder
+        MARKET = enuOrder
+        enuConfirmation = enuOrder
+        enuBarData = enuOrder
+        enuObservation = enuBoth
+        ' A script condition: the formula alone (enuVirtual), or with the orders it acts through
+        VBAFormula = enuVirtual
+        VBAAction = enuBoth
     End Enum
     ''' <summary>
     ''' enuNone is -1, which makes enuStop 0. An uninitialized field therefore reads as enuStop,
@@ -201,8 +203,8 @@ Public Interface ITradeCondition
         vtOmniScript = enuVBA
         VirtualType_OmniScript = enuVBA
         Condition = enuStop
+        Scale = enuVBA
         ' Members the other parts use that this list lacked
-        Scale = 4
         VirtualType_Custom = 5
         TradePlan = 6
         enuVirtualPreTradeEntryCondition = 7

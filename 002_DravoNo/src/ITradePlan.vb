@@ -159,7 +159,7 @@ Public Interface ITradePlan
     Function GetExpectedLegs(ByVal nStep As Integer, ByVal oDP As CNSDPBase, ByVal nStepStartRec As Integer) As Dictionary(Of Integer, IOrderClassInfo)
     Function GetRecentOrderLevel(ByVal nLegID As Integer, ByVal oDP As CNSDPBase, ByVal nRec As Integer) As Double
     Sub CopyLegInfo(ByVal oOrder As ITradePlanOrder)
-    Sub SetOptionContractForLeg(ByVal oContract As IOptionContract, ByVal nLegID As Integer)
+    Sub SetOptionContractForLeg(ByVal oContract As IOption, ByVal nLegID As Integer)
     Function FirstOrder(ByVal nLegID As Integer) As ITradePlanOrder
     Function FirstOrderInLeg(ByVal nStep As Integer, ByVal nCondition As Integer, ByVal nOrder As Integer) As Boolean
     Function LegOrders(ByVal nLegID As Integer, ByVal bCurrentStepOnly As Boolean, ByVal bSubmittedOnly As Boolean, ByVal bFilledOnly As Boolean) As List(Of ITradePlanOrder)
@@ -168,5 +168,12 @@ Public Interface ITradePlan
     Sub ApplySpreadRatio(ByVal fRatio As Single)
     Function GetStepSummary(ByVal nStep As Integer) As String
     Function DetermineInitialQuantity(ByVal fQuantity As Single) As Single
+    Function CompareTo(ByVal oTradePlan As ITradePlan, ByVal bInvertVBAFormulae As Boolean) As Integer
+    Function ValidateCondition(ByVal nSymbolType As enuSymbolType, ByVal nStep As Integer, ByVal nCondition As Integer, ByVal oOrderSupport As IOrderSupport, ByVal oDP As CNSDPBase, ByRef nError As enuValidationError, ByRef sError As String) As Boolean
+    Sub AddTradeStep(ByVal oStep As ITradeStep)
+    Sub InsertTradeStep(ByVal nIndex As Integer, ByVal oStep As ITradeStep)
+    Sub RemoveTradeStep(ByVal nIndex As Integer)
+    Sub UpdateNextStep(ByVal nStep As Integer, ByVal nCondition As Integer, ByVal nNextStep As Integer)
+    Function GetLegID(ByVal oOrder As ITradePlanOrder) As Integer
 
 End Interface

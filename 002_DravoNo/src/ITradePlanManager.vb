@@ -62,6 +62,21 @@ Public Interface ITradePlanManager
     Default ReadOnly Property Item(ByVal sChartID As String) As CGraphBase
     ReadOnly Property FulcrumManager() As IFulcrumManager
     ReadOnly Property ThrottleTrades() As SortedList(Of String, TypeThrottleTrade)
+    Function TradePlanState(ByVal oDP As CNSDPBase, ByVal fLevel As Single) As ITradePlan.TypeTradePlanState
+    Function TemplateNames() As List(Of String)
+    Function TemplateNames(ByVal nTarget As ITradePlanTemplate.enuTemplateTarget) As List(Of String)
+    Function TradePlanTemplate(ByVal sName As String) As ITradePlanTemplate
+    Function Templates(ByVal nTarget As ITradePlanTemplate.enuTemplateTarget) As List(Of ITradePlanTemplate)
+    Function CloneTradePlan(ByVal oTradePlan As ITradePlan) As ITradePlan
+    Function SaveTemplate(ByVal oTemplate As ITradePlanTemplate, ByRef sError As String) As Boolean
+    Sub AdjustOrder(ByVal oDP As CNSDPBase, ByVal nStep As Integer, ByVal nCondition As Integer, ByVal nOrder As Integer, ByVal fLevel As Single, ByVal bThreshold As Boolean)
+    Function ReplaceOrder(ByVal oDP As CNSDPBase, ByVal nStep As Integer, ByVal nCondition As Integer, ByVal nOrder As Integer, ByVal fLevel As Single, ByVal bThreshold As Boolean, ByRef sError As String) As Boolean
+    Sub AdjustStop(ByVal oDP As CNSDPBase, ByVal nStep As Integer, ByVal nCondition As Integer, ByVal bThreshold As Boolean, ByVal fEntryLevel As Single, ByVal fInitialLevel As Single, ByVal fNewLevel As Single)
+    Function ReplaceStop(ByVal oDP As CNSDPBase, ByVal nStep As Integer, ByVal nCondition As Integer, ByVal bThreshold As Boolean, ByVal fEntryLevel As Single, ByVal fInitialLevel As Single, ByVal fNewLevel As Single, ByRef sError As String) As Boolean
+    Sub CancelOrder(ByVal oDP As CNSDPBase, ByVal nStep As Integer, ByVal nCondition As Integer, ByVal nOrder As Integer)
+    Sub RemoveStop(ByVal oDP As CNSDPBase, ByVal nStep As Integer, ByVal nCondition As Integer)
+    Sub ShowStopDetails(ByVal oDP As CNSDPBase, ByVal nStep As Integer, ByVal nCondition As Integer)
+    Function GetPositionInfo(ByVal oTradePlan As ITradePlan, ByVal oDP As CNSDPBase) As List(Of CPositionInfo)
     Sub DisplayBasketUI(ByVal sGroup As String, ByRef asSymbol() As String, ByRef asCountry() As String, ByRef asExchange() As String, ByRef anSymbolType() As enuSymbolType, ByRef asName() As String)
 
 End Interface

@@ -29,7 +29,7 @@ Public Interface ITradePlanOrder
     Property TimeLimit() As Integer
     Property TriggerAtTime() As Boolean
     Property TriggerTime() As Date
-    Property OptionContract() As IOptionContract
+    Property OptionContract() As IOption
     Property OptionITM() As Boolean
     Property OptionRoll() As Integer
     Property OptionExpiration() As Integer
@@ -50,7 +50,10 @@ Public Interface ITradePlanOrder
     Property ExecutedPrice() As Double
 
     Function Clone() As ITradePlanOrder
+    Function CompareTo(ByVal oOrder As ITradePlanOrder) As Integer
+    Function ValidateOrder(ByVal nCurrentStep As Integer, ByVal nCurrentCondition As Integer, ByVal nTotalSteps As Integer, ByRef sError As String) As Boolean
     Sub FromBinary(ByVal oReader As System.IO.BinaryReader)
+    Sub ToBinary(ByVal oWriter As System.IO.BinaryWriter)
     Function GetOptionContract(ByVal oDP As CNSDPBase, ByVal nRec As Integer) As IOption
     Function OrderSummary(ByVal bInTrade As Boolean, ByVal fInitialQuantity As Single, ByVal oDP As CNSDPBase, ByVal nRec As Integer, ByVal bShortHand As Boolean) As String
 

@@ -8,6 +8,8 @@ Public Interface ITradeStep
     Property Started() As Boolean
     Property StartDate() As Date
     ReadOnly Property HasSubmittedOrder() As Boolean
+    ''' <summary>Whether the plan has gone through the step: one of its conditions was satisfied.</summary>
+    ReadOnly Property Completed() As Boolean
     Function HasOneOrderCondition(ByRef nCondition As Integer, ByRef nOrder As Integer) As Boolean
 
 End Interface

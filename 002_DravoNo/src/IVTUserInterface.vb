@@ -61,4 +61,9 @@ Public Interface IVTUserInterface
     Property SectorMaxRows() As Integer
     Property SectorMaxCols() As Integer
 
+    ''' <summary>Whether the main focus list shows groups only, whether the second list is shown, and whether it shows groups only.</summary>
+    Property FocusListGroupsOnly() As Boolean
+    Property FocusList2Visible() As Boolean
+    Property FocusList2GroupsOnly() As Boolean
+
 End Interface

@@ -5,5 +5,7 @@ Imports System.Runtime.InteropServices
 Public Interface IWindowInfo
 
     ReadOnly Property Handle() As Integer
+    ''' <summary>Repaints the window at once.</summary>
+    Sub Refresh()
 
 End Interface

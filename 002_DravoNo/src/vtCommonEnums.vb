@@ -336,6 +336,7 @@ Public Enum enuGraphProp
     enuGraphPropShowAcrossAllTimeframes = -9992
     ' Names the other parts use for the members above
     giGRAPH_PROP_CHARTZONE = enuGraphPropChartZone
+    ZoneID = enuGraphPropChartZone
 End Enum
 
 <Guid("D996FCF5-35EB-4E9C-9332-BCFBF87C8B83")> _

@@ -20,6 +20,7 @@ Namespace C1.Win.C1TrueDBGrid
             AllowUserToDeleteRows = False
             moSelectedRows = New SelectedRowCollection(Me)
             moSplits = New SplitCollection(Me)
+            InitializeGridExtras()
         End Sub
 
         ''' <summary>Binds the grid to a data source; holdFields keeps the columns the grid already has.</summary>
@@ -113,7 +114,7 @@ Namespace C1.Win.C1TrueDBGrid
         Protected Overrides Sub OnCellValidating(ByVal e As DataGridViewCellValidatingEventArgs)
             MyBase.OnCellValidating(e)
             If e.Cancel OrElse Not IsCurrentCellDirty Then Return
-            Dim oArgs As New BeforeColUpdateEventArgs(e.ColumnIndex, Rows(e.RowIndex).Cells(e.ColumnIndex).Value)
+            Dim oArgs As New BeforeColUpdateEventArgs(e.ColumnIndex, Rows(e.RowIndex).Cells(e.ColumnIndex).Value, New C1DisplayColumn(CType(Me, DataGridView).Columns(e.ColumnIndex)))
             RaiseEvent BeforeColUpdate(Me, oArgs)
             If oArgs.Cancel Then
                 CancelEdit()
@@ -131,11 +132,24 @@ Namespace C1.Win.C1TrueDBGrid
         Private mnColIndex As Integer
         Private moOldValue As Object
         Private mbCancel As Boolean
+        Private moColumn As C1DisplayColumn
 
         Public Sub New(ByVal colIndex As Integer, ByVal oldValue As Object)
             mnColIndex = colIndex
             moOldValue = oldValue
         End Sub
+
+        Public Sub New(ByVal colIndex As Integer, ByVal oldValue As Object, ByVal oColumn As C1DisplayColumn)
+            Me.New(colIndex, oldValue)
+            moColumn = oColumn
+        End Sub
+
+        ''' <summary>The column being updated.</summary>
+        Public ReadOnly Property Column() As C1DisplayColumn
+            Get
+                Return moColumn
+            End Get
+        End Property
 
         Public ReadOnly Property ColIndex() As Integer
             Get
@@ -230,6 +244,40 @@ Namespace C1.Win.C1TrueDBGrid
                 Return New C1DisplayColumnCollection(moGrid)
             End Get
         End Property
+
+        ''' <summary>The split's cell colours (the grid's default cell style).</summary>
+        Public ReadOnly Property Style() As Style
+            Get
+                Return New Style(moGrid)
+            End Get
+        End Property
+    End Class
+
+    ''' <summary>A split's colours, kept in the grid's default cell style.</summary>
+    Public Class Style
+        Private moGrid As C1TrueDBGrid
+
+        Friend Sub New(ByVal oGrid As C1TrueDBGrid)
+            moGrid = oGrid
+        End Sub
+
+        Public Property BackColor() As System.Drawing.Color
+            Get
+                Return moGrid.DefaultCellStyle.BackColor
+            End Get
+            Set(ByVal value As System.Drawing.Color)
+                moGrid.DefaultCellStyle.BackColor = value
+            End Set
+        End Property
+
+        Public Property ForeColor() As System.Drawing.Color
+            Get
+                Return moGrid.DefaultCellStyle.ForeColor
+            End Get
+            Set(ByVal value As System.Drawing.Color)
+                moGrid.DefaultCellStyle.ForeColor = value
+            End Set
+        End Property
     End Class
 
     ''' <summary>The grid's columns as shown, in display order.</summary>
@@ -244,7 +292,7 @@ Namespace C1.Win.C1TrueDBGrid
 
         Private Function Ordered() As List(Of C1DisplayColumn)
             Dim aoCols As New List(Of DataGridViewColumn)
-            For Each oCol As DataGridViewColumn In moGrid.Columns
+            For Each oCol As DataGridViewColumn In CType(moGrid, DataGridView).Columns
                 aoCols.Add(oCol)
             Next
             aoCols.Sort(Function(a, b) a.DisplayIndex.CompareTo(b.DisplayIndex))
@@ -313,6 +361,43 @@ Namespace C1.Win.C1TrueDBGrid
             End Get
             Set(ByVal value As Boolean)
                 moColumn.Visible = value
+            End Set
+        End Property
+
+        ''' <summary>The data column shown here.</summary>
+        Public ReadOnly Property DataColumn() As C1DataColumn
+            Get
+                Return New C1DataColumn(moColumn)
+            End Get
+        End Property
+
+        ''' <summary>A locked column cannot be edited.</summary>
+        Public Property Locked() As Boolean
+            Get
+                Return moColumn.ReadOnly
+            End Get
+            Set(ByVal value As Boolean)
+                moColumn.ReadOnly = value
+            End Set
+        End Property
+
+        ''' <summary>Whether the grid raises FetchCellStyle for this column's cells.</summary>
+        Public Property FetchStyle() As Boolean
+            Get
+                Return C1DataColumn.Extras(moColumn).bFetchStyle
+            End Get
+            Set(ByVal value As Boolean)
+                C1DataColumn.Extras(moColumn).bFetchStyle = value
+            End Set
+        End Property
+
+        ''' <summary>Kept for the caller; the stand-in shows every cell on its own (no merging).</summary>
+        Public Property Merge() As ColumnMergeEnum
+            Get
+                Return C1DataColumn.Extras(moColumn).nMerge
+            End Get
+            Set(ByVal value As ColumnMergeEnum)
+                C1DataColumn.Extras(moColumn).nMerge = value
             End Set
         End Property
     End Class

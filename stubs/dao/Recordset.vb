@@ -29,6 +29,13 @@ Namespace dao
         dbExecDirect = 2048
     End Enum
 
+    ''' <summary>How Update writes: the record at once (the stand-in writes every record at once).</summary>
+    Public Enum UpdateTypeEnum
+        dbUpdateRegular = 1
+        dbUpdateCurrentRecord = 2
+        dbUpdateBatch = 4
+    End Enum
+
     Public Enum EditModeEnum
         dbEditNone = 0
         dbEditInProgress = 1
