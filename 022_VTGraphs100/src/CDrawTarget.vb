@@ -22,14 +22,15 @@ Public Class CDrawTarget
 
     Protected Overrides Function Lines() As List(Of Tuple(Of Single, Single, Single, Single))
         Dim fBar As Single = BarProperty(enuOPProperties.Date1)
-        Dim fLeft As Single = fBar - 1, fRight As Single = fBar + 1
         Dim fValue As Single = ValueProperty(enuOPProperties.Value1)
+        Dim fLeft As Single = ToDevice(fBar - 1, fValue).X, fRight As Single = ToDevice(fBar + 1, fValue).X
+        Dim fY As Single = ToDevice(fBar, fValue).Y
         Dim fHalf As Single = BOX_DIM * moPicture.OnePixelSizeY
         Return New List(Of Tuple(Of Single, Single, Single, Single)) From { _
-            Segment(fLeft, fValue + fHalf, fRight, fValue + fHalf), _
-            Segment(fRight, fValue + fHalf, fRight, fValue - fHalf), _
-            Segment(fRight, fValue - fHalf, fLeft, fValue - fHalf), _
-            Segment(fLeft, fValue - fHalf, fLeft, fValue + fHalf)}
+            Tuple.Create(fLeft, fY + fHalf, fRight, fY + fHalf), _
+            Tuple.Create(fRight, fY + fHalf, fRight, fY - fHalf), _
+            Tuple.Create(fRight, fY - fHalf, fLeft, fY - fHalf), _
+            Tuple.Create(fLeft, fY - fHalf, fLeft, fY + fHalf)}
     End Function
 
 End Class
