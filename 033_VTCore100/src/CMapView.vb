@@ -2,7 +2,8 @@
 ' is no Direct3D here). It draws a plain 2-D view of the map into a window of the program: the
 ' background colour or image, the floor, the grid, the sectors and the groups as labelled boxes in
 ' the map's colours (a group's label names its shape), each symbol as its text on a flat cylinder of
-' the cylinders' shape, and a colour legend as the map's control.
+' the cylinders' shape, a colour legend as the map's control, and the chart book beside the world
+' (its pages, the current one marked).
 Imports System.Drawing
 Imports DravoNo
 Imports VTUtility100
@@ -121,7 +122,28 @@ Friend Class CMapView
                 End Using
             Next
         Next
+        DrawChartBook(g, oWorld.Book, oHighLight)
         DrawLegend(g, anBar)
+    End Sub
+
+    ''' <summary>The chart book: its title, then each page's name and number of charts, the current page marked.</summary>
+    Private Sub DrawChartBook(ByVal g As Graphics, ByVal oBook As CBook, ByVal oHighLight As Color)
+        Dim oUI As IVTUserInterface = goUserInterface
+        Dim oBounds As Rectangle = oBook.Bounds
+        Using oFill As New SolidBrush(ToColor(oUI.ControlColor, oUI.ChartBookOpaqueness)), oEdge As New Pen(ToColor(oUI.ControlTextColor)), oText As New SolidBrush(ToColor(oUI.ControlTextColor)), oTitle As New Font(moWindow.Font, FontStyle.Bold)
+            g.FillRectangle(oFill, oBounds)
+            g.DrawRectangle(oEdge, oBounds)
+            g.DrawString(modLocalize.TL("Chart Book"), oTitle, oText, oBounds.X + 4, oBounds.Y + 3)
+            For Each oPage As CPage In oBook.Pages
+                Dim oLine As Rectangle = oBook.PageBounds(oPage)
+                If oPage Is oBook.CurrentPage Then
+                    Using oMark As New Pen(oHighLight, 2)
+                        g.DrawRectangle(oMark, oLine.X + 2, oLine.Y + 1, oLine.Width - 4, oLine.Height - 2)
+                    End Using
+                End If
+                g.DrawString(oPage.Name & " (" & oPage.Charts.Count & ")", moWindow.Font, oText, oLine.X + 8, oLine.Y + 3)
+            Next
+        End Using
     End Sub
 
     ''' <summary>The map's control: the colour bar from down to up, in the control's colours.</summary>

@@ -17,6 +17,8 @@ Public Class CWorld
     Private Const SECTOR_LEAST As Integer = 80
 
     Public ReadOnly Property Sectors() As New List(Of CSector)
+    ''' <summary>The chart book, shown beside the world.</summary>
+    Public ReadOnly Property Book() As New CBook
     ''' <summary>The area that the last layout covers.</summary>
     Public Property Bounds() As Rectangle
 
@@ -59,6 +61,7 @@ Public Class CWorld
             Next
         Next
         Bounds = New Rectangle(0, 0, oWorldSize.Width + 2 * MARGIN, oWorldSize.Height + 2 * MARGIN)
+        Book.Layout(Bounds.Right, MARGIN)
         If bRefresh Then goUserInterface.Render()
     End Sub
 
@@ -123,6 +126,7 @@ Public Class CWorld
             Next
         Next
         oIni.Dispose()
+        Book.Load()
         If Sectors.Count = 0 Then
             AddSector(modLocalize.TL("Default"))
             Save()
