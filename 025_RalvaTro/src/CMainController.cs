@@ -1,6 +1,9 @@
 using Microsoft.VisualBasic;
+using System.Linq;
 using System.Windows.Forms;
 using DravoNo;
+using VTCore100;
+using VTUtility100;
 
 namespace RalvaTro
 {
@@ -176,12 +179,115 @@ namespace RalvaTro
         {
         }
 
+        /// <summary>
+        /// Test &gt; Chart Book: the chart book's popup jobs once, on a symbol of the map (the one
+        /// right-clicked last, else the first on the map, else the first of the data feed), each
+        /// step's result in the program's log: a new page, a chart added, the layout copied to a
+        /// new page, that page renamed, printed to a file and deleted, then the new page deleted.
+        /// </summary>
         public void mnuTestChartBookClick()
         {
+            CBook oBook = Book();
+            string sSymbol = TestSymbol();
+            modOTError.Log("Test Chart Book: symbol {0}", sSymbol);
+            CPage oPage = oBook.NewPage();
+            modOTError.Log("New Page: '{0}' is the current page of {1}", oPage.Name, oBook.Pages.Count);
+            CChart oChart = oBook.AddChart(sSymbol);
+            if (oChart == null)
+            {
+                modOTError.Log("Add: no bars for {0}", sSymbol);
+                oBook.DeletePage(oPage);
+                return;
+            }
+            modOTError.Log("Add: '{0}' holds {1}, {2} bars, window open: {3}", oPage.Name, oChart.Caption(), oChart.Data.NumRec, oChart.Window != null);
+            CPage oCopy = oBook.CopyLayout();
+            modOTError.Log("Copy Layout: '{0}' holds {1} at {2}; '{3}' closed: {4}", oCopy.Name, string.Join(", ", oCopy.Charts.ConvertAll(c => c.Caption())), oCopy.Charts[0].Bounds, oPage.Name, oChart.Window == null);
+            oBook.RenamePage(oCopy, modLocalize.TL("Test Page"));
+            modOTError.Log("Rename: '{0}'", oCopy.Name);
+            string sFile = System.IO.Path.Combine(modAppUtils.AppPath, "Prints", oCopy.Name + ".ps");
+            try
+            {
+                PrintPage(oCopy, sFile);
+                modOTError.Log("Print: {0} ({1} bytes)", sFile, new System.IO.FileInfo(sFile).Length);
+            }
+            catch (System.Exception ex)
+            {
+                modOTError.Log("Print: failed: {0}", ex.Message);
+            }
+            CChart oCopied = oCopy.Charts[0];
+            oBook.DeletePage(oCopy);
+            modOTError.Log("Delete: {0} pages, its chart closed: {1}, current page '{2}'", oBook.Pages.Count, oCopied.Window == null, oBook.CurrentPage?.Name);
+            oBook.DeletePage(oPage);
+            modOTError.Log("Delete: {0} pages, current page '{1}'", oBook.Pages.Count, oBook.CurrentPage?.Name);
         }
 
+        /// <summary>
+        /// Test &gt; Charting: a chart of the test symbol (see Test &gt; Chart Book) opens with its
+        /// bars; a rectangle (022) over its last ten bars is drawn on it, dragged with the mouse by
+        /// its top edge and drawn again; the broker manager's trade-plan plots are asked for it.
+        /// Each step's result goes to the program's log; the chart stays open.
+        /// </summary>
         public void mnuTestChartingClick()
         {
+            string sSymbol = TestSymbol();
+            CChart oChart = CChart.OfSymbol(sSymbol);
+            if (oChart == null)
+            {
+                modOTError.Log("Test Charting: no bars for {0}", sSymbol);
+                return;
+            }
+            oChart.Open(MainWindow());
+            oChart.Window.Refresh();
+            CNSDPBase oDP = oChart.Data;
+            TypeUserScale tScale = oChart.get_UserScales(enuScaleTypes.enuScaleDevice);
+            modOTError.Log("Test Charting: {0} open with {1} bars, showing {2} (prices {3:0.##} to {4:0.##})", oChart.Caption(), oDP.NumRec, oChart.NumRec, tScale.tUserScale.fOriginY, tScale.tUserScale.fOriginY + tScale.tUserScale.fHeight);
+
+            int nFirst = System.Math.Max(0, oDP.NumRec - 10), nLast = oDP.NumRec - 1;
+            float fLow = float.MaxValue, fHigh = float.MinValue;
+            for (int nRec = nFirst; nRec <= nLast; nRec++)
+            {
+                fLow = System.Math.Min(fLow, oDP.get_Low(nRec));
+                fHigh = System.Math.Max(fHigh, oDP.get_High(nRec));
+            }
+            var oRectangle = new VTGraphs100.CDrawRectangle();
+            oRectangle.SetProperties((short)VTGraphs100.enuOPProperties.Date1, oDP.get_Date(nFirst));
+            oRectangle.SetProperties((short)VTGraphs100.enuOPProperties.Value1, fLow);
+            oRectangle.SetProperties((short)VTGraphs100.enuOPProperties.Date2, oDP.get_Date(nLast));
+            oRectangle.SetProperties((short)VTGraphs100.enuOPProperties.Value2, fHigh);
+            oChart.AddGraph(oRectangle, enuPCDChartZone.enuChartZonePricePlot);
+            oChart.Window.Refresh();
+            modOTError.Log("Drawing object: {0} from {1:d} at {2} to {3:d} at {4}", oRectangle.Name, oDP.get_Date(nFirst), fLow, oDP.get_Date(nLast), fHigh);
+
+            // The mouse takes the rectangle by the middle of its top edge and drags it three bars right and 20 pixels down.
+            float fX = 0, fY = 0;
+            CScaling.ConvertCoordinates(tScale, true, (oDP.get_TBO(nFirst) + oDP.get_TBO(nLast)) / 2f, fHigh, ref fX, ref fY);
+            int nX = (int)fX, nY = oChart.Window.ClientSize.Height - (int)fY;
+            int nSpacing = (int)(tScale.tDevScale.fWidth / tScale.tUserScale.fWidth);
+            bool bTaken = oChart.MouseDown(MouseButtons.Left, Keys.None, nX, nY);
+            oChart.MouseMove(MouseButtons.Left, Keys.None, nX + 3 * nSpacing, nY + 20);
+            oChart.MouseUp(MouseButtons.Left, Keys.None, nX + 3 * nSpacing, nY + 20);
+            oChart.Window.Refresh();
+            modOTError.Log("Mouse: taken {0}; now from {1:d} at {2} to {3:d} at {4}, still on the chart: {5}", bTaken,
+                oRectangle.GetProperties((short)VTGraphs100.enuOPProperties.Date1), oRectangle.GetProperties((short)VTGraphs100.enuOPProperties.Value1),
+                oRectangle.GetProperties((short)VTGraphs100.enuOPProperties.Date2), oRectangle.GetProperties((short)VTGraphs100.enuOPProperties.Value2),
+                oChart.Graphs.Contains(oRectangle));
+
+            IBrokerManager oBroker = modUtilityMain.goBrokerManager;
+            if (oBroker == null)
+                modOTError.Log("Trade plans: there is no broker manager");
+            else
+                modOTError.Log("Trade plans: the broker manager drew for chart {0}, chevron area {1} pixels", oChart.ChartID, oBroker.ChevronAreaWidth(oChart.ChartID, oChart, oDP));
+        }
+
+        /// <summary>The symbol of the Test menu's chart jobs: the one right-clicked last on the map, else the first on the map, else the data feed's first.</summary>
+        private static string TestSymbol()
+        {
+            CWorld oWorld = modUtilityMain.goWorld as CWorld;
+            string sSymbol = oWorld?.SelectedSymbol ?? oWorld?.Sectors.SelectMany(s => s.Groups).SelectMany(g => g.Symbols).FirstOrDefault();
+            if (sSymbol != null)
+                return sSymbol;
+            string sFolder = VTProcess100.modMain.goDataServer.DataFolder;
+            return System.IO.Directory.Exists(sFolder) ? System.IO.Directory.GetFiles(sFolder, "*.csv").Select(System.IO.Path.GetFileNameWithoutExtension).OrderBy(s => s).FirstOrDefault() : null;
         }
 
         public void mnuTestDataFeedsClick()
@@ -391,28 +497,73 @@ namespace RalvaTro
         }
 
         // Map popup: chart book
+        private static CBook Book()
+        {
+            return ((CWorld)modUtilityMain.goWorld).Book;
+        }
+
+        private static Form MainWindow()
+        {
+            return ((CWindowInfo)modUtilityMain.goMainWindow).Form;
+        }
+
+        /// <summary>Add: a chart of the symbol right-clicked last on the map, on the current page.</summary>
         public void mnuPopupChartBookAddClick()
         {
+            string sSymbol = ((CWorld)modUtilityMain.goWorld).SelectedSymbol;
+            if (sSymbol != null && Book().AddChart(sSymbol) == null)
+                MessageBox.Show(modLocalize.TL("There are no bars for %1.", sSymbol), modLocalize.TL("Chart Book"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
         }
 
+        /// <summary>Copy Layout: a new page with the current page's charts at their places.</summary>
         public void mnuPopupChartBookCopyLayoutClick()
         {
+            Book().CopyLayout();
         }
 
+        /// <summary>Delete: the current page goes, and its charts close.</summary>
         public void mnuPopupChartBookDeleteClick()
         {
+            if (Book().CurrentPage != null)
+                Book().DeletePage(Book().CurrentPage);
         }
 
         public void mnuPopupChartBookNewPageClick()
         {
+            Book().NewPage();
         }
 
+        /// <summary>
+        /// Print: the current page on the printer; under Mono, which prints through a printer
+        /// into a file, into Prints/&lt;page&gt;.ps beside the program.
+        /// </summary>
         public void mnuPopupChartBookPrintClick()
         {
+            CPage oPage = Book().CurrentPage;
+            if (oPage == null)
+                return;
+            string sFile = System.Type.GetType("Mono.Runtime") == null ? null : System.IO.Path.Combine(modAppUtils.AppPath, "Prints", oPage.Name + ".ps");
+            PrintPage(oPage, sFile);
+            if (sFile != null)
+                MessageBox.Show(modLocalize.TL("The page was printed to %1.", sFile), modLocalize.TL("Print"), MessageBoxButtons.OK, MessageBoxIcon.Information);
         }
 
+        private static void PrintPage(CPage oPage, string sFile)
+        {
+            if (sFile != null)
+                System.IO.Directory.CreateDirectory(System.IO.Path.GetDirectoryName(sFile));
+            Book().Print(oPage, sFile);
+        }
+
+        /// <summary>Rename: the current page takes the name given.</summary>
         public void mnuPopupChartBookRenameClick()
         {
+            CPage oPage = Book().CurrentPage;
+            if (oPage == null)
+                return;
+            string sName = Interaction.InputBox(modLocalize.TL("The page's new name:"), modLocalize.TL("Rename"), oPage.Name);
+            if (sName.Length > 0)
+                Book().RenamePage(oPage, sName);
         }
 
         // Map popup: alerts
