@@ -236,6 +236,7 @@ namespace RalvaTro
                 modOTError.Log("Test Charting: no bars for {0}", sSymbol);
                 return;
             }
+            oChart.Bounds = new System.Drawing.Rectangle(Book().Bounds.Right + 10, Book().Bounds.Top, oChart.Bounds.Width, oChart.Bounds.Height);
             oChart.Open(MainWindow());
             oChart.Window.Refresh();
             CNSDPBase oDP = oChart.Data;
