@@ -234,16 +234,13 @@ Partial Public Class CChart
         Up
     End Enum
 
-    ''' <summary>A mouse event at pixel (nX, nY) of the chart's window; True when a graph or plot took it (the chart is then redrawn).</summary>
-    Private Function MouseEvent(ByVal nEvent As Integer, ByVal nButtons As MouseButtons, ByVal nKeys As Keys, ByVal nX As Integer, ByVal nY As Integer) As Boolean
+    ''' <summary>A mouse event at the device point (fX, fY); True when a graph or plot took it (the chart is then redrawn).</summary>
+    Private Function MouseEvent(ByVal nEvent As enuMouseEvent, ByVal nButton As enuMouseButtons, ByVal nShift As enuKeyMasks, ByVal fX As Single, ByVal fY As Single) As Boolean
         If moDP Is Nothing Then Return False
-        Dim nButton As enuMouseButtons = Buttons(nButtons)
-        Dim nShift As enuKeyMasks = KeyMasks(nKeys)
-        Dim fX As Single = nX, fY As Single = msSize.Height - nY
         Dim tZone As tScale = mtScale.tDevScale
 
         For Each oGraph As IOTGraph In AllGraphs()
-            Select Case CType(nEvent, enuMouseEvent)
+            Select Case nEvent
                 Case enuMouseEvent.Down : MouseEvent = oGraph.MouseDown(nButton, nShift, fX, fY, tZone.fOriginX, tZone.fOriginY, tZone.fWidth, tZone.fHeight)
                 Case enuMouseEvent.Move : MouseEvent = oGraph.MouseMove(nButton, nShift, fX, fY, tZone.fOriginX, tZone.fOriginY, tZone.fWidth, tZone.fHeight)
                 Case Else : MouseEvent = oGraph.MouseUp(nButton, nShift, fX, fY, tZone.fOriginX, tZone.fOriginY, tZone.fWidth, tZone.fHeight)
@@ -252,7 +249,7 @@ Partial Public Class CChart
         Next
         Dim oBroker As IBrokerManager = modUtilityMain.goBrokerManager
         If Not MouseEvent AndAlso oBroker IsNot Nothing Then
-            Select Case CType(nEvent, enuMouseEvent)
+            Select Case nEvent
                 Case enuMouseEvent.Down : MouseEvent = oBroker.MouseDown(nButton, nShift, fX, fY, tZone.fOriginX, tZone.fOriginY, tZone.fWidth, tZone.fHeight, ChartID)
                 Case enuMouseEvent.Move : MouseEvent = oBroker.MouseMove(nButton, nShift, fX, fY, tZone.fOriginX, tZone.fOriginY, tZone.fWidth, tZone.fHeight, ChartID)
                 Case Else : MouseEvent = oBroker.MouseUp(nButton, nShift, fX, fY, tZone.fOriginX, tZone.fOriginY, tZone.fWidth, tZone.fHeight, ChartID)
@@ -261,16 +258,17 @@ Partial Public Class CChart
         If MouseEvent Then SetDirty("Mouse")
     End Function
 
+    ''' <summary>The mouse pressed at pixel (nX, nY) of the chart's window.</summary>
     Public Function MouseDown(ByVal nButtons As MouseButtons, ByVal nKeys As Keys, ByVal nX As Integer, ByVal nY As Integer) As Boolean
-        Return MouseEvent(enuMouseEvent.Down, nButtons, nKeys, nX, nY)
+        Return MouseEvent(enuMouseEvent.Down, Buttons(nButtons), KeyMasks(nKeys), nX, msSize.Height - nY)
     End Function
 
     Public Function MouseMove(ByVal nButtons As MouseButtons, ByVal nKeys As Keys, ByVal nX As Integer, ByVal nY As Integer) As Boolean
-        Return MouseEvent(enuMouseEvent.Move, nButtons, nKeys, nX, nY)
+        Return MouseEvent(enuMouseEvent.Move, Buttons(nButtons), KeyMasks(nKeys), nX, msSize.Height - nY)
     End Function
 
     Public Function MouseUp(ByVal nButtons As MouseButtons, ByVal nKeys As Keys, ByVal nX As Integer, ByVal nY As Integer) As Boolean
-        Return MouseEvent(enuMouseEvent.Up, nButtons, nKeys, nX, nY)
+        Return MouseEvent(enuMouseEvent.Up, Buttons(nButtons), KeyMasks(nKeys), nX, msSize.Height - nY)
     End Function
 
     ' ---- IOTGraphManager: the chart's own drawing objects ----
@@ -344,28 +342,17 @@ Partial Public Class CChart
         Return True
     End Function
 
+    ''' <summary>The mouse at the device point (fX, fY).</summary>
     Private Function IOTGraphManager_MouseDown(ByVal nButton As enuMouseButtons, ByVal nShift As enuKeyMasks, ByVal fX As Single, ByVal fY As Single) As Boolean Implements IOTGraphManager.MouseDown
-        Return MouseDown(ToButtons(nButton), ToKeys(nShift), CInt(fX), CInt(msSize.Height - fY))
+        Return MouseEvent(enuMouseEvent.Down, nButton, nShift, fX, fY)
     End Function
 
     Private Function IOTGraphManager_MouseMove(ByVal nButton As enuMouseButtons, ByVal nShift As enuKeyMasks, ByVal fX As Single, ByVal fY As Single) As Boolean Implements IOTGraphManager.MouseMove
-        Return MouseMove(ToButtons(nButton), ToKeys(nShift), CInt(fX), CInt(msSize.Height - fY))
+        Return MouseEvent(enuMouseEvent.Move, nButton, nShift, fX, fY)
     End Function
 
     Private Function IOTGraphManager_MouseUp(ByVal nButton As enuMouseButtons, ByVal nShift As enuKeyMasks, ByVal fX As Single, ByVal fY As Single) As Boolean Implements IOTGraphManager.MouseUp
-        Return MouseUp(ToButtons(nButton), ToKeys(nShift), CInt(fX), CInt(msSize.Height - fY))
-    End Function
-
-    Private Shared Function ToButtons(ByVal nButton As enuMouseButtons) As MouseButtons
-        If (nButton And enuMouseButtons.enuLeftButton) <> 0 Then ToButtons = ToButtons Or MouseButtons.Left
-        If (nButton And enuMouseButtons.enuRightButton) <> 0 Then ToButtons = ToButtons Or MouseButtons.Right
-        If (nButton And enuMouseButtons.enuMiddleButton) <> 0 Then ToButtons = ToButtons Or MouseButtons.Middle
-    End Function
-
-    Private Shared Function ToKeys(ByVal nShift As enuKeyMasks) As Keys
-        If (nShift And enuKeyMasks.enuShiftMask) <> 0 Then ToKeys = ToKeys Or Keys.Shift
-        If (nShift And enuKeyMasks.enuCtrlMask) <> 0 Then ToKeys = ToKeys Or Keys.Control
-        If (nShift And enuKeyMasks.enuAltMask) <> 0 Then ToKeys = ToKeys Or Keys.Alt
+        Return MouseEvent(enuMouseEvent.Up, nButton, nShift, fX, fY)
     End Function
 
     ' ---- INSChart: the chart as the utility object and the plots see it ----
