@@ -37,6 +37,7 @@ namespace RalvaTro
             VTProcess100.modMain.goAnalyzeServer.ProfileName = VTUtility100.modUtilityMain.goOTUtility.ProfileName;
             // The strategies are those of the analysis server's vote lines; the alerts fire on what it and the data server find.
             VTUtility100.modUtilityMain.goVote = VTProcess100.modMain.goAnalyzeServer;
+            VTUtility100.modUtilityMain.goOTProcessCallback = new VTCore100.CProcessCallback();
             VTUtility100.modUtilityMain.goAlertManager = new VTBrokerageEngine100.CAlertManager(VTUtility100.modUtilityMain.goOTUtility, VTProcess100.modMain.goDataServer, VTProcess100.modMain.goAnalyzeServer);
             // The data library (028): the vendor's downloads over the feed's files, its own data under Database, option data and symbol lists.
             string sDatabase = Path.Combine(modAppUtils.AppPath, "Database");
