@@ -475,7 +475,7 @@ Partial Public Class CChart
     End Function
 
     ''' <summary>Text in the box whose bottom-left corner is (fX, fY), placed in it as nFormat says.</summary>
-    Public Sub Text(ByVal sText As String, ByVal fX As Single, ByVal fY As Single, ByVal fWidth As Single, ByVal fHeight As Single, ByVal nColor As Integer, ByVal oFont As Object, ByVal nFormat As enuTextFormat) Implements IOTPicture.Text
+    Public Sub Text(ByVal sText As String, ByVal fX As Single, ByVal fY As Single, ByVal fWidth As Single, ByVal fHeight As Single, ByVal nColor As Integer, ByVal oFont As Object, Optional ByVal nFormat As enuTextFormat = enuTextFormat.enuTextFormatLeftTop) Implements IOTPicture.Text
         Dim oCorner As PointF = ToPixel(fX, fY + fHeight)
         Dim oBox As New RectangleF(oCorner.X, oCorner.Y, fWidth, fHeight)
         Dim oGdiFont As Font = ToFont(oFont)
