@@ -9,6 +9,7 @@ Namespace C1.Win.C1TrueDBGrid
 
         Private moSelectedRows As SelectedRowCollection
         Private moSplits As SplitCollection
+        Private ReadOnly mcolLayoutColumns As New Dictionary(Of String, DataGridViewColumn)(StringComparer.OrdinalIgnoreCase)
 
         ''' <summary>Raised before an edited cell value is kept; Cancel keeps the old value.</summary>
         Public Event BeforeColUpdate As BeforeColUpdateEventHandler
@@ -34,6 +35,30 @@ Namespace C1.Win.C1TrueDBGrid
         Protected Overrides Sub OnDataBindingComplete(ByVal e As DataGridViewBindingCompleteEventArgs)
             MyBase.OnDataBindingComplete(e)
             ClearSelection()
+        End Sub
+
+        Protected Overrides Sub OnColumnAdded(ByVal e As DataGridViewColumnEventArgs)
+            MyBase.OnColumnAdded(e)
+            ApplyLayoutColumn(e.Column)
+        End Sub
+
+        ''' <summary>The layout of a column set before the grid is bound (the binding brings the column).</summary>
+        Friend Function LayoutColumn(ByVal sName As String) As C1DisplayColumn
+            Dim oColumn As DataGridViewColumn = Nothing
+            If Not mcolLayoutColumns.TryGetValue(sName, oColumn) Then
+                oColumn = New DataGridViewTextBoxColumn With {.Name = sName, .HeaderText = sName}
+                mcolLayoutColumns.Add(sName, oColumn)
+            End If
+            Return New C1DisplayColumn(oColumn)
+        End Function
+
+        ''' <summary>Gives a column that the binding brings the layout set for its name before the binding.</summary>
+        Private Sub ApplyLayoutColumn(ByVal oCol As DataGridViewColumn)
+            Dim oLayout As DataGridViewColumn = Nothing
+            If Not mcolLayoutColumns.TryGetValue(oCol.HeaderText, oLayout) Then Return
+            oCol.Visible = oLayout.Visible
+            oCol.ReadOnly = oLayout.ReadOnly
+            If oLayout.Width <> New DataGridViewTextBoxColumn().Width Then oCol.Width = oLayout.Width
         End Sub
 
         Protected Overrides Sub OnHandleCreated(ByVal e As EventArgs)
@@ -317,6 +342,9 @@ Namespace C1.Win.C1TrueDBGrid
                 For Each oCol As C1DisplayColumn In Ordered()
                     If String.Equals(oCol.Name, name, StringComparison.OrdinalIgnoreCase) Then Return oCol
                 Next
+                ' Before the grid is bound, its columns are those of its layout: the settings are kept for the
+                ' column of that name that the binding brings.
+                If moGrid.DataSource Is Nothing Then Return moGrid.LayoutColumn(name)
                 Throw New ArgumentException("No such column: " & name, "name")
             End Get
         End Property
