@@ -4,8 +4,8 @@ Option Explicit On
 Partial Public Class CSymbolList
 
     ''' <summary>
-    ''' A new list: no ID, SQL, profile or rules yet, no static symbols and no start lists; the
-    ''' defaults of a list type come with SetDefaultProperties.
+    ''' A new list: empty texts (no ID, SQL, profile or sort order yet), no rules, no static
+    ''' symbols and no start lists; the defaults of a list type come with SetDefaultProperties.
     ''' </summary>
     Public Sub New()
         Me.New("")
@@ -23,8 +23,7 @@ Partial Public Class CSymbolList
         msSortCriteria = ""
         msSQLText = ""
         msTemplate = ""
-        msSortOrder = "DESC"
-        mcBasedOn = "M"c
+        msSortOrder = ""
         moStaticSymbols = New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
         maoStartListsInfo = New List(Of CStartListInfo)
     End Sub
