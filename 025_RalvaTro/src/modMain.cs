@@ -62,6 +62,8 @@ namespace RalvaTro
             oWorld.UpdateWorld(false);
             goConverted = new CMainController();
             Application.Run(new mdiMain());
+            oOptionsData.Terminate();
+            oBatchDownload.Terminate();
         }
     }
 }
