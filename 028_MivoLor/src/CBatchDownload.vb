@@ -257,7 +257,6 @@ Public Class CBatchDownload
         Else
             oStatus.mbNotEligible = Not DownloadPriceHistory(oStatus)
         End If
-        If Not oStatus.mbNotEligible AndAlso LoadHistory(tSymbol, Date.MaxValue, 1, atBars, nNumBars) Then oStatus.mdLastDataTime = atBars(0).dDate
         Return oStatus
     End Function
 
