@@ -93,4 +93,18 @@ Public Class SymbolListTests
         Assert.Equal({"AAA", "CCC"}, atMembers.Take(nMembers).Select(Function(t) t.sSymbol).ToArray)
     End Sub
 
+    <Fact>
+    Public Sub ACustomGroupsMembersAreTheSymbolsThatNameIt()
+        Dim oLibrary As New CTestLibrary
+        oLibrary.WriteSymbols({New Object() {"AAA", "NYSE", "A", 10, "|5|"}, New Object() {"BBB", "NYSE", "A", 30, "|15|"},
+                               New Object() {"CCC", "NASDAQ", "A", 12, "|2|5|"}})
+        Dim oGroup As New CSymbolList("Group 5") With {.ListID = "5"}
+        oGroup.SetDefaultProperties(enuListType.enuCustomGroup)
+        Dim atMembers() As TypeSymbol = Nothing
+        Dim nMembers As Integer
+
+        Assert.True(oGroup.GetSymbols(atMembers, nMembers, False))
+        Assert.Equal({"AAA", "CCC"}, atMembers.Select(Function(t) t.sSymbol).ToArray)
+    End Sub
+
 End Class

@@ -42,7 +42,7 @@ Friend Class CTestLibrary
 
     ''' <summary>
     ''' The program's US symbol database (installed data) with these rows: symbol, exchange,
-    ''' status ("A" active) and PE.
+    ''' status ("A" active), PE and, when given, the lists that name it ("|5|").
     ''' </summary>
     Public Sub WriteSymbols(ByVal aoRows()() As Object)
         Dim sFile As String = goDBCD.GetSymbolsDatabaseName("US", enuSymbolType.enuSecurity)
@@ -60,6 +60,7 @@ Friend Class CTestLibrary
             oRS.Fields("Type").Value = CInt(enuSymbolType.enuSecurity)
             oRS.Fields("Status").Value = aoRow(2)
             oRS.Fields("PE").Value = aoRow(3)
+            If aoRow.Length > 4 Then oRS.Fields("StaticLists").Value = aoRow(4)
             oRS.Update()
         Next
         oDB.Close()
