@@ -452,7 +452,7 @@ Public Class CAlertManager
             If (oAlert.AlertType And 1) <> 0 Then PlaySound(Path.Combine(AppPath(), "WAV", oAlert.WAVPath & ".wav"), Math.Max(1, oAlert.PlayTimes))
             If (oAlert.AlertType And 2) <> 0 Then
                 Dim oMessage As New VTBrokerageUI100.frmAlert
-                AddHandler oMessage.cmdOK.Click, Sub() Acknowledge(oAlert.AlertID)
+                AddHandler CType(oMessage.AcceptButton, Button).Click, Sub() Acknowledge(oAlert.AlertID)
                 oMessage.ShowAlert(TL("Alert"), sMessage, oAlert.Timeout)
             End If
             If oAlert.ShowChart AndAlso moOTUtility IsNot Nothing AndAlso oAlert.Periodicity <> enuPeriodicity.enuPeriodAll Then

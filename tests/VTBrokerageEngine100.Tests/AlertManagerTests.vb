@@ -82,7 +82,7 @@ Public Class AlertManagerTests
         ' Monday's bar trades wholly above Friday's high of 101; Tuesday's first trade completes it.
         moServer.Connect()
         File.AppendAllText(Path.Combine(msFolder, "IBM.ticks"), "2024-01-15 09:30:00,103,100" & vbLf & "2024-01-16 09:30:00,103,100" & vbLf)
-        Using WhenOpen(Of VTBrokerageUI100.frmAlert)(Sub(f) f.cmdOK.PerformClick())
+        Using WhenOpen(Of VTBrokerageUI100.frmAlert)(Sub(f) CType(f.AcceptButton, Button).PerformClick())
             Assert.True(WaitFor(Function() oAlert.Acknowledged))
         End Using
         Assert.Equal(IAlertManager.enuAlertStatus.Alert_Triggered, oAlert.Status)
