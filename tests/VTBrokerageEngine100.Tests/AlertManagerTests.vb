@@ -32,7 +32,9 @@ Public Class AlertManagerTests
         moServer = New CDataServer(msFolder)
         moAnalyzer = New CAnalyzeServer(moServer, VTPatternEngine100.modMain.goPatternMgr)
         modUtilityMain.goVote = moAnalyzer
-        Call New CDPMgr(moServer, New CSymbolMgr).GetDP("IBM", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, enuPeriodicity.enuPeriodDaily, 1)
+        VTProcess100.modMain.goDataServer = moServer
+        VTProcess100.modMain.goDPMgr = New CDPMgr(moServer, New CSymbolMgr)
+        VTProcess100.modMain.goDPMgr.GetDP("IBM", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, enuPeriodicity.enuPeriodDaily, 1)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -96,6 +98,47 @@ Public Class AlertManagerTests
         Assert.Equal(1, oManager.RemoveAlerts(Function(a) a.Status = IAlertManager.enuAlertStatus.Alert_Triggered))
         oManager.Dispose()
         Assert.Empty(New CAlertManager(Nothing, Nothing, Nothing).Alerts())
+    End Sub
+
+    Private Class CVotes
+        Inherits CVoteLineBase
+    End Class
+
+    ''' <summary>A new alert on IBM through the dialog: a signal alert on the entries of one side, with no sound or message.</summary>
+    Private Shared Function AddEntryAlert(ByVal oManager As CAlertManager, ByVal bLong As Boolean) As CVTAlert
+        Dim nAlertID As Integer
+        Dim oSymbol As INSSymbol = New CSymbol("IBM", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, "Test")
+        Using WhenOpen(Of frmEditAlert)(Sub(f)
+                                             f.optSignal.Checked = True
+                                             f.chkSignalPending.Checked = False
+                                             f.chkSignalEntry.Checked = True
+                                             f.optLong.Checked = bLong
+                                             f.optShort.Checked = Not bLong
+                                             f.chkPlaySound.Checked = False
+                                             f.chkMsgBox.Checked = False
+                                             f.cmdSave.PerformClick()
+                                         End Sub)
+            oManager.AddRegularAlert(oSymbol, 0, False, nAlertID)
+        End Using
+        Return oManager.Alert(nAlertID)
+    End Function
+
+    <Fact>
+    Public Sub ASignalAlertFiresOnAnEntryOfItsSideOnly()
+        Dim oVotes As New CVotes
+        oVotes.AddVote(10, 1)
+        moAnalyzer.GetReference("IBM", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, Nothing).AddVoteLine("Votes", enuPeriodicity.enuPeriodDaily, 1, oVotes)
+        Dim oManager As New CAlertManager(New VTCore100.CCoreLib("Default"), moServer, moAnalyzer)
+        Dim oLong As CVTAlert = AddEntryAlert(oManager, True)
+        Dim oShort As CVTAlert = AddEntryAlert(oManager, False)
+        Assert.Equal(CInt(enuSignalEvents.Entry), oLong.AlertSignalType)
+
+        ' One long vote on the bar that Monday makes: a long entry.
+        moServer.Connect()
+        File.AppendAllText(Path.Combine(msFolder, "IBM.ticks"), "2024-01-15 09:30:00,100,100" & vbLf & "2024-01-16 09:30:00,100,100" & vbLf)
+        Assert.True(WaitFor(Function() oLong.Status = IAlertManager.enuAlertStatus.Alert_Triggered))
+        Assert.Equal(IAlertManager.enuAlertStatus.Alert_Active, oShort.Status)
+        oManager.Dispose()
     End Sub
 
 End Class
