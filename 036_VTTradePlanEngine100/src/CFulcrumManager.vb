@@ -62,6 +62,36 @@ Public Class CFulcrumManager
 
 #End Region
 
+#Region "Construction"
+
+   ''' <summary>
+   ''' Sets up the fulcrums of a broker client: their data in the brokerage database (sDBPath),
+   ''' the caches filled from it, the list window, and the data and analysis registrations that
+   ''' bring the ticks ProcessFulcrums works on.
+   ''' </summary>
+   Public Sub New(ByVal oClient As IBrokerClient, ByVal oTradePlanManager As ITradePlanManager, ByVal oOTUtility As IOTUtility, _
+                  ByVal oDataManager As IDataManager, ByVal oAnalyzeManager As IAnalyzeManager, ByVal sDBPath As String)
+
+      moClient = oClient
+      moTradePlanManager = oTradePlanManager
+      moOTUtility = oOTUtility
+      moDataManager = oDataManager
+      moAnalyzeManager = oAnalyzeManager
+      mcolFulcrumTracker = New SortedList
+      mcolFulcrums = New SortedList
+      moFulcrumData = New CFulcrumData(sDBPath)
+
+      If moDataManager IsNot Nothing Then moDataManager.AddNotify(Me)
+      If moAnalyzeManager IsNot Nothing Then moAnalyzeManager.Notify(Me)
+      If moClient IsNot Nothing Then InitializeCache(moFulcrumData.LoadFulcrums(moClient.Name))
+
+      moFulcrumList = New frmFulcrumList
+      moFulcrumList.Initialize(mcolFulcrums, 0)
+
+   End Sub
+
+#End Region
+
 #Region "IDisposable"
 
    Public Sub Dispose() Implements IDisposable.Dispose
@@ -273,7 +303,7 @@ Public Class CFulcrumManager
    ''' cushion, and the fulcrum cushion must be on or above the line. enuFireOnSubmit means
    ''' saving would trigger at once.
    ''' </summary>
-   Private Sub moFulcrumEditor_OnValidate(ByRef nValidationError As frmEditFulcrum.enuFulcrumValidationError) Handles moFulcrumEditor.OnValidate
+   Private Sub moFulcrumEditor_OnValidate(ByRef nValidationError As frmBlockFulcrum.enuFulcrumValidationError) Handles moFulcrumEditor.OnValidate
 
       Dim sNativeInfo As String = String.Empty
       Dim bNew As Boolean
@@ -291,7 +321,7 @@ Public Class CFulcrumManager
       Try
 
          nAction = IOrder.enuOrderAction.enuNone
-         nValidationError = frmEditFulcrum.enuFulcrumValidationError.enuNoError
+         nValidationError = frmBlockFulcrum.enuFulcrumValidationError.enuNoError
 
          moFulcrumEditor.GetValues(oFulcrum, oGraph, oDP, bSaveDefaults, bNew)
 
@@ -308,12 +338,12 @@ Public Class CFulcrumManager
          CalculateFulcrumLevels(oFulcrum, oDP, dLastDate, nActivatedRec)
 
          If oFulcrum.TradingUpperCushionLevel < oFulcrum.FulcrumUpperCushionLevel Then
-            nValidationError = frmEditFulcrum.enuFulcrumValidationError.enuTradingCushionInvalid
+            nValidationError = frmBlockFulcrum.enuFulcrumValidationError.enuTradingCushionInvalid
             Exit Sub
          End If
 
          If oFulcrum.FulcrumUpperCushionLevel > oFulcrum.TradingUpperCushionLevel Or oFulcrum.FulcrumUpperCushionLevel < oFulcrum.FulcrumLevel Then
-            nValidationError = frmEditFulcrum.enuFulcrumValidationError.enuFulcrumCushionInvalid
+            nValidationError = frmBlockFulcrum.enuFulcrumValidationError.enuFulcrumCushionInvalid
             Exit Sub
          End If
 
@@ -322,7 +352,7 @@ Public Class CFulcrumManager
          nAction = AnalyzeFulcrum(oFulcrum, oDP, nActivatedRec, nLastRec, False, fOrderCushionLevel)
 
          If nAction <> IOrder.enuOrderAction.enuNone Then
-            nValidationError = frmEditFulcrum.enuFulcrumValidationError.enuFireOnSubmit
+            nValidationError = frmBlockFulcrum.enuFulcrumValidationError.enuFireOnSubmit
          End If
 
       Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
@@ -1691,7 +1721,7 @@ Public Class CFulcrumManager
    ''' come back down to the line. A short arms when the price is at or above the lower edge. For
    ''' example, with the edges at 49.5 and 50.5, a long arms at 50.4 and a short at 49.6.
    ''' </summary>
-   Public Function Armed(ByVal oFulcrum As IFulcrum, ByVal fPrice As Single, ByVal fFulcrumLowerCushionLevel As Single, ByVal fFulcrumUpperCushionLevel As Single, ByVal bLong As Boolean) As Boolean
+   Public Function Armed(ByVal oFulcrum As IFulcrum, ByVal fPrice As Single, ByVal fFulcrumLowerCushionLevel As Single, ByVal fFulcrumUpperCushionLevel As Single, ByVal bLong As Boolean) As Boolean Implements IFulcrumManager.Armed
 
       Dim sNativeInfo As String = String.Empty
       Dim bResult As Boolean

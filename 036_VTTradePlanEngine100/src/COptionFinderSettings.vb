@@ -366,7 +366,7 @@ Partial Public Class COptionFinderSettings
     ''' Nothing string field here just compares as smaller. If an exception is caught below, the
     ''' result stays at 0, the same value as equal.
     ''' </summary>
-    Public Function CompareTo(oSettings As IOptionFinderSettings) As Integer
+    Public Function CompareTo(oSettings As IOptionFinderSettings) As Integer Implements IOptionFinderSettings.CompareTo
         Dim oValue As Integer
         Dim sStack As String = String.Empty
 
@@ -1285,7 +1285,7 @@ Partial Public Class COptionFinderSettings
     ''' Still loaded, saved, copied and compared like the other settings. On every Load it also
     ''' seeds both adjusted loss amounts.
     ''' </summary>
-    Friend Property LossAmount As Double 'IOptionFinderSettings.LossAmount - friend because property no longer used
+    Friend Property LossAmount As Double Implements IOptionFinderSettings.LossAmount
         Get
             LossAmount = mdLossAmount
         End Get
@@ -1437,7 +1437,7 @@ Partial Public Class COptionFinderSettings
     ''' True once any tracked setter has changed a value since the last completed Load or Save.
     ''' FromBinary, AdjustedLossAmount1, AdjustedLossAmount2 and IVMultiplier never set it.
     ''' </summary>
-    Public ReadOnly Property Dirty As Boolean
+    Public ReadOnly Property Dirty As Boolean Implements IOptionFinderSettings.Dirty
         Get
             Dim sStack As String = String.Empty
 

@@ -44,6 +44,18 @@ Public Class COptionSearchEquivalency
 
     End Sub
 
+    ''' <summary>Writes what FromBinary reads: the four legs as Int32, then the operator as Int16.</summary>
+    Private Sub ToBinary(ByVal oWriter As BinaryWriter) _
+    Implements IOptionSearchEquivalency.ToBinary
+
+        oWriter.Write(mnLegA1)
+        oWriter.Write(mnLegA2)
+        oWriter.Write(mnLegB1)
+        oWriter.Write(mnLegB2)
+        oWriter.Write(CShort(mnLegOperator))
+
+    End Sub
+
 #End Region
 
 

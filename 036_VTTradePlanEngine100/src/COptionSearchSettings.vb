@@ -20,8 +20,8 @@ Public Class COptionSearchSettings
   Private mbAllowCrossATM As Boolean
   Private mbAllowExpiration As Boolean
 
-  Private mlistEquivalencies As List(Of IOptionSearchEquivalency)
-  Private mlistDistances As List(Of IOptionSearchDistance)
+  Private mlistEquivalencies As New List(Of IOptionSearchEquivalency)
+  Private mlistDistances As New List(Of IOptionSearchDistance)
 
   Private mbDirty As Boolean
 

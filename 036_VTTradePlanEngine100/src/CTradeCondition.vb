@@ -17,7 +17,7 @@ Public Class CTradeCondition
     Private mnVirtualType As ITradeCondition.enuVirtualType
     Private moStop As CStopBase
     Private mtStopInfo As ITradeCondition.TypeStopInfo
-    Private mlistOrders As List(Of ITradePlanOrder)
+    Private mlistOrders As New List(Of ITradePlanOrder)
     Private mnNextStep As Integer
     Private mbConditionMet As Boolean
     Private mbSatisfied As Boolean
@@ -126,6 +126,58 @@ Public Class CTradeCondition
         ' A condition loaded from data starts out marked as saved.
         mbSaved = True
 
+    End Sub
+
+    ''' <summary>
+    ''' Writes the fields in the order FromBinary reads them: the types, the orders (Order and
+    ''' VirtualStopAndOrder types), the stop's name, parameters and settings (a stop type with
+    ''' VirtualType_Stop), then the fields every type has. The stop's settings are taken from the
+    ''' stop itself when there is a compiled one.
+    ''' </summary>
+    Private Sub ToBinary(ByVal oWriter As BinaryWriter) Implements ITradeCondition.ToBinary
+        Dim nIndex As Integer
+
+        oWriter.Write(CShort(mnConditionType))
+        oWriter.Write(CShort(mnVirtualType))
+        If mnConditionType = ITradeCondition.enuConditionType.ConditionType_Order Or mnConditionType = ITradeCondition.enuConditionType.ConditionType_VirtualStopAndOrder Then
+            oWriter.Write(mlistOrders.Count)
+            For Each oOrder As ITradePlanOrder In mlistOrders
+                oOrder.ToBinary(oWriter)
+            Next
+        End If
+        If mnConditionType = ITradeCondition.enuConditionType.ConditionType_Stop Or mnConditionType = ITradeCondition.enuConditionType.ConditionType_VirtualStopAndOrder Then
+            If mnVirtualType = ITradeCondition.enuVirtualType.VirtualType_Stop Then
+                UpdateStopInfo(moStop)
+                WriteShortString(oWriter, mtStopInfo.sName)
+                oWriter.Write(mtStopInfo.nNumParams)
+                For nIndex = 0 To mtStopInfo.nNumParams - 1
+                    WriteShortString(oWriter, mtStopInfo.asParamNames(nIndex))
+                    oWriter.Write(mtStopInfo.afParamValues(nIndex))
+                Next
+                oWriter.Write(CInt(mtStopInfo.nEntryCalcOption))
+                oWriter.Write(mtStopInfo.bUseClosePrice)
+                oWriter.Write(CShort(mtStopInfo.nUnit))
+            End If
+        End If
+
+        oWriter.Write(mdModifiedEntry)
+        oWriter.Write(mdDateSatisfied.ToOADate())
+        oWriter.Write(mdDateModified.ToOADate())
+        oWriter.Write(mbConditionMet)
+        oWriter.Write(mbSatisfied)
+        oWriter.Write(mnNextStep)
+        oWriter.Write(If(msVBARule, String.Empty))
+        oWriter.Write(mbStopAlwaysActive)
+        oWriter.Write(mbSimBasedTesting)
+        oWriter.Write(mbTestStopInSession)
+    End Sub
+
+    ''' <summary>A text as FromBinary reads a name: its length in one byte, then its characters.</summary>
+    Private Shared Sub WriteShortString(ByVal oWriter As BinaryWriter, ByVal sText As String)
+        If sText Is Nothing Then sText = String.Empty
+        If sText.Length > 255 Then sText = sText.Substring(0, 255)
+        oWriter.Write(CByte(sText.Length))
+        oWriter.Write(sText.ToCharArray())
     End Sub
 
     Private Sub Clean() Implements ITradeCondition.Clean

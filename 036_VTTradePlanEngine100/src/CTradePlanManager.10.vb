@@ -18,8 +18,6 @@ Imports VTUtility100.CPeriod
 Imports VTUtility100
 
 Imports System.Collections.Generic
-Imports DravoNo.IOrder
-Imports DravoNo.IOrderEventsNotify
 
 Partial Public Class CTradePlanManager
 	Implements DravoNo.ITradePlanManager,

@@ -66,7 +66,7 @@ Partial Public Class CTradePlanManager
         End Try
     End Sub
 
-    Public Sub NotifyTick(ByVal oRTData As IOTRTData, ByVal bTrade As Boolean, ByVal bLastTick As Boolean) Implements IOTDataNotifyTicks.NotifyTick
+    Public Sub NotifyTick(ByVal oRTData As IOTRTData, ByVal bTrade As Boolean, ByVal bLastTick As Boolean) Implements IOTDataNotifyTicks.NotifyTick, IOTDataNotify.NotifyTick
 
         Dim sStackTrace As String = String.Empty
 

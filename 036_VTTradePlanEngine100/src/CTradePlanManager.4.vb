@@ -621,7 +621,7 @@ Partial Public Class CTradePlanManager
         End Get
     End Property
 
-    Default Private ReadOnly Property Item(ByVal sChartID As String) As CGraphBase Implements ITradePlanManager.Item
+    Default Public ReadOnly Property Item(ByVal sChartID As String) As CGraphBase Implements ITradePlanManager.Item
         Get
             ' An unknown chart ID returns Nothing rather than throwing.
             If mcolTradePlanPlots.Contains(sChartID) Then

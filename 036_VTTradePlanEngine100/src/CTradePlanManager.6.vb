@@ -42,46 +42,6 @@ Partial Public Class CTradePlanManager
     Implements IOTDataNotifyTicks   'We use data driven events for InTrade
     Implements INSAnalyzeNotify      'We need notification of indicant changes
 
-#Region "TradePlanMan Dim's"
-
-
-    'TradePlan data etc. constants
-    Public Const STRATEGY_TRADEPLAN As String = "(Strategy)"
-    ''' <summary>
-    ''' Compared with the text of the Trade Throttle plan combo to choose how each trade's plan is
-    ''' built.
-    ''' </summary>
-    Public Const NO_TRADEPLAN As String = "(None)"
-    Private Const TRADE_THROTTLE_LOG As String = "TradeThrottle"
-
-    Private moClient As IBrokerClient
-    Private moDataManager As IDataManager
-    Private moOTUtility As IOTUtility
-    ''' <summary>
-    ''' Shared by every plan clone in this class, so stops from all cloned plans end up in one list.
-    ''' </summary>
-    Private mcolAllStops As SortedList  'TP stops are saved
-
-    Private WithEvents moTradeQuick As frmTradeQuick
-    Private WithEvents moTradeManager As frmTradeManager
-    Private WithEvents moTradePlanRemote As frmTradePlanSetupRemote
-
-    'Allow for copies to minimize load times
-    Private moTradeManagerCopy As frmTradeManager
-    Private moTradePlanRemoteCopy As frmTradePlanSetupRemote
-
-    Private WithEvents moTradeThrottle As frmTradeThrottle
-
-    ''' <summary>
-    ''' Keyed by CreateKey; holds the throttle trades that were submitted and not yet closed.
-    ''' </summary>
-    Private mcolThrottleTrades As Generic.SortedList(Of String, TypeThrottleTrade)
-    Private mfCurveCommissions As Single
-    Private msDefaultTemplate As String
-    Private mnAutomaticOrderType As IOrder.enuOrderType
-
-#End Region
-
 #Region "TradeQuick Trade Plan Events"
 
     Private Sub moTradeQuick_SessionClosed() Handles moTradeQuick.OnSessionClosed

@@ -2,7 +2,6 @@ Option Strict Off
 Option Explicit On
 
 Imports DravoNo
-Imports DravoNo.IOrder
 Imports VTBrokerageUI100
 Imports EvveRen
 Imports VTUtility100

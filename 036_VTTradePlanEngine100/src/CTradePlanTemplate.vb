@@ -87,6 +87,23 @@ Public Class CTradePlanTemplate
             moShortPlan.Started = False
         End With
     End Sub
+    ''' <summary>
+    ''' Writes what FromBinary reads: the target and options class as Int16, the name, the CopyLong
+    ''' flag, the long plan, and the short plan only when CopyLong is False.
+    ''' </summary>
+    Private Sub ITradePlanTemplate_ToBinary(ByVal oWriter As BinaryWriter) Implements DravoNo.ITradePlanTemplate.ToBinary
+        With oWriter
+            .Write(CShort(mnTarget))
+            .Write(CShort(mnOptionsClass))
+            .Write(If(msTemplateName, String.Empty))
+            .Write(mbCopyLong)
+            moLongPlan.ToBinary(oWriter)
+            If Not mbCopyLong Then
+                moShortPlan.ToBinary(oWriter)
+            End If
+        End With
+    End Sub
+
     '*-----------------------------------------------------------------------------------------------*
     '* Method:   Clone                                                                               *
     '* Date:     1/1/14                                                                              *

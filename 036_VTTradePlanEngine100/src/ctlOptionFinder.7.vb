@@ -5,9 +5,9 @@ Imports VTUtility100.modOptionsUtils
 Partial Public Class ctlOptionFinder
   Inherits DravoNo.ctlBase
 
-  Friend Delegate Sub OnCancelEventHandler()
-  Friend Delegate Sub OnTradeEventHandler(ByVal oTradePlan As ITradePlan, ByVal bCopyLong As Boolean)
-  Friend Delegate Sub OnTradePlanEventHandler(ByVal oTradePlan As ITradePlan, ByVal bCopyLong As Boolean)
+  Public Delegate Sub OnCancelEventHandler()
+  Public Delegate Sub OnTradeEventHandler(ByVal oTradePlan As ITradePlan, ByVal bCopyLong As Boolean)
+  Public Delegate Sub OnTradePlanEventHandler(ByVal oTradePlan As ITradePlan, ByVal bCopyLong As Boolean)
 
   Private Sub BuildDataset()
     Dim oGrid As C1.Win.C1Chart3D.Chart3DDataSetGrid

@@ -11,7 +11,6 @@ Imports VTUtility100.CNaNLib
 
 Imports EvveRen.CDBUtils
 
-Imports DravoNo.IOptionContract
 Imports VTBrokerageUI100.frmScenario
 Imports VTUtility100.frmConfigureGrid
 Imports EvveRen

@@ -57,17 +57,15 @@ Partial Class ctlTradePlanViewer
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.tdbTradePlan.ExtendRightColumn = True
         Me.tdbTradePlan.GroupByCaption = "Drag a column header here to group by that column"
-        Me.tdbTradePlan.Images.Add(CType(resources.GetObject("tdbTradePlan.Images"), System.Drawing.Image))
+        Me.tdbTradePlan.Images.Add(New System.Drawing.Bitmap(1, 1))
         Me.tdbTradePlan.Location = New System.Drawing.Point(4, 16)
         Me.tdbTradePlan.Name = "tdbTradePlan"
         Me.tdbTradePlan.PreviewInfo.Location = New System.Drawing.Point(0, 0)
         Me.tdbTradePlan.PreviewInfo.Size = New System.Drawing.Size(0, 0)
         Me.tdbTradePlan.PreviewInfo.ZoomFactor = 75
-        Me.tdbTradePlan.PrintInfo.PageSettings = CType(resources.GetObject("tdbTradePlan.PrintInfo.PageSettings"), System.Drawing.Printing.PageSettings)
         Me.tdbTradePlan.RecordSelectors = False
         Me.tdbTradePlan.Size = New System.Drawing.Size(352, 200)
         Me.tdbTradePlan.TabIndex = 21
-        Me.tdbTradePlan.PropBag = resources.GetString("tdbTradePlan.PropBag")
         '
         'ctlTradePlanViewer
         '

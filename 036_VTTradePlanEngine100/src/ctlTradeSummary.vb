@@ -1,7 +1,4 @@
 Imports System.Runtime.InteropServices
-Imports DravoNo.IOrder
-Imports DravoNo.IPosition
-Imports DravoNo.ITradeCondition
 Imports DravoNo.CPositionInfo
 Imports DravoNo.modIndicatorLib
 Imports DravoNo.modOTError

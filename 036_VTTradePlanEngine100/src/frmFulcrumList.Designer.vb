@@ -102,17 +102,15 @@ Partial Class frmFulcrumList
         Me.tdbActiveFulcrums.Dock = System.Windows.Forms.DockStyle.Fill
         Me.tdbActiveFulcrums.ExtendRightColumn = True
         Me.tdbActiveFulcrums.GroupByCaption = "Drag a column header here to group by that column"
-        Me.tdbActiveFulcrums.Images.Add(CType(resources.GetObject("tdbActiveFulcrums.Images"), System.Drawing.Image))
+        Me.tdbActiveFulcrums.Images.Add(New System.Drawing.Bitmap(1, 1))
         Me.tdbActiveFulcrums.Location = New System.Drawing.Point(3, 3)
         Me.tdbActiveFulcrums.Name = "tdbActiveFulcrums"
         Me.tdbActiveFulcrums.PreviewInfo.Location = New System.Drawing.Point(0, 0)
         Me.tdbActiveFulcrums.PreviewInfo.Size = New System.Drawing.Size(0, 0)
         Me.tdbActiveFulcrums.PreviewInfo.ZoomFactor = 75
-        Me.tdbActiveFulcrums.PrintInfo.PageSettings = CType(resources.GetObject("tdbActiveFulcrums.PrintInfo.PageSettings"), System.Drawing.Printing.PageSettings)
         Me.tdbActiveFulcrums.RecordSelectors = False
         Me.tdbActiveFulcrums.Size = New System.Drawing.Size(871, 232)
         Me.tdbActiveFulcrums.TabIndex = 0
-        Me.tdbActiveFulcrums.PropBag = resources.GetString("tdbActiveFulcrums.PropBag")
         '
         'tpExpiredFulcrums
         '
@@ -137,17 +135,15 @@ Partial Class frmFulcrumList
         Me.tdbExpiredFulcrums.Dock = System.Windows.Forms.DockStyle.Fill
         Me.tdbExpiredFulcrums.ExtendRightColumn = True
         Me.tdbExpiredFulcrums.GroupByCaption = "Drag a column header here to group by that column"
-        Me.tdbExpiredFulcrums.Images.Add(CType(resources.GetObject("tdbExpiredFulcrums.Images"), System.Drawing.Image))
+        Me.tdbExpiredFulcrums.Images.Add(New System.Drawing.Bitmap(1, 1))
         Me.tdbExpiredFulcrums.Location = New System.Drawing.Point(3, 3)
         Me.tdbExpiredFulcrums.Name = "tdbExpiredFulcrums"
         Me.tdbExpiredFulcrums.PreviewInfo.Location = New System.Drawing.Point(0, 0)
         Me.tdbExpiredFulcrums.PreviewInfo.Size = New System.Drawing.Size(0, 0)
         Me.tdbExpiredFulcrums.PreviewInfo.ZoomFactor = 75
-        Me.tdbExpiredFulcrums.PrintInfo.PageSettings = CType(resources.GetObject("tdbExpiredFulcrums.PrintInfo.PageSettings"), System.Drawing.Printing.PageSettings)
         Me.tdbExpiredFulcrums.RecordSelectors = False
         Me.tdbExpiredFulcrums.Size = New System.Drawing.Size(871, 232)
         Me.tdbExpiredFulcrums.TabIndex = 1
-        Me.tdbExpiredFulcrums.PropBag = resources.GetString("tdbExpiredFulcrums.PropBag")
         '
         'mnuActiveFulcrums
         '

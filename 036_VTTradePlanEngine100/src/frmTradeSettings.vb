@@ -5,7 +5,6 @@ Imports System.Runtime.InteropServices
 Imports DravoNo.modLocalize
 Imports DravoNo.modOTError
 Imports EvveRen.modBrokerageUtility
-Imports DravoNo.IOrder
 Imports EvveRen
 
 Public Class frmTradeSettings
