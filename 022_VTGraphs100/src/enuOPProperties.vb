@@ -15,3 +15,8 @@ Public Enum enuOPProperties
     bForExchange = 107
     TradeDirection = 108
 End Enum
+
+''' <summary>The property numbers of a drawing's outline: BorderWidth draws the rectangle's border.</summary>
+Public Enum enuOTGraphBarPropBar
+    BorderWidth = 109
+End Enum

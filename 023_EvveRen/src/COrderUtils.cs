@@ -22,6 +22,9 @@ namespace EvveRen
         /// <summary>The average true range periods of an ATR offset that names none.</summary>
         public const int DefaultATRPeriods = 14;
 
+        /// <summary>The quantity an order box falls back to (shares).</summary>
+        public const int DefaultQuantity = 100;
+
         /// <summary>Order types that carry a limit price.</summary>
         public static bool IsLimitOrder(OrderType nOrderType)
         {
@@ -110,6 +113,24 @@ namespace EvveRen
                 if (IsStopOrder(oOrder.OrderType) && oOrder.StopOffsetUnit == OffsetUnit.enuOffsetVirtualLevel)
                     return true;
                 if (IsLimitOrder(oOrder.OrderType) && oOrder.LimitOffsetUnit == OffsetUnit.enuOffsetVirtualLevel)
+                    return true;
+            }
+            return false;
+        }
+
+        /// <summary>
+        /// Whether the condition has an order of the leg (any leg for a negative nLegID) whose
+        /// stop (bStopLoss) or limit (otherwise) price is taken from the condition's virtual level.
+        /// </summary>
+        public static bool HasVirtualDependent(ITradeCondition oCondition, int nLegID, bool bStopLoss)
+        {
+            foreach (ITradePlanOrder oOrder in oCondition.Orders())
+            {
+                if (nLegID >= 0 && oOrder.LegID != nLegID)
+                    continue;
+                if (bStopLoss && IsStopOrder(oOrder.OrderType) && oOrder.StopOffsetUnit == OffsetUnit.enuOffsetVirtualLevel)
+                    return true;
+                if (!bStopLoss && IsLimitOrder(oOrder.OrderType) && oOrder.LimitOffsetUnit == OffsetUnit.enuOffsetVirtualLevel)
                     return true;
             }
             return false;
@@ -254,6 +275,21 @@ namespace EvveRen
                 case OrderType.enuLimitOpen: return "Limit on Open";
             }
             return nOrderType.ToString().Replace("enu", string.Empty);
+        }
+
+        public static string OrderClassToString(IOrder.enuOrderClass nOrderClass)
+        {
+            switch (nOrderClass)
+            {
+                case IOrder.enuOrderClass.enuStockFuture: return "Stock";
+                case IOrder.enuOrderClass.enuCall: return "Call";
+                case IOrder.enuOrderClass.enuPut: return "Put";
+                case IOrder.enuOrderClass.enuSpread: return "Spread";
+                case IOrder.enuOrderClass.enuSpreadA: return "Spread Leg A";
+                case IOrder.enuOrderClass.enuSpreadB: return "Spread Leg B";
+                case IOrder.enuOrderClass.ocOption: return "Option";
+            }
+            return nOrderClass.ToString();
         }
 
         public static string OrderActionToString(OrderAction nOrderAction)

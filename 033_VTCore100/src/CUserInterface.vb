@@ -119,5 +119,8 @@ Public Class CUserInterface
     Public Property SectorPlacement() As enuSectorPlacement = enuSectorPlacement.enuAuto Implements IVTUserInterface.SectorPlacement
     Public Property SectorMaxRows() As Integer = 3 Implements IVTUserInterface.SectorMaxRows
     Public Property SectorMaxCols() As Integer = 3 Implements IVTUserInterface.SectorMaxCols
+    Public Property FocusListGroupsOnly() As Boolean = False Implements IVTUserInterface.FocusListGroupsOnly
+    Public Property FocusList2Visible() As Boolean = True Implements IVTUserInterface.FocusList2Visible
+    Public Property FocusList2GroupsOnly() As Boolean = False Implements IVTUserInterface.FocusList2GroupsOnly
 
 End Class

@@ -22,4 +22,8 @@ Public Class CWindowInfo
         End Get
     End Property
 
+    Public Sub Refresh() Implements IWindowInfo.Refresh
+        moForm.Refresh()
+    End Sub
+
 End Class

@@ -5,6 +5,8 @@ Imports System.IO
 Partial Public Class COptionFinderSettings
     Implements IOptionFinderSettings
 
+    Private Const SECTION_SETTINGS As String = "OptionFinderSettings"
+
     ''' <summary>
     ''' Set by the tracked setters when a new value differs from the stored one. Cleared only at the
     ''' end of a Load or Save that completes. FromBinary and the untracked setters never change it.

@@ -336,7 +336,7 @@ Public Class CTradePlan
             End Select
             Return "U"
         End If
-        If oOrder.OptionContract IsNot Nothing AndAlso oOrder.OptionContract.Contract IsNot Nothing Then Return "O:" & oOrder.OptionContract.Contract.Symbol
+        If oOrder.OptionContract IsNot Nothing Then Return "O:" & oOrder.OptionContract.Symbol
         Return String.Join("|", New String() {CInt(oOrder.OrderClass).ToString(), oOrder.OptionITM.ToString(), oOrder.OptionOffsetAmount.ToString(), _
                                              oOrder.OptionExpiration.ToString(), oOrder.OptionRoll.ToString(), oOrder.UseWeeklyOptions.ToString()})
     End Function
@@ -525,7 +525,7 @@ Public Class CTradePlan
             oInfo.OptionITM = oFirst.OptionITM
             oInfo.OptionOffsetAmount = oFirst.OptionOffsetAmount
             oInfo.OptionRoll = oFirst.OptionRoll
-            oInfo.OptionContract = If(oDP Is Nothing, If(oFirst.OptionContract Is Nothing, Nothing, oFirst.OptionContract.Contract), oFirst.GetOptionContract(oDP, nStepStartRec))
+            oInfo.OptionContract = If(oDP Is Nothing, oFirst.OptionContract, oFirst.GetOptionContract(oDP, nStepStartRec))
             oInfo.QuantityPercent = If(mfInitialQuantity = 0, 100, Math.Abs(fQuantity) / Math.Abs(mfInitialQuantity) * 100)
             oInfo.IsLong = fQuantity > 0
             oInfo.IsLeg = True
@@ -569,7 +569,7 @@ Public Class CTradePlan
     End Sub
 
     ''' <summary>Every order of the leg trades the contract (the one that filled).</summary>
-    Private Sub SetOptionContractForLeg(ByVal oContract As IOptionContract, ByVal nLegID As Integer) Implements ITradePlan.SetOptionContractForLeg
+    Private Sub SetOptionContractForLeg(ByVal oContract As IOption, ByVal nLegID As Integer) Implements ITradePlan.SetOptionContractForLeg
         For Each oOrder As ITradePlanOrder In LegOrders(nLegID, False, False, False)
             oOrder.OptionContract = oContract
         Next

@@ -457,8 +457,49 @@ Partial Public Class CTradePlanManager
         SetupTradePlan(oPlan, oSymbol, oDP, sProfile, bDragging, nOrderType, dEntryPrice, String.Empty)
         If moTradePlanRemoteCopy Is Nothing Then moTradePlanRemoteCopy = New frmTradePlanSetupRemote
         moTradePlanRemote = moTradePlanRemoteCopy
-        moTradePlanRemote.Initialize(TemplateNames(), oPlan, msDefaultTemplate, moOTUtility.ActiveChartHandle, sProfile)
+        ' The dialog places itself over the active chart, given in screen coordinates.
+        Dim oChart As Control = Control.FromHandle(New IntPtr(moOTUtility.ActiveChartHandle))
+        Dim oBounds As Rectangle = If(oChart Is Nothing, Rectangle.Empty, oChart.RectangleToScreen(oChart.ClientRectangle))
+        moTradePlanRemote.Initialize(TemplateNames(), msDefaultTemplate, oPlan, oPlan.InitialQuantity, moOTUtility.ActiveChartHandle, _
+                                     oBounds.Left, oBounds.Top, oBounds.Width, oBounds.Height, sProfile, oDP)
         moTradePlanRemote.Show()
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Opens the Trade Manager on its Option Finder tab for the chart's symbol: a new custom plan of
+    ''' fQuantity to fill, the target drawn on the chart (oGraph) and the template to start from;
+    ''' bAutoRun runs the search at once in the direction asked for.
+    ''' </summary>
+    Private Function LaunchOptionFinder(ByVal oDP As CNSDPBase, ByVal oGraph As IOTGraph, ByVal sTemplate As String, ByVal fQuantity As Single, _
+                                        ByVal bAutoRun As Boolean, ByVal nDirection As IOptionFinderSettings.enuOptionFinderDirection) As Boolean
+        Dim oSymbol As INSSymbol = Nothing
+        Dim oOrderSupport As IOrderSupport = moClient.OrderSupport
+        Dim oPlan As ITradePlan
+        Dim oPosManager As IPositionManager
+        Dim colTemplates As List(Of String)
+
+        If Not moOTUtility.GetSymbolInfo(oDP.Symbol, oDP.Country, oSymbol) OrElse oSymbol Is Nothing Then Return False
+        oPlan = CreateCustomPlan(oOrderSupport, oDP, False, True)
+        SetupTradePlan(oPlan, oSymbol, oDP, moOTUtility.ProfileName, False, IOrder.enuOrderType.enuMarket, 0, String.Empty)
+        oPlan.InitialQuantity = fQuantity
+        oPosManager = moClient.OpenPositionCollection.Position(oPlan.AccountName, oPlan.Symbol, oPlan.Country, oPlan.Exchange, oPlan.SymbolType)
+        colTemplates = GetProperTemplateNames(oDP, oPosManager, oOrderSupport)
+        colTemplates.Add("Custom")
+        colTemplates.Sort()
+
+        Dim colParentOrders As New List(Of IOrder)
+        Dim colOrders As New List(Of IOrder)
+        Dim colPositions As New List(Of IPosition)
+        GetOrdersPositions(colParentOrders, colOrders, colPositions, oDP)
+        moDataManager.Notify(oDP.Symbol, oDP.Country, oDP.Exchange, oDP.SymbolType, Me)
+        If moTradeManagerCopy Is Nothing Then moTradeManagerCopy = New frmTradeManager
+        moTradeManager = moTradeManagerCopy
+        moTradeManager.Initialize(Me, colTemplates, oPlan, oPosManager, oSymbol, moDataManager, oDP, moOTUtility.IndicatorLib, moOTUtility, _
+                                  oOrderSupport, mcolAllStops, colParentOrders, colOrders, colPositions, CInt(fQuantity))
+        moTradeManager.ctlOptionFinder.Initialize(Me, moOTUtility, oDP, oGraph, sTemplate, fQuantity, oPlan, oOrderSupport)
+        moTradeManager.ShowUI(modBrokerageUtility.enuTradeInterface.OptionFinderTab, False, 0, -1)
+        If bAutoRun Then moTradeManager.ctlOptionFinder.RunFinder(False, nDirection)
         Return True
     End Function
 

@@ -39,7 +39,7 @@ Public Class CTradePlanOrder
     Private mnTimeLimit As Integer
     Private mbTriggerAtTime As Boolean
     Private mdTriggerTime As Date
-    Private moOptionContract As IOptionContract
+    Private moOptionContract As IOption
     Private msOptionSymbol As String = String.Empty
     Private mbOptionITM As Boolean
     Private mnOptionRoll As Integer
@@ -66,7 +66,7 @@ Public Class CTradePlanOrder
     ''' Writes every field in the order FromBinary reads it: the settings, the option selection
     ''' (the contract by its symbol), then the broker state. Dates are OLE Automation doubles.
     ''' </summary>
-    Private Sub ToBinary(ByVal oWriter As BinaryWriter) Implements ITradePlanOrder.ToBinary
+    Public Sub ToBinary(ByVal oWriter As BinaryWriter) Implements ITradePlanOrder.ToBinary
         With oWriter
             .Write(CInt(mnOrderType))
             .Write(CInt(mnOrderClass))
@@ -112,7 +112,7 @@ Public Class CTradePlanOrder
     End Sub
 
     ''' <summary>Reads what ToBinary writes. The option contract comes back from its symbol when GetOptionContract looks it up.</summary>
-    Private Sub FromBinary(ByVal oReader As BinaryReader) Implements ITradePlanOrder.FromBinary
+    Public Sub FromBinary(ByVal oReader As BinaryReader) Implements ITradePlanOrder.FromBinary
         With oReader
             mnOrderType = CType(.ReadInt32(), IOrder.enuOrderType)
             mnOrderClass = CType(.ReadInt32(), IOrder.enuOrderClass)
@@ -158,7 +158,7 @@ Public Class CTradePlanOrder
         End With
     End Sub
 
-    Private Function Clone() As ITradePlanOrder Implements ITradePlanOrder.Clone
+    Public Function Clone() As ITradePlanOrder Implements ITradePlanOrder.Clone
         Dim oClone As CTradePlanOrder = CType(Me.MemberwiseClone(), CTradePlanOrder)
         Return oClone
     End Function
@@ -167,7 +167,7 @@ Public Class CTradePlanOrder
     ''' 0 when the settings match (what the order does, not what became of it at the broker);
     ''' otherwise the first that differs, compared from oOrder toward this one.
     ''' </summary>
-    Private Function CompareTo(ByVal oOrder As ITradePlanOrder) As Integer Implements ITradePlanOrder.CompareTo
+    Public Function CompareTo(ByVal oOrder As ITradePlanOrder) As Integer Implements ITradePlanOrder.CompareTo
         Dim n As Integer
         n = oOrder.OrderType.CompareTo(mnOrderType) : If n <> 0 Then Return n
         n = oOrder.OrderClass.CompareTo(mnOrderClass) : If n <> 0 Then Return n
@@ -212,13 +212,13 @@ Public Class CTradePlanOrder
     ''' by the offset amount, the expiration that many months out). Nothing for an order that is
     ''' not an option's, or when the series has no chain.
     ''' </summary>
-    Private Function GetOptionContract(ByVal oDP As CNSDPBase, ByVal nRec As Integer) As IOption Implements ITradePlanOrder.GetOptionContract
+    Public Function GetOptionContract(ByVal oDP As CNSDPBase, ByVal nRec As Integer) As IOption Implements ITradePlanOrder.GetOptionContract
         Dim oContract As IOptionContract
-        If moOptionContract IsNot Nothing Then Return moOptionContract.Contract
+        If moOptionContract IsNot Nothing Then Return moOptionContract
         If Not IsOptionClass() OrElse oDP Is Nothing OrElse oDP.OptionData Is Nothing Then Return Nothing
         If msOptionSymbol.Length > 0 Then
             oContract = oDP.OptionData.GetOptionContract(msOptionSymbol)
-            moOptionContract = oContract
+            If oContract IsNot Nothing Then moOptionContract = oContract.Contract
         ElseIf nRec >= 0 AndAlso nRec < oDP.NumRec Then
             oContract = oDP.OptionData.GetContractsByInTheMoney(mfOptionOffsetAmount, mbOptionITM, IOptionable.enuMoneyOffset.enuPoints, _
                             mnOptionRoll, mnOptionExpiration, mnOrderClass <> IOrder.enuOrderClass.enuPut, oDP.Close(nRec), oDP.Date(nRec), oDP.Symbol, mbUseWeeklyOptions)
@@ -235,7 +235,7 @@ Public Class CTradePlanOrder
     ''' the series is given (else the offsets), and the time in force. bShortHand leaves out the
     ''' time in force and route.
     ''' </summary>
-    Private Function OrderSummary(ByVal bInTrade As Boolean, ByVal fInitialQuantity As Single, ByVal oDP As CNSDPBase, ByVal nRec As Integer, ByVal bShortHand As Boolean) As String Implements ITradePlanOrder.OrderSummary
+    Public Function OrderSummary(ByVal bInTrade As Boolean, ByVal fInitialQuantity As Single, ByVal oDP As CNSDPBase, ByVal nRec As Integer, ByVal bShortHand As Boolean) As String Implements ITradePlanOrder.OrderSummary
         Dim oText As New System.Text.StringBuilder
         Dim sQuantity As String
 
@@ -276,7 +276,7 @@ Public Class CTradePlanOrder
     ''' Whether the order can be placed: it has an action, a quantity (or a percent), and a stop or
     ''' limit price for the types that need one; a time-triggered order needs its time.
     ''' </summary>
-    Private Function ValidateOrder(ByVal nCurrentStep As Integer, ByVal nCurrentCondition As Integer, ByVal nTotalSteps As Integer, ByRef sError As String) As Boolean Implements ITradePlanOrder.ValidateOrder
+    Public Function ValidateOrder(ByVal nCurrentStep As Integer, ByVal nCurrentCondition As Integer, ByVal nTotalSteps As Integer, ByRef sError As String) As Boolean Implements ITradePlanOrder.ValidateOrder
         If mnOrderAction = IOrder.enuOrderAction.enuNoAction Then
             sError = TL("Step %1, condition %2: the order has no action (buy or sell).", nCurrentStep + 1, nCurrentCondition + 1)
             Return False
@@ -304,7 +304,7 @@ Public Class CTradePlanOrder
 
 #Region "Properties"
 
-    Private Property OrderType() As IOrder.enuOrderType Implements ITradePlanOrder.OrderType
+    Public Property OrderType() As IOrder.enuOrderType Implements ITradePlanOrder.OrderType
         Get
             Return mnOrderType
         End Get
@@ -313,7 +313,7 @@ Public Class CTradePlanOrder
         End Set
     End Property
 
-    Private Property OrderClass() As IOrder.enuOrderClass Implements ITradePlanOrder.OrderClass
+    Public Property OrderClass() As IOrder.enuOrderClass Implements ITradePlanOrder.OrderClass
         Get
             Return mnOrderClass
         End Get
@@ -322,7 +322,7 @@ Public Class CTradePlanOrder
         End Set
     End Property
 
-    Private Property OrderAction() As IOrder.enuOrderAction Implements ITradePlanOrder.OrderAction
+    Public Property OrderAction() As IOrder.enuOrderAction Implements ITradePlanOrder.OrderAction
         Get
             Return mnOrderAction
         End Get
@@ -331,7 +331,7 @@ Public Class CTradePlanOrder
         End Set
     End Property
 
-    Private Property OrderTIF() As IOrder.enuTimeInForce Implements ITradePlanOrder.OrderTIF
+    Public Property OrderTIF() As IOrder.enuTimeInForce Implements ITradePlanOrder.OrderTIF
         Get
             Return mnOrderTIF
         End Get
@@ -340,7 +340,7 @@ Public Class CTradePlanOrder
         End Set
     End Property
 
-    Private Property OrderRoute() As String Implements ITradePlanOrder.OrderRoute
+    Public Property OrderRoute() As String Implements ITradePlanOrder.OrderRoute
         Get
             Return msOrderRoute
         End Get
@@ -349,7 +349,7 @@ Public Class CTradePlanOrder
         End Set
     End Property
 
-    Private Property LegID() As Integer Implements ITradePlanOrder.LegID
+    Public Property LegID() As Integer Implements ITradePlanOrder.LegID
         Get
             Return mnLegID
         End Get
@@ -358,7 +358,7 @@ Public Class CTradePlanOrder
         End Set
     End Property
 
-    Private Property Quantity() As Single Implements ITradePlanOrder.Quantity
+    Public Property Quantity() As Single Implements ITradePlanOrder.Quantity
         Get
             Return mfQuantity
         End Get
@@ -367,7 +367,7 @@ Public Class CTradePlanOrder
         End Set
     End Property
 
-    Private Property QuantityPercent() As Single Implements ITradePlanOrder.QuantityPercent
+    Public Property QuantityPercent() As Single Implements ITradePlanOrder.QuantityPercent
         Get
             Return mfQuantityPercent
         End Get
@@ -376,7 +376,7 @@ Public Class CTradePlanOrder
         End Set
     End Property
 
-    Private Property AllorNone() As Boolean Implements ITradePlanOrder.AllorNone
+    Public Property AllorNone() As Boolean Implements ITradePlanOrder.AllorNone
         Get
             Return mbAllorNone
         End Get
@@ -385,7 +385,7 @@ Public Class CTradePlanOrder
         End Set
     End Property
 
-    Private Property StopOffset() As Double Implements ITradePlanOrder.StopOffset
+    Public Property StopOffset() As Double Implements ITradePlanOrder.StopOffset
         Get
             Return mdStopOffset
         End Get
@@ -394,7 +394,7 @@ Public Class CTradePlanOrder
         End Set
     End Property
 
-    Private Property StopOffsetUnit() As IOrder.enuOffsetUnit Implements ITradePlanOrder.StopOffsetUnit
+    Public Property StopOffsetUnit() As IOrder.enuOffsetUnit Implements ITradePlanOrder.StopOffsetUnit
         Get
             Return mnStopOffsetUnit
         End Get
@@ -403,7 +403,7 @@ Public Class CTradePlanOrder
         End Set
     End Property
 
-    Private Property StopOffsetDirection() As IOrder.enuOffsetDirection Implements ITradePlanOrder.StopOffsetDirection
+    Public Property StopOffsetDirection() As IOrder.enuOffsetDirection Implements ITradePlanOrder.StopOffsetDirection
         Get
             Return mnStopOffsetDirection
         End Get
@@ -412,7 +412,7 @@ Public Class CTradePlanOrder
         End Set
     End Property
 
-    Private Property LimitOffset() As Double Implements ITradePlanOrder.LimitOffset
+    Public Property LimitOffset() As Double Implements ITradePlanOrder.LimitOffset
         Get
             Return mdLimitOffset
         End Get
@@ -421,7 +421,7 @@ Public Class CTradePlanOrder
         End Set
     End Property
 
-    Private Property LimitOffsetUnit() As IOrder.enuOffsetUnit Implements ITradePlanOrder.LimitOffsetUnit
+    Public Property LimitOffsetUnit() As IOrder.enuOffsetUnit Implements ITradePlanOrder.LimitOffsetUnit
         Get
             Return mnLimitOffsetUnit
         End Get
@@ -430,7 +430,7 @@ Public Class CTradePlanOrder
         End Set
     End Property
 
-    Private Property LimitOffsetDirection() As IOrder.enuOffsetDirection Implements ITradePlanOrder.LimitOffsetDirection
+    Public Property LimitOffsetDirection() As IOrder.enuOffsetDirection Implements ITradePlanOrder.LimitOffsetDirection
         Get
             Return mnLimitOffsetDirection
         End Get
@@ -439,7 +439,7 @@ Public Class CTradePlanOrder
         End Set
     End Property
 
-    Private Property AdjustedOffset() As Double Implements ITradePlanOrder.AdjustedOffset
+    Public Property AdjustedOffset() As Double Implements ITradePlanOrder.AdjustedOffset
         Get
             Return mdAdjustedOffset
         End Get
@@ -448,7 +448,7 @@ Public Class CTradePlanOrder
         End Set
     End Property
 
-    Private Property Adjusting() As Boolean Implements ITradePlanOrder.Adjusting
+    Public Property Adjusting() As Boolean Implements ITradePlanOrder.Adjusting
         Get
             Return mbAdjusting
         End Get
@@ -457,7 +457,7 @@ Public Class CTradePlanOrder
         End Set
     End Property
 
-    Private Property ATRPeriods() As Integer Implements ITradePlanOrder.ATRPeriods
+    Public Property ATRPeriods() As Integer Implements ITradePlanOrder.ATRPeriods
         Get
             Return mnATRPeriods
         End Get
@@ -466,7 +466,7 @@ Public Class CTradePlanOrder
         End Set
     End Property
 
-    Private Property TimeLimit() As Integer Implements ITradePlanOrder.TimeLimit
+    Public Property TimeLimit() As Integer Implements ITradePlanOrder.TimeLimit
         Get
             Return mnTimeLimit
         End Get
@@ -475,7 +475,7 @@ Public Class CTradePlanOrder
         End Set
     End Property
 
-    Private Property TriggerAtTime() As Boolean Implements ITradePlanOrder.TriggerAtTime
+    Public Property TriggerAtTime() As Boolean Implements ITradePlanOrder.TriggerAtTime
         Get
             Return mbTriggerAtTime
         End Get
@@ -484,7 +484,7 @@ Public Class CTradePlanOrder
         End Set
     End Property
 
-    Private Property TriggerTime() As Date Implements ITradePlanOrder.TriggerTime
+    Public Property TriggerTime() As Date Implements ITradePlanOrder.TriggerTime
         Get
             Return mdTriggerTime
         End Get
@@ -494,17 +494,17 @@ Public Class CTradePlanOrder
     End Property
 
     ''' <summary>The option contract the order trades; the plan keeps it by its symbol.</summary>
-    Private Property OptionContract() As IOptionContract Implements ITradePlanOrder.OptionContract
+    Public Property OptionContract() As IOption Implements ITradePlanOrder.OptionContract
         Get
             Return moOptionContract
         End Get
-        Set(ByVal value As IOptionContract)
+        Set(ByVal value As IOption)
             moOptionContract = value
-            msOptionSymbol = If(value Is Nothing OrElse value.Contract Is Nothing, String.Empty, If(value.Contract.Symbol, String.Empty))
+            msOptionSymbol = If(value Is Nothing, String.Empty, If(value.Symbol, String.Empty))
         End Set
     End Property
 
-    Private Property OptionITM() As Boolean Implements ITradePlanOrder.OptionITM
+    Public Property OptionITM() As Boolean Implements ITradePlanOrder.OptionITM
         Get
             Return mbOptionITM
         End Get
@@ -513,7 +513,7 @@ Public Class CTradePlanOrder
         End Set
     End Property
 
-    Private Property OptionRoll() As Integer Implements ITradePlanOrder.OptionRoll
+    Public Property OptionRoll() As Integer Implements ITradePlanOrder.OptionRoll
         Get
             Return mnOptionRoll
         End Get
@@ -522,7 +522,7 @@ Public Class CTradePlanOrder
         End Set
     End Property
 
-    Private Property OptionExpiration() As Integer Implements ITradePlanOrder.OptionExpiration
+    Public Property OptionExpiration() As Integer Implements ITradePlanOrder.OptionExpiration
         Get
             Return mnOptionExpiration
         End Get
@@ -531,7 +531,7 @@ Public Class CTradePlanOrder
         End Set
     End Property
 
-    Private Property OptionOffset() As Integer Implements ITradePlanOrder.OptionOffset
+    Public Property OptionOffset() As Integer Implements ITradePlanOrder.OptionOffset
         Get
             Return mnOptionOffset
         End Get
@@ -540,7 +540,7 @@ Public Class CTradePlanOrder
         End Set
     End Property
 
-    Private Property OptionOffsetAmount() As Single Implements ITradePlanOrder.OptionOffsetAmount
+    Public Property OptionOffsetAmount() As Single Implements ITradePlanOrder.OptionOffsetAmount
         Get
             Return mfOptionOffsetAmount
         End Get
@@ -549,7 +549,7 @@ Public Class CTradePlanOrder
         End Set
     End Property
 
-    Private Property UseWeeklyOptions() As Boolean Implements ITradePlanOrder.UseWeeklyOptions
+    Public Property UseWeeklyOptions() As Boolean Implements ITradePlanOrder.UseWeeklyOptions
         Get
             Return mbUseWeeklyOptions
         End Get
@@ -558,7 +558,7 @@ Public Class CTradePlanOrder
         End Set
     End Property
 
-    Private Property OrderNumber() As String Implements ITradePlanOrder.OrderNumber
+    Public Property OrderNumber() As String Implements ITradePlanOrder.OrderNumber
         Get
             Return msOrderNumber
         End Get
@@ -568,7 +568,7 @@ Public Class CTradePlanOrder
     End Property
 
     ''' <summary>The token the broker knows the order by (the plan links its order events through it).</summary>
-    Private Property OrderToken() As String Implements ITradePlanOrder.OrderToken
+    Public Property OrderToken() As String Implements ITradePlanOrder.OrderToken
         Get
             Return msOrderToken
         End Get
@@ -577,7 +577,7 @@ Public Class CTradePlanOrder
         End Set
     End Property
 
-    Private Property Token() As String Implements ITradePlanOrder.Token
+    Public Property Token() As String Implements ITradePlanOrder.Token
         Get
             Return msToken
         End Get
@@ -586,7 +586,7 @@ Public Class CTradePlanOrder
         End Set
     End Property
 
-    Private Property OrderEvent() As IOrder.enuOrderEvent Implements ITradePlanOrder.OrderEvent
+    Public Property OrderEvent() As IOrder.enuOrderEvent Implements ITradePlanOrder.OrderEvent
         Get
             Return mnOrderEvent
         End Get
@@ -595,7 +595,7 @@ Public Class CTradePlanOrder
         End Set
     End Property
 
-    Private Property OrderSubmitted() As Boolean Implements ITradePlanOrder.OrderSubmitted
+    Public Property OrderSubmitted() As Boolean Implements ITradePlanOrder.OrderSubmitted
         Get
             Return mbOrderSubmitted
         End Get
@@ -604,7 +604,7 @@ Public Class CTradePlanOrder
         End Set
     End Property
 
-    Private Property OrderFilled() As Boolean Implements ITradePlanOrder.OrderFilled
+    Public Property OrderFilled() As Boolean Implements ITradePlanOrder.OrderFilled
         Get
             Return mbOrderFilled
         End Get
@@ -613,7 +613,7 @@ Public Class CTradePlanOrder
         End Set
     End Property
 
-    Private Property OrderError() As Boolean Implements ITradePlanOrder.OrderError
+    Public Property OrderError() As Boolean Implements ITradePlanOrder.OrderError
         Get
             Return mbOrderError
         End Get
@@ -622,7 +622,7 @@ Public Class CTradePlanOrder
         End Set
     End Property
 
-    Private Property DateSubmitted() As Date Implements ITradePlanOrder.DateSubmitted
+    Public Property DateSubmitted() As Date Implements ITradePlanOrder.DateSubmitted
         Get
             Return mdDateSubmitted
         End Get
@@ -631,7 +631,7 @@ Public Class CTradePlanOrder
         End Set
     End Property
 
-    Private Property DateExecuted() As Date Implements ITradePlanOrder.DateExecuted
+    Public Property DateExecuted() As Date Implements ITradePlanOrder.DateExecuted
         Get
             Return mdDateExecuted
         End Get
@@ -640,7 +640,7 @@ Public Class CTradePlanOrder
         End Set
     End Property
 
-    Private Property SubmittedPrice() As Double Implements ITradePlanOrder.SubmittedPrice
+    Public Property SubmittedPrice() As Double Implements ITradePlanOrder.SubmittedPrice
         Get
             Return mdSubmittedPrice
         End Get
@@ -649,7 +649,7 @@ Public Class CTradePlanOrder
         End Set
     End Property
 
-    Private Property SubmittedStopPrice() As Double Implements ITradePlanOrder.SubmittedStopPrice
+    Public Property SubmittedStopPrice() As Double Implements ITradePlanOrder.SubmittedStopPrice
         Get
             Return mdSubmittedStopPrice
         End Get
@@ -658,7 +658,7 @@ Public Class CTradePlanOrder
         End Set
     End Property
 
-    Private Property ExecutedPrice() As Double Implements ITradePlanOrder.ExecutedPrice
+    Public Property ExecutedPrice() As Double Implements ITradePlanOrder.ExecutedPrice
         Get
             Return mdExecutedPrice
         End Get

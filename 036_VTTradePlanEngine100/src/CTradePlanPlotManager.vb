@@ -148,6 +148,7 @@ Public Class CTradePlanPlotManager
     Private moGraphManager As IOTGraphManager
     Private moPlot As CSystemPlotExBase
     Private moPicture As IOTPicture
+    Private moDP As COTDPBase
     Private WithEvents moChevronMenu As New CContextMenu
     Private moTemplate As CChartTemplate
     Private moOTUtility As IOTUtility

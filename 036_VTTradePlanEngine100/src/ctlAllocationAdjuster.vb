@@ -204,6 +204,14 @@ Partial Friend Class ctlAllocationAdjuster
 
     End Sub
 
+    Private Sub DrawThumb(ByVal oGraphics As System.Drawing.Graphics, ByVal oPen As System.Drawing.Pen, ByVal oFillBrush As System.Drawing.SolidBrush)
+        'the thumb is the triangle from its tip at the allocation to the grab box's corners
+        oFillBrush.Color = System.Drawing.Color.SteelBlue
+        oGraphics.FillPolygon(oFillBrush, mtThumb.aoPoints)
+        oPen.Color = System.Drawing.Color.Black
+        oGraphics.DrawPolygon(oPen, mtThumb.aoPoints)
+    End Sub
+
     Private Sub DrawLabels(ByVal oGraphics As System.Drawing.Graphics, ByVal oFillBrush As System.Drawing.SolidBrush)
         Dim iCounter As Integer
 

@@ -48,8 +48,9 @@ Public Class ctlOptionChain
         For Each bCall As Boolean In New Boolean() {True, False}
             For Each oContract As IOptionContract In moDP.OptionData.Chain(bCall)
                 Dim oOption As IOption = oContract.Contract
-                grdChain.Rows.Add(oOption.ExpirationDate.ToShortDateString(), oOption.StrikePrice, If(oOption.Call, "Call", "Put"), _
+                Dim nRow As Integer = grdChain.Rows.Add(oOption.ExpirationDate.ToShortDateString(), oOption.StrikePrice, If(oOption.Call, "Call", "Put"), _
                                   oContract.Bid, oContract.Ask, oContract.Last, oContract.IV, HeldQuantity(oOption.ExpirationDate, oOption.StrikePrice, oOption.Call))
+                grdChain.Rows(nRow).Tag = oContract
             Next
         Next
     End Sub
@@ -58,12 +59,20 @@ Public Class ctlOptionChain
         Dim fQuantity As Single
         For Each oPosition As CPositionInfo In mcolPositions
             If oPosition.Contract Is Nothing Then Continue For
-            With oPosition.Contract.Contract
+            With oPosition.Contract
                 If .ExpirationDate.Date = dExpiration.Date AndAlso .StrikePrice = fStrike AndAlso .Call = bCall Then fQuantity += oPosition.Quantity
             End With
         Next
         Return fQuantity
     End Function
+
+    ''' <summary>The contract of the selected line (Nothing for none).</summary>
+    Public ReadOnly Property SelectedContract() As IOptionContract
+        Get
+            If grdChain.SelectedRows.Count = 0 Then Return Nothing
+            Return TryCast(grdChain.SelectedRows(0).Tag, IOptionContract)
+        End Get
+    End Property
 
     ''' <summary>Selects the first contract of the expiration and strike.</summary>
     Public Sub SelectOption(ByVal dExpiration As Date, ByVal dStrike As Double)

@@ -487,7 +487,7 @@ Partial Public Class ctlOptionFinder
             ' The multiplier is written to parameter 0 of the volatility calculation and to the
             ' settings, so both stay in step with the slider.
             mfIVMultiplier = fIVPercent
-            moDP.GetDPCalculation(enuDPCalculationType.Volatility, enuTerm.Any).ParameterValue(0) = mfIVMultiplier
+            CType(moDP.GetDPCalculation(enuDPCalculationType.Volatility, enuTerm.Any), CCalculationsBase).ParameterValue(0) = mfIVMultiplier
             moSettings.IVMultiplier = mfIVMultiplier
 
             ' Only a final slider value calls EnableFinderUI(False). Intermediate drag values just

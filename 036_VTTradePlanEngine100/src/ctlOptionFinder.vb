@@ -117,6 +117,7 @@ Partial Public Class ctlOptionFinder
     Private moTradePlan As ITradePlan
     Private moGraph As IOTGraph
     Private moDP As COTDPBase
+    Private moSettings As COptionFinderSettings
 
     ''' <summary>
     ''' Single keeps about seven significant digits, so large quantities lose their low-order

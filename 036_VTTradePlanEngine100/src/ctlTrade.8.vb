@@ -42,6 +42,11 @@ Partial Public Class ctlTrade
 #Region " Control Population and Initialization "
 
   Public Class CStopInfo
+    Public Sub New(ByVal sName As String, ByVal sProgID As String)
+      msName = sName
+      msProgID = sProgID
+    End Sub
+
     Private msName As String
     Public Property Name() As String
       Get

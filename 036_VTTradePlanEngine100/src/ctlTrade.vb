@@ -119,6 +119,7 @@ Partial Public Class ctlTrade
 
     Private mbShowQuickStops As Boolean
     Private mbIsExpanded As Boolean
+    Private mbIgnoreEvents As Boolean
 
 
 #End Region

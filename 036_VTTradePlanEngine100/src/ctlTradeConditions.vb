@@ -12,9 +12,9 @@ Public Class ctlTradeConditions
     ''' <summary>Which step, condition and order an action is about (-1 for none).</summary>
     Public Class CEventArgs
         Inherits EventArgs
-        Private ReadOnly mnStepIndex As Integer
-        Private ReadOnly mnConditionIndex As Integer
-        Private ReadOnly mnOrderIndex As Integer
+        Private mnStepIndex As Integer
+        Private mnConditionIndex As Integer
+        Private mnOrderIndex As Integer
         Private ReadOnly mbSuspendLayout As Boolean
 
         Public Sub New(ByVal nStepIndex As Integer, ByVal nConditionIndex As Integer, ByVal nOrderIndex As Integer, ByVal bSuspendLayout As Boolean)
@@ -24,22 +24,31 @@ Public Class ctlTradeConditions
             mbSuspendLayout = bSuspendLayout
         End Sub
 
-        Public ReadOnly Property StepIndex() As Integer
+        Public Property StepIndex() As Integer
             Get
                 Return mnStepIndex
             End Get
+            Set(ByVal value As Integer)
+                mnStepIndex = value
+            End Set
         End Property
 
-        Public ReadOnly Property ConditionIndex() As Integer
+        Public Property ConditionIndex() As Integer
             Get
                 Return mnConditionIndex
             End Get
+            Set(ByVal value As Integer)
+                mnConditionIndex = value
+            End Set
         End Property
 
-        Public ReadOnly Property OrderIndex() As Integer
+        Public Property OrderIndex() As Integer
             Get
                 Return mnOrderIndex
             End Get
+            Set(ByVal value As Integer)
+                mnOrderIndex = value
+            End Set
         End Property
 
         ''' <summary>Whether the receiver should leave the layout to the caller (several changes in a row).</summary>
@@ -131,10 +140,13 @@ Public Class ctlTradeConditions
     End Sub
 
     ''' <summary>The step shown (-1 for none).</summary>
-    Public ReadOnly Property [Step]() As Integer
+    Public Property [Step]() As Integer
         Get
             Return mnStep
         End Get
+        Set(ByVal value As Integer)
+            mnStep = value
+        End Set
     End Property
 
     ''' <summary>Whether this step is shown greyed, as one that is not the selected one.</summary>

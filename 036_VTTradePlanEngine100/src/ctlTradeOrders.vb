@@ -10,9 +10,9 @@ Public Class ctlTradeOrders
     ''' <summary>Which step, condition and order an action is about (-1 for none).</summary>
     Public Class CEventArgs
         Inherits EventArgs
-        Private ReadOnly mnStepIndex As Integer
-        Private ReadOnly mnConditionIndex As Integer
-        Private ReadOnly mnOrderIndex As Integer
+        Private mnStepIndex As Integer
+        Private mnConditionIndex As Integer
+        Private mnOrderIndex As Integer
 
         Public Sub New(ByVal nStepIndex As Integer, ByVal nConditionIndex As Integer, ByVal nOrderIndex As Integer)
             mnStepIndex = nStepIndex
@@ -20,22 +20,31 @@ Public Class ctlTradeOrders
             mnOrderIndex = nOrderIndex
         End Sub
 
-        Public ReadOnly Property StepIndex() As Integer
+        Public Property StepIndex() As Integer
             Get
                 Return mnStepIndex
             End Get
+            Set(ByVal value As Integer)
+                mnStepIndex = value
+            End Set
         End Property
 
-        Public ReadOnly Property ConditionIndex() As Integer
+        Public Property ConditionIndex() As Integer
             Get
                 Return mnConditionIndex
             End Get
+            Set(ByVal value As Integer)
+                mnConditionIndex = value
+            End Set
         End Property
 
-        Public ReadOnly Property OrderIndex() As Integer
+        Public Property OrderIndex() As Integer
             Get
                 Return mnOrderIndex
             End Get
+            Set(ByVal value As Integer)
+                mnOrderIndex = value
+            End Set
         End Property
     End Class
 

@@ -24,6 +24,17 @@ Friend Class frmBlockFulcrum
     Private msPath As String
     Private msUniqueID As String
     Private mdelAddParam As DravoNo.CStrategyBlockBase.DelegateAddStrategyFinderParameter
+    Private mbBlockReadOnly As Boolean
+
+    ''' <summary>Whether the fulcrum is shown for reading only (its strategy block is locked).</summary>
+    Friend Property BlockReadOnly() As Boolean
+        Get
+            Return mbBlockReadOnly
+        End Get
+        Set(ByVal value As Boolean)
+            mbBlockReadOnly = value
+        End Set
+    End Property
 
     Private Declare Function SetForegroundWindow Lib "user32" (ByVal hwnd As IntPtr) As Long
 

@@ -48,6 +48,8 @@ Public Class frmTradeQuick
     ''' Once True, FormClosing lets the form close instead of hiding it.
     ''' </summary>
     Private mbShutdown As Boolean
+    ''' <summary>True while the user has the form closed (hidden); SetTradeInfo shows it again.</summary>
+    Private mbClosed As Boolean
 
 #Region "Translate UI"
     Protected Overrides Sub TranslateForm()
@@ -107,6 +109,7 @@ Public Class frmTradeQuick
             ' reused when it is shown again.
             e.Cancel = Not mbShutdown
             If e.Cancel Then
+                mbClosed = True
                 Me.Hide()
                 RaiseEvent OnSessionClosed()
             Else
@@ -597,6 +600,7 @@ Public Class frmTradeQuick
         Dim sProcID As String = String.Empty
 
         Try
+            mbClosed = False
 
             ' Set trade info.
             moTradePlan = oTradePlan

@@ -85,6 +85,10 @@ Partial Friend Class frmTradeThrottle
     Private msSelectedSignal As String
 
     Private mnBPPerTrade As Integer
+    ' The unrounded slider positions that the keyboard steps move (the sliders take whole numbers).
+    Private mfLSRatio As Single
+    Private mfTotalAllocPct As Single
+    Private mfChokePct As Single
     Private moDataManager As IDataManager
 
     Public mbThrottleUpdateUI As Boolean    'prevent UI update loops

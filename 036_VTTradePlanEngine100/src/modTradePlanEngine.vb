@@ -14,4 +14,17 @@ Public Module modTradePlanEngine
     ''' <summary>Opens and creates the template files (.ott).</summary>
     Public goDBEngine As dao.DBEngine = New dao.DBEngineClass
 
+    ''' <summary>The language library the script editors load.</summary>
+    Friend ReadOnly msLanguageDll() As String = {"\Dlls\VTLanguage100.dll"}
+
+    ''' <summary>The chart template's section and item that hold the colour of the trade plan markers.</summary>
+    Friend Const CHART_OPTIONS As String = "Chart Options"
+    Friend Const COLOR_TPMARKERS_BROKERAGE As String = "TP Markers Brokerage"
+
+    ''' <summary>Opaque black and white as the charts take colours (alpha, red, green, blue).</summary>
+    Friend Enum enuColors
+        genuBlack = &HFF000000
+        genuWhite = &HFFFFFFFF
+    End Enum
+
 End Module

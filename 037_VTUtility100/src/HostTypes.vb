@@ -13,6 +13,8 @@ End Interface
 Public Interface IOTProcessCallback
     ''' <summary>Brings the web settings file (Database\VTWeb.INI) up to date from the web site.</summary>
     Sub DownloadWEBIniFile(ByVal bForce As Boolean)
+    ''' <summary>Whether the host keeps from drawing the trailing images of windows that move while a long job runs.</summary>
+    Sub PreventShadows(ByVal bPrevent As Boolean)
 End Interface
 
 ''' <summary>Queues the program's events for processing (modUtilityMain.goEventProcessingManager).</summary>

@@ -161,4 +161,102 @@ Public Module modOptionsUtils
         Return If(dX >= 0, 1 - dTail, dTail)
     End Function
 
+    ''' <summary>
+    ''' The option symbol of a contract (the listed form the option chains use): the underlying, the
+    ''' expiration as yyMMdd, C or P, and the strike in thousandths over eight digits.
+    ''' </summary>
+    Public Function BuildOptionName(ByVal bCall As Boolean, ByVal sUnderlying As String, ByVal dExpiration As Date, ByVal fStrike As Single) As String
+        Return sUnderlying.Trim.ToUpperInvariant & dExpiration.ToString("yyMMdd", Globalization.CultureInfo.InvariantCulture) & If(bCall, "C", "P") & _
+               CLng(Math.Round(fStrike * 1000.0#)).ToString("00000000", Globalization.CultureInfo.InvariantCulture)
+    End Function
+
+    ''' <summary>
+    ''' A short description of an option symbol for lists and boxes: underlying, expiration, strike
+    ''' and Call or Put ("IBM Jan 17 2015 100 Call"; bLongDate: the day of the week too). A symbol that
+    ''' is not an option symbol comes back as it is.
+    ''' </summary>
+    Public Function OptionContractDescriptionShort(ByVal sOptionSymbol As String, ByVal bLongDate As Boolean) As String
+        Dim oMatch As System.Text.RegularExpressions.Match
+        Dim dExpiration As Date
+
+        If String.IsNullOrEmpty(sOptionSymbol) Then Return String.Empty
+        oMatch = System.Text.RegularExpressions.Regex.Match(sOptionSymbol, "^(?<root>.{1,6}?)\s*(?<date>\d{6})(?<side>[CP])(?<strike>\d{8})$")
+        If Not oMatch.Success OrElse Not Date.TryParseExact(oMatch.Groups("date").Value, "yyMMdd", Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, dExpiration) Then Return sOptionSymbol
+        Return String.Format(Globalization.CultureInfo.InvariantCulture, "{0} {1} {2} {3}", oMatch.Groups("root").Value.Trim, _
+                             dExpiration.ToString(If(bLongDate, "ddd MMM dd yyyy", "MMM dd yyyy"), Globalization.CultureInfo.InvariantCulture), _
+                             CDbl(oMatch.Groups("strike").Value) / 1000.0#, If(oMatch.Groups("side").Value = "C", "Call", "Put"))
+    End Function
+
+    ''' <summary>
+    ''' The strike step that listed options of an underlying at fPrice have (2.5 below 25, 5 below
+    ''' 200, else 10) and the strike at the money: the nearest one (bNearest), else the nearest one
+    ''' in the money (at or below the price for a call, at or above it for a put).
+    ''' </summary>
+    Public Sub CalculateBaseStrikeAndIncrement(ByVal fPrice As Single, ByVal bCall As Boolean, ByVal bNearest As Boolean, _
+                                               ByRef fBaseStrike As Single, ByRef fIncrement As Single)
+        fIncrement = If(fPrice < 25, 2.5F, If(fPrice < 200, 5.0F, 10.0F))
+        If bNearest Then
+            fBaseStrike = CSng(Math.Round(fPrice / fIncrement) * fIncrement)
+        ElseIf bCall Then
+            fBaseStrike = CSng(Math.Floor(fPrice / fIncrement) * fIncrement)
+        Else
+            fBaseStrike = CSng(Math.Ceiling(fPrice / fIncrement) * fIncrement)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The underlying price at which the positions are worth fValue on bar nRec of oDP: stock legs at
+    ''' the price, option legs at their model value with their implied volatility (bUseActualIV: the
+    ''' quote's, else the leg's on nRec) and interest on nRec. The price is searched between a
+    ''' hundredth and five times fReferencePrice, from which the search starts; bPerUnit takes fValue
+    ''' as the value of one share or contract unit of each leg. False, with dPrice untouched, when the
+    ''' value is not reached in that range.
+    ''' </summary>
+    Public Function PositionValueToPrice(ByVal fValue As Single, ByVal colPositions As List(Of CPositionInfo), ByVal oDP As CNSDPBase, ByVal nRec As Integer, _
+                                         ByVal fReferencePrice As Single, ByVal bUseActualIV As Boolean, ByRef dPrice As Double, ByVal bPerUnit As Boolean) As Boolean
+        Dim dLow As Double = fReferencePrice / 100
+        Dim dHigh As Double = fReferencePrice * 5
+        Dim dMid As Double
+        Dim dLowValue As Double
+        Dim dMidValue As Double
+        Dim nStep As Integer
+
+        If colPositions Is Nothing OrElse colPositions.Count = 0 OrElse oDP Is Nothing OrElse nRec < 0 OrElse nRec >= oDP.NumRec OrElse fReferencePrice <= 0 Then Return False
+        dLowValue = PositionsValue(colPositions, oDP, nRec, dLow, bUseActualIV, bPerUnit) - fValue
+        If Math.Sign(dLowValue) = Math.Sign(PositionsValue(colPositions, oDP, nRec, dHigh, bUseActualIV, bPerUnit) - fValue) Then Return False
+        For nStep = 1 To 100
+            dMid = (dLow + dHigh) / 2
+            dMidValue = PositionsValue(colPositions, oDP, nRec, dMid, bUseActualIV, bPerUnit) - fValue
+            If Math.Abs(dMidValue) < 0.0001 Then Exit For
+            If Math.Sign(dMidValue) = Math.Sign(dLowValue) Then
+                dLow = dMid
+                dLowValue = dMidValue
+            Else
+                dHigh = dMid
+            End If
+        Next nStep
+        dPrice = dMid
+        Return True
+    End Function
+
+    Private Function PositionsValue(ByVal colPositions As List(Of CPositionInfo), ByVal oDP As CNSDPBase, ByVal nRec As Integer, ByVal dUnderlying As Double, _
+                                    ByVal bUseActualIV As Boolean, ByVal bPerUnit As Boolean) As Double
+        Dim dValue As Double
+        Dim fOption As Single
+        Dim fIV As Single
+        Dim fInterest As Single
+
+        For Each oPosition As CPositionInfo In colPositions
+            If oPosition.Contract Is Nothing Then
+                dValue += dUnderlying * If(bPerUnit, Math.Sign(oPosition.Quantity), oPosition.Quantity)
+            Else
+                fIV = If(bUseActualIV OrElse oPosition.IV Is Nothing OrElse nRec >= oPosition.IV.Length, CSng(oPosition.IVActual), oPosition.IV(nRec))
+                fInterest = If(oPosition.Interest Is Nothing OrElse nRec >= oPosition.Interest.Length, 0, oPosition.Interest(nRec))
+                CalculateOptionValue(oPosition.Contract.Call, CSng(dUnderlying), oPosition.Contract.StrikePrice, fInterest, fIV, oDP.Date(nRec), oPosition.Contract.ExpirationDate, fOption)
+                dValue += fOption * If(bPerUnit, Math.Sign(oPosition.Quantity), oPosition.Quantity)
+            End If
+        Next
+        Return dValue
+    End Function
+
 End Module
