@@ -17,6 +17,7 @@ Public Class CDP
         Exchange = oRTData.Exchange
         SymbolType = oRTData.SymbolType
         SetPeriod(nPeriodicity, nCompression)
+        TradePeriodPC = New CTradePeriod(Me)
     End Sub
 
     Friend Sub SetPeriod(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short)

@@ -18,6 +18,7 @@ namespace RalvaTro
             // Plug-ins are created by ProgId ("Assembly.Class"): the assembly is the ProgId's first part.
             DravoNo.modMain.gdelCreatePlottable = sProgId => (CPlottableBase)Activator.CreateInstance(sProgId.Substring(0, sProgId.IndexOf('.')), sProgId).Unwrap();
             DravoNo.modMain.goMouse = new CBusy();
+            DravoNo.modMain.goProcess = new VTCore100.CProcessStatus();
             VTUtility100.modUtilityMain.goGlobals = new CGlobals();
             // The licence and entitlement broker: nothing in the program answers its requests, so every Authorized… reads False.
             VTVotingEngine100.modVotingEngine.goSecurity = new VTVotingEngine100.CSecurity();
@@ -51,6 +52,11 @@ namespace RalvaTro
             MivoLor.modNSDataMain.goSymbolListManager = new MivoLor.CSymbolListManager();
             MivoLor.modNSDataMain.goTechnicalScans = new MivoLor.CTechnicalScans(VTProcess100.modMain.goDPMgr);
             MivoLor.modNSDataMain.goFundamentalScans = new MivoLor.CFundamentalScans();
+            // The brokerage: the paper broker and the trade plan manager that runs its plans on the data and analysis services.
+            VTTradePlanEngine100.modTradePlanEngine.goSecurity = VTVotingEngine100.modVotingEngine.goSecurity;
+            var oBrokerManager = new VTBrokerageEngine100.CBrokerManager(VTProcess100.modMain.goDPMgr, VTProcess100.modMain.goAnalyzeServer, VTUtility100.modUtilityMain.goOTUtility);
+            VTUtility100.modUtilityMain.goBrokerManager = oBrokerManager;
+            oBrokerManager.Initialize(null, VTProcess100.modMain.goDPMgr, null, null, null, null, null, null, VTUtility100.modUtilityMain.goOTUtility.CustNum);
             // The world map: its colours, its look and its sectors as saved, drawn by the main window.
             VTCore100.modCore.goTransform = new VTCore100.CTransform();
             VTCore100.modCore.goTransform.LoadUserPreferences(VTVotingEngine100.modVotingEngine.goSecurity.AuthorizedRT());
@@ -67,6 +73,7 @@ namespace RalvaTro
             mdiMain oMain = new mdiMain();
             VTUtility100.modUtilityMain.goMainWindow = new VTCore100.CWindowInfo(oMain);
             Application.Run(oMain);
+            oBrokerManager.Shutdown();
         }
     }
 }

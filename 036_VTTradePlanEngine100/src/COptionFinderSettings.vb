@@ -7,6 +7,15 @@ Partial Public Class COptionFinderSettings
 
     Private Const SECTION_SETTINGS As String = "OptionFinderSettings"
 
+    ''' <summary>Settings with empty target formulas, which the setters compare new values with.</summary>
+    Public Sub New()
+        msPointPrice = String.Empty : msPointTime = String.Empty : msPointLoss = String.Empty
+        msRangePrice1 = String.Empty : msRangeTime1 = String.Empty : msRangePrice2 = String.Empty : msRangeTime2 = String.Empty
+        msRangeLoss1 = String.Empty : msRangeLoss2 = String.Empty
+        msDoubleRangePrice1 = String.Empty : msDoubleRangeTime1 = String.Empty : msDoubleRangePrice2 = String.Empty
+        msDoubleRangeTime2 = String.Empty : msDoubleRangePrice3 = String.Empty : msDoubleRangePrice4 = String.Empty
+    End Sub
+
     ''' <summary>
     ''' Set by the tracked setters when a new value differs from the stored one. Cleared only at the
     ''' end of a Load or Save that completes. FromBinary and the untracked setters never change it.

@@ -111,6 +111,11 @@ Partial Class frmFulcrumList
         Me.tdbActiveFulcrums.RecordSelectors = False
         Me.tdbActiveFulcrums.Size = New System.Drawing.Size(871, 232)
         Me.tdbActiveFulcrums.TabIndex = 0
+        For Each asColumn As String() In New String()() {New String() {"Symbol", "Symbol"}, New String() {"State", "State"}, New String() {"Trade Plan", "TradePlan"}, _
+                New String() {"Quantity", "Quantity"}, New String() {"Order Action", "OrderAction"}, New String() {"Periodicity", "Periodicity"}, _
+                New String() {"Account", "AccountName"}, New String() {"Activated", "DateActivated"}, New String() {"Periods Remaining", "PeriodsRemaining"}}
+            Me.tdbActiveFulcrums.Columns.Add(New C1.Win.C1TrueDBGrid.C1DataColumn(asColumn(0), GetType(String)) With {.DataField = asColumn(1)})
+        Next
         '
         'tpExpiredFulcrums
         '
@@ -144,6 +149,11 @@ Partial Class frmFulcrumList
         Me.tdbExpiredFulcrums.RecordSelectors = False
         Me.tdbExpiredFulcrums.Size = New System.Drawing.Size(871, 232)
         Me.tdbExpiredFulcrums.TabIndex = 1
+        For Each asColumn As String() In New String()() {New String() {"Symbol", "Symbol"}, New String() {"State", "State"}, New String() {"Trade Plan", "TradePlan"}, _
+                New String() {"Quantity", "Quantity"}, New String() {"Order Action", "OrderAction"}, New String() {"Expired", "DateExpired"}, _
+                New String() {"Periods Active", "PeriodsActive"}, New String() {"Account", "AccountName"}, New String() {"Activated", "DateActivated"}}
+            Me.tdbExpiredFulcrums.Columns.Add(New C1.Win.C1TrueDBGrid.C1DataColumn(asColumn(0), GetType(String)) With {.DataField = asColumn(1)})
+        Next
         '
         'mnuActiveFulcrums
         '

@@ -1,0 +1,436 @@
+Imports System.IO
+Imports DravoNo
+Imports EvveRen
+Imports VTUtility100
+
+''' <summary>
+''' The program's brokerage: the broker clients it trades through (the paper broker, its default),
+''' the brokerage database (the trade plans, fulcrums and brokerage settings), and the trade plan
+''' manager that runs each client's plans on the program's data and analysis. The program's start
+''' creates it (VTUtility100.modUtilityMain.goBrokerManager) and initializes it with the program's
+''' notification sinks.
+''' </summary>
+Public Class CBrokerManager
+    Implements IBrokerManager
+
+    ''' <summary>The name of the paper broker that every installation trades through.</summary>
+    Public Const PAPER_BROKER As String = "Paper Broker"
+    Private Const PAPER_ACCOUNT As String = "Paper"
+    Private Const PAPER_STARTING_CASH As Double = 100000
+    Private Const INI_SECTION_BROKERAGE As String = "Brokerage Options"
+    Private Const INI_ITEM_DEFAULT_BROKER As String = "Default Broker"
+
+    Private ReadOnly moDataManager As IDataManager
+    Private ReadOnly moAnalyzeManager As IAnalyzeManager
+    Private ReadOnly moOTUtility As IOTUtility
+    Private ReadOnly moClients As New CBrokerClientCollection
+    Private ReadOnly mcolHandles As New List(Of Action)
+    Private moDBEngine As dao.DBEngine
+    Private moBrokerageDB As dao.Database
+    Private moSignalWatch As IOTSignalWatch
+    Private moAlertNotify As IAlertNotify
+    Private moFulcrumNotify As IFulcrumNotify
+    Private mnCustNum As Integer
+    Private msDefaultBroker As String = PAPER_BROKER
+    Private mdPortfolioDateUpdated As Date
+    Private mbShutdown As Boolean
+
+    ''' <summary>The brokerage of the program's data manager, analysis manager and utility object.</summary>
+    Public Sub New(ByVal oDataManager As IDataManager, ByVal oAnalyzeManager As IAnalyzeManager, ByVal oOTUtility As IOTUtility)
+        moDataManager = oDataManager
+        moAnalyzeManager = oAnalyzeManager
+        moOTUtility = oOTUtility
+    End Sub
+
+#Region "Start and end"
+
+    ''' <summary>
+    ''' Opens (or makes) the brokerage database, connects the paper broker (with its paper account on
+    ''' a first start) and hands its order, position, notification and broker events to the program's
+    ''' sinks, and starts the broker's trade plan manager, which restores the saved active plans.
+    ''' </summary>
+    Public Sub Initialize(ByVal oSignalWatch As IOTSignalWatch, ByVal oDPManager As IOTDPMgr, ByVal oOTAlertNotify As IAlertNotify, ByVal oOTFulcrumNotify As IFulcrumNotify, _
+                          ByVal oOTOrderNotify As IOrderEventsNotify, ByVal oOTPositionNotify As IPositionEventsNotify, ByVal oOTOrderNotificationNotify As IOrderNotificationEventsNotify, _
+                          ByVal oOTBrokerNotify As IBrokerEventsNotify, ByVal nCustNum As Integer) Implements IBrokerManager.Initialize
+        Dim oClient As PaperBroker.CPaperBrokerClient
+        Dim oSupport As COrderSupport
+        Dim sError As String = String.Empty
+        Dim bUnrecoverable As Boolean
+        Dim sHandle As String = String.Empty
+
+        moSignalWatch = oSignalWatch
+        moAlertNotify = oOTAlertNotify
+        moFulcrumNotify = oOTFulcrumNotify
+        mnCustNum = nCustNum
+        OpenBrokerageDB()
+
+        oSupport = CType(COrderUtils.GetBaseOrderSupport(), COrderSupport)
+        oSupport.Broker = PAPER_BROKER
+        oSupport.PaperBased = True
+        oClient = New PaperBroker.CPaperBrokerClient(PAPER_BROKER, oSupport, moDataManager, modAppUtils.AppPath & Path.DirectorySeparatorChar & "PaperBroker.dat")
+        If oClient.AccountCollection.NumAccounts = 0 Then
+            oClient.AddAccount(PAPER_ACCOUNT, PAPER_ACCOUNT, PAPER_STARTING_CASH, Nothing, 1, True, sError)
+        End If
+        If oOTBrokerNotify IsNot Nothing Then
+            oClient.AdviseBrokerEvents(oOTBrokerNotify, sHandle)
+            Dim sBrokerHandle As String = sHandle
+            mcolHandles.Add(Sub() oClient.UnadviseBrokerEvents(sBrokerHandle))
+        End If
+        oClient.Connect(String.Empty, String.Empty, PAPER_BROKER, String.Empty, 0, 0, String.Empty, String.Empty, 0, 1, String.Empty, String.Empty, bUnrecoverable, sError)
+        If oOTOrderNotify IsNot Nothing Then
+            oClient.AdviseOrderEvents(oOTOrderNotify, sHandle)
+            Dim sOrderHandle As String = sHandle
+            mcolHandles.Add(Sub() oClient.UnadviseOrderEvents(sOrderHandle))
+        End If
+        If oOTPositionNotify IsNot Nothing Then
+            oClient.AdvisePositionEvents(oOTPositionNotify, sHandle)
+            Dim sPositionHandle As String = sHandle
+            mcolHandles.Add(Sub() oClient.UnadvisePositionEvents(sPositionHandle))
+        End If
+        If oOTOrderNotificationNotify IsNot Nothing Then
+            oClient.AdviseOrderNotificationEvents(oOTOrderNotificationNotify, sHandle)
+            Dim sNotificationHandle As String = sHandle
+            mcolHandles.Add(Sub() oClient.UnadviseOrderNotificationEvents(sNotificationHandle))
+        End If
+        moClients.AddClient(PAPER_BROKER, oClient)
+
+        oClient.TradePlanManager = New VTTradePlanEngine100.CTradePlanManager(oClient, moDataManager, moAnalyzeManager, moOTUtility, moBrokerageDB, True)
+
+        Dim oIni As New CIni(CDBUtils.BrokerageDBPath(), CDBUtils.INITableName())
+        msDefaultBroker = oIni.LoadData(INI_SECTION_BROKERAGE, INI_ITEM_DEFAULT_BROKER, PAPER_BROKER)
+        oIni.Dispose()
+        If Not moClients.ContainsClient(msDefaultBroker) Then msDefaultBroker = PAPER_BROKER
+    End Sub
+
+    ''' <summary>
+    ''' The brokerage database file (Brokerage.vtd beside the program), with the table of saved
+    ''' trade plans: a row for each broker, account, symbol and chart, the plan in TradePlanData.
+    ''' </summary>
+    Private Sub OpenBrokerageDB()
+        Dim sPath As String = CDBUtils.BrokerageDBPath()
+        moDBEngine = New dao.DBEngineClass
+        If File.Exists(sPath.Replace("\"c, Path.DirectorySeparatorChar)) Then
+            moBrokerageDB = moDBEngine.OpenDatabase(sPath)
+        Else
+            moBrokerageDB = moDBEngine.CreateDatabase(sPath, ";LANGID=0x0409;CP=1252;COUNTRY=0")
+        End If
+        moBrokerageDB.Execute("CREATE TABLE IF NOT EXISTS [TradePlans] ([Brokerage] TEXT(255), [AccountName] TEXT(255), [Symbol] TEXT(64), [Country] TEXT(16), " & _
+                              "[Exchange] TEXT(64), [SymbolType] INTEGER, [Periodicity] INTEGER, [Compression] INTEGER, [TPExchange] TEXT(64), [Active] BIT, [TradePlanData] IMAGE)")
+    End Sub
+
+    ''' <summary>Stops every client's trade plan manager and client and closes the brokerage database.</summary>
+    Public Sub Shutdown() Implements IBrokerManager.Shutdown
+        If mbShutdown Then Exit Sub
+        mbShutdown = True
+        For Each delUnadvise As Action In mcolHandles
+            delUnadvise()
+        Next
+        mcolHandles.Clear()
+        For Each oClient As IBrokerClient In moClients.Clients
+            Dim oManager As IDisposable = TryCast(oClient.TradePlanManager, IDisposable)
+            If oManager IsNot Nothing Then oManager.Dispose()
+            oClient.Dispose()
+        Next
+        moClients.ClearClients()
+        If moBrokerageDB IsNot Nothing Then
+            moBrokerageDB.Close()
+            moBrokerageDB = Nothing
+        End If
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Shutdown()
+    End Sub
+
+#End Region
+
+#Region "Brokers"
+
+    Public ReadOnly Property BrokerClients() As IBrokerClientCollection Implements IBrokerManager.BrokerClients
+        Get
+            Return moClients
+        End Get
+    End Property
+
+    Public ReadOnly Property DefaultBroker() As IBrokerClient Implements IBrokerManager.DefaultBroker
+        Get
+            If Not moClients.ContainsClient(msDefaultBroker) Then Return Nothing
+            Return moClients.Client(msDefaultBroker)
+        End Get
+    End Property
+
+    Public Function BrokerList(ByRef asBrokers() As String) As Integer Implements IBrokerManager.BrokerList
+        asBrokers = Array.ConvertAll(moClients.Clients, Function(c) c.Name)
+        Return asBrokers.Length
+    End Function
+
+    ''' <summary>Trades through the named broker from now on (and at the next start).</summary>
+    Public Function SetDefaultBroker(ByVal sBroker As String, ByRef sError As String) As Boolean Implements IBrokerManager.SetDefaultBroker
+        If Not moClients.ContainsClient(sBroker) Then
+            sError = "There is no broker '" & sBroker & "'."
+            Return False
+        End If
+        msDefaultBroker = sBroker
+        Dim oIni As New CIni(CDBUtils.BrokerageDBPath(), CDBUtils.INITableName())
+        oIni.SaveData(INI_SECTION_BROKERAGE, INI_ITEM_DEFAULT_BROKER, sBroker)
+        oIni.Dispose()
+        Return True
+    End Function
+
+    Public Function HasAPIBroker() As Boolean Implements IBrokerManager.HasAPIBroker
+        Return Array.Exists(moClients.Clients, Function(c) Not c.PaperBased)
+    End Function
+
+    Public Function HasGXTrader() As Boolean Implements IBrokerManager.HasGXTrader
+        Return moClients.ContainsClient("GXTrader")
+    End Function
+
+    Public Function HasTradeKing() As Boolean Implements IBrokerManager.HasTradeKing
+        Return moClients.ContainsClient("TradeKing")
+    End Function
+
+    Public Function EditSettings() As Boolean Implements IBrokerManager.EditSettings
+        Return DefaultBroker IsNot Nothing AndAlso DefaultBroker.EditSettings()
+    End Function
+
+    Public Sub ShowAccountInfo() Implements IBrokerManager.ShowAccountInfo
+        If DefaultBroker IsNot Nothing Then DefaultBroker.ShowAccountInfo()
+    End Sub
+
+    Public Sub ShowPositionInfo() Implements IBrokerManager.ShowPositionInfo
+        If DefaultBroker IsNot Nothing Then DefaultBroker.ShowPositionInfo()
+    End Sub
+
+    Public Sub ShowOrderInfo() Implements IBrokerManager.ShowOrderInfo
+        If DefaultBroker IsNot Nothing Then DefaultBroker.ShowOrderInfo()
+    End Sub
+
+    Public Sub ShowNotifications() Implements IBrokerManager.ShowNotifications
+        If DefaultBroker IsNot Nothing Then DefaultBroker.ShowNotifications()
+    End Sub
+
+    ''' <summary>The paper brokers' working orders are run against their symbols' current prices.</summary>
+    Public Sub SynchOpenPositions() Implements IBrokerManager.SynchOpenPositions
+        UpdatePortfolio()
+    End Sub
+
+    Public Sub UpdatePortfolio() Implements IBrokerManager.UpdatePortfolio
+        For Each oClient As IBrokerClient In moClients.Clients
+            If oClient.PaperBased Then oClient.ProcessEntirePortfolio(enuPeriodicity.enuPeriodDaily, 1)
+        Next
+        mdPortfolioDateUpdated = Now
+    End Sub
+
+    Public Sub ImportPortfolio(ByVal sPortfolioDBPath As String, ByVal sOTDBPath As String) Implements IBrokerManager.ImportPortfolio
+        If DefaultBroker IsNot Nothing Then DefaultBroker.ImportPortfolio(sPortfolioDBPath)
+    End Sub
+
+    ''' <summary>The accounts of the paper brokers.</summary>
+    Public Function GetSimulationAccounts(ByRef asAccountNames() As String) As Integer Implements IBrokerManager.GetSimulationAccounts
+        Dim colNames As New List(Of String)
+        For Each oClient As IBrokerClient In moClients.Clients
+            If oClient.PaperBased Then colNames.AddRange(oClient.AccountCollection.Accounts.ConvertAll(Function(a) a.AccountName))
+        Next
+        asAccountNames = colNames.ToArray()
+        Return asAccountNames.Length
+    End Function
+
+    ''' <summary>The paper account's orders as the simulation takes them (DravoNo.CEquityOrder holds nothing to fill in).</summary>
+    Public Function GetSimulationOrdersFromPortfolio(ByVal sAccountName As String, ByRef aoOrders() As CEquityOrder) As Integer Implements IBrokerManager.GetSimulationOrdersFromPortfolio
+        Dim colOrders As New List(Of CEquityOrder)
+        For Each oClient As IBrokerClient In moClients.Clients
+            If Not oClient.PaperBased Then Continue For
+            For Each oOrder As IOrder In oClient.HistOrderCollection.OrdersByAccount(sAccountName)
+                colOrders.Add(New CEquityOrder)
+            Next
+        Next
+        aoOrders = colOrders.ToArray()
+        Return aoOrders.Length
+    End Function
+
+    ''' <summary>Account reports belong to the reporting engine; the broker manager makes none.</summary>
+    Public Function GenerateReport(ByVal oDPMgr As IOTDPMgr, ByVal nReportType As enuReportTypes, ByVal sAccountName As String, ByVal dBeginDate As Date, ByVal dEndDate As Date, _
+                                   ByVal bShortTerm As Boolean, ByVal bPrint As Boolean) As Boolean Implements IBrokerManager.GenerateReport
+        Return False
+    End Function
+
+    ''' <summary>The broker manager keeps nothing that a licence decides.</summary>
+    Public Sub ReInitSecurity() Implements IBrokerManager.ReInitSecurity
+    End Sub
+
+#End Region
+
+#Region "Managers"
+
+    ''' <summary>The default broker's trade plan manager.</summary>
+    Public ReadOnly Property TradePlanManager() As ITradePlanManager Implements IBrokerManager.TradePlanManager
+        Get
+            If DefaultBroker Is Nothing Then Return Nothing
+            Return DefaultBroker.TradePlanManager
+        End Get
+    End Property
+
+    ''' <summary>The trade plan manager of the broker that runs the program's plans: the default one.</summary>
+    Public ReadOnly Property GlobalTradePlanManager() As ITradePlanManager Implements IBrokerManager.GlobalTradePlanManager
+        Get
+            Return TradePlanManager
+        End Get
+    End Property
+
+    Public ReadOnly Property GlobalFulcrumManager() As IFulcrumManager Implements IBrokerManager.GlobalFulcrumManager
+        Get
+            If TradePlanManager Is Nothing Then Return Nothing
+            Return TradePlanManager.FulcrumManager
+        End Get
+    End Property
+
+    Public ReadOnly Property AlertManager() As IAlertManager Implements IBrokerManager.AlertManager
+        Get
+            Return modUtilityMain.goAlertManager
+        End Get
+    End Property
+
+    Public ReadOnly Property AnalyzeManager() As IAnalyzeManager Implements IBrokerManager.AnalyzeManager
+        Get
+            Return moAnalyzeManager
+        End Get
+    End Property
+
+    Public ReadOnly Property DataManager() As IDataManager Implements IBrokerManager.DataManager
+        Get
+            Return moDataManager
+        End Get
+    End Property
+
+    Public ReadOnly Property OTUtility() As IOTUtility Implements IBrokerManager.OTUtility
+        Get
+            Return moOTUtility
+        End Get
+    End Property
+
+    ''' <summary>The game and the lab are not part of this program.</summary>
+    Public ReadOnly Property GameControl() As IGameControl Implements IBrokerManager.GameControl
+        Get
+            Return Nothing
+        End Get
+    End Property
+
+    Public ReadOnly Property LabControl() As ILabControl Implements IBrokerManager.LabControl
+        Get
+            Return Nothing
+        End Get
+    End Property
+
+    Public ReadOnly Property BrokerageDB() As Object Implements IBrokerManager.BrokerageDB
+        Get
+            Return moBrokerageDB
+        End Get
+    End Property
+
+    Public ReadOnly Property PortfolioDateUpdated() As Date Implements IBrokerManager.PortfolioDateUpdated
+        Get
+            Return mdPortfolioDateUpdated
+        End Get
+    End Property
+
+#End Region
+
+#Region "Charts"
+
+    ''' <summary>The trade plan graph the default broker's manager keeps for a chart (Nothing for none).</summary>
+    Private Function ChartGraph(ByVal sChartID As String) As CGraphBase
+        If TradePlanManager Is Nothing Then Return Nothing
+        Return TradePlanManager.Item(sChartID)
+    End Function
+
+    ''' <summary>The chart's trade plan graph draws itself when the chart draws.</summary>
+    Public Sub DrawIntoBuffers(ByVal oDP As CNSDPBase, ByVal oPlot As CSystemPlotBase, ByVal sChartID As String) Implements IBrokerManager.DrawIntoBuffers
+        Dim oGraph As CGraphBase = ChartGraph(sChartID)
+        If oGraph Is Nothing OrElse oDP Is Nothing OrElse oDP.NumRec <= 0 Then Exit Sub
+        oGraph.Draw(0, 0, 0, 0, 0, oDP.NumRec - 1)
+    End Sub
+
+    Public Sub DrawBuffers(ByVal sChartID As String) Implements IBrokerManager.DrawBuffers
+        Dim oGraph As CGraphBase = ChartGraph(sChartID)
+        If oGraph IsNot Nothing Then oGraph.Draw(0, 0, 0, 0, 0, 0)
+    End Sub
+
+    Public Sub DestroyPlot(ByVal sChartID As String) Implements IBrokerManager.DestroyPlot
+        Dim oGraph As CGraphBase = ChartGraph(sChartID)
+        If oGraph IsNot Nothing Then oGraph.Terminate()
+    End Sub
+
+    Public Function MouseMove(ByVal nButton As enuMouseButtons, ByVal Shift As enuKeyMasks, ByVal fX As Single, ByVal fY As Single, ByVal fOri_X As Single, ByVal fOri_Y As Single, _
+                              ByVal fWidth As Single, ByVal fHeight As Single, ByVal sChartID As String) As Boolean Implements IBrokerManager.MouseMove
+        Dim oGraph As CGraphBase = ChartGraph(sChartID)
+        Return oGraph IsNot Nothing AndAlso oGraph.MouseMove(nButton, Shift, fX, fY, fOri_X, fOri_Y, fWidth, fHeight)
+    End Function
+
+    Public Function MouseDown(ByVal nButton As enuMouseButtons, ByVal Shift As enuKeyMasks, ByVal fX As Single, ByVal fY As Single, ByVal fOri_X As Single, ByVal fOri_Y As Single, _
+                              ByVal fWidth As Single, ByVal fHeight As Single, ByVal sChartID As String) As Boolean Implements IBrokerManager.MouseDown
+        Dim oGraph As CGraphBase = ChartGraph(sChartID)
+        Return oGraph IsNot Nothing AndAlso oGraph.MouseDown(nButton, Shift, fX, fY, fOri_X, fOri_Y, fWidth, fHeight)
+    End Function
+
+    Public Function MouseUp(ByVal Button As enuMouseButtons, ByVal Shift As enuKeyMasks, ByVal fX As Single, ByVal fY As Single, ByVal fOri_X As Single, ByVal fOri_Y As Single, _
+                            ByVal fWidth As Single, ByVal fHeight As Single, ByVal sChartID As String) As Boolean Implements IBrokerManager.MouseUp
+        Dim oGraph As CGraphBase = ChartGraph(sChartID)
+        Return oGraph IsNot Nothing AndAlso oGraph.MouseUp(Button, Shift, fX, fY, fOri_X, fOri_Y, fWidth, fHeight)
+    End Function
+
+    ''' <summary>No chart asks the broker manager for a chevron area: the chart's trade plan graph keeps its own.</summary>
+    Public Function ChevronAreaWidth(ByVal sChartID As String, ByVal oPicture As IOTPicture, ByVal oDP As CNSDPBase) As Integer Implements IBrokerManager.ChevronAreaWidth
+        Return 0
+    End Function
+
+#End Region
+
+#Region "Elite trader"
+
+    ' The Elite trade server's connection (CEliteTraderManager) is not part of this brokerage yet:
+    ' nothing is connected to it, so no account trades into it and no order goes to it.
+
+    Public ReadOnly Property EliteConnected() As Boolean Implements IBrokerManager.EliteConnected
+        Get
+            Return False
+        End Get
+    End Property
+
+    Public Function ConnectToElite() As Boolean Implements IBrokerManager.ConnectToElite
+        Return False
+    End Function
+
+    Public Sub EditEliteTraderSettings() Implements IBrokerManager.EditEliteTraderSettings
+    End Sub
+
+    Public Sub RefreshEliteTraderAccounts() Implements IBrokerManager.RefreshEliteTraderAccounts
+    End Sub
+
+    Public Sub CreateEliteTraderDeferred() Implements IBrokerManager.CreateEliteTraderDeferred
+    End Sub
+
+    Public Function AccountTradedIntoElite(ByVal sAccount As String) As Boolean Implements IBrokerManager.AccountTradedIntoElite
+        Return EliteConnected
+    End Function
+
+    Public Function EliteSupportsOrder(ByVal sAccount As String, ByVal nOrderType As IOrder.enuOrderType, ByVal sSymbol As String, ByVal nSymbolType As enuSymbolType, ByRef sReason As String) As Boolean Implements IBrokerManager.EliteSupportsOrder
+        sReason = "The Elite trade server is not connected."
+        Return False
+    End Function
+
+    Public Sub SendOrderAndPositionToOmniVest(ByVal oOrder As IOrder, ByVal oPosition As IPosition) Implements IBrokerManager.SendOrderAndPositionToOmniVest
+    End Sub
+
+    Public Function PublishStrategyStarted(ByVal sStrategy As String, ByRef sErrors As String) As Boolean Implements IBrokerManager.PublishStrategyStarted
+        sErrors = "The Elite trade server is not connected."
+        Return False
+    End Function
+
+    Public Function PublishStrategyFinished(ByVal sStrategy As String, ByVal sClientErrors As String, ByRef sServerErrors As String) As Boolean Implements IBrokerManager.PublishStrategyFinished
+        sServerErrors = "The Elite trade server is not connected."
+        Return False
+    End Function
+
+#End Region
+
+End Class

@@ -1,0 +1,167 @@
+Imports System.IO
+Imports System.Threading
+Imports DravoNo
+Imports VTTradePlanEngine100
+
+''' <summary>
+''' The trade plan engine as the program's start joins it: the broker manager (032) with its paper
+''' broker and trade plan manager, over the data manager, analysis manager and utility object.
+''' </summary>
+Public Class TradePlanEngineTests
+    Implements IDisposable
+
+    Private Const ACCOUNT As String = "Paper"
+    Private ReadOnly msFolder As String = Path.Combine(Path.GetTempPath(), "TradePlanEngineTests" & Guid.NewGuid.ToString("N"))
+    Private ReadOnly moCoreLib As VTCore100.CCoreLib
+    Private moBrokerManager As VTBrokerageEngine100.CBrokerManager
+
+    Public Sub New()
+        Directory.CreateDirectory(msFolder)
+        modOTError.InitError(msFolder, "Engine.log")
+        ClearProgramFiles()
+        ' Ten trading days from Monday 1 January 2024, closing 100, 101 … 109.
+        Dim colLines As New List(Of String) From {"Date,Time,Open,High,Low,Close,Volume"}
+        Dim dDay As Date = #1/1/2024#
+        For i As Integer = 0 To 9
+            colLines.Add(String.Format("{0:yyyy-MM-dd},,{1},{2},{3},{4},1000", dDay, 100 + i, 101 + i, 99 + i, 100 + i))
+            dDay = dDay.AddDays(If(dDay.DayOfWeek = DayOfWeek.Friday, 3, 1))
+        Next
+        File.WriteAllLines(Path.Combine(msFolder, "IBM.csv"), colLines)
+        File.WriteAllText(Path.Combine(msFolder, "IBM.ticks"), "")
+
+        DravoNo.modMain.goProcess = New VTCore100.CProcessStatus
+        VTUtility100.modUtilityMain.goGlobals = New VTUtility100.CGlobals
+        VTProcess100.modMain.goDataServer = New VTProcess100.CDataServer(msFolder)
+        DravoNo.modMain.goIDataServer = VTProcess100.modMain.goDataServer
+        VTProcess100.modMain.goDPMgr = New VTProcess100.CDPMgr(VTProcess100.modMain.goDataServer, New VTProcess100.CSymbolMgr)
+        VTProcess100.modMain.goAnalyzeServer = New VTProcess100.CAnalyzeServer(VTProcess100.modMain.goDataServer, New VTPatternEngine100.CPatternManager)
+        moCoreLib = New VTCore100.CCoreLib("Default")
+        VTUtility100.modUtilityMain.goOTUtility = moCoreLib
+        modTradePlanEngine.goSecurity = New VTVotingEngine100.CSecurity
+        modTradePlanEngine.gcolTemplates = Nothing
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If moBrokerManager IsNot Nothing Then moBrokerManager.Shutdown()
+        VTProcess100.modMain.goDataServer.Disconnect()
+        ClearProgramFiles()
+        For Each sLog As String In Directory.GetFiles(msFolder, "*.log") : File.Copy(sLog, "/tmp/eng/" & Path.GetFileName(sLog), True) : Next
+        Directory.Delete(msFolder, True)
+    End Sub
+
+    ''' <summary>The brokerage's files beside the program: its database, the paper broker's state, the templates the tests add.</summary>
+    Private Shared Sub ClearProgramFiles()
+        Dim sApp As String = VTUtility100.modAppUtils.AppPath
+        File.Delete(Path.Combine(sApp, "Brokerage.vtd"))
+        File.Delete(Path.Combine(sApp, "PaperBroker.dat"))
+        File.Delete(Path.Combine(sApp, "TradePlans", "Breakout.ott"))
+    End Sub
+
+    ''' <summary>The program's start: the broker manager, initialized, as goBrokerManager.</summary>
+    Private Function StartBrokerage() As ITradePlanManager
+        moBrokerManager = New VTBrokerageEngine100.CBrokerManager(VTProcess100.modMain.goDPMgr, VTProcess100.modMain.goAnalyzeServer, moCoreLib)
+        VTUtility100.modUtilityMain.goBrokerManager = moBrokerManager
+        moBrokerManager.Initialize(Nothing, VTProcess100.modMain.goDPMgr, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, 0)
+        Return moBrokerManager.TradePlanManager
+    End Function
+
+    Private Sub RestartBrokerage()
+        moBrokerManager.Shutdown()
+        modTradePlanEngine.gcolTemplates = Nothing
+        StartBrokerage()
+    End Sub
+
+    Private Sub AppendTicks(ByVal ParamArray asTicks() As String)
+        File.AppendAllText(Path.Combine(msFolder, "IBM.ticks"), String.Join(vbLf, asTicks) & vbLf)
+    End Sub
+
+    ''' <summary>Waits for the feed's trades, which come on this thread's message loop (the manager's windows made it the program's window thread).</summary>
+    Private Shared Function WaitFor(ByVal fnDone As Func(Of Boolean)) As Boolean
+        For i As Integer = 1 To 100
+            If fnDone() Then Return True
+            Application.DoEvents()
+            Thread.Sleep(50)
+        Next
+        Return fnDone()
+    End Function
+
+    Private Shared Function Order(ByVal nAction As IOrder.enuOrderAction, ByVal nType As IOrder.enuOrderType, ByVal dOffset As Double, _
+                                  ByVal nDirection As IOrder.enuOffsetDirection) As ITradePlanOrder
+        Dim oOrder As ITradePlanOrder = New CTradePlanOrder
+        oOrder.OrderAction = nAction
+        oOrder.OrderType = nType
+        oOrder.OrderTIF = IOrder.enuTimeInForce.enuGTC
+        oOrder.QuantityPercent = 100
+        oOrder.StopOffset = dOffset
+        oOrder.StopOffsetUnit = IOrder.enuOffsetUnit.enuOffsetUnitPoints
+        oOrder.StopOffsetDirection = nDirection
+        Return oOrder
+    End Function
+
+    Private Shared Function Stage(ByVal oOrder As ITradePlanOrder, ByVal nNextStep As Integer) As ITradeStep
+        Dim oStep As ITradeStep = New CTradeStep
+        Dim oCondition As ITradeCondition = New CTradeCondition
+        oCondition.ConditionType = ITradeCondition.enuConditionType.enuOrder
+        oCondition.VirtualType = ITradeCondition.enuVirtualType.enuNone
+        oCondition.NextStep = nNextStep
+        oCondition.Orders().Add(oOrder)
+        oStep.Conditions.Add(oCondition)
+        Return oStep
+    End Function
+
+    ''' <summary>
+    ''' A breakout template: buy on a stop a point above the close, then sell on a stop two points
+    ''' below the fill (the short side mirrors it).
+    ''' </summary>
+    Private Function BreakoutTemplate() As ITradePlanTemplate
+        Dim oTemplate As ITradePlanTemplate = New CTradePlanTemplate
+        Dim oPlan As ITradePlan = New CTradePlan
+        oPlan.Steps.Add(Stage(Order(IOrder.enuOrderAction.enuBuy, IOrder.enuOrderType.enuStopMarket, 1, IOrder.enuOffsetDirection.enuAboveClose), 1))
+        oPlan.Steps.Add(Stage(Order(IOrder.enuOrderAction.enuSell, IOrder.enuOrderType.enuStopMarket, 2, IOrder.enuOffsetDirection.enuBelowPriorFill), 0))
+        oPlan.LongSide = True
+        oPlan.IdentifyLegs()
+        oTemplate.TemplateName = "Breakout"
+        oTemplate.Target = ITradePlanTemplate.enuTemplateTarget.enuAll
+        oTemplate.CopyLong = True
+        oTemplate.LongPlan = oPlan
+        oTemplate.ShortPlan = oPlan.Clone(Nothing, moCoreLib)
+        Return oTemplate
+    End Function
+
+    Private Function StartBreakoutPlan(ByVal oManager As ITradePlanManager) As Boolean
+        Dim sError As String = String.Empty
+        Assert.True(oManager.SaveTemplate(BreakoutTemplate(), sError), sError)
+        Dim oDP As CNSDPBase = VTProcess100.modMain.goDPMgr.GetDP("IBM", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, enuPeriodicity.enuPeriodDaily, 1)
+        Return oManager.CreateTradePlanAuto(oDP, oDP.NumRec - 1, oDP.Close(oDP.NumRec - 1), "Default", "Breakout", ACCOUNT, IOrder.enuOrderAction.enuBuy, 100, False, sError)
+    End Function
+
+    Private Function Broker() As IBrokerClient
+        Return moBrokerManager.DefaultBroker
+    End Function
+
+    <Fact>
+    Public Sub APlanEntersOnTheTickThatMeetsItsStopAndItsExitStopClosesThePosition()
+        Dim oManager As ITradePlanManager = StartBrokerage()
+        Assert.True(StartBreakoutPlan(oManager))
+        Assert.True(oManager.HasActiveTradePlan(ACCOUNT, "IBM", "US", "NYSE", enuSymbolType.enuSymbolTypeStock))
+        ' the entry waits at the broker: a buy stop a point above the last close (109)
+        Dim oEntry As IOrder = Broker.OpenOrderCollection.OrdersByUnderlyer(ACCOUNT, "IBM", "US", "NYSE", enuSymbolType.enuSymbolTypeStock).Single
+        Assert.Equal(110.0, oEntry.StopPrice)
+
+        VTProcess100.modMain.goDataServer.Connect()
+        AppendTicks("2024-01-12 15:00:00,109.5,100", "2024-01-12 15:01:00,111,100")
+        Assert.True(WaitFor(Function() Broker.OpenPositionCollection.ContainsPosition(ACCOUNT, "IBM", "US", "NYSE", enuSymbolType.enuSymbolTypeStock)))
+        Assert.Equal(100.0F, Broker.OpenPositionCollection.Position(ACCOUNT, "IBM", "US", "NYSE", enuSymbolType.enuSymbolTypeStock).Position("IBM", enuSymbolType.enuSymbolTypeStock).AggregateQuantity)
+        ' the plan's next step has placed its stop two points under the fill at 111
+        Assert.True(WaitFor(Function() Broker.OpenOrderCollection.NumOrders = 1 AndAlso Broker.OpenOrderCollection.Orders(0).OrderAction = IOrder.enuOrderAction.enuSell))
+        Assert.Equal(109.0, Broker.OpenOrderCollection.Orders(0).StopPrice)
+        Assert.Equal(1, oManager.ActiveTradePlan(ACCOUNT, "IBM", "US", "NYSE", enuSymbolType.enuSymbolTypeStock).CurrentStep)
+
+        AppendTicks("2024-01-12 15:02:00,110,100", "2024-01-12 15:03:00,108.5,100")
+        Assert.True(WaitFor(Function() Not oManager.HasActiveTradePlan(ACCOUNT, "IBM", "US", "NYSE", enuSymbolType.enuSymbolTypeStock)))
+        Assert.False(Broker.OpenPositionCollection.ContainsPosition(ACCOUNT, "IBM", "US", "NYSE", enuSymbolType.enuSymbolTypeStock))
+        Assert.Equal(0, Broker.OpenOrderCollection.NumOrders)
+        Assert.Equal(108.5, Broker.HistOrderCollection.Orders.Last.ExecutionPrice)
+    End Sub
+
+End Class
