@@ -45,7 +45,6 @@ Public Class TradePlanEngineTests
         If moBrokerManager IsNot Nothing Then moBrokerManager.Shutdown()
         VTProcess100.modMain.goDataServer.Disconnect()
         ClearProgramFiles()
-        For Each sLog As String In Directory.GetFiles(msFolder, "*.log") : File.Copy(sLog, "/tmp/eng/" & Path.GetFileName(sLog), True) : Next
         Directory.Delete(msFolder, True)
     End Sub
 
@@ -120,11 +119,11 @@ Public Class TradePlanEngineTests
         oPlan.Steps.Add(Stage(Order(IOrder.enuOrderAction.enuSell, IOrder.enuOrderType.enuStopMarket, 2, IOrder.enuOffsetDirection.enuBelowPriorFill), 0))
         oPlan.LongSide = True
         oPlan.IdentifyLegs()
-        oTemplate.TemplateName = "Breakout"
         oTemplate.Target = ITradePlanTemplate.enuTemplateTarget.enuAll
         oTemplate.CopyLong = True
         oTemplate.LongPlan = oPlan
         oTemplate.ShortPlan = oPlan.Clone(Nothing, moCoreLib)
+        oTemplate.TemplateName = "Breakout"
         Return oTemplate
     End Function
 
@@ -133,6 +132,13 @@ Public Class TradePlanEngineTests
         Assert.True(oManager.SaveTemplate(BreakoutTemplate(), sError), sError)
         Dim oDP As CNSDPBase = VTProcess100.modMain.goDPMgr.GetDP("IBM", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, enuPeriodicity.enuPeriodDaily, 1)
         Return oManager.CreateTradePlanAuto(oDP, oDP.NumRec - 1, oDP.Close(oDP.NumRec - 1), "Default", "Breakout", ACCOUNT, IOrder.enuOrderAction.enuBuy, 100, False, sError)
+    End Function
+
+    Private Shared Function Written(ByVal oTemplate As ITradePlanTemplate) As Byte()
+        Using oStream As New MemoryStream, oWriter As New BinaryWriter(oStream)
+            oTemplate.ToBinary(oWriter)
+            Return oStream.ToArray()
+        End Using
     End Function
 
     Private Function Broker() As IBrokerClient
@@ -162,6 +168,94 @@ Public Class TradePlanEngineTests
         Assert.False(Broker.OpenPositionCollection.ContainsPosition(ACCOUNT, "IBM", "US", "NYSE", enuSymbolType.enuSymbolTypeStock))
         Assert.Equal(0, Broker.OpenOrderCollection.NumOrders)
         Assert.Equal(108.5, Broker.HistOrderCollection.Orders.Last.ExecutionPrice)
+    End Sub
+
+    ''' <summary>The stage where the entry has filled and the exit stop works at 109.</summary>
+    Private Sub EnterBreakout(ByVal oManager As ITradePlanManager)
+        Assert.True(StartBreakoutPlan(oManager))
+        VTProcess100.modMain.goDataServer.Connect()
+        AppendTicks("2024-01-12 15:01:00,111,100")
+        Assert.True(WaitFor(Function() Broker.OpenOrderCollection.NumOrders = 1 AndAlso Broker.OpenOrderCollection.Orders(0).OrderAction = IOrder.enuOrderAction.enuSell))
+    End Sub
+
+    <Fact>
+    Public Sub ARunningPlanIsSavedAndTheNextStartRestoresItWithItsPositionAndRunsItOn()
+        EnterBreakout(StartBrokerage())
+
+        RestartBrokerage()
+        Dim oManager As ITradePlanManager = moBrokerManager.TradePlanManager
+        Dim oPlan As ITradePlan = oManager.ActiveTradePlan(ACCOUNT, "IBM", "US", "NYSE", enuSymbolType.enuSymbolTypeStock)
+        Assert.NotNull(oPlan)
+        Assert.Equal(1, oPlan.CurrentStep)
+        Assert.True(oPlan.Steps(0).Conditions(0).Orders()(0).OrderFilled)
+        Assert.Equal(111.0, oPlan.Steps(0).Conditions(0).Orders()(0).ExecutedPrice)
+        Assert.Equal(109.0, Broker.OpenOrderCollection.Orders.Single.StopPrice)
+
+        AppendTicks("2024-01-12 15:03:00,108.5,100")
+        Assert.True(WaitFor(Function() Not oManager.HasActiveTradePlan(ACCOUNT, "IBM", "US", "NYSE", enuSymbolType.enuSymbolTypeStock)))
+        Assert.False(Broker.OpenPositionCollection.ContainsPosition(ACCOUNT, "IBM", "US", "NYSE", enuSymbolType.enuSymbolTypeStock))
+    End Sub
+
+    <Fact>
+    Public Sub AMovedStopGoesToTheBrokerAndClosingThePlanClosesItsPosition()
+        Dim sError As String = String.Empty
+        Dim oManager As ITradePlanManager = StartBrokerage()
+        EnterBreakout(oManager)
+        Dim oDP As CNSDPBase = VTProcess100.modMain.goDPMgr.GetDP("IBM", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, enuPeriodicity.enuPeriodDaily, 1)
+
+        Assert.True(oManager.ReplaceOrder(oDP, 1, 0, 0, 105, False, sError), sError)
+        Assert.Equal(105.0, Broker.OpenOrderCollection.Orders.Single.StopPrice)
+
+        Assert.True(oManager.CloseTradePlan(ACCOUNT, "IBM", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, False, sError), sError)
+        Assert.False(oManager.HasActiveTradePlan(ACCOUNT, "IBM", "US", "NYSE", enuSymbolType.enuSymbolTypeStock))
+        Assert.False(Broker.OpenPositionCollection.ContainsPosition(ACCOUNT, "IBM", "US", "NYSE", enuSymbolType.enuSymbolTypeStock))
+        Assert.Equal(0, Broker.OpenOrderCollection.NumOrders)
+    End Sub
+
+    <Fact>
+    Public Sub ATemplateIsWrittenToItsFileAndReadBackByTheNextStart()
+        Dim sError As String = String.Empty
+        Dim oTemplate As ITradePlanTemplate = BreakoutTemplate()
+        Assert.True(StartBrokerage().SaveTemplate(oTemplate, sError), sError)
+        Assert.True(File.Exists(Path.Combine(VTUtility100.modAppUtils.AppPath, "TradePlans", "Breakout.ott")))
+
+        RestartBrokerage()
+        Dim oManager As ITradePlanManager = moBrokerManager.TradePlanManager
+        Assert.Equal({"Breakout", "Default"}, oManager.TemplateNames().OrderBy(Function(s) s).ToArray())
+        Dim oRead As ITradePlanTemplate = oManager.TradePlanTemplate("Breakout")
+        ' what the file holds reads back to the same template: it writes the same bytes again
+        Assert.Equal(Written(oTemplate), Written(oRead))
+        Dim oExit As ITradePlanOrder = oRead.LongPlan.Steps(1).Conditions(0).Orders()(0)
+        Assert.Equal(IOrder.enuOffsetDirection.enuBelowPriorFill, oExit.StopOffsetDirection)
+        Assert.Equal(2.0, oExit.StopOffset)
+        ' the short side is the long one turned over
+        Assert.Equal(IOrder.enuOrderAction.enuSellShort, oRead.ShortPlan.Steps(0).Conditions(0).Orders()(0).OrderAction)
+    End Sub
+
+    <Fact>
+    Public Sub APlanWhoseConditionLeadsToAMissingStepIsRefusedWithItsError()
+        Dim sError As String = String.Empty
+        Dim oManager As ITradePlanManager = StartBrokerage()
+        Dim oTemplate As ITradePlanTemplate = BreakoutTemplate()
+        oTemplate.LongPlan.Steps(0).Conditions(0).NextStep = 5
+        oTemplate.ShortPlan = oTemplate.LongPlan.Clone(Nothing, moCoreLib)
+        Assert.True(oManager.SaveTemplate(oTemplate, sError), sError)
+        Dim oDP As CNSDPBase = VTProcess100.modMain.goDPMgr.GetDP("IBM", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, enuPeriodicity.enuPeriodDaily, 1)
+
+        Assert.False(oManager.CreateTradePlanAuto(oDP, oDP.NumRec - 1, oDP.Close(oDP.NumRec - 1), "Default", "Breakout", ACCOUNT, IOrder.enuOrderAction.enuBuy, 100, False, sError))
+        Assert.StartsWith("A step in your plan has an invalid Next Step value.", sError)
+        Assert.False(oManager.HasActiveTradePlan(ACCOUNT, "IBM", "US", "NYSE", enuSymbolType.enuSymbolTypeStock))
+        Assert.Equal(0, Broker.OpenOrderCollection.NumOrders)
+    End Sub
+
+    <Fact>
+    Public Sub AtStartTheTradeServerForgetsTheTradesThatTheProgramNoLongerRuns()
+        Dim oStale As New CSWLiveTradeServerAPI.CTransmitArgs With {.Add = True, .Broker = VTBrokerageEngine100.CBrokerManager.PAPER_BROKER, .AccountName = ACCOUNT, _
+            .Symbol = "IBM", .Country = "US", .Exchange = "NYSE", .SymbolType = enuSymbolType.enuSymbolTypeStock}
+        Assert.True(New CSWLiveTradeServerAPI().TransmitTrade(oStale))
+
+        StartBrokerage()
+        Assert.False(CSWLiveTradeServerAPI.Trades.ContainsKey(oStale.TradeID))
     End Sub
 
 End Class
