@@ -73,6 +73,8 @@ namespace RalvaTro
             mdiMain oMain = new mdiMain();
             VTUtility100.modUtilityMain.goMainWindow = new VTCore100.CWindowInfo(oMain);
             Application.Run(oMain);
+            oOptionsData.Terminate();
+            oBatchDownload.Terminate();
             oBrokerManager.Shutdown();
         }
     }
