@@ -22,6 +22,8 @@ Partial Public Class CChart
     Public Property Compression() As Short
     ''' <summary>The window's place in the main window's MDI area.</summary>
     Public Property Bounds() As Rectangle = New Rectangle(0, 0, 480, 320)
+    ''' <summary>How many periods the chart's bars are shifted from the data's dates (0: none).</summary>
+    Public Property AdjustDateOffset() As Integer
 
     Private moDP As CNSDPBase
     Private moWindow As frmChart
