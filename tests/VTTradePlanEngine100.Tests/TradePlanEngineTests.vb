@@ -222,6 +222,8 @@ Public Class TradePlanEngineTests
         RestartBrokerage()
         Dim oManager As ITradePlanManager = moBrokerManager.TradePlanManager
         Assert.Equal({"Breakout", "Default"}, oManager.TemplateNames().OrderBy(Function(s) s).ToArray())
+        ' the program's own template: a market entry, then a stop behind the fill
+        Assert.Equal(2, oManager.TradePlanTemplate("Default").LongPlan.Steps.Count)
         Dim oRead As ITradePlanTemplate = oManager.TradePlanTemplate("Breakout")
         ' what the file holds reads back to the same template: it writes the same bytes again
         Assert.Equal(Written(oTemplate), Written(oRead))
