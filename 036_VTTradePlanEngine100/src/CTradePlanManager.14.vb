@@ -28,6 +28,7 @@ Partial Public Class CTradePlanManager
     Public Sub New(ByVal oClient As IBrokerClient, ByVal oDataManager As IDataManager, ByVal oAnalyzeManager As IAnalyzeManager, _
                    ByVal oOTUtility As IOTUtility, ByVal oBrokerageDB As dao.Database, ByVal bInitTradePlans As Boolean)
         mcolFrmTradeBasket = New List(Of frmTradeBasket)
+        moTradeQuickCopy = New frmTradeQuick
         moOTWeb = New COTWeb
         moSWLiveTradeServer = New CSWLiveTradeServerAPI
         Initialize(oClient, oDataManager, oAnalyzeManager, oOTUtility, oBrokerageDB, bInitTradePlans)
