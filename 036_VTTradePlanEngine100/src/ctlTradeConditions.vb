@@ -9,47 +9,15 @@ Imports DravoNo
 Public Class ctlTradeConditions
     Inherits DravoNo.ctlBase
 
-    ''' <summary>Which step, condition and order an action is about (-1 for none).</summary>
+    ''' <summary>Which step, condition and order an action is about (-1 for none), as for an order line.</summary>
     Public Class CEventArgs
-        Inherits EventArgs
-        Private mnStepIndex As Integer
-        Private mnConditionIndex As Integer
-        Private mnOrderIndex As Integer
+        Inherits ctlTradeOrders.CEventArgs
         Private ReadOnly mbSuspendLayout As Boolean
 
         Public Sub New(ByVal nStepIndex As Integer, ByVal nConditionIndex As Integer, ByVal nOrderIndex As Integer, ByVal bSuspendLayout As Boolean)
-            mnStepIndex = nStepIndex
-            mnConditionIndex = nConditionIndex
-            mnOrderIndex = nOrderIndex
+            MyBase.New(nStepIndex, nConditionIndex, nOrderIndex)
             mbSuspendLayout = bSuspendLayout
         End Sub
-
-        Public Property StepIndex() As Integer
-            Get
-                Return mnStepIndex
-            End Get
-            Set(ByVal value As Integer)
-                mnStepIndex = value
-            End Set
-        End Property
-
-        Public Property ConditionIndex() As Integer
-            Get
-                Return mnConditionIndex
-            End Get
-            Set(ByVal value As Integer)
-                mnConditionIndex = value
-            End Set
-        End Property
-
-        Public Property OrderIndex() As Integer
-            Get
-                Return mnOrderIndex
-            End Get
-            Set(ByVal value As Integer)
-                mnOrderIndex = value
-            End Set
-        End Property
 
         ''' <summary>Whether the receiver should leave the layout to the caller (several changes in a row).</summary>
         Public ReadOnly Property SuspendLayout() As Boolean
