@@ -5,6 +5,17 @@ Imports System.IO
 Partial Public Class COptionFinderSettings
     Implements IOptionFinderSettings
 
+    Private Const SECTION_SETTINGS As String = "OptionFinderSettings"
+
+    ''' <summary>Settings with empty target formulas, which the setters compare new values with.</summary>
+    Public Sub New()
+        msPointPrice = String.Empty : msPointTime = String.Empty : msPointLoss = String.Empty
+        msRangePrice1 = String.Empty : msRangeTime1 = String.Empty : msRangePrice2 = String.Empty : msRangeTime2 = String.Empty
+        msRangeLoss1 = String.Empty : msRangeLoss2 = String.Empty
+        msDoubleRangePrice1 = String.Empty : msDoubleRangeTime1 = String.Empty : msDoubleRangePrice2 = String.Empty
+        msDoubleRangeTime2 = String.Empty : msDoubleRangePrice3 = String.Empty : msDoubleRangePrice4 = String.Empty
+    End Sub
+
     ''' <summary>
     ''' Set by the tracked setters when a new value differs from the stored one. Cleared only at the
     ''' end of a Load or Save that completes. FromBinary and the untracked setters never change it.
@@ -366,7 +377,7 @@ Partial Public Class COptionFinderSettings
     ''' Nothing string field here just compares as smaller. If an exception is caught below, the
     ''' result stays at 0, the same value as equal.
     ''' </summary>
-    Public Function CompareTo(oSettings As IOptionFinderSettings) As Integer
+    Public Function CompareTo(oSettings As IOptionFinderSettings) As Integer Implements IOptionFinderSettings.CompareTo
         Dim oValue As Integer
         Dim sStack As String = String.Empty
 
@@ -1285,7 +1296,7 @@ Partial Public Class COptionFinderSettings
     ''' Still loaded, saved, copied and compared like the other settings. On every Load it also
     ''' seeds both adjusted loss amounts.
     ''' </summary>
-    Friend Property LossAmount As Double 'IOptionFinderSettings.LossAmount - friend because property no longer used
+    Friend Property LossAmount As Double Implements IOptionFinderSettings.LossAmount
         Get
             LossAmount = mdLossAmount
         End Get
@@ -1437,7 +1448,7 @@ Partial Public Class COptionFinderSettings
     ''' True once any tracked setter has changed a value since the last completed Load or Save.
     ''' FromBinary, AdjustedLossAmount1, AdjustedLossAmount2 and IVMultiplier never set it.
     ''' </summary>
-    Public ReadOnly Property Dirty As Boolean
+    Public ReadOnly Property Dirty As Boolean Implements IOptionFinderSettings.Dirty
         Get
             Dim sStack As String = String.Empty
 
