@@ -9,19 +9,10 @@ using System.Linq;
 using System.Net;
 using System.ServiceModel;
 using System.Threading;
-using System.Xml;
 using StrategyRunner;
 
 namespace StrategyRunnerServer
 {
-    public class ServerUser
-    {
-        public string Name;
-        public string Password;
-        public int CustNum;
-        public List<AccountInfo> Accounts = new List<AccountInfo>();
-    }
-
     /// <summary>One published order or position, with how it was published.</summary>
     public class Published<T>
     {
@@ -39,16 +30,11 @@ namespace StrategyRunnerServer
         public Dictionary<string, Published<PublisherPosition>> Positions = new Dictionary<string, Published<PublisherPosition>>();
     }
 
-    public class StrategyRunnerHost : IDisposable
+    public class StrategyRunnerHost : UserDirectory, IDisposable
     {
-        public readonly object Lock = new object();
-        public readonly Dictionary<string, ServerUser> Users = new Dictionary<string, ServerUser>(StringComparer.OrdinalIgnoreCase);
-        public readonly Dictionary<int, ServerStrategy> Strategies = new Dictionary<int, ServerStrategy>();
         public readonly List<StrategyRunnerService> Sessions = new List<StrategyRunnerService>();
         /// <summary>The entry names of the last zip that each customer uploaded.</summary>
         public readonly Dictionary<int, List<string>> Uploads = new Dictionary<int, List<string>>();
-        /// <summary>The last price seen for each symbol key.</summary>
-        public readonly Dictionary<string, decimal> LastPrices = new Dictionary<string, decimal>();
 
         private ServiceHost moHost;
         private HttpListener moHttp;
@@ -59,33 +45,6 @@ namespace StrategyRunnerServer
         public string Address { get; private set; }
         public string UploadURL { get; private set; }
 
-        /// <summary>Reads the users and strategies (see StrategyRunnerServer.xml).</summary>
-        public void Load(string sXml)
-        {
-            XmlDocument xDoc = new XmlDocument();
-            xDoc.LoadXml(sXml);
-            lock (Lock)
-            {
-                foreach (XmlElement xStrategy in xDoc.SelectNodes("/StrategyRunnerServer/Strategy"))
-                {
-                    StrategyInfo info = new StrategyInfo(int.Parse(xStrategy.GetAttribute("Id")), xStrategy.GetAttribute("Name"), xStrategy.GetAttribute("ShortName"));
-                    Strategies[info.Id] = new ServerStrategy { Info = info, Owner = xStrategy.GetAttribute("Owner") };
-                }
-                foreach (XmlElement xUser in xDoc.SelectNodes("/StrategyRunnerServer/User"))
-                {
-                    ServerUser user = new ServerUser { Name = xUser.GetAttribute("Name"), Password = xUser.GetAttribute("Password"), CustNum = int.Parse(xUser.GetAttribute("CustNum")) };
-                    foreach (XmlElement xAccount in xUser.SelectNodes("Account"))
-                    {
-                        AccountInfo account = new AccountInfo(int.Parse(xAccount.GetAttribute("Id")), xAccount.GetAttribute("Name"), double.Parse(xAccount.GetAttribute("MaxBPPercent"), System.Globalization.CultureInfo.InvariantCulture));
-                        foreach (string sId in xAccount.GetAttribute("Strategies").Split(new[] { ',' }, StringSplitOptions.RemoveEmptyEntries))
-                            account.Strategies.Add(Strategies[int.Parse(sId)].Info);
-                        user.Accounts.Add(account);
-                    }
-                    Users[user.Name] = user;
-                }
-            }
-        }
-
         /// <summary>
         /// Listens on net.tcp://127.0.0.1:nTcpPort/StrategyRunner/tcp and takes uploads at
         /// http://127.0.0.1:nHttpPort/UploadStrategy/. Sends every session a heartbeat every 30 s.
@@ -94,16 +53,7 @@ namespace StrategyRunnerServer
         {
             Current = this;
             Address = string.Format("net.tcp://127.0.0.1:{0}/StrategyRunner/tcp", nTcpPort);
-            NetTcpBinding binding = new NetTcpBinding(SecurityMode.None);
-            binding.MaxReceivedMessageSize = 16 * 1024 * 1024;
-            binding.ReaderQuotas.MaxArrayLength = 16 * 1024 * 1024;
-            binding.ReaderQuotas.MaxStringContentLength = 16 * 1024 * 1024;
-            moHost = new ServiceHost(typeof(StrategyRunnerService));
-            moHost.AddServiceEndpoint(typeof(IStrategyRunnerServer), binding, Address);
-            moHost.Open();
-            // Mono's ServiceHost.Open leaves an ambient transaction on the calling thread, which
-            // the caller's database connections would then enlist in.
-            System.Transactions.Transaction.Current = null;
+            moHost = OpenService(typeof(StrategyRunnerService), typeof(IStrategyRunnerServer), Address);
 
             UploadURL = string.Format("http://127.0.0.1:{0}/UploadStrategy/", nHttpPort);
             moHttp = new HttpListener();

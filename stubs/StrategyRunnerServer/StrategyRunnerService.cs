@@ -12,7 +12,7 @@ using TELDAREL;
 
 namespace StrategyRunnerServer
 {
-    [ServiceBehavior(InstanceContextMode = InstanceContextMode.PerSession, ConcurrencyMode = ConcurrencyMode.Multiple, IncludeExceptionDetailInFaults = true)]
+    [ServiceBehavior(InstanceContextMode = InstanceContextMode.PerSession, ConcurrencyMode = ConcurrencyMode.Multiple, UseSynchronizationContext = false, IncludeExceptionDetailInFaults = true)]
     public class StrategyRunnerService : IStrategyRunnerServer
     {
         private readonly StrategyRunnerHost moHost = StrategyRunnerHost.Current;
@@ -24,7 +24,12 @@ namespace StrategyRunnerServer
         /// <summary>The symbols (keys) whose prices this session gets.</summary>
         public readonly HashSet<string> Interests = new HashSet<string>();
 
-        /// <summary>Sends a callback on its own thread; a session that can't take it is dropped.</summary>
+        private readonly object moSendLock = new object();
+
+        /// <summary>
+        /// Sends a callback on its own thread, one at a time on the session's channel; a session
+        /// that can't take it is dropped.
+        /// </summary>
         public void Push(Action<IStrategyRunnerServerCallback> callback)
         {
             IStrategyRunnerServerCallback channel = moCallback;
@@ -33,7 +38,8 @@ namespace StrategyRunnerServer
             {
                 try
                 {
-                    callback(channel);
+                    lock (moSendLock)
+                        callback(channel);
                 }
                 catch (Exception)
                 {
@@ -41,20 +47,6 @@ namespace StrategyRunnerServer
                         moHost.Sessions.Remove(this);
                 }
             });
-        }
-
-        private static IAsyncResult Done<T>(T data, AsyncCallback callback, object state)
-        {
-            TELDARELAsyncResult<T> result = new TELDARELAsyncResult<T>(data, state, callback);
-            result.CompletedSynchronously = true;
-            result.SignalCompletion();
-            result.InvokeCallback();
-            return result;
-        }
-
-        private static T Data<T>(IAsyncResult result)
-        {
-            return ((TELDARELAsyncResult<T>)result).Data;
         }
 
         private static StrategyRunnerResult Ok()
@@ -67,33 +59,17 @@ namespace StrategyRunnerServer
             if (User == null) throw new FaultException("Not logged in.");
         }
 
-        /// <summary>A strategy of the user's accounts (owned or subscribed); bOwned asks for one the user publishes.</summary>
         private ServerStrategy UserStrategy(int nStrategyId, bool bOwned)
         {
-            CheckLoggedIn();
-            ServerStrategy strategy;
-            if (!moHost.Strategies.TryGetValue(nStrategyId, out strategy) || !User.Accounts.Any(a => a.ContainsStrategy(nStrategyId)))
-                throw new FaultException("The account is not entitled to strategy " + nStrategyId + ".");
-            if (bOwned && !string.Equals(strategy.Owner, User.Name, StringComparison.OrdinalIgnoreCase))
-                throw new FaultException("The account does not own strategy " + nStrategyId + ".");
-            return strategy;
-        }
-
-        private static bool SameBytes(byte[] a, byte[] b)
-        {
-            return a != null && b != null && a.SequenceEqual(b);
+            return moHost.UserStrategy(User, nStrategyId, bOwned);
         }
 
         #region Session
         public IAsyncResult BeginLogin(byte[] anNirvanaID, byte[] anPassword, string sUserName, string sProduct, string sProductVersion, string sAPIVersion, string sProtocolVersion, string sOSVersion, bool fillStrategyData, string sReserved, AsyncCallback oCallback, object oAsyncState)
         {
-            ServerUser user;
+            ServerUser user = moHost.Authenticate(anNirvanaID, anPassword, sUserName);
             lock (moHost.Lock)
             {
-                if (!moHost.Users.TryGetValue(sUserName ?? string.Empty, out user) ||
-                    !SameBytes(anNirvanaID, modCommGlobal.EncryptTripleDES(user.Name)) ||
-                    !SameBytes(anPassword, modCommGlobal.EncryptTripleDES(user.Password)))
-                    throw new FaultException("Invalid user or password.");
                 if (sProtocolVersion != ProtocolInfo.CurrentVersion.ToString())
                     throw new FaultException("Protocol " + sProtocolVersion + " is not supported.");
 
@@ -110,13 +86,13 @@ namespace StrategyRunnerServer
                 result.StrategiesSubscribed = strategies.Except(result.StrategiesOwned).ToList();
                 if (fillStrategyData)
                     result.Accounts = user.Accounts.Select(a => { AccountInfo account = new AccountInfo(a.Id, a.Name, a.MaxBPPercent); account.Strategies = a.Strategies.Select(s => StrategyData(moHost.Strategies[s.Id], DateTime.MinValue)).ToList(); return account; }).ToList();
-                return Done(result, oCallback, oAsyncState);
+                return UserDirectory.Done(result, oCallback, oAsyncState);
             }
         }
 
         public LoginResult EndLogin(IAsyncResult oResult)
         {
-            return Data<LoginResult>(oResult);
+            return UserDirectory.Data<LoginResult>(oResult);
         }
 
         public void Logout()
@@ -176,13 +152,13 @@ namespace StrategyRunnerServer
                 result.Strategy = StrategyData(strategy, lastUpdated);
                 result.NoData = strategy.Info.LastPublished <= lastUpdated;
                 if (subscribeToUpdates) Subscriptions.Add(strategyId);
-                return Done(result, oCallback, oAsyncState);
+                return UserDirectory.Done(result, oCallback, oAsyncState);
             }
         }
 
         public StrategyDataResult EndGetStrategyData(IAsyncResult oResult)
         {
-            return Data<StrategyDataResult>(oResult);
+            return UserDirectory.Data<StrategyDataResult>(oResult);
         }
 
         public IAsyncResult BeginSubscribeToStrategyUpdates(int strategyId, string reserved, AsyncCallback callback, object asyncState)
@@ -192,7 +168,7 @@ namespace StrategyRunnerServer
 
         public StrategyRunnerResult EndSubscribeToStrategyUpdates(IAsyncResult oResult)
         {
-            return Data<StrategyRunnerResult>(oResult);
+            return UserDirectory.Data<StrategyRunnerResult>(oResult);
         }
 
         public IAsyncResult BeginUnsubscribeFromStrategyUpdates(int strategyId, AsyncCallback callback, object asyncState)
@@ -202,7 +178,7 @@ namespace StrategyRunnerServer
 
         public StrategyRunnerResult EndUnsubscribeFromStrategyUpdates(IAsyncResult oResult)
         {
-            return Data<StrategyRunnerResult>(oResult);
+            return UserDirectory.Data<StrategyRunnerResult>(oResult);
         }
 
         public IAsyncResult BeginSubscribeToStrategiesUpdates(List<int> strategies, string reserved, AsyncCallback callback, object asyncState)
@@ -213,12 +189,12 @@ namespace StrategyRunnerServer
                     UserStrategy(nId, false);
                 Subscriptions.UnionWith(strategies);
             }
-            return Done(Ok(), callback, asyncState);
+            return UserDirectory.Done(Ok(), callback, asyncState);
         }
 
         public StrategyRunnerResult EndSubscribeToStrategiesUpdates(IAsyncResult oResult)
         {
-            return Data<StrategyRunnerResult>(oResult);
+            return UserDirectory.Data<StrategyRunnerResult>(oResult);
         }
 
         /// <summary>A null list drops every subscription.</summary>
@@ -230,67 +206,45 @@ namespace StrategyRunnerServer
                 if (strategies == null) Subscriptions.Clear();
                 else Subscriptions.ExceptWith(strategies);
             }
-            return Done(Ok(), callback, asyncState);
+            return UserDirectory.Done(Ok(), callback, asyncState);
         }
 
         public StrategyRunnerResult EndUnsubscribeFromStrategiesUpdates(IAsyncResult oResult)
         {
-            return Data<StrategyRunnerResult>(oResult);
+            return UserDirectory.Data<StrategyRunnerResult>(oResult);
         }
 
         public decimal[] GetLastPrice(SymbolInfo[] symbols)
         {
-            lock (moHost.Lock)
-            {
-                CheckLoggedIn();
-                return symbols.Select(s => { decimal price; moHost.LastPrices.TryGetValue(s.Key, out price); return price; }).ToArray();
-            }
+            CheckLoggedIn();
+            return moHost.LastPrice(symbols);
         }
 
         /// <summary>Remembers the symbols and sends the prices already known at once.</summary>
         public IAsyncResult BeginAddSymbolsInterest(List<SymbolInfo> symbols, AsyncCallback oCallback, object oAsyncState)
         {
-            List<SymbolDataFieldUpdates> updates = new List<SymbolDataFieldUpdates>();
-            lock (moHost.Lock)
-            {
-                CheckLoggedIn();
-                foreach (SymbolInfo symbol in symbols)
-                {
-                    Interests.Add(symbol.Key);
-                    decimal price;
-                    if (moHost.LastPrices.TryGetValue(symbol.Key, out price)) updates.Add(PriceUpdate(symbol, price));
-                }
-            }
+            CheckLoggedIn();
+            List<SymbolDataFieldUpdates> updates = moHost.AddInterest(Interests, symbols);
             if (updates.Count > 0) Push(cb => cb.DataFieldsChanged(updates));
-            return Done(Ok(), oCallback, oAsyncState);
+            return UserDirectory.Done(Ok(), oCallback, oAsyncState);
         }
 
         public StrategyRunnerResult EndAddSymbolsInterest(IAsyncResult oResult)
         {
-            return Data<StrategyRunnerResult>(oResult);
+            return UserDirectory.Data<StrategyRunnerResult>(oResult);
         }
 
         public IAsyncResult BeginRemoveSymbolsInterest(List<SymbolInfo> symbols, AsyncCallback oCallback, object oAsyncState)
         {
+            CheckLoggedIn();
             lock (moHost.Lock)
-            {
-                CheckLoggedIn();
-                foreach (SymbolInfo symbol in symbols)
-                    Interests.Remove(symbol.Key);
-            }
-            return Done(Ok(), oCallback, oAsyncState);
+                Interests.ExceptWith(symbols.Select(s => s.Key));
+            return UserDirectory.Done(Ok(), oCallback, oAsyncState);
         }
 
         public StrategyRunnerResult EndRemoveSymbolsInterest(IAsyncResult oResult)
         {
-            return Data<StrategyRunnerResult>(oResult);
-        }
-
-        private static SymbolDataFieldUpdates PriceUpdate(SymbolInfo symbol, decimal price)
-        {
-            SymbolDataFieldUpdates update = new SymbolDataFieldUpdates(symbol, 1);
-            update.FieldUpdates.Add(new DataFieldUpdate(enuFieldId.enuLast, price));
-            return update;
+            return UserDirectory.Data<StrategyRunnerResult>(oResult);
         }
 
         public IAsyncResult BeginGetSymbolLists(AsyncCallback oCallback, object oAsyncState)
@@ -300,7 +254,7 @@ namespace StrategyRunnerServer
 
         public SymbolListsResult EndGetSymbolLists(IAsyncResult oResult)
         {
-            return Data<SymbolListsResult>(oResult);
+            return UserDirectory.Data<SymbolListsResult>(oResult);
         }
 
         /// <summary>
@@ -311,12 +265,12 @@ namespace StrategyRunnerServer
         {
             lock (moHost.Lock)
                 UserStrategy(strategyId, false);
-            return Done(new VoteLineResult(true, null) { HasData = false }, callback, asyncState);
+            return UserDirectory.Done(new VoteLineResult(true, null) { HasData = false }, callback, asyncState);
         }
 
         public VoteLineResult EndGetVoteLine(IAsyncResult oResult)
         {
-            return Data<VoteLineResult>(oResult);
+            return UserDirectory.Data<VoteLineResult>(oResult);
         }
 
         /// <summary>
@@ -341,12 +295,12 @@ namespace StrategyRunnerServer
             }
             Push(cb => cb.StrategyAdded(info));
             Push(cb => cb.AccountUpdated(account));
-            return Done(Ok(), oCallback, oAsyncState);
+            return UserDirectory.Done(Ok(), oCallback, oAsyncState);
         }
 
         public StrategyRunnerResult EndUploadStrategy(IAsyncResult oResult)
         {
-            return Data<StrategyRunnerResult>(oResult);
+            return UserDirectory.Data<StrategyRunnerResult>(oResult);
         }
         #endregion
 
@@ -370,14 +324,14 @@ namespace StrategyRunnerServer
                     strategy.Orders[order.Key] = new Published<PublisherOrder> { Item = order, Historical = historical, Time = dNow };
                     changed.Add(strategy);
                     decimal price = order.LastPrice != 0 ? order.LastPrice : order.ExecutionPrice;
-                    if (price != 0) { moHost.LastPrices[order.Symbol.Key] = price; prices.Add(PriceUpdate(order.Symbol, price)); }
+                    if (price != 0) { moHost.LastPrices[order.Symbol.Key] = price; prices.Add(UserDirectory.PriceUpdate(order.Symbol, price)); }
                 }
                 if (position != null)
                 {
                     ServerStrategy strategy = UserStrategy(position.StrategyId, true);
                     strategy.Positions[PositionKey(position)] = new Published<PublisherPosition> { Item = position, Historical = historical, Time = dNow, Closed = position.ExitDate != DateTime.MinValue };
                     if (!changed.Contains(strategy)) changed.Add(strategy);
-                    if (position.LastPrice != 0) { moHost.LastPrices[position.Symbol.Key] = position.LastPrice; prices.Add(PriceUpdate(position.Symbol, position.LastPrice)); }
+                    if (position.LastPrice != 0) { moHost.LastPrices[position.Symbol.Key] = position.LastPrice; prices.Add(UserDirectory.PriceUpdate(position.Symbol, position.LastPrice)); }
                 }
                 if (!historical)
                     foreach (ServerStrategy strategy in changed)
@@ -401,34 +355,34 @@ namespace StrategyRunnerServer
         public IAsyncResult BeginPublishOrder(PublisherOrder order, bool historical, bool notifyClients, AsyncCallback oCallback, object oAsyncState)
         {
             Publish(order, null, historical, notifyClients);
-            return Done(Ok(), oCallback, oAsyncState);
+            return UserDirectory.Done(Ok(), oCallback, oAsyncState);
         }
 
         public StrategyRunnerResult EndPublishOrder(IAsyncResult oResult)
         {
-            return Data<StrategyRunnerResult>(oResult);
+            return UserDirectory.Data<StrategyRunnerResult>(oResult);
         }
 
         public IAsyncResult BeginPublishPosition(PublisherPosition position, bool historical, bool notifyClients, AsyncCallback oCallback, object oAsyncState)
         {
             Publish(null, position, historical, notifyClients);
-            return Done(Ok(), oCallback, oAsyncState);
+            return UserDirectory.Done(Ok(), oCallback, oAsyncState);
         }
 
         public StrategyRunnerResult EndPublishPosition(IAsyncResult oResult)
         {
-            return Data<StrategyRunnerResult>(oResult);
+            return UserDirectory.Data<StrategyRunnerResult>(oResult);
         }
 
         public IAsyncResult BeginPublishOrderAndPosition(PublisherOrder order, PublisherPosition position, bool historical, bool notifyClients, AsyncCallback oCallback, object oAsyncState)
         {
             Publish(order, position, historical, notifyClients);
-            return Done(Ok(), oCallback, oAsyncState);
+            return UserDirectory.Done(Ok(), oCallback, oAsyncState);
         }
 
         public StrategyRunnerResult EndPublishOrderAndPosition(IAsyncResult oResult)
         {
-            return Data<StrategyRunnerResult>(oResult);
+            return UserDirectory.Data<StrategyRunnerResult>(oResult);
         }
 
         private void StatusChanged(int systemId, string status, string details)
@@ -442,12 +396,12 @@ namespace StrategyRunnerServer
             lock (moHost.Lock)
                 UserStrategy(systemId, true).Info.RunStatus = "Running";
             StatusChanged(systemId, "Running", string.Empty);
-            return Done(Ok(), callback, asyncState);
+            return UserDirectory.Done(Ok(), callback, asyncState);
         }
 
         public StrategyRunnerResult EndPublishSystemStarted(IAsyncResult result)
         {
-            return Data<StrategyRunnerResult>(result);
+            return UserDirectory.Data<StrategyRunnerResult>(result);
         }
 
         /// <summary>
@@ -480,12 +434,12 @@ namespace StrategyRunnerServer
                 : report.Count > 0 ? PublishSystemFinishedResult.enuErrorSeverity.enuMedium : PublishSystemFinishedResult.enuErrorSeverity.enuNoErrors;
             result.Report = string.Join(Environment.NewLine, report);
             StatusChanged(systemId, "Finished", result.Report);
-            return Done(result, callback, asyncState);
+            return UserDirectory.Done(result, callback, asyncState);
         }
 
         public PublishSystemFinishedResult EndPublishSystemFinished(IAsyncResult result)
         {
-            return Data<PublishSystemFinishedResult>(result);
+            return UserDirectory.Data<PublishSystemFinishedResult>(result);
         }
 
         /// <summary>Deletes what the system published from startDate on; simulationOnly keeps the live items.</summary>
@@ -531,12 +485,12 @@ namespace StrategyRunnerServer
                 result.LiveOrdersOnClientButNotOnServer.AddRange((clientLiveOrders ?? new List<PublisherOrder>()).Where(o => !serverOrders.ContainsKey(o.Key)));
                 result.LiveOrdersOnServerButNotOnClient.AddRange(serverOrders.Where(o => !clientOrders.Contains(o.Key)).Select(o => o.Value));
             }
-            return Done(result, callback, asyncState);
+            return UserDirectory.Done(result, callback, asyncState);
         }
 
         public CheckOpenPositionsResult EndCheckOpenPositions(IAsyncResult result)
         {
-            return Data<CheckOpenPositionsResult>(result);
+            return UserDirectory.Data<CheckOpenPositionsResult>(result);
         }
 
         public IAsyncResult BeginClosePositions(List<PublisherPosition> openPositions, AsyncCallback callback, object asyncState)
@@ -553,12 +507,12 @@ namespace StrategyRunnerServer
                     }
                 }
             }
-            return Done(Ok(), callback, asyncState);
+            return UserDirectory.Done(Ok(), callback, asyncState);
         }
 
         public StrategyRunnerResult EndClosePositions(IAsyncResult result)
         {
-            return Data<StrategyRunnerResult>(result);
+            return UserDirectory.Data<StrategyRunnerResult>(result);
         }
         #endregion
     }
