@@ -23,8 +23,50 @@ namespace RalvaTro
             VTVotingEngine100.modVotingEngine.goSecurity = new VTVotingEngine100.CSecurity();
             VTVotingEngine100.modVotingEngine.goSecurity.Path = Path.Combine(modAppUtils.AppPath, modGlobalConstants.LICENSE_FILE);
             VTVotingEngine100.modVotingEngine.goSecurity.Initialize();
+            // The data services, one of each: the feed's data folder is a setting of VelmeVik.otd.
+            CIni oIni = new CIni(Path.Combine(modAppUtils.AppPath, "VelmeVik.otd"));
+            VTProcess100.modMain.goDataServer = new VTProcess100.CDataServer(VTProcess100.CDataServer.DataFolderSetting(oIni));
+            // The utility object that plug-ins and the engines receive, for the profile that the settings name.
+            VTUtility100.modUtilityMain.goOTUtility = new VTCore100.CCoreLib(oIni.LoadString("Profile", "Name", "Default"));
+            oIni.Dispose();
+            DravoNo.modMain.goIDataServer = VTProcess100.modMain.goDataServer;
+            VTProcess100.modMain.goSymbolMgr = new VTProcess100.CSymbolMgr();
+            VTProcess100.modMain.goDPMgr = new VTProcess100.CDPMgr(VTProcess100.modMain.goDataServer, VTProcess100.modMain.goSymbolMgr);
+            VTPatternEngine100.modMain.goPatternMgr = new VTPatternEngine100.CPatternManager();
+            VTProcess100.modMain.goAnalyzeServer = new VTProcess100.CAnalyzeServer(VTProcess100.modMain.goDataServer, VTPatternEngine100.modMain.goPatternMgr);
+            VTProcess100.modMain.goAnalyzeServer.ProfileName = VTUtility100.modUtilityMain.goOTUtility.ProfileName;
+            // The data library (028): the vendor's downloads over the feed's files, its own data under Database, option data and symbol lists.
+            string sDatabase = Path.Combine(modAppUtils.AppPath, "Database");
+            VTUtility100.modUtilityMain.goOmniDataDownload = new OmniDataDownload.COmniDataDownload(VTProcess100.modMain.goDataServer.DataFolder);
+            var oBatchDownload = new MivoLor.CBatchDownload();
+            oBatchDownload.Initialize(sDatabase, "", "", false);
+            VTUtility100.modUtilityMain.goOmniDataBatchDownload = oBatchDownload;
+            VTUtility100.modUtilityMain.goGlobals.goLSNSData = new MivoLor.CLSNSData();
+            MivoLor.modNSDataMain.goSecurity = VTVotingEngine100.modVotingEngine.goSecurity;
+            MivoLor.modNSDataMain.goDPMgr = VTProcess100.modMain.goDPMgr;
+            VTUtility100.modUtilityMain.goOptionsDataTracing = new CTracing("OptionsData");
+            var oOptionsData = new MivoLor.COptionsDataManager();
+            oOptionsData.Initialize(sDatabase);
+            VTUtility100.modUtilityMain.goOptionsDataManager = oOptionsData;
+            MivoLor.modNSDataMain.goSymbolListManager = new MivoLor.CSymbolListManager();
+            MivoLor.modNSDataMain.goTechnicalScans = new MivoLor.CTechnicalScans(VTProcess100.modMain.goDPMgr);
+            MivoLor.modNSDataMain.goFundamentalScans = new MivoLor.CFundamentalScans();
+            // The world map: its colours, its look and its sectors as saved, drawn by the main window.
+            VTCore100.modCore.goTransform = new VTCore100.CTransform();
+            VTCore100.modCore.goTransform.LoadUserPreferences(VTVotingEngine100.modVotingEngine.goSecurity.AuthorizedRT());
+            VTCore100.modCore.goUserInterface = new VTCore100.CUserInterface();
+            VTCore100.modCore.goUserInterface.LoadUserPreferences();
+            int[] anColors = null;
+            VTCore100.modCore.goTransform.CalculateContinuousColorBar(true, ref anColors);
+            VTCore100.modCore.goUserInterface.SetTranslateColors(anColors);
+            var oWorld = new VTCore100.CWorld();
+            oWorld.Load();
+            VTUtility100.modUtilityMain.goWorld = oWorld;
+            oWorld.UpdateWorld(false);
             goConverted = new CMainController();
-            Application.Run(new mdiMain());
+            mdiMain oMain = new mdiMain();
+            VTUtility100.modUtilityMain.goMainWindow = new VTCore100.CWindowInfo(oMain);
+            Application.Run(oMain);
         }
     }
 }
