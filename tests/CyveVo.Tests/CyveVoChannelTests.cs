@@ -49,6 +49,7 @@ namespace CyveVo.Tests
         }
     }
 
+    [CallbackBehavior(UseSynchronizationContext = false)]
     public class CyveVoChannelTests : IClassFixture<CyveVoFixture>, ICyveVoServerCallback, ICyveVoPublisherServerCallback
     {
         private readonly CyveVoFixture moServer;
