@@ -1573,13 +1573,12 @@ namespace StrategyRunner
                     moProxy.InnerDuplexChannel.Closed -= new EventHandler(InnerDuplexChannel_Closed);
                     moProxy.InnerDuplexChannel.Faulted -= new EventHandler(InnerDuplexChannel_Faulted);
 
-                    if (moProxy.State != CommunicationState.Faulted && !RUNNING_ON_MONO)
+                    if (moProxy.State != CommunicationState.Faulted)
                         moProxy.Close();
                     else
                         moProxy.Abort();
 
-                    if (!RUNNING_ON_MONO)
-                        moProxy.InnerChannel.Dispose();
+                    moProxy.InnerChannel.Dispose();
                     moProxy = null;
                 }
             }
@@ -1916,7 +1915,8 @@ namespace StrategyRunner
         /// </summary>
         private string MakeRelativePath(string filePath, string rootPath)
         {
-            // Paths built with Path.DirectorySeparatorChar are searched with backslashes as well.
+            // A path built with the local separator ('/' under Mono) is searched as if it were
+            // built with backslashes.
             filePath = filePath.Replace(Path.DirectorySeparatorChar, '\\');
             var i = filePath.IndexOf(rootPath);
             if (i < 0)
