@@ -498,6 +498,11 @@ namespace RalvaTro
         }
 
         // Map popup: chart book
+        private static CWorld World()
+        {
+            return (CWorld)modUtilityMain.goWorld;
+        }
+
         private static CBook Book()
         {
             return ((CWorld)modUtilityMain.goWorld).Book;
@@ -815,8 +820,15 @@ namespace RalvaTro
         {
         }
 
+        /// <summary>Add Group: a group of the name and symbols given (Add Group dialog) in the sector right-clicked.</summary>
         public void mnuPopupAddGroupClick()
         {
+            CSector oSector = World().SelectedSector;
+            if (oSector == null)
+                return;
+            using (var oForm = new frmAddGroup())
+                if (oForm.ShowDialog() == DialogResult.OK)
+                    World().AddGroup(oSector, oForm.GroupName, oForm.Symbols);
         }
 
         public void mnuPopupAddMarketScanGroupClick()
@@ -835,24 +847,58 @@ namespace RalvaTro
         {
         }
 
+        /// <summary>Delete Sector: the sector right-clicked goes, with its groups.</summary>
         public void mnuPopupDeleteSectorClick()
         {
+            if (World().SelectedSector != null)
+                World().DeleteSector(World().SelectedSector);
         }
 
+        /// <summary>Find Symbol: the symbol given is selected on the map where a group holds it.</summary>
         public void mnuPopupFindSymbolClick()
         {
+            using (var oForm = new frmSymbol(modLocalize.TL("Find Symbol")))
+            {
+                if (oForm.ShowDialog() != DialogResult.OK || oForm.Symbol.Length == 0)
+                    return;
+                if (!World().FindSymbol(oForm.Symbol))
+                    MessageBox.Show(modLocalize.TL("%1 is not on the map.", oForm.Symbol), modLocalize.TL("Find Symbol"), MessageBoxButtons.OK, MessageBoxIcon.Information);
+            }
         }
 
+        /// <summary>Rename Group: the group right-clicked takes the name given; an empty name changes nothing.</summary>
         public void mnuPopupRenameGroupClick()
         {
+            CGroup oGroup = World().SelectedGroup;
+            if (oGroup != null)
+                World().RenameGroup(oGroup, Interaction.InputBox(modLocalize.TL("The group's new name:"), modLocalize.TL("Rename Group"), oGroup.Name));
         }
 
+        /// <summary>Rename Sector: the sector right-clicked takes the name given; an empty name changes nothing.</summary>
         public void mnuPopupRenameSectorClick()
         {
+            CSector oSector = World().SelectedSector;
+            if (oSector != null)
+                World().RenameSector(oSector, Interaction.InputBox(modLocalize.TL("The sector's new name:"), modLocalize.TL("Rename Sector"), oSector.Name));
         }
 
+        /// <summary>Show Data Source: where the data of the symbol right-clicked comes from, and the bars it holds.</summary>
         public void mnuPopupShowDataSourceClick()
         {
+            string sSymbol = World().SelectedSymbol;
+            if (sSymbol == null)
+                return;
+            MessageBox.Show(DataSource(sSymbol), modLocalize.TL("Show Data Source"), MessageBoxButtons.OK, MessageBoxIcon.Information);
+        }
+
+        /// <summary>The data feed's folder that the symbol's bars come from, their number and dates.</summary>
+        internal static string DataSource(string sSymbol)
+        {
+            string sFolder = VTProcess100.modMain.goDataServer.DataFolder;
+            CNSDPBase oDP = CWorld.SymbolData(sSymbol);
+            if (oDP == null || oDP.NumRec == 0)
+                return modLocalize.TL("The data feed (%1) has no bars for %2.", sFolder, sSymbol);
+            return modLocalize.TL("%1: %2 bars from %3 to %4 in the data feed's folder %5.", sSymbol, oDP.NumRec, oDP.get_Date(0).ToString("d"), oDP.get_Date(oDP.NumRec - 1).ToString("d"), sFolder);
         }
 
         public void mnuPopupTradeBasketClick()
@@ -863,8 +909,16 @@ namespace RalvaTro
         {
         }
 
+        /// <summary>Remove Group Or Symbol: the symbol right-clicked leaves its group; right-clicked on the group, the group goes.</summary>
         public void mnuRemoveGroupOrSymbolClick()
         {
+            CWorld oWorld = World();
+            if (oWorld.SelectedGroup == null)
+                return;
+            if (oWorld.SelectedSymbol != null)
+                oWorld.RemoveSymbol(oWorld.SelectedGroup, oWorld.SelectedSymbol);
+            else
+                oWorld.RemoveGroup(oWorld.SelectedGroup);
         }
     }
 }

@@ -55,18 +55,8 @@ Partial Public Class CChart
     ''' stock unless the data says otherwise). Nothing when the data has no bars for it.
     ''' </summary>
     Public Shared Function OfSymbol(ByVal sSymbol As String) As CChart
-        Dim tSymbol As tSymbol, tRef As tSymbol, tResolved As tSymbol
-        tSymbol.sSymbol = sSymbol
-        tSymbol.nSymbolType = enuSymbolType.enuSymbolTypeInvalid
-        tRef.sCountry = "US"
-        tRef.nSymbolType = enuSymbolType.enuSymbolTypeStock
-        If Not VTProcess100.modMain.goDPMgr.ResolveSymbol(tSymbol, tRef, tResolved) Then Return Nothing
-
-        Dim nPeriodicity As enuPeriodicity = enuPeriodicity.enuPeriodDaily, nCompression As Short = 1
-        If modUtilityMain.goGlobals IsNot Nothing AndAlso modUtilityMain.goGlobals.MainCompression > 0 Then
-            nPeriodicity = modUtilityMain.goGlobals.MainPeriodicity
-            nCompression = modUtilityMain.goGlobals.MainCompression
-        End If
+        Dim tResolved As tSymbol, nPeriodicity As enuPeriodicity, nCompression As Short
+        If Not CWorld.ResolveSymbol(sSymbol, tResolved, nPeriodicity, nCompression) Then Return Nothing
         OfSymbol = New CChart(tResolved.sSymbol, tResolved.sCountry, tResolved.sExchange, tResolved.nSymbolType, nPeriodicity, nCompression)
         If Not OfSymbol.LoadData() Then Return Nothing
     End Function

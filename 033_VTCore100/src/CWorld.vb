@@ -149,4 +149,111 @@ Public Class CWorld
         oIni.Dispose()
     End Sub
 
+    ' ---- the sectors, groups and symbols as the map's popups change them ----
+
+    ''' <summary>The world changed: it is kept, laid out again and drawn.</summary>
+    Private Sub Changed()
+        Save()
+        UpdateWorld(True)
+    End Sub
+
+    ''' <summary>The sector takes the name; an empty name changes nothing.</summary>
+    Public Sub RenameSector(ByVal oSector As CSector, ByVal sName As String)
+        If String.IsNullOrWhiteSpace(sName) Then Return
+        oSector.Name = sName.Trim()
+        Changed()
+    End Sub
+
+    ''' <summary>Removes the sector with its groups.</summary>
+    Public Sub DeleteSector(ByVal oSector As CSector)
+        Sectors.Remove(oSector)
+        If SelectedSector Is oSector Then ClearSelection()
+        Changed()
+    End Sub
+
+    ''' <summary>A new group of the symbols in the sector; Nothing (and no group) when the name is empty.</summary>
+    Public Function AddGroup(ByVal oSector As CSector, ByVal sName As String, ByVal asSymbols As IEnumerable(Of String)) As CGroup
+        If String.IsNullOrWhiteSpace(sName) Then Return Nothing
+        AddGroup = oSector.AddGroup(sName.Trim())
+        AddGroup.Symbols.AddRange(asSymbols.Select(Function(s) s.Trim()).Where(Function(s) s.Length > 0).Distinct(StringComparer.OrdinalIgnoreCase))
+        Changed()
+    End Function
+
+    ''' <summary>The group takes the name; an empty name changes nothing.</summary>
+    Public Sub RenameGroup(ByVal oGroup As CGroup, ByVal sName As String)
+        If String.IsNullOrWhiteSpace(sName) Then Return
+        oGroup.Name = sName.Trim()
+        Changed()
+    End Sub
+
+    ''' <summary>Takes the group off its sector.</summary>
+    Public Sub RemoveGroup(ByVal oGroup As CGroup)
+        For Each oSector As CSector In Sectors
+            oSector.Groups.Remove(oGroup)
+        Next
+        If SelectedGroup Is oGroup Then ClearSelection()
+        Changed()
+    End Sub
+
+    ''' <summary>Takes the symbol off the group.</summary>
+    Public Sub RemoveSymbol(ByVal oGroup As CGroup, ByVal sSymbol As String)
+        oGroup.Symbols.Remove(sSymbol)
+        If SelectedGroup Is oGroup AndAlso SelectedSymbol = sSymbol Then SelectedSymbol = Nothing
+        Changed()
+    End Sub
+
+    ''' <summary>Selects the first group on the map that holds the symbol, and the symbol on it; False where none does.</summary>
+    Public Function FindSymbol(ByVal sSymbol As String) As Boolean
+        For Each oSector As CSector In Sectors
+            For Each oGroup As CGroup In oSector.Groups
+                Dim sFound As String = oGroup.Symbols.FirstOrDefault(Function(s) String.Equals(s, sSymbol.Trim(), StringComparison.OrdinalIgnoreCase))
+                If sFound Is Nothing Then Continue For
+                SelectedSector = oSector
+                SelectedGroup = oGroup
+                SelectedSymbol = sFound
+                goUserInterface.Render()
+                Return True
+            Next
+        Next
+        Return False
+    End Function
+
+    Private Sub ClearSelection()
+        SelectedSector = Nothing
+        SelectedGroup = Nothing
+        SelectedSymbol = Nothing
+    End Sub
+
+    ''' <summary>Every symbol on the map, each once, in the order of the sectors and groups.</summary>
+    Public Function AllSymbols() As List(Of String)
+        Return Sectors.SelectMany(Function(s) s.Groups).SelectMany(Function(g) g.Symbols).Distinct(StringComparer.OrdinalIgnoreCase).ToList()
+    End Function
+
+    ''' <summary>
+    ''' The symbol as the data manager knows it (a US stock where the symbol says no more) and the
+    ''' program's main period (daily where none is set); False when the data has no bars for it.
+    ''' </summary>
+    Friend Shared Function ResolveSymbol(ByVal sSymbol As String, ByRef tResolved As tSymbol, ByRef nPeriodicity As enuPeriodicity, ByRef nCompression As Short) As Boolean
+        Dim tSymbol As tSymbol, tRef As tSymbol
+        tSymbol.sSymbol = sSymbol
+        tSymbol.nSymbolType = enuSymbolType.enuSymbolTypeInvalid
+        tRef.sCountry = "US"
+        tRef.nSymbolType = enuSymbolType.enuSymbolTypeStock
+        If Not VTProcess100.modMain.goDPMgr.ResolveSymbol(tSymbol, tRef, tResolved) Then Return False
+        nPeriodicity = enuPeriodicity.enuPeriodDaily
+        nCompression = 1
+        If modUtilityMain.goGlobals IsNot Nothing AndAlso modUtilityMain.goGlobals.MainCompression > 0 Then
+            nPeriodicity = modUtilityMain.goGlobals.MainPeriodicity
+            nCompression = modUtilityMain.goGlobals.MainCompression
+        End If
+        Return True
+    End Function
+
+    ''' <summary>The symbol's bars from the data manager at the program's main period, as the chart book reads them; Nothing when the data has none.</summary>
+    Public Shared Function SymbolData(ByVal sSymbol As String) As CNSDPBase
+        Dim tResolved As tSymbol, nPeriodicity As enuPeriodicity, nCompression As Short
+        If Not ResolveSymbol(sSymbol, tResolved, nPeriodicity, nCompression) Then Return Nothing
+        Return VTProcess100.modMain.goDPMgr.GetDP(tResolved.sSymbol, tResolved.sCountry, tResolved.sExchange, tResolved.nSymbolType, nPeriodicity, nCompression)
+    End Function
+
 End Class
