@@ -116,6 +116,11 @@ Public Class CDPMgr
         Return Obtain(sSymbol, sCountry, sExchange, nSymbolType)
     End Function
 
+    ''' <summary>The symbol's bars are read from the feed again at its next GetDP (CRTData.Reload).</summary>
+    Public Sub ReloadDataObject(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType)
+        Obtain(sSymbol, sCountry, sExchange, nSymbolType).Reload()
+    End Sub
+
     ''' <summary>The symbol's series in the periodicity and compression (CRTData.GetDP); Nothing when the feed has none.</summary>
     Public Function GetDP(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) As CNSDPBase Implements IDataManager.GetDP
         Return Obtain(sSymbol, sCountry, sExchange, nSymbolType).GetDP(nPeriodicity, nCompression)

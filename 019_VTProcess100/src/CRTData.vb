@@ -123,6 +123,14 @@ Public Class CRTData
         Return oDP
     End Function
 
+    ''' <summary>Drops the series read so far: the next GetDP reads the symbol's bars from the feed again.</summary>
+    Public Sub Reload()
+        SyncLock mcolDPs
+            mcolDPs.Clear()
+            moBaseDP = Nothing
+        End SyncLock
+    End Sub
+
     ''' <summary>The series loaded so far.</summary>
     Friend Function LoadedDPs() As List(Of CDP)
         SyncLock mcolDPs

@@ -606,213 +606,283 @@ namespace RalvaTro
         }
 
         // Map popup: data
+        /// <summary>Load All Data: the data manager reads the bars of every symbol on the map; the grid shows them.</summary>
         public void mnuPopupLoadAllDataClick()
         {
+            foreach (string sSymbol in World().AllSymbols())
+                CWorld.SymbolData(sSymbol);
+            Grid().Refresh();
         }
 
+        /// <summary>Reload All Data: the bars of every symbol on the map are read from the data feed again.</summary>
         public void mnuPopupReloadAllDataClick()
         {
+            foreach (string sSymbol in World().AllSymbols())
+                World().ReloadData(sSymbol);
+            Grid().Refresh();
         }
 
+        /// <summary>Reload: the bars of the symbol right-clicked are read from the data feed again.</summary>
         public void mnuPopupReloadClick()
         {
+            if (World().SelectedSymbol == null)
+                return;
+            World().ReloadData(World().SelectedSymbol);
+            Grid().Refresh();
         }
 
-        // Grid popup: columns
+        // Grid popup: columns. Each item shows its column of the map's grid view, or hides it where
+        // it shows; a time frame's column takes the item's caption as its header.
+        private static CMapGrid Grid()
+        {
+            return World().Grid;
+        }
+
         public void mnuPopupColumnsATRClick()
         {
+            Grid().ToggleColumn("ATR");
         }
 
         public void mnuPopupColumnsAboveClick()
         {
+            Grid().ToggleColumn("Above");
         }
 
         public void mnuPopupColumnsAdvClick()
         {
+            Grid().ToggleColumn("Adv");
         }
 
         public void mnuPopupColumnsBTAPRClick()
         {
+            Grid().ToggleColumn("BTAPR");
         }
 
         public void mnuPopupColumnsBTHRClick()
         {
+            Grid().ToggleColumn("BTHR");
         }
 
         public void mnuPopupColumnsBTNLClick()
         {
+            Grid().ToggleColumn("BTNL");
         }
 
         public void mnuPopupColumnsBTNSClick()
         {
+            Grid().ToggleColumn("BTNS");
         }
 
         public void mnuPopupColumnsBTNTClick()
         {
+            Grid().ToggleColumn("BTNT");
         }
 
         public void mnuPopupColumnsBTProfClick()
         {
+            Grid().ToggleColumn("BTProf");
         }
 
         public void mnuPopupColumnsBarsClick()
         {
+            Grid().ToggleColumn("Bars");
         }
 
         public void mnuPopupColumnsBelowClick()
         {
+            Grid().ToggleColumn("Below");
         }
 
         public void mnuPopupColumnsBodyClick()
         {
+            Grid().ToggleColumn("Body");
         }
 
         public void mnuPopupColumnsCloseClick()
         {
+            Grid().ToggleColumn("Close");
         }
 
         public void mnuPopupColumnsCompClick()
         {
+            Grid().ToggleColumn("LeadingComp");
         }
 
         public void mnuPopupColumnsExchangeClick()
         {
+            Grid().ToggleColumn("Exchange");
         }
 
         public void mnuPopupColumnsFTAPRClick()
         {
+            Grid().ToggleColumn("FTAPR");
         }
 
         public void mnuPopupColumnsFTHRClick()
         {
+            Grid().ToggleColumn("FTHR");
         }
 
         public void mnuPopupColumnsFTNLClick()
         {
+            Grid().ToggleColumn("FTNL");
         }
 
         public void mnuPopupColumnsFTNSClick()
         {
+            Grid().ToggleColumn("FTNS");
         }
 
         public void mnuPopupColumnsFTNTClick()
         {
+            Grid().ToggleColumn("FTNT");
         }
 
         public void mnuPopupColumnsFTProfClick()
         {
+            Grid().ToggleColumn("FTProf");
         }
 
         public void mnuPopupColumnsHighClick()
         {
+            Grid().ToggleColumn("High");
         }
 
         public void mnuPopupColumnsIndicatorClick()
         {
+            Grid().ToggleColumn("Indicator");
         }
 
         public void mnuPopupColumnsLTime1Click(string sCaption)
         {
+            Grid().ToggleColumn("LTime1", sCaption);
         }
 
         public void mnuPopupColumnsLTime2Click(string sCaption)
         {
+            Grid().ToggleColumn("LTime2", sCaption);
         }
 
         public void mnuPopupColumnsLTime3Click(string sCaption)
         {
+            Grid().ToggleColumn("LTime3", sCaption);
         }
 
         public void mnuPopupColumnsLTime4Click(string sCaption)
         {
+            Grid().ToggleColumn("LTime4", sCaption);
         }
 
         public void mnuPopupColumnsLTime5Click(string sCaption)
         {
+            Grid().ToggleColumn("LTime5", sCaption);
         }
 
         public void mnuPopupColumnsLTime6Click(string sCaption)
         {
+            Grid().ToggleColumn("LTime6", sCaption);
         }
 
         public void mnuPopupColumnsLTime7Click(string sCaption)
         {
+            Grid().ToggleColumn("LTime7", sCaption);
         }
 
         public void mnuPopupColumnsLastPriceClick()
         {
+            Grid().ToggleColumn("LastPrice");
         }
 
         public void mnuPopupColumnsLowClick()
         {
+            Grid().ToggleColumn("Low");
         }
 
         public void mnuPopupColumnsNameClick()
         {
+            Grid().ToggleColumn("Name");
         }
 
         public void mnuPopupColumnsOpenClick()
         {
+            Grid().ToggleColumn("Open");
         }
 
         public void mnuPopupColumnsPatternClick()
         {
+            Grid().ToggleColumn("Pattern");
         }
 
         public void mnuPopupColumnsPatternNameClick()
         {
+            Grid().ToggleColumn("PatternName");
         }
 
         public void mnuPopupColumnsPositionClick()
         {
+            Grid().ToggleColumn("Position");
         }
 
+        /// <summary>Remove: the column whose header was right-clicked is hidden.</summary>
         public void mnuPopupColumnsRemoveClick()
         {
+            if (Grid().RightClickedColumn != null)
+                Grid().HideColumn(Grid().RightClickedColumn);
         }
 
         public void mnuPopupColumnsRoofClick()
         {
+            Grid().ToggleColumn("Roof");
         }
 
         public void mnuPopupColumnsSTime1Click(string sCaption)
         {
+            Grid().ToggleColumn("STime1", sCaption);
         }
 
         public void mnuPopupColumnsSTime2Click(string sCaption)
         {
+            Grid().ToggleColumn("STime2", sCaption);
         }
 
         public void mnuPopupColumnsSTime3Click(string sCaption)
         {
+            Grid().ToggleColumn("STime3", sCaption);
         }
 
         public void mnuPopupColumnsSTime4Click(string sCaption)
         {
+            Grid().ToggleColumn("STime4", sCaption);
         }
 
         public void mnuPopupColumnsSTime5Click(string sCaption)
         {
+            Grid().ToggleColumn("STime5", sCaption);
         }
 
         public void mnuPopupColumnsSTime6Click(string sCaption)
         {
+            Grid().ToggleColumn("STime6", sCaption);
         }
 
         public void mnuPopupColumnsSTime7Click(string sCaption)
         {
+            Grid().ToggleColumn("STime7", sCaption);
         }
 
         public void mnuPopupColumnsSetupClick()
         {
+            Grid().ToggleColumn("Setup");
         }
 
         public void mnuPopupColumnsStrategyNameClick()
         {
+            Grid().ToggleColumn("StrategyName");
         }
 
         public void mnuPopupColumnsVolumeClick()
         {
+            Grid().ToggleColumn("Volume");
         }
 
         // Map popup: sectors, groups and symbols

@@ -23,6 +23,7 @@ namespace RalvaTro
             if (oWorld == null)
                 return;
             oWorld.Book.Initialize(this);
+            InitializeMapPopups(oWorld);
             FormClosed += (sender, e) => oWorld.Book.Save();
         }
 

@@ -19,6 +19,8 @@ Public Class CWorld
     Public ReadOnly Property Sectors() As New List(Of CSector)
     ''' <summary>The chart book, shown beside the world.</summary>
     Public ReadOnly Property Book() As New CBook
+    ''' <summary>The grid view of the map's symbols, shown under the map.</summary>
+    Public ReadOnly Property Grid() As New CMapGrid
     ''' <summary>The area that the last layout covers.</summary>
     Public Property Bounds() As Rectangle
 
@@ -62,6 +64,7 @@ Public Class CWorld
         Next
         Bounds = New Rectangle(0, 0, oWorldSize.Width + 2 * MARGIN, oWorldSize.Height + 2 * MARGIN)
         Book.Layout(Bounds.Right, MARGIN)
+        Grid.Refresh()
         If bRefresh Then goUserInterface.Render()
     End Sub
 
@@ -127,6 +130,7 @@ Public Class CWorld
         Next
         oIni.Dispose()
         Book.Load()
+        Grid.Load()
         If Sectors.Count = 0 Then
             AddSector(modLocalize.TL("Default"))
             Save()
@@ -248,6 +252,17 @@ Public Class CWorld
         End If
         Return True
     End Function
+
+    ''' <summary>The data manager reads the symbol's bars from the feed again; the book's charts of the symbol take them.</summary>
+    Public Sub ReloadData(ByVal sSymbol As String)
+        Dim tResolved As tSymbol, nPeriodicity As enuPeriodicity, nCompression As Short
+        If Not ResolveSymbol(sSymbol, tResolved, nPeriodicity, nCompression) Then Return
+        VTProcess100.modMain.goDPMgr.ReloadDataObject(tResolved.sSymbol, tResolved.sCountry, tResolved.sExchange, tResolved.nSymbolType)
+        For Each oChart As CChart In Book.Pages.SelectMany(Function(p) p.Charts).Where(Function(c) String.Equals(c.Symbol, tResolved.sSymbol, StringComparison.OrdinalIgnoreCase))
+            oChart.LoadData()
+            If oChart.Window IsNot Nothing Then oChart.Window.Invalidate()
+        Next
+    End Sub
 
     ''' <summary>The symbol's bars from the data manager at the program's main period, as the chart book reads them; Nothing when the data has none.</summary>
     Public Shared Function SymbolData(ByVal sSymbol As String) As CNSDPBase

@@ -129,5 +129,54 @@ namespace RalvaTro.Tests
                 Assert.Empty(moWorld.Sectors);
             }
         }
+            /// <summary>A right-click on the grid view, on the column's header (nRow -1) or on its cell of the line.</summary>
+        private static void RightClickGrid(DataGridView oView, string sColumn, int nRow)
+        {
+            Rectangle oCell = nRow < 0 ? oView.GetColumnDisplayRectangle(oView.Columns[sColumn].Index, false) : oView.GetCellDisplayRectangle(oView.Columns[sColumn].Index, nRow, false);
+            typeof(Control).GetMethod("OnMouseUp", BindingFlags.NonPublic | BindingFlags.Instance)
+                .Invoke(oView, new object[] { new MouseEventArgs(MouseButtons.Right, 1, oCell.X + 4, oCell.Y + 4, 0) });
+        }
+
+        /// <summary>
+        /// The grid view's header menu hides the column right-clicked and shows it again, kept in the
+        /// settings; a time frame's column takes its item's caption. A line's data menu loads every
+        /// symbol's bars, and Reload reads the symbol's file again.
+        /// </summary>
+        [Fact]
+        public void GridColumnsAreHiddenAndShownAndItsDataLoadedAndReloaded()
+        {
+            moWorld.AddGroup(moWorld.Sectors[0], "Tech", new[] { "IBM", "MSFT" });
+            using (var form = new mdiMain())
+            {
+                form.Show();
+                DataGridView oView = moWorld.Grid.View;
+                RightClickGrid(oView, "Close", -1);
+                Assert.True(Member<ToolStripMenuItem>(form, "CloseToolStripMenuItem").Checked);
+                Choose(form, "mnuPopupColumns", "mnuPopupColumnsRemove");
+                Assert.False(oView.Columns["Close"].Visible);
+                var oSaved = new CWorld();
+                oSaved.Load();
+                Assert.False(oSaved.Grid.IsShown("Close"));
+                RightClickGrid(oView, "Open", -1);
+                Choose(form, "mnuPopupColumns", "CloseToolStripMenuItem");
+                Assert.True(oView.Columns["Close"].Visible);
+                RightClickGrid(oView, "Open", -1);
+                Member<ToolStripMenuItem>(form, "mnuPopupColumnsLTime1").Text = "Weekly";
+                Choose(form, "mnuPopupColumns", "mnuPopupColumnsLTime1");
+                Assert.True(oView.Columns["LTime1"].Visible);
+                Assert.Equal("Weekly", oView.Columns["LTime1"].HeaderText);
+
+                Assert.Null(oView.Rows[0].Cells["Close"].Value);
+                RightClickGrid(oView, "Symbol", 0);
+                Assert.Equal("IBM", moWorld.SelectedSymbol);
+                Choose(form, "mnuPopupData", "mnuPopupLoadAllData");
+                Assert.Equal(105f, oView.Rows[1].Cells["Close"].Value);
+                File.AppendAllText(Path.Combine(msFolder, "IBM.csv"), "2024-01-15,,105,110,104,109,1000\n");
+                RightClickGrid(oView, "Symbol", 0);
+                Choose(form, "mnuPopupData", "mnuPopupReload");
+                Assert.Equal(109f, oView.Rows[0].Cells["Close"].Value);
+                Assert.Equal(105f, oView.Rows[1].Cells["Close"].Value);
+            }
+        }
     }
 }
