@@ -498,6 +498,11 @@ namespace RalvaTro
         }
 
         // Map popup: chart book
+        private static CWorld World()
+        {
+            return (CWorld)modUtilityMain.goWorld;
+        }
+
         private static CBook Book()
         {
             return ((CWorld)modUtilityMain.goWorld).Book;
@@ -601,213 +606,283 @@ namespace RalvaTro
         }
 
         // Map popup: data
+        /// <summary>Load All Data: the data manager reads the bars of every symbol on the map; the grid shows them.</summary>
         public void mnuPopupLoadAllDataClick()
         {
+            foreach (string sSymbol in World().AllSymbols())
+                CWorld.SymbolData(sSymbol);
+            Grid().Refresh();
         }
 
+        /// <summary>Reload All Data: the bars of every symbol on the map are read from the data feed again.</summary>
         public void mnuPopupReloadAllDataClick()
         {
+            foreach (string sSymbol in World().AllSymbols())
+                World().ReloadData(sSymbol);
+            Grid().Refresh();
         }
 
+        /// <summary>Reload: the bars of the symbol right-clicked are read from the data feed again.</summary>
         public void mnuPopupReloadClick()
         {
+            if (World().SelectedSymbol == null)
+                return;
+            World().ReloadData(World().SelectedSymbol);
+            Grid().Refresh();
         }
 
-        // Grid popup: columns
+        // Grid popup: columns. Each item shows its column of the map's grid view, or hides it where
+        // it shows; a time frame's column takes the item's caption as its header.
+        private static CMapGrid Grid()
+        {
+            return World().Grid;
+        }
+
         public void mnuPopupColumnsATRClick()
         {
+            Grid().ToggleColumn("ATR");
         }
 
         public void mnuPopupColumnsAboveClick()
         {
+            Grid().ToggleColumn("Above");
         }
 
         public void mnuPopupColumnsAdvClick()
         {
+            Grid().ToggleColumn("Adv");
         }
 
         public void mnuPopupColumnsBTAPRClick()
         {
+            Grid().ToggleColumn("BTAPR");
         }
 
         public void mnuPopupColumnsBTHRClick()
         {
+            Grid().ToggleColumn("BTHR");
         }
 
         public void mnuPopupColumnsBTNLClick()
         {
+            Grid().ToggleColumn("BTNL");
         }
 
         public void mnuPopupColumnsBTNSClick()
         {
+            Grid().ToggleColumn("BTNS");
         }
 
         public void mnuPopupColumnsBTNTClick()
         {
+            Grid().ToggleColumn("BTNT");
         }
 
         public void mnuPopupColumnsBTProfClick()
         {
+            Grid().ToggleColumn("BTProf");
         }
 
         public void mnuPopupColumnsBarsClick()
         {
+            Grid().ToggleColumn("Bars");
         }
 
         public void mnuPopupColumnsBelowClick()
         {
+            Grid().ToggleColumn("Below");
         }
 
         public void mnuPopupColumnsBodyClick()
         {
+            Grid().ToggleColumn("Body");
         }
 
         public void mnuPopupColumnsCloseClick()
         {
+            Grid().ToggleColumn("Close");
         }
 
         public void mnuPopupColumnsCompClick()
         {
+            Grid().ToggleColumn("LeadingComp");
         }
 
         public void mnuPopupColumnsExchangeClick()
         {
+            Grid().ToggleColumn("Exchange");
         }
 
         public void mnuPopupColumnsFTAPRClick()
         {
+            Grid().ToggleColumn("FTAPR");
         }
 
         public void mnuPopupColumnsFTHRClick()
         {
+            Grid().ToggleColumn("FTHR");
         }
 
         public void mnuPopupColumnsFTNLClick()
         {
+            Grid().ToggleColumn("FTNL");
         }
 
         public void mnuPopupColumnsFTNSClick()
         {
+            Grid().ToggleColumn("FTNS");
         }
 
         public void mnuPopupColumnsFTNTClick()
         {
+            Grid().ToggleColumn("FTNT");
         }
 
         public void mnuPopupColumnsFTProfClick()
         {
+            Grid().ToggleColumn("FTProf");
         }
 
         public void mnuPopupColumnsHighClick()
         {
+            Grid().ToggleColumn("High");
         }
 
         public void mnuPopupColumnsIndicatorClick()
         {
+            Grid().ToggleColumn("Indicator");
         }
 
         public void mnuPopupColumnsLTime1Click(string sCaption)
         {
+            Grid().ToggleColumn("LTime1", sCaption);
         }
 
         public void mnuPopupColumnsLTime2Click(string sCaption)
         {
+            Grid().ToggleColumn("LTime2", sCaption);
         }
 
         public void mnuPopupColumnsLTime3Click(string sCaption)
         {
+            Grid().ToggleColumn("LTime3", sCaption);
         }
 
         public void mnuPopupColumnsLTime4Click(string sCaption)
         {
+            Grid().ToggleColumn("LTime4", sCaption);
         }
 
         public void mnuPopupColumnsLTime5Click(string sCaption)
         {
+            Grid().ToggleColumn("LTime5", sCaption);
         }
 
         public void mnuPopupColumnsLTime6Click(string sCaption)
         {
+            Grid().ToggleColumn("LTime6", sCaption);
         }
 
         public void mnuPopupColumnsLTime7Click(string sCaption)
         {
+            Grid().ToggleColumn("LTime7", sCaption);
         }
 
         public void mnuPopupColumnsLastPriceClick()
         {
+            Grid().ToggleColumn("LastPrice");
         }
 
         public void mnuPopupColumnsLowClick()
         {
+            Grid().ToggleColumn("Low");
         }
 
         public void mnuPopupColumnsNameClick()
         {
+            Grid().ToggleColumn("Name");
         }
 
         public void mnuPopupColumnsOpenClick()
         {
+            Grid().ToggleColumn("Open");
         }
 
         public void mnuPopupColumnsPatternClick()
         {
+            Grid().ToggleColumn("Pattern");
         }
 
         public void mnuPopupColumnsPatternNameClick()
         {
+            Grid().ToggleColumn("PatternName");
         }
 
         public void mnuPopupColumnsPositionClick()
         {
+            Grid().ToggleColumn("Position");
         }
 
+        /// <summary>Remove: the column whose header was right-clicked is hidden.</summary>
         public void mnuPopupColumnsRemoveClick()
         {
+            if (Grid().RightClickedColumn != null)
+                Grid().HideColumn(Grid().RightClickedColumn);
         }
 
         public void mnuPopupColumnsRoofClick()
         {
+            Grid().ToggleColumn("Roof");
         }
 
         public void mnuPopupColumnsSTime1Click(string sCaption)
         {
+            Grid().ToggleColumn("STime1", sCaption);
         }
 
         public void mnuPopupColumnsSTime2Click(string sCaption)
         {
+            Grid().ToggleColumn("STime2", sCaption);
         }
 
         public void mnuPopupColumnsSTime3Click(string sCaption)
         {
+            Grid().ToggleColumn("STime3", sCaption);
         }
 
         public void mnuPopupColumnsSTime4Click(string sCaption)
         {
+            Grid().ToggleColumn("STime4", sCaption);
         }
 
         public void mnuPopupColumnsSTime5Click(string sCaption)
         {
+            Grid().ToggleColumn("STime5", sCaption);
         }
 
         public void mnuPopupColumnsSTime6Click(string sCaption)
         {
+            Grid().ToggleColumn("STime6", sCaption);
         }
 
         public void mnuPopupColumnsSTime7Click(string sCaption)
         {
+            Grid().ToggleColumn("STime7", sCaption);
         }
 
         public void mnuPopupColumnsSetupClick()
         {
+            Grid().ToggleColumn("Setup");
         }
 
         public void mnuPopupColumnsStrategyNameClick()
         {
+            Grid().ToggleColumn("StrategyName");
         }
 
         public void mnuPopupColumnsVolumeClick()
         {
+            Grid().ToggleColumn("Volume");
         }
 
         // Map popup: sectors, groups and symbols
@@ -815,8 +890,15 @@ namespace RalvaTro
         {
         }
 
+        /// <summary>Add Group: a group of the name and symbols given (Add Group dialog) in the sector right-clicked.</summary>
         public void mnuPopupAddGroupClick()
         {
+            CSector oSector = World().SelectedSector;
+            if (oSector == null)
+                return;
+            using (var oForm = new frmAddGroup())
+                if (oForm.ShowDialog() == DialogResult.OK)
+                    World().AddGroup(oSector, oForm.GroupName, oForm.Symbols);
         }
 
         public void mnuPopupAddMarketScanGroupClick()
@@ -835,24 +917,58 @@ namespace RalvaTro
         {
         }
 
+        /// <summary>Delete Sector: the sector right-clicked goes, with its groups.</summary>
         public void mnuPopupDeleteSectorClick()
         {
+            if (World().SelectedSector != null)
+                World().DeleteSector(World().SelectedSector);
         }
 
+        /// <summary>Find Symbol: the symbol given is selected on the map where a group holds it.</summary>
         public void mnuPopupFindSymbolClick()
         {
+            using (var oForm = new frmSymbol(modLocalize.TL("Find Symbol")))
+            {
+                if (oForm.ShowDialog() != DialogResult.OK || oForm.Symbol.Length == 0)
+                    return;
+                if (!World().FindSymbol(oForm.Symbol))
+                    MessageBox.Show(modLocalize.TL("%1 is not on the map.", oForm.Symbol), modLocalize.TL("Find Symbol"), MessageBoxButtons.OK, MessageBoxIcon.Information);
+            }
         }
 
+        /// <summary>Rename Group: the group right-clicked takes the name given; an empty name changes nothing.</summary>
         public void mnuPopupRenameGroupClick()
         {
+            CGroup oGroup = World().SelectedGroup;
+            if (oGroup != null)
+                World().RenameGroup(oGroup, Interaction.InputBox(modLocalize.TL("The group's new name:"), modLocalize.TL("Rename Group"), oGroup.Name));
         }
 
+        /// <summary>Rename Sector: the sector right-clicked takes the name given; an empty name changes nothing.</summary>
         public void mnuPopupRenameSectorClick()
         {
+            CSector oSector = World().SelectedSector;
+            if (oSector != null)
+                World().RenameSector(oSector, Interaction.InputBox(modLocalize.TL("The sector's new name:"), modLocalize.TL("Rename Sector"), oSector.Name));
         }
 
+        /// <summary>Show Data Source: where the data of the symbol right-clicked comes from, and the bars it holds.</summary>
         public void mnuPopupShowDataSourceClick()
         {
+            string sSymbol = World().SelectedSymbol;
+            if (sSymbol == null)
+                return;
+            MessageBox.Show(DataSource(sSymbol), modLocalize.TL("Show Data Source"), MessageBoxButtons.OK, MessageBoxIcon.Information);
+        }
+
+        /// <summary>The data feed's folder that the symbol's bars come from, their number and dates.</summary>
+        internal static string DataSource(string sSymbol)
+        {
+            string sFolder = VTProcess100.modMain.goDataServer.DataFolder;
+            CNSDPBase oDP = CWorld.SymbolData(sSymbol);
+            if (oDP == null || oDP.NumRec == 0)
+                return modLocalize.TL("The data feed (%1) has no bars for %2.", sFolder, sSymbol);
+            return modLocalize.TL("%1: %2 bars from %3 to %4 in the data feed's folder %5.", sSymbol, oDP.NumRec, oDP.get_Date(0).ToString("d"), oDP.get_Date(oDP.NumRec - 1).ToString("d"), sFolder);
         }
 
         public void mnuPopupTradeBasketClick()
@@ -863,8 +979,16 @@ namespace RalvaTro
         {
         }
 
+        /// <summary>Remove Group Or Symbol: the symbol right-clicked leaves its group; right-clicked on the group, the group goes.</summary>
         public void mnuRemoveGroupOrSymbolClick()
         {
+            CWorld oWorld = World();
+            if (oWorld.SelectedGroup == null)
+                return;
+            if (oWorld.SelectedSymbol != null)
+                oWorld.RemoveSymbol(oWorld.SelectedGroup, oWorld.SelectedSymbol);
+            else
+                oWorld.RemoveGroup(oWorld.SelectedGroup);
         }
     }
 }
