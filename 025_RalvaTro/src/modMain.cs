@@ -56,6 +56,8 @@ namespace RalvaTro
             MivoLor.modNSDataMain.goSymbolListManager = new MivoLor.CSymbolListManager();
             MivoLor.modNSDataMain.goTechnicalScans = new MivoLor.CTechnicalScans(VTProcess100.modMain.goDPMgr);
             MivoLor.modNSDataMain.goFundamentalScans = new MivoLor.CFundamentalScans();
+            // Publishing to the Elite Trader server is on when the common settings (Nirvana.INI, [OmniVest] Publisher=1) say so.
+            VTUtility100.modUtilityMain.goGlobals.OmniVestPublisher = CIni.LoadStringFromIni(Path.Combine(new CUtility().GetDirectoryCommonApplicationData(), "Nirvana.INI"), "OmniVest", "Publisher", "0") == "1";
             // The brokerage: the paper broker and the trade plan manager that runs its plans on the data and analysis services.
             VTTradePlanEngine100.modTradePlanEngine.goSecurity = VTVotingEngine100.modVotingEngine.goSecurity;
             var oBrokerManager = new VTBrokerageEngine100.CBrokerManager(VTProcess100.modMain.goDPMgr, VTProcess100.modMain.goAnalyzeServer, VTUtility100.modUtilityMain.goOTUtility);

@@ -100,6 +100,7 @@ Public Class CBrokerManager
         msDefaultBroker = oIni.LoadData(INI_SECTION_BROKERAGE, INI_ITEM_DEFAULT_BROKER, PAPER_BROKER)
         oIni.Dispose()
         If Not moClients.ContainsClient(msDefaultBroker) Then msDefaultBroker = PAPER_BROKER
+        CreateEliteTraderDeferred()
     End Sub
 
     ''' <summary>
@@ -122,6 +123,10 @@ Public Class CBrokerManager
     Public Sub Shutdown() Implements IBrokerManager.Shutdown
         If mbShutdown Then Exit Sub
         mbShutdown = True
+        If moEliteTrader IsNot Nothing Then
+            moEliteTrader.Shutdown()
+            moEliteTrader = Nothing
+        End If
         For Each delUnadvise As Action In mcolHandles
             delUnadvise()
         Next
@@ -387,48 +392,109 @@ Public Class CBrokerManager
 
 #Region "Elite trader"
 
-    ' The Elite trade server's connection (CEliteTraderManager) is not part of this brokerage yet:
-    ' nothing is connected to it, so no account trades into it and no order goes to it.
+    ' When the program publishes to the Elite trade server (goGlobals.OmniVestPublisher), the broker
+    ' manager keeps its connection (CEliteTraderManager) and the default broker's accounts that trade
+    ' into it, each with the Elite strategy it trades for.
+    Private moEliteTrader As CEliteTraderManager
+    Private mcolEliteAccounts As New SortedList(Of String, Integer)(StringComparer.CurrentCultureIgnoreCase)
+    Private mdEliteRunStart As Date
 
     Public ReadOnly Property EliteConnected() As Boolean Implements IBrokerManager.EliteConnected
         Get
-            Return False
+            Return moEliteTrader IsNot Nothing AndAlso moEliteTrader.Connected
         End Get
     End Property
 
+    ''' <summary>Connects to the Elite trade server and checks the default broker's Elite accounts against it.</summary>
     Public Function ConnectToElite() As Boolean Implements IBrokerManager.ConnectToElite
-        Return False
+        Dim sError As String = String.Empty
+        If moEliteTrader Is Nothing OrElse Not moEliteTrader.ValidateConnection(sError) Then Return False
+        RefreshEliteTraderAccounts()
+        moEliteTrader.Connect(DefaultBroker, mcolEliteAccounts)
+        Return EliteConnected
     End Function
 
     Public Sub EditEliteTraderSettings() Implements IBrokerManager.EditEliteTraderSettings
     End Sub
 
+    ''' <summary>The default broker's accounts that trade into one of the user's Elite strategies.</summary>
     Public Sub RefreshEliteTraderAccounts() Implements IBrokerManager.RefreshEliteTraderAccounts
+        If moEliteTrader Is Nothing Then Exit Sub
+        Dim colAccounts As New SortedList(Of String, Integer)(StringComparer.CurrentCultureIgnoreCase)
+        moEliteTrader.LoadEliteStrategies()
+        moEliteTrader.GetEnabledEliteAccounts(DefaultBroker, colAccounts)
+        mcolEliteAccounts = colAccounts
     End Sub
 
+    ''' <summary>The Elite trade server's connection, once the brokerage is up, when the program publishes to it.</summary>
     Public Sub CreateEliteTraderDeferred() Implements IBrokerManager.CreateEliteTraderDeferred
+        If moEliteTrader IsNot Nothing OrElse Not goGlobals.OmniVestPublisher Then Exit Sub
+        moEliteTrader = New CEliteTraderManager(moOTUtility)
+        ConnectToElite()
+        moEliteTrader.mbEliteDeferredCompleted = True
     End Sub
 
     Public Function AccountTradedIntoElite(ByVal sAccount As String) As Boolean Implements IBrokerManager.AccountTradedIntoElite
-        Return EliteConnected
+        Return EliteConnected AndAlso mcolEliteAccounts.ContainsKey(sAccount)
     End Function
 
     Public Function EliteSupportsOrder(ByVal sAccount As String, ByVal nOrderType As IOrder.enuOrderType, ByVal sSymbol As String, ByVal nSymbolType As enuSymbolType, ByRef sReason As String) As Boolean Implements IBrokerManager.EliteSupportsOrder
-        sReason = "The Elite trade server is not connected."
-        Return False
+        If Not AccountTradedIntoElite(sAccount) Then
+            sReason = TL("The account %1 doesn't trade into Elite Trader.", sAccount)
+            Return False
+        End If
+        Return moEliteTrader.SupportsOrder(nOrderType, sSymbol, nSymbolType, sReason)
     End Function
 
+    ''' <summary>
+    ''' Queues the order (with its position: the one given, else the account's open position in the
+    ''' symbol) for the Elite trade server when its account trades into Elite.
+    ''' </summary>
     Public Sub SendOrderAndPositionToOmniVest(ByVal oOrder As IOrder, ByVal oPosition As IPosition) Implements IBrokerManager.SendOrderAndPositionToOmniVest
+        Dim sError As String = String.Empty
+        If Not AccountTradedIntoElite(oOrder.AccountName) Then Exit Sub
+        Dim nStrategyID As Integer = mcolEliteAccounts(oOrder.AccountName)
+        If oPosition Is Nothing AndAlso DefaultBroker.OpenPositionCollection.ContainsPosition(oOrder.AccountName, oOrder.Symbol, oOrder.Country, oOrder.Exchange, oOrder.SymbolType) Then
+            oPosition = DefaultBroker.OpenPositionCollection.Position(oOrder.AccountName, oOrder.Symbol, oOrder.Country, oOrder.Exchange, oOrder.SymbolType).Position(oOrder.Symbol, oOrder.SymbolType)
+        End If
+        If oPosition Is Nothing Then
+            moEliteTrader.SaveEliteTraderOrder(oOrder, nStrategyID, False, False, sError)
+        Else
+            moEliteTrader.SaveEliteTraderOrderAndPosition(oOrder, oPosition, nStrategyID, False, False, sError)
+        End If
     End Sub
 
-    Public Function PublishStrategyStarted(ByVal sStrategy As String, ByRef sErrors As String) As Boolean Implements IBrokerManager.PublishStrategyStarted
-        sErrors = "The Elite trade server is not connected."
-        Return False
+    ''' <summary>The ID of the user's Elite strategy of that name; -1 (and why in sError) when there is none.</summary>
+    Private Function EliteStrategyID(ByVal sStrategy As String, ByRef sError As String) As Integer
+        Dim nCount As Integer
+        Dim anIDs() As Integer = Nothing
+        Dim asNames() As String = Nothing
+        If moEliteTrader Is Nothing Then
+            sError = TL("The Elite trade server is not connected.")
+            Return -1
+        End If
+        If Not moEliteTrader.GetStrategyNames(nCount, anIDs, asNames, sError) OrElse asNames Is Nothing Then Return -1
+        Dim nIndex As Integer = Array.FindIndex(asNames, Function(s) String.Equals(s, sStrategy, StringComparison.OrdinalIgnoreCase))
+        If nIndex < 0 Then
+            sError = TL("Elite Trader has no strategy %1 of yours.", sStrategy)
+            Return -1
+        End If
+        Return anIDs(nIndex)
     End Function
 
+    ''' <summary>A run of the strategy begins: the server hears of it, and the run's start is kept for its end.</summary>
+    Public Function PublishStrategyStarted(ByVal sStrategy As String, ByRef sErrors As String) As Boolean Implements IBrokerManager.PublishStrategyStarted
+        Dim nStrategyID As Integer = EliteStrategyID(sStrategy, sErrors)
+        If nStrategyID < 0 Then Return False
+        mdEliteRunStart = CUtility.UniversalTime(Now)
+        Return moEliteTrader.PublishSystemStarted(nStrategyID, sErrors)
+    End Function
+
+    ''' <summary>The run ends: the server checks what it was sent since the start against its records.</summary>
     Public Function PublishStrategyFinished(ByVal sStrategy As String, ByVal sClientErrors As String, ByRef sServerErrors As String) As Boolean Implements IBrokerManager.PublishStrategyFinished
-        sServerErrors = "The Elite trade server is not connected."
-        Return False
+        Dim nStrategyID As Integer = EliteStrategyID(sStrategy, sServerErrors)
+        If nStrategyID < 0 Then Return False
+        Return moEliteTrader.PublishSystemFinished(nStrategyID, mdEliteRunStart, CUtility.UniversalTime(Now), New List(Of StrategyRunner.PublisherOrder), New List(Of StrategyRunner.PublisherPosition), sClientErrors, sServerErrors)
     End Function
 
 #End Region

@@ -343,8 +343,10 @@ Public Class CCoreLib
         SymbolTraded(oOrder.Symbol, oOrder.Country, oOrder.Exchange, oOrder.SymbolType)
     End Sub
 
+    ''' <summary>An executed order also goes to the Elite Trader server when its account trades into Elite.</summary>
     Public Sub OrderExecuted(ByVal oOrder As IOrder) Implements IOTUtility.OrderExecuted
         SymbolTraded(oOrder.Symbol, oOrder.Country, oOrder.Exchange, oOrder.SymbolType)
+        If modUtilityMain.goBrokerManager IsNot Nothing Then modUtilityMain.goBrokerManager.SendOrderAndPositionToOmniVest(oOrder, Nothing)
     End Sub
 
     Public Sub OrderReplacePlaced(ByVal oOrder As IOrder) Implements IOTUtility.OrderReplacePlaced
