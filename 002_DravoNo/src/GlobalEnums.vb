@@ -60,6 +60,7 @@ Public Enum enuSymbolType
     GeneralSymbol = enuSymbolTypeStock
     enuSingle = enuSymbolTypeStock
     enuSecurity = enuSymbolTypeStock
+    enuActive = enuSymbolTypeStock
     enuClassification = enuSymbolTypeGroup
     ' Members the other parts use that this list lacked
     SYMBOL_BATS_ETFS = 15
@@ -75,7 +76,6 @@ Public Enum enuSymbolType
     enuContinuousContainer = 25
     enuStockDividendAdjusted = 26
     enuMergerAdjusted = 27
-    enuActive = 28
     enuCombination = 29
     enuFundDerivative = 30
     SymbolType_OptionPointer = 31
