@@ -410,32 +410,98 @@ namespace RalvaTro
         }
 
         // Map popup: playback and lab mode
-        public void mnuPopupPlaybackBookmarksClick()
+        private static CPlayback Playback()
         {
+            return World().Playback;
         }
 
+        /// <summary>The window with the map's popup menus.</summary>
+        private static frmDirectX MapWindow()
+        {
+            return Application.OpenForms.OfType<frmDirectX>().FirstOrDefault();
+        }
+
+        /// <summary>Bookmarks: the playback's bookmarked dates, kept as the dialog leaves them; the map goes to the one chosen.</summary>
+        public void mnuPopupPlaybackBookmarksClick()
+        {
+            using (var oForm = new frmDateBookmarks(Playback().Bookmarks, Playback().CurrentDate ?? System.DateTime.Today))
+            {
+                if (oForm.ShowDialog() != DialogResult.OK)
+                    return;
+                Playback().Bookmarks.Clear();
+                Playback().Bookmarks.AddRange(oForm.Bookmarks);
+                Playback().Save();
+                if (oForm.SelectedDate.HasValue)
+                    Playback().GoToDate(oForm.SelectedDate.Value);
+            }
+        }
+
+        /// <summary>
+        /// Labmode: begins lab mode at the start date given (frmLabModeBegin), where the map holds its
+        /// bar, the program's market date; the data ends at the date given. In lab mode it ends it.
+        /// </summary>
         public void mnuPopupPlaybackLabmodeClick()
         {
+            CGlobals oGlobals = modUtilityMain.goGlobals;
+            if (oGlobals.LabModeBegin)
+            {
+                oGlobals.LabModeBegin = false;
+                Playback().Stop();
+                return;
+            }
+            using (var oForm = new frmLabModeBegin(oGlobals.LabModeStartDate == default(System.DateTime) ? System.DateTime.Today : oGlobals.LabModeStartDate,
+                oGlobals.LabModeEndDataDate == default(System.DateTime) ? System.DateTime.Today : oGlobals.LabModeEndDataDate))
+            {
+                if (oForm.ShowDialog() != DialogResult.OK)
+                    return;
+                oGlobals.LabModeStartDate = oForm.StartDate;
+                oGlobals.LabModeEndDataDate = oForm.EndDataDate;
+                oGlobals.LabModeBegin = true;
+                Playback().Stop();
+                Playback().GoToDate(oForm.StartDate);
+            }
         }
 
         public void mnuPopupPlaybackPauseClick()
         {
+            Playback().Pause();
         }
 
+        /// <summary>Play: the map's bar moves on over the data of the map's symbols.</summary>
         public void mnuPopupPlaybackPlayClick()
         {
+            if (!Playback().Play())
+                MessageBox.Show(modLocalize.TL("The symbols on the map have no bars."), modLocalize.TL("Play"), MessageBoxButtons.OK, MessageBoxIcon.Information);
         }
 
+        /// <summary>Properties: the time from one bar to the next while the playback plays.</summary>
         public void mnuPopupPlaybackPropertiesClick()
         {
+            int nInterval;
+            if (int.TryParse(Interaction.InputBox(modLocalize.TL("Milliseconds from one bar to the next:"), modLocalize.TL("Playback Properties"), Playback().Interval.ToString()), out nInterval) && nInterval > 0)
+            {
+                Playback().Interval = nInterval;
+                Playback().Save();
+            }
         }
 
+        /// <summary>Stop: the map shows the symbols' last bars again.</summary>
         public void mnuPopupPlaybackStopClick()
         {
+            Playback().Stop();
         }
 
+        /// <summary>The playback's items that apply are enabled; Labmode is checked in lab mode.</summary>
         public void mnuPopupPlaybackOpening()
         {
+            frmDirectX oMap = MapWindow();
+            if (oMap == null)
+                return;
+            CPlayback.enuPlaybackState nState = Playback().State;
+            oMap.mnuPopupPlaybackPlay.Enabled = nState != CPlayback.enuPlaybackState.Playing;
+            oMap.mnuPopupPlaybackPause.Enabled = nState == CPlayback.enuPlaybackState.Playing;
+            oMap.mnuPopupPlaybackStop.Enabled = nState != CPlayback.enuPlaybackState.Stopped;
+            oMap.mnuPopupPlaybackLabmode.Checked = modUtilityMain.goGlobals.LabModeBegin;
         }
 
         // Map popup: leading-indicator clocks
@@ -480,12 +546,26 @@ namespace RalvaTro
         }
 
         // Map popup: transform multiplier
+        /// <summary>The item shows the multiplier that the map's colours take now.</summary>
         public void mnuPopupTransformMultiplierOpening()
         {
+            frmDirectX oMap = MapWindow();
+            if (oMap != null)
+                oMap.mnuPopupEditTransformMultiplier.Text = modLocalize.TL("Edit Transform Multiplier (%1)", World().TransformMultiplier.Multiplier);
         }
 
+        /// <summary>Edit Transform Multiplier: the multiplier given (frmTransformMultiplier) colours the map from now on, and is kept.</summary>
         public void mnuPopupEditTransformMultiplierClick()
         {
+            CTransformMultiplier oMultiplier = World().TransformMultiplier;
+            using (var oForm = new frmTransformMultiplier(oMultiplier.Multiplier))
+            {
+                if (oForm.ShowDialog() != DialogResult.OK)
+                    return;
+                oMultiplier.Multiplier = oForm.Multiplier;
+                oMultiplier.Save();
+                modCore.goUserInterface.Render();
+            }
         }
 
         // Map popup: positions

@@ -1,3 +1,4 @@
+using System.Drawing;
 using System.Linq;
 using System.Windows.Forms;
 using VTCore100;
@@ -5,9 +6,10 @@ using VTCore100;
 namespace RalvaTro
 {
     /// <summary>
-    /// The map's other popup menus: a right-click on a column header of the map's grid view opens
-    /// the columns menu (each item checked while its column shows), one on a symbol's line opens
-    /// the data menu on that symbol (selected on the map too).
+    /// The map's other popup menus: a right-click on the map's colour bar opens the transform
+    /// multiplier's menu, one on the playback's control the playback menu; one on a column header of
+    /// the map's grid view opens the columns menu (each item checked while its column shows), one
+    /// on a symbol's line the data menu on that symbol (selected on the map too).
     /// </summary>
     public partial class frmDirectX
     {
@@ -15,6 +17,21 @@ namespace RalvaTro
         {
             oWorld.Grid.Initialize(this);
             oWorld.Grid.View.MouseUp += MapGrid_MouseUp;
+        }
+
+        /// <summary>Opens the popup of the map's control at oAt, if there is one there.</summary>
+        private bool ShowMapControlPopup(Control oMap, Point oAt)
+        {
+            CUserInterface oUI = modCore.goUserInterface as CUserInterface;
+            if (oUI == null)
+                return false;
+            if (oUI.LegendBounds.Contains(oAt))
+                mnuPopupTransformMultiplier.Show(oMap, oAt);
+            else if (oUI.PlaybackBounds.Contains(oAt))
+                mnuPopupPlayback.Show(oMap, oAt);
+            else
+                return false;
+            return true;
         }
 
         private void MapGrid_MouseUp(object sender, MouseEventArgs e)

@@ -32,6 +32,8 @@ namespace RalvaTro
             CWorld oWorld = VTUtility100.modUtilityMain.goWorld as CWorld;
             if (e.Button != MouseButtons.Right || oWorld == null)
                 return;
+            if (ShowMapControlPopup((Control)sender, e.Location))
+                return;
             if (oWorld.Book.HitTest(e.X, e.Y))
             {
                 // Add puts a chart of the symbol right-clicked last on the map on the current page.

@@ -4,10 +4,11 @@ Imports VTUtility100
 ''' <summary>
 ''' The map's grid view (CWorld.Grid): a table under the map with a line for each symbol on the map
 ''' and the columns that the grid's popup menu shows or hides. The quote columns (name, exchange,
-''' last price, the last bar's open, high, low, close and volume, the number of bars and the average
-''' true range) are filled from the data manager for the symbols whose data is loaded; the columns
-''' of the analysis (patterns, setups, positions, indicators, strategies, the back- and forward-test
-''' figures and the time frames) stay empty, as nothing in the program computes them for the grid.
+''' last price, the open, high, low, close and volume of the bar the map shows, the number of bars
+''' to it and the average true range) are filled from the data manager for the symbols whose data
+''' is loaded; the columns of the analysis (patterns, setups, positions, indicators, strategies,
+''' the back- and forward-test figures and the time frames) stay empty, as nothing in the program
+''' computes them for the grid.
 ''' The shown columns and the captions of the time frames are kept in the [Map Grid] section of
 ''' the program's INI.
 ''' </summary>
@@ -101,7 +102,7 @@ Public Class CMapGrid
         moView.Rows.Clear()
         For Each sSymbol As String In oWorld.AllSymbols()
             Dim aoValues As New List(Of Object) From {sSymbol}
-            Dim oRecord As IOTRTData = LoadedData(sSymbol)
+            Dim oRecord As IOTRTData = CWorld.LoadedRecord(sSymbol)
             For Each sKey As String In Columns
                 aoValues.Add(If(oRecord Is Nothing OrElse Not IsShown(sKey), Nothing, Value(oRecord, sKey)))
             Next
@@ -109,18 +110,11 @@ Public Class CMapGrid
         Next
     End Sub
 
-    ''' <summary>The symbol's record where the data manager holds it; Nothing where its data is not loaded.</summary>
-    Private Shared Function LoadedData(ByVal sSymbol As String) As IOTRTData
-        Dim tResolved As tSymbol, nPeriodicity As enuPeriodicity, nCompression As Short
-        If Not CWorld.ResolveSymbol(sSymbol, tResolved, nPeriodicity, nCompression) Then Return Nothing
-        If Not VTProcess100.modMain.goDPMgr.ContainsDataObject(tResolved.sSymbol, tResolved.sCountry, tResolved.sExchange, tResolved.nSymbolType) Then Return Nothing
-        Return VTProcess100.modMain.goDPMgr.GetDataObject(tResolved.sSymbol, tResolved.sCountry, tResolved.sExchange, tResolved.nSymbolType)
-    End Function
-
-    ''' <summary>The column's value for the symbol: its quote, or its last bar at the map's period.</summary>
+    ''' <summary>The column's value for the symbol: its quote, or its bar at the map's period that the map shows (the playback's, else the last).</summary>
     Private Shared Function Value(ByVal oRecord As IOTRTData, ByVal sKey As String) As Object
         Dim oDP As CNSDPBase = CWorld.SymbolData(oRecord.Symbol)
-        Dim nLast As Integer = If(oDP Is Nothing, -1, oDP.NumRec - 1)
+        Dim oPlayback As CPlayback = CType(modUtilityMain.goWorld, CWorld).Playback
+        Dim nLast As Integer = If(oDP Is Nothing, -1, If(oPlayback.CurrentDate.HasValue, oDP.FindRecordByDate(oPlayback.CurrentDate.Value), oDP.NumRec - 1))
         Dim dTime As Date
         Select Case sKey
             Case "Name" : Return oRecord.Name

@@ -2,8 +2,9 @@
 ' is no Direct3D here). It draws a plain 2-D view of the map into a window of the program: the
 ' background colour or image, the floor, the grid, the sectors and the groups as labelled boxes in
 ' the map's colours (a group's label names its shape), each symbol as its text on a flat cylinder of
-' the cylinders' shape, a colour legend as the map's control, and the chart book beside the world
-' (its pages, the current one marked).
+' the cylinders' shape in the colour of its change at the map's bar, a colour legend as the map's
+' control, the playback's control beside it, and the chart book beside the world (its pages, the
+' current one marked).
 Imports System.Drawing
 Imports DravoNo
 Imports VTUtility100
@@ -116,7 +117,7 @@ Friend Class CMapView
                     For i As Integer = 0 To asCylinders.Count - 1
                         Dim oCylinder As Rectangle = oGroup.CylinderBounds(i)
                         oCylinder.Inflate(-2, -2)
-                        DrawShape(g, If(asCylinders(i) = oWorld.SelectedSymbol AndAlso oGroup Is oWorld.SelectedGroup, oHighLight, oMedian), ToColor(oUI.TextColor), oCylinder, oUI.CylinderShape)
+                        DrawShape(g, If(asCylinders(i) = oWorld.SelectedSymbol AndAlso oGroup Is oWorld.SelectedGroup, oHighLight, SymbolColor(oWorld, asCylinders(i), anBar, oMedian)), ToColor(oUI.TextColor), oCylinder, oUI.CylinderShape)
                         g.DrawString(asCylinders(i), oFont, oText, oCylinder, moCentred)
                     Next
                 End Using
@@ -124,6 +125,44 @@ Friend Class CMapView
         Next
         DrawChartBook(g, oWorld.Book, oHighLight)
         DrawLegend(g, anBar)
+        DrawPlayback(g, oWorld.Playback)
+    End Sub
+
+    ''' <summary>The symbol's colour: its change at the map's bar on the colour bar (CTransformMultiplier); the median where it has none.</summary>
+    Private Shared Function SymbolColor(ByVal oWorld As CWorld, ByVal sSymbol As String, ByVal anBar() As Integer, ByVal oMedian As Color) As Color
+        Dim fChange As Single? = oWorld.SymbolChange(sSymbol)
+        If anBar Is Nothing OrElse Not fChange.HasValue Then Return oMedian
+        Return ToColor(anBar(oWorld.TransformMultiplier.ColorIndex(fChange.Value, anBar.Length)))
+    End Function
+
+    ''' <summary>Where the map shows its control, the colour bar from down to up (the transform's).</summary>
+    Friend ReadOnly Property LegendBounds() As Rectangle
+        Get
+            Dim anBar() As Integer = CType(goUserInterface, CUserInterface).TranslateColors
+            Return New Rectangle(8, moWindow.ClientSize.Height - 44, 2 * (If(anBar Is Nothing, 0, anBar.Length)) + 100, 36)
+        End Get
+    End Property
+
+    ''' <summary>Where the map shows the playback's control, right of the colour bar.</summary>
+    Friend ReadOnly Property PlaybackBounds() As Rectangle
+        Get
+            Return New Rectangle(LegendBounds.Right + 8, LegendBounds.Y, 200, LegendBounds.Height)
+        End Get
+    End Property
+
+    ''' <summary>The playback's control: its state and the date of the bar the map shows.</summary>
+    Private Sub DrawPlayback(ByVal g As Graphics, ByVal oPlayback As CPlayback)
+        Dim oUI As IVTUserInterface = goUserInterface
+        Dim sText As String
+        Select Case oPlayback.State
+            Case CPlayback.enuPlaybackState.Playing : sText = modLocalize.TL("Playing %1", oPlayback.CurrentDate.Value.ToShortDateString())
+            Case CPlayback.enuPlaybackState.Paused : sText = modLocalize.TL("Paused at %1", oPlayback.CurrentDate.Value.ToShortDateString())
+            Case Else : sText = modLocalize.TL("Playback stopped")
+        End Select
+        Using oFill As New SolidBrush(ToColor(oUI.ControlColor, oUI.Opaqueness)), oText As New SolidBrush(ToColor(oUI.ControlTextColor, oUI.Opaqueness))
+            g.FillRectangle(oFill, PlaybackBounds)
+            g.DrawString(sText, moWindow.Font, oText, PlaybackBounds.X + 6, PlaybackBounds.Y + 10)
+        End Using
     End Sub
 
     ''' <summary>The chart book: its title, then each page's name and number of charts, the current page marked.</summary>
@@ -149,7 +188,7 @@ Friend Class CMapView
     ''' <summary>The map's control: the colour bar from down to up, in the control's colours.</summary>
     Private Sub DrawLegend(ByVal g As Graphics, ByVal anBar() As Integer)
         Dim oUI As IVTUserInterface = goUserInterface
-        Dim oBox As New Rectangle(8, moWindow.ClientSize.Height - 44, 2 * (If(anBar Is Nothing, 0, anBar.Length)) + 100, 36)
+        Dim oBox As Rectangle = LegendBounds
         Using oFill As New SolidBrush(ToColor(oUI.ControlColor, oUI.Opaqueness)), oText As New SolidBrush(ToColor(oUI.ControlTextColor, oUI.Opaqueness))
             g.FillRectangle(oFill, oBox)
             g.DrawString(modLocalize.TL("Down"), moWindow.Font, oText, oBox.X + 4, oBox.Y + 10)

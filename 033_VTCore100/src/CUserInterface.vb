@@ -27,6 +27,20 @@ Public Class CUserInterface
         If Not moView Is Nothing Then moView.Render()
     End Sub
 
+    ''' <summary>Where the map shows its colour bar (the transform's control); empty before the map has a window.</summary>
+    Public ReadOnly Property LegendBounds() As Drawing.Rectangle
+        Get
+            Return If(moView Is Nothing, Drawing.Rectangle.Empty, moView.LegendBounds)
+        End Get
+    End Property
+
+    ''' <summary>Where the map shows the playback's control; empty before the map has a window.</summary>
+    Public ReadOnly Property PlaybackBounds() As Drawing.Rectangle
+        Get
+            Return If(moView Is Nothing, Drawing.Rectangle.Empty, moView.PlaybackBounds)
+        End Get
+    End Property
+
     Friend ReadOnly Property TranslateColors() As Integer()
         Get
             Return manTranslateColors

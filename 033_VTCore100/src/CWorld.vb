@@ -21,6 +21,10 @@ Public Class CWorld
     Public ReadOnly Property Book() As New CBook
     ''' <summary>The grid view of the map's symbols, shown under the map.</summary>
     Public ReadOnly Property Grid() As New CMapGrid
+    ''' <summary>The playback, which moves the bar that the map shows.</summary>
+    Public ReadOnly Property Playback() As New CPlayback(Me)
+    ''' <summary>How a symbol's change becomes its colour on the map.</summary>
+    Public ReadOnly Property TransformMultiplier() As New CTransformMultiplier
     ''' <summary>The area that the last layout covers.</summary>
     Public Property Bounds() As Rectangle
 
@@ -131,6 +135,8 @@ Public Class CWorld
         oIni.Dispose()
         Book.Load()
         Grid.Load()
+        Playback.Load()
+        TransformMultiplier.Load()
         If Sectors.Count = 0 Then
             AddSector(modLocalize.TL("Default"))
             Save()
@@ -263,6 +269,27 @@ Public Class CWorld
             If oChart.Window IsNot Nothing Then oChart.Window.Invalidate()
         Next
     End Sub
+
+    ''' <summary>The symbol's record where the data manager holds it (its data is loaded); Nothing where it does not.</summary>
+    Public Shared Function LoadedRecord(ByVal sSymbol As String) As IOTRTData
+        Dim tResolved As tSymbol, nPeriodicity As enuPeriodicity, nCompression As Short
+        If Not ResolveSymbol(sSymbol, tResolved, nPeriodicity, nCompression) Then Return Nothing
+        If Not VTProcess100.modMain.goDPMgr.ContainsDataObject(tResolved.sSymbol, tResolved.sCountry, tResolved.sExchange, tResolved.nSymbolType) Then Return Nothing
+        Return VTProcess100.modMain.goDPMgr.GetDataObject(tResolved.sSymbol, tResolved.sCountry, tResolved.sExchange, tResolved.nSymbolType)
+    End Function
+
+    ''' <summary>
+    ''' The change in percent of the symbol's close at the playback's bar (its last bar while the
+    ''' playback is stopped) from the bar before; Nothing where its data is not loaded or has no bar before.
+    ''' </summary>
+    Public Function SymbolChange(ByVal sSymbol As String) As Single?
+        If LoadedRecord(sSymbol) Is Nothing Then Return Nothing
+        Dim oDP As CNSDPBase = SymbolData(sSymbol)
+        If oDP Is Nothing Then Return Nothing
+        Dim nRec As Integer = If(Playback.CurrentDate.HasValue, oDP.FindRecordByDate(Playback.CurrentDate.Value), oDP.NumRec - 1)
+        If nRec < 1 OrElse oDP.Close(nRec - 1) = 0 Then Return Nothing
+        Return 100.0F * (oDP.Close(nRec) - oDP.Close(nRec - 1)) / oDP.Close(nRec - 1)
+    End Function
 
     ''' <summary>The symbol's bars from the data manager at the program's main period, as the chart book reads them; Nothing when the data has none.</summary>
     Public Shared Function SymbolData(ByVal sSymbol As String) As CNSDPBase

@@ -178,5 +178,111 @@ namespace RalvaTro.Tests
                 Assert.Equal(105f, oView.Rows[1].Cells["Close"].Value);
             }
         }
+
+        /// <summary>A right-click at a point of the map (the main window's MDI area).</summary>
+        private static void RightClickAt(mdiMain form, Point oAt)
+        {
+            RightClick(form, new Rectangle(oAt.X - 2, oAt.Y - 2, 1, 1));
+        }
+
+        private static Color MapPixel(mdiMain form, Point oAt)
+        {
+            MdiClient oMap = form.Controls.OfType<MdiClient>().Single();
+            using (var oShot = new Bitmap(oMap.Width, oMap.Height))
+            {
+                oMap.DrawToBitmap(oShot, new Rectangle(Point.Empty, oMap.Size));
+                return oShot.GetPixel(oAt.X, oAt.Y);
+            }
+        }
+
+        private static void WaitFor(Func<bool> fnDone)
+        {
+            DateTime dLimit = DateTime.Now.AddSeconds(10);
+            while (!fnDone() && DateTime.Now < dLimit)
+            {
+                Application.DoEvents();
+                System.Threading.Thread.Sleep(10);
+            }
+        }
+
+        /// <summary>
+        /// The playback's control: its speed set in Properties, Play moves the map's bar on, Pause
+        /// holds it, Stop shows the last bars again; the items that apply are enabled. A date
+        /// bookmarked is kept and gone to. In lab mode the bar starts at the lab's start date and is
+        /// the program's market date.
+        /// </summary>
+        [Fact]
+        public void PlaybackPlaysPausesAndStopsTheMapsBar()
+        {
+            VTUtility100.modUtilityMain.goGlobals = new VTUtility100.CGlobals();
+            moWorld.AddGroup(moWorld.Sectors[0], "Tech", new[] { "IBM" });
+            using (var form = new mdiMain())
+            {
+                form.Show();
+                CPlayback oPlayback = moWorld.Playback;
+                Point oControl = new Point(((CUserInterface)modCore.goUserInterface).PlaybackBounds.X + 4, ((CUserInterface)modCore.goUserInterface).PlaybackBounds.Y + 4);
+                RightClickAt(form, oControl);
+                Choose(form, "mnuPopupPlayback", "mnuPopupPlaybackProperties", Typing("20"));
+                Assert.Equal(20, oPlayback.Interval);
+                RightClickAt(form, oControl);
+                Assert.False(form.mnuPopupPlaybackPause.Enabled);
+                Choose(form, "mnuPopupPlayback", "mnuPopupPlaybackPlay");
+                Assert.Equal(new DateTime(2024, 1, 10), oPlayback.CurrentDate);
+                WaitFor(() => oPlayback.CurrentDate == new DateTime(2024, 1, 11));
+                RightClickAt(form, oControl);
+                Assert.True(form.mnuPopupPlaybackPause.Enabled);
+                Choose(form, "mnuPopupPlayback", "mnuPopupPlaybackPause");
+                DateTime? dHeld = oPlayback.CurrentDate;
+                System.Threading.Thread.Sleep(100);
+                Application.DoEvents();
+                Assert.Equal(dHeld, oPlayback.CurrentDate);
+                RightClickAt(form, oControl);
+                Choose(form, "mnuPopupPlayback", "mnuPopupPlaybackStop");
+                Assert.Null(oPlayback.CurrentDate);
+                RightClickAt(form, oControl);
+                Choose(form, "mnuPopupPlayback", "mnuPopupPlaybackBookmarks", f => { ((DateTimePicker)f.Controls["dtpDate"]).Value = new DateTime(2024, 1, 11); ((Button)f.Controls["cmdAdd"]).PerformClick(); });
+                Assert.Equal(new DateTime(2024, 1, 11), oPlayback.CurrentDate);
+                var oSaved = new CWorld();
+                oSaved.Load();
+                Assert.Equal(new[] { new DateTime(2024, 1, 11) }, oSaved.Playback.Bookmarks);
+
+                RightClickAt(form, oControl);
+                Choose(form, "mnuPopupPlayback", "mnuPopupPlaybackLabmode", f => ((DateTimePicker)f.Controls["dtpStartDate"]).Value = new DateTime(2024, 1, 11));
+                Assert.True(VTUtility100.modUtilityMain.goGlobals.LabModeBegin);
+                Assert.Equal(new DateTime(2024, 1, 11), oPlayback.CurrentDate);
+                Assert.Equal(new DateTime(2024, 1, 11), VTUtility100.modUtilityMain.goGlobals.OT_Now());
+                RightClickAt(form, oControl);
+                Assert.True(form.mnuPopupPlaybackLabmode.Checked);
+                Choose(form, "mnuPopupPlayback", "mnuPopupPlaybackLabmode");
+                Assert.False(VTUtility100.modUtilityMain.goGlobals.LabModeBegin);
+                Assert.Null(oPlayback.CurrentDate);
+            }
+        }
+
+        /// <summary>The colour bar's popup shows the multiplier; the one given colours the symbols from then on and is kept.</summary>
+        [Fact]
+        public void TransformMultiplierRecoloursTheMap()
+        {
+            int[] anColors = null;
+            modCore.goTransform.CalculateContinuousColorBar(true, ref anColors);
+            modCore.goUserInterface.SetTranslateColors(anColors);
+            CGroup oGroup = moWorld.AddGroup(moWorld.Sectors[0], "Tech", new[] { "IBM" });
+            CWorld.SymbolData("IBM");
+            using (var form = new mdiMain())
+            {
+                form.Show();
+                Rectangle oCylinder = oGroup.CylinderBounds(0);
+                Point oBody = new Point(oCylinder.X + oCylinder.Width / 2, oCylinder.Y + 6);
+                Color oBefore = MapPixel(form, oBody);
+                Rectangle oLegend = ((CUserInterface)modCore.goUserInterface).LegendBounds;
+                RightClickAt(form, new Point(oLegend.X + 4, oLegend.Y + 4));
+                Assert.Equal("Edit Transform Multiplier (20)", form.mnuPopupEditTransformMultiplier.Text);
+                Choose(form, "mnuPopupTransformMultiplier", "mnuPopupEditTransformMultiplier", f => ((NumericUpDown)f.Controls["nudMultiplier"]).Value = 40);
+                Assert.NotEqual(oBefore, MapPixel(form, oBody));
+                var oSaved = new CWorld();
+                oSaved.Load();
+                Assert.Equal(40f, oSaved.TransformMultiplier.Multiplier);
+            }
+        }
     }
 }
