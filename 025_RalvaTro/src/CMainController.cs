@@ -505,44 +505,89 @@ namespace RalvaTro
         }
 
         // Map popup: leading-indicator clocks
+        private static CClocks Clocks()
+        {
+            return World().Clocks;
+        }
+
+        /// <summary>Add Clocks: a clock of the library folder's kind on the symbol given (at first the one right-clicked last).</summary>
         public void mnuPopupLeadingIndicatorAddClockClick(string sFolderPath)
         {
+            using (var oForm = new frmSymbol(modLocalize.TL("Add Clock"), World().SelectedSymbol ?? ""))
+                if (oForm.ShowDialog() == DialogResult.OK && oForm.Symbol.Length > 0)
+                    Clocks().Add(CClocks.FromFolder(sFolderPath, oForm.Symbol));
         }
 
         public void mnuPopupLeadingIndicatorDisableGeometryServerClick()
         {
         }
 
+        /// <summary>Enable All: every clock is computed and fires.</summary>
         public void mnuPopupLeadingIndicatorEnableAllClick()
         {
+            Clocks().Items.ForEach(c => c.Enabled = true);
+            Clocks().Changed();
         }
 
+        /// <summary>Enable: the clock right-clicked is computed and fires, or, enabled, no longer.</summary>
         public void mnuPopupLeadingIndicatorEnableClick()
         {
+            if (Clocks().Selected == null)
+                return;
+            Clocks().Selected.Enabled = !Clocks().Selected.Enabled;
+            Clocks().Changed();
         }
 
         public void mnuPopupLeadingIndicatorEnableGeometryServerClick()
         {
         }
 
+        /// <summary>New Clock: a clock of the symbol, indicator and periods given (frmAddLeadingIndicator).</summary>
         public void mnuPopupLeadingIndicatorNewClockClick()
         {
+            using (var oForm = new frmAddLeadingIndicator(World().SelectedSymbol ?? ""))
+            {
+                CClock oClock = oForm.ShowDialog() == DialogResult.OK ? oForm.Clock() : null;
+                if (oClock != null)
+                    Clocks().Add(oClock);
+            }
         }
 
+        /// <summary>Properties: the periods and zones of the clock right-clicked (frmEditClockOptions).</summary>
         public void mnuPopupLeadingIndicatorPropertiesClick()
         {
+            if (Clocks().Selected == null)
+                return;
+            using (var oForm = new frmEditClockOptions(Clocks().Selected))
+            {
+                if (oForm.ShowDialog() != DialogResult.OK)
+                    return;
+                oForm.SaveSettings();
+                Clocks().Changed();
+            }
         }
 
+        /// <summary>Remove Clock: the clock right-clicked leaves the map.</summary>
         public void mnuPopupLeadingIndicatorRemoveClockClick()
         {
+            if (Clocks().Selected != null)
+                Clocks().Remove(Clocks().Selected);
         }
 
+        /// <summary>Silence All: no clock beeps when it fires.</summary>
         public void mnuPopupLeadingIndicatorSilenceAllClick()
         {
+            Clocks().Items.ForEach(c => c.Silenced = true);
+            Clocks().Changed();
         }
 
+        /// <summary>Silence: the clock right-clicked no longer beeps when it fires, or, silenced, beeps again.</summary>
         public void mnuPopupLeadingIndicatorSilenceClick()
         {
+            if (Clocks().Selected == null)
+                return;
+            Clocks().Selected.Silenced = !Clocks().Selected.Silenced;
+            Clocks().Changed();
         }
 
         // Map popup: transform multiplier

@@ -7,7 +7,9 @@ namespace RalvaTro
 {
     /// <summary>
     /// The map's other popup menus: a right-click on the map's colour bar opens the transform
-    /// multiplier's menu, one on the playback's control the playback menu; one on a column header of
+    /// multiplier's menu, one on the playback's control the playback menu, one on the clocks the
+    /// leading-indicator menu (the library's clock folders as the items of Add Clocks, each
+    /// item's Tag its folder); one on a column header of
     /// the map's grid view opens the columns menu (each item checked while its column shows), one
     /// on a symbol's line the data menu on that symbol (selected on the map too).
     /// </summary>
@@ -17,6 +19,8 @@ namespace RalvaTro
         {
             oWorld.Grid.Initialize(this);
             oWorld.Grid.View.MouseUp += MapGrid_MouseUp;
+            oWorld.Clocks.Initialize();
+            mnuPopupLeadingIndicatorAddClock0.Click += mnuPopupLeadingIndicatorAddClock_Click;
         }
 
         /// <summary>Opens the popup of the map's control at oAt, if there is one there.</summary>
@@ -29,9 +33,44 @@ namespace RalvaTro
                 mnuPopupTransformMultiplier.Show(oMap, oAt);
             else if (oUI.PlaybackBounds.Contains(oAt))
                 mnuPopupPlayback.Show(oMap, oAt);
+            else if (oUI.ClocksBounds.Contains(oAt))
+                ShowClockPopup(oMap, oAt);
             else
                 return false;
             return true;
+        }
+
+        /// <summary>
+        /// The leading-indicator menu on the clock at oAt (beside the clocks, on none): the items of
+        /// a clock apply to a clock, Enable and Silence are checked as it is; Add Clocks lists the
+        /// folders of the clocks' library.
+        /// </summary>
+        private void ShowClockPopup(Control oMap, Point oAt)
+        {
+            CClocks oClocks = ((CWorld)VTUtility100.modUtilityMain.goWorld).Clocks;
+            CUserInterface oUI = (CUserInterface)modCore.goUserInterface;
+            oClocks.Selected = oClocks.Items.Where((c, i) => oUI.ClockBounds(i).Contains(oAt)).FirstOrDefault();
+            CClock oClock = oClocks.Selected;
+            mnuPopupLeadingIndicatorEnable.Enabled = mnuPopupLeadingIndicatorSilence.Enabled = mnuPopupLeadingIndicatorProperties.Enabled = mnuPopupLeadingIndicatorRemoveClock.Enabled = oClock != null;
+            mnuPopupLeadingIndicatorEnable.Checked = oClock != null && oClock.Enabled;
+            mnuPopupLeadingIndicatorSilence.Checked = oClock != null && oClock.Silenced;
+            while (mnuPopupLeadingIndicatorAddClocks.DropDownItems.Count > 1)
+                mnuPopupLeadingIndicatorAddClocks.DropDownItems.RemoveAt(1);
+            var asFolders = CClocks.LibraryFolders();
+            mnuPopupLeadingIndicatorAddClocks.Enabled = asFolders.Count > 0;
+            for (int i = 0; i < asFolders.Count; i++)
+            {
+                ToolStripMenuItem oItem = i == 0 ? mnuPopupLeadingIndicatorAddClock0 : new ToolStripMenuItem();
+                oItem.Name = "mnuPopupLeadingIndicatorAddClock" + i;
+                oItem.Text = System.IO.Path.GetFileName(asFolders[i]);
+                oItem.Tag = asFolders[i];
+                if (i > 0)
+                {
+                    oItem.Click += mnuPopupLeadingIndicatorAddClock_Click;
+                    mnuPopupLeadingIndicatorAddClocks.DropDownItems.Add(oItem);
+                }
+            }
+            mnuPopupLeadingIndicator.Show(oMap, oAt);
         }
 
         private void MapGrid_MouseUp(object sender, MouseEventArgs e)

@@ -3,8 +3,8 @@
 ' background colour or image, the floor, the grid, the sectors and the groups as labelled boxes in
 ' the map's colours (a group's label names its shape), each symbol as its text on a flat cylinder of
 ' the cylinders' shape in the colour of its change at the map's bar, a colour legend as the map's
-' control, the playback's control beside it, and the chart book beside the world (its pages, the
-' current one marked).
+' control, the playback's control and the leading-indicator clocks beside it, and the chart book
+' beside the world (its pages, the current one marked).
 Imports System.Drawing
 Imports DravoNo
 Imports VTUtility100
@@ -13,6 +13,7 @@ Imports VTUtility100
 Friend Class CMapView
 
     Private Const GRID_STEP As Integer = 50
+    Private Const CLOCK_WIDTH As Integer = 130
 
     Private WithEvents moWindow As Control
     Private msImagePath As String = String.Empty
@@ -126,6 +127,53 @@ Friend Class CMapView
         DrawChartBook(g, oWorld.Book, oHighLight)
         DrawLegend(g, anBar)
         DrawPlayback(g, oWorld.Playback)
+        DrawClocks(g, oWorld.Clocks, oHighLight)
+    End Sub
+
+    ''' <summary>Where the map shows its leading-indicator clocks: in a row right of the playback's control.</summary>
+    Friend ReadOnly Property ClocksBounds() As Rectangle
+        Get
+            Return New Rectangle(PlaybackBounds.Right + 8, PlaybackBounds.Y, Math.Max(0, moWindow.ClientSize.Width - PlaybackBounds.Right - 8), PlaybackBounds.Height)
+        End Get
+    End Property
+
+    ''' <summary>Where the map shows its nIndex'th clock.</summary>
+    Friend Function ClockBounds(ByVal nIndex As Integer) As Rectangle
+        Return New Rectangle(ClocksBounds.X + nIndex * (CLOCK_WIDTH + 8), ClocksBounds.Y, CLOCK_WIDTH, ClocksBounds.Height)
+    End Function
+
+    ''' <summary>
+    ''' Each clock: a dial whose hand stands at its value (0 at the lower left, 100 at the lower
+    ''' right), its name and value; grey while disabled, flashing in the highlight colour while it
+    ''' blinks. Without clocks, their place says so.
+    ''' </summary>
+    Private Sub DrawClocks(ByVal g As Graphics, ByVal oClocks As CClocks, ByVal oHighLight As Color)
+        Dim oUI As IVTUserInterface = goUserInterface
+        Dim colClocks As List(Of CClock) = oClocks.Items
+        If colClocks.Count = 0 Then
+            Using oFill As New SolidBrush(ToColor(oUI.ControlColor, oUI.Opaqueness)), oText As New SolidBrush(ToColor(oUI.ControlTextColor, oUI.Opaqueness))
+                g.FillRectangle(oFill, ClockBounds(0))
+                g.DrawString(modLocalize.TL("No clocks"), moWindow.Font, oText, ClockBounds(0).X + 6, ClockBounds(0).Y + 10)
+            End Using
+        End If
+        For i As Integer = 0 To colClocks.Count - 1
+            Dim oClock As CClock = colClocks(i)
+            Dim oBox As Rectangle = ClockBounds(i)
+            Dim fValue As Single? = If(oClock.Enabled, oClock.Value(), Nothing)
+            Dim oFill As Color = If(Not oClock.Enabled, Color.LightGray, If(oClock.Blinking() AndAlso Now.Second Mod 2 = 0, oHighLight, ToColor(oUI.ControlColor, oUI.Opaqueness)))
+            Using oBrush As New SolidBrush(oFill), oText As New SolidBrush(ToColor(oUI.ControlTextColor)), oPen As New Pen(ToColor(oUI.ControlTextColor))
+                g.FillRectangle(oBrush, oBox)
+                Dim oDial As New Rectangle(oBox.X + 3, oBox.Y + 3, oBox.Height - 6, oBox.Height - 6)
+                g.DrawEllipse(oPen, oDial)
+                If fValue.HasValue Then
+                    Dim fAngle As Double = (225 - 270 * Math.Max(0, Math.Min(100, fValue.Value)) / 100) * Math.PI / 180
+                    Dim oCentre As New PointF(oDial.X + oDial.Width / 2.0F, oDial.Y + oDial.Height / 2.0F)
+                    g.DrawLine(oPen, oCentre, New PointF(CSng(oCentre.X + oDial.Width / 2 * Math.Cos(fAngle)), CSng(oCentre.Y - oDial.Height / 2 * Math.Sin(fAngle))))
+                End If
+                g.DrawString(oClock.Name, moWindow.Font, oText, oDial.Right + 3, oBox.Y + 2)
+                g.DrawString(If(fValue.HasValue, fValue.Value.ToString("0.#"), modLocalize.TL("off")) & If(oClock.Silenced, " " & modLocalize.TL("(silent)"), ""), moWindow.Font, oText, oDial.Right + 3, oBox.Y + 18)
+            End Using
+        Next
     End Sub
 
     ''' <summary>The symbol's colour: its change at the map's bar on the colour bar (CTransformMultiplier); the median where it has none.</summary>

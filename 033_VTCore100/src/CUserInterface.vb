@@ -41,6 +41,18 @@ Public Class CUserInterface
         End Get
     End Property
 
+    ''' <summary>Where the map shows its leading-indicator clocks; empty before the map has a window.</summary>
+    Public ReadOnly Property ClocksBounds() As Drawing.Rectangle
+        Get
+            Return If(moView Is Nothing, Drawing.Rectangle.Empty, moView.ClocksBounds)
+        End Get
+    End Property
+
+    ''' <summary>Where the map shows its nIndex'th clock; empty before the map has a window.</summary>
+    Public Function ClockBounds(ByVal nIndex As Integer) As Drawing.Rectangle
+        Return If(moView Is Nothing, Drawing.Rectangle.Empty, moView.ClockBounds(nIndex))
+    End Function
+
     Friend ReadOnly Property TranslateColors() As Integer()
         Get
             Return manTranslateColors

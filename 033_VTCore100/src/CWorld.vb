@@ -25,6 +25,8 @@ Public Class CWorld
     Public ReadOnly Property Playback() As New CPlayback(Me)
     ''' <summary>How a symbol's change becomes its colour on the map.</summary>
     Public ReadOnly Property TransformMultiplier() As New CTransformMultiplier
+    ''' <summary>The leading-indicator clocks, shown beside the playback's control.</summary>
+    Public ReadOnly Property Clocks() As New CClocks
     ''' <summary>The area that the last layout covers.</summary>
     Public Property Bounds() As Rectangle
 
@@ -137,6 +139,7 @@ Public Class CWorld
         Grid.Load()
         Playback.Load()
         TransformMultiplier.Load()
+        Clocks.Load()
         If Sectors.Count = 0 Then
             AddSector(modLocalize.TL("Default"))
             Save()

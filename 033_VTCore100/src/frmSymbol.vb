@@ -1,13 +1,13 @@
 Imports DravoNo
 
-''' <summary>A symbol that the user types (Find Symbol looks for it on the map).</summary>
+''' <summary>A symbol that the user types (Find Symbol looks for it on the map, Add Clocks puts a clock on it).</summary>
 Public Class frmSymbol
     Inherits frmBase
 
     Private ReadOnly txtSymbol As TextBox
 
-    Public Sub New(ByVal sCaption As String)
-        txtSymbol = AddLine(Me, "Symbol:", New TextBox With {.Name = "txtSymbol"}, 0)
+    Public Sub New(ByVal sCaption As String, Optional ByVal sSymbol As String = "")
+        txtSymbol = AddLine(Me, "Symbol:", New TextBox With {.Name = "txtSymbol", .Text = sSymbol}, 0)
         AddButtons(Me, sCaption, 1)
     End Sub
 

@@ -284,5 +284,74 @@ namespace RalvaTro.Tests
                 Assert.Equal(40f, oSaved.TransformMultiplier.Multiplier);
             }
         }
+
+        /// <summary>
+        /// A clock made with New Clock (its kind kept in the clocks' library) silenced, disabled,
+        /// enabled again with Enable All, its zone set in Properties so that it fires; a clock of the
+        /// library's kind added on another symbol through Add Clocks, then removed.
+        /// </summary>
+        [Fact]
+        public void LeadingIndicatorClocksAreMadeSetFiredAndRemoved()
+        {
+            VTUtility100.modUtilityMain.goGlobals = new VTUtility100.CGlobals();
+            VTUtility100.modUtilityMain.goOTUtility = new CCoreLib("Default");
+            string sLibrary = Path.Combine(VTUtility100.modAppUtils.AppPath, "Clocks");
+            if (Directory.Exists(sLibrary))
+                Directory.Delete(sLibrary, true);
+            using (var form = new mdiMain())
+            {
+                form.Show();
+                var oUI = (CUserInterface)modCore.goUserInterface;
+                Point oBeside = new Point(oUI.ClocksBounds.X + 4, oUI.ClocksBounds.Y + 4);
+                RightClickAt(form, oBeside);
+                Assert.False(form.mnuPopupLeadingIndicatorProperties.Enabled);
+                Choose(form, "mnuPopupLeadingIndicator", "mnuPopupLeadingIndicatorNewClock", f => { f.Controls["txtSymbol"].Text = "IBM"; ((NumericUpDown)f.Controls["nudPeriods"]).Value = 2; });
+                CClock oClock = moWorld.Clocks.Items.Single();
+                Assert.Equal("RSI(2) IBM", oClock.Name);
+                Assert.True(File.Exists(Path.Combine(sLibrary, "RSI(2)", "Clock.ini")));
+
+                Point oOnClock = new Point(oUI.ClockBounds(0).X + 4, oUI.ClockBounds(0).Y + 4);
+                RightClickAt(form, oOnClock);
+                Choose(form, "mnuPopupLeadingIndicator", "mnuPopupLeadingIndicatorSilence");
+                RightClickAt(form, oOnClock);
+                Assert.True(form.mnuPopupLeadingIndicatorSilence.Checked);
+                Choose(form, "mnuPopupLeadingIndicator", "mnuPopupLeadingIndicatorEnable");
+                Assert.False(oClock.Enabled);
+                Assert.False(oClock.Update());
+                RightClickAt(form, oBeside);
+                Choose(form, "mnuPopupLeadingIndicator", "mnuPopupLeadingIndicatorEnableAll");
+                Assert.True(oClock.Enabled);
+                RightClickAt(form, oOnClock);
+                Choose(form, "mnuPopupLeadingIndicator", "mnuPopupLeadingIndicatorProperties", f => ((NumericUpDown)f.Controls["nudUpper"]).Value = 50);
+                WaitFor(() => oClock.FiredAt != default(DateTime));
+                Assert.True(oClock.Blinking());
+                Assert.Contains("Clock RSI(2) IBM fired", File.ReadAllText(Path.Combine(msFolder, "Test.log")));
+
+                RightClickAt(form, oBeside);
+                form.mnuPopupLeadingIndicator.Close();
+                Assert.Equal("RSI(2)", form.mnuPopupLeadingIndicatorAddClock0.Text);
+                var oTimer = new Timer { Interval = 100 };
+                oTimer.Tick += (s, e) =>
+                {
+                    var oDialog = Application.OpenForms.OfType<frmSymbol>().FirstOrDefault();
+                    if (oDialog == null) return;
+                    oTimer.Stop();
+                    oDialog.Controls["txtSymbol"].Text = "MSFT";
+                    ((Button)oDialog.AcceptButton).PerformClick();
+                };
+                oTimer.Start();
+                form.mnuPopupLeadingIndicatorAddClock0.PerformClick();
+                oTimer.Dispose();
+                Assert.Equal(new[] { "RSI(2) IBM", "RSI(2) MSFT" }, moWorld.Clocks.Items.Select(c => c.Name));
+                var oSaved = new CWorld();
+                oSaved.Load();
+                Assert.True(oSaved.Clocks.Items[0].Silenced);
+                Assert.Equal(50f, oSaved.Clocks.Items[0].Upper);
+
+                RightClickAt(form, oOnClock);
+                Choose(form, "mnuPopupLeadingIndicator", "mnuPopupLeadingIndicatorRemoveClock");
+                Assert.Equal("RSI(2) MSFT", moWorld.Clocks.Items.Single().Name);
+            }
+        }
     }
 }
