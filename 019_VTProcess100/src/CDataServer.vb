@@ -122,6 +122,12 @@ Public Class CDataServer
         End SyncLock
     End Function
 
+    ''' <summary>The symbols whose bars the feed has (a file SYMBOL.csv each in its data folder), in order.</summary>
+    Public Function Symbols() As List(Of String)
+        If Not IO.Directory.Exists(DataFolder) Then Return New List(Of String)
+        Return IO.Directory.GetFiles(DataFolder, "*.csv").Select(Function(s) IO.Path.GetFileNameWithoutExtension(s)).OrderBy(Function(s) s, StringComparer.OrdinalIgnoreCase).ToList()
+    End Function
+
     ''' <summary>True when the feed has bars for the symbol.</summary>
     Public Function HasSymbol(ByVal sSymbol As String) As Boolean
         Return moFeed.HasSymbol(sSymbol)

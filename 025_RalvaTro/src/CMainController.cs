@@ -1011,8 +1011,25 @@ namespace RalvaTro
         }
 
         // Map popup: sectors, groups and symbols
+        /// <summary>
+        /// Add Correlated Group: in the sector right-clicked, a group of the symbol given (at first the
+        /// one right-clicked) and the data feed's symbols whose closes correlate best with its closes.
+        /// </summary>
         public void mnuPopupAddCorrelatedGroupClick()
         {
+            CSector oSector = World().SelectedSector;
+            if (oSector == null)
+                return;
+            using (var oForm = new MivoLor.frmAddCorrelatedGroup(World().SelectedSymbol ?? ""))
+            {
+                if (oForm.ShowDialog() != DialogResult.OK || oForm.Symbol.Length == 0)
+                    return;
+                var asSymbols = CWorld.CorrelatedSymbols(oForm.Symbol, oForm.Count, oForm.Bars);
+                if (asSymbols == null)
+                    MessageBox.Show(modLocalize.TL("There are no bars for %1.", oForm.Symbol), modLocalize.TL("Add Correlated Group"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                else
+                    World().AddGroup(oSector, modLocalize.TL("%1 Correlated", oForm.Symbol), asSymbols);
+            }
         }
 
         /// <summary>Add Group: a group of the name and symbols given (Add Group dialog) in the sector right-clicked.</summary>
@@ -1026,20 +1043,82 @@ namespace RalvaTro
                     World().AddGroup(oSector, oForm.GroupName, oForm.Symbols);
         }
 
+        /// <summary>Add Market Scans Group: in the sector right-clicked, a group of the members of the market scan chosen.</summary>
         public void mnuPopupAddMarketScanGroupClick()
         {
+            CSector oSector = World().SelectedSector;
+            if (oSector == null)
+                return;
+            string[] asNames = null, asIds = null;
+            if (modUtilityMain.goMarketScans.GetLists(ref asNames, ref asIds) == 0)
+            {
+                MessageBox.Show(modLocalize.TL("There are no market scans."), modLocalize.TL("Add Market Scans Group"), MessageBoxButtons.OK, MessageBoxIcon.Information);
+                return;
+            }
+            using (var oForm = new MivoLor.frmAddMarketScansGroup(asNames, asIds))
+            {
+                if (oForm.ShowDialog() != DialogResult.OK || oForm.ListId == null)
+                    return;
+                tSymbol[] atSymbols = null;
+                modUtilityMain.goMarketScans.GetListSymbols(oForm.ListId, ref atSymbols);
+                World().AddGroup(oSector, oForm.ListName, atSymbols.Select(t => t.sSymbol));
+            }
         }
 
+        /// <summary>The symbol list that the map's group popup adds to (028's static list of that name).</summary>
+        private const string WATCH_LIST = "Watch List";
+
+        /// <summary>Add To Watch List: the symbol right-clicked (on the group, its symbols) joins the watch list, under the group's name.</summary>
         public void mnuPopupAddToWatchListClick()
         {
+            CGroup oGroup = World().SelectedGroup;
+            if (oGroup == null)
+                return;
+            var oList = new MivoLor.CSymbolList(WATCH_LIST) { ListType = MivoLor.enuListType.enuStaticSymbolList };
+            MivoLor.TypeSymbol[] atListed = null;
+            int nListed = 0;
+            if (!oList.GetSymbols(ref atListed, ref nListed, false))
+                nListed = 0;
+            var colSymbols = atListed == null ? new System.Collections.Generic.List<tSymbol>() : atListed.Take(nListed)
+                .Select(t => new tSymbol { sSymbol = t.sSymbol, sCountry = t.sCountry, sExchange = t.sExchange, nSymbolType = t.nType, sSubGroup = t.sSubGroup }).ToList();
+            foreach (string sSymbol in World().SelectedSymbol != null ? new[] { World().SelectedSymbol } : oGroup.Symbols.ToArray())
+                if (!colSymbols.Any(t => string.Equals(t.sSymbol, sSymbol, System.StringComparison.OrdinalIgnoreCase)))
+                    colSymbols.Add(new tSymbol { sSymbol = sSymbol, sCountry = "US", sExchange = "", nSymbolType = enuSymbolType.enuSymbolTypeStock, sSubGroup = oGroup.Name });
+            tSymbol[] atSymbols = colSymbols.ToArray();
+            oList.UpdateSymbols(ref atSymbols, atSymbols.Length);
         }
 
+        /// <summary>
+        /// Add Option Group: in the sector right-clicked, a group of the option contracts (calls,
+        /// then puts) of the symbol given, from the option data (brought up to date first).
+        /// </summary>
         public void mnuPopupAddoptionGroupClick()
         {
+            CSector oSector = World().SelectedSector;
+            if (oSector == null)
+                return;
+            using (var oForm = new frmSymbol(modLocalize.TL("Add Option Group"), World().SelectedSymbol ?? ""))
+            {
+                if (oForm.ShowDialog() != DialogResult.OK || oForm.Symbol.Length == 0)
+                    return;
+                IOptionsDataManager oOptions = modUtilityMain.goOptionsDataManager;
+                oOptions.UpdateOptionable(oForm.Symbol, "US", "", enuSymbolType.enuSymbolTypeStock, true, false, false);
+                IOptionable oOptionable = oOptions.LoadOptionable(oForm.Symbol, "US", "", enuSymbolType.enuSymbolTypeStock);
+                var asContracts = oOptionable[true].Concat(oOptionable[false]).Select(c => c.Contract.Symbol).ToList();
+                if (asContracts.Count == 0)
+                    MessageBox.Show(modLocalize.TL("There is no option chain for %1.", oForm.Symbol), modLocalize.TL("Add Option Group"), MessageBoxButtons.OK, MessageBoxIcon.Information);
+                else
+                    World().AddGroup(oSector, modLocalize.TL("%1 Options", oForm.Symbol), asContracts);
+            }
         }
 
+        /// <summary>Close Basket: the trade-plan manager closes the positions of the basket traded as the group right-clicked.</summary>
         public void mnuPopupCloseBasketPositionsClick()
         {
+            CGroup oGroup = World().SelectedGroup;
+            IBrokerManager oBroker = modUtilityMain.goBrokerManager;
+            if (oGroup != null)
+                oBroker.TradePlanManager.CloseBasket(false, oGroup.Name, oBroker.DefaultBroker.DefaultAccount.AccountName);
         }
 
         /// <summary>Delete Sector: the sector right-clicked goes, with its groups.</summary>
@@ -1096,12 +1175,33 @@ namespace RalvaTro
             return modLocalize.TL("%1: %2 bars from %3 to %4 in the data feed's folder %5.", sSymbol, oDP.NumRec, oDP.get_Date(0).ToString("d"), oDP.get_Date(oDP.NumRec - 1).ToString("d"), sFolder);
         }
 
+        /// <summary>Trade Basket: the trade-plan manager's basket window on the symbols of the group right-clicked.</summary>
         public void mnuPopupTradeBasketClick()
         {
+            CGroup oGroup = World().SelectedGroup;
+            if (oGroup == null || oGroup.Symbols.Count == 0)
+                return;
+            string[] asSymbols = oGroup.Symbols.ToArray();
+            string[] asCountries = asSymbols.Select(s => "US").ToArray();
+            string[] asExchanges = asSymbols.Select(s => "").ToArray();
+            enuSymbolType[] anSymbolTypes = asSymbols.Select(s => enuSymbolType.enuSymbolTypeStock).ToArray();
+            string[] asNames = (string[])asSymbols.Clone();
+            modUtilityMain.goBrokerManager.TradePlanManager.DisplayBasketUI(oGroup.Name, ref asSymbols, ref asCountries, ref asExchanges, ref anSymbolTypes, ref asNames);
         }
 
+        /// <summary>View Option Chain: the trade-plan manager's option chain of the symbol right-clicked, from its option data.</summary>
         public void mnuPopupViewOptionChainClick()
         {
+            string sSymbol = World().SelectedSymbol;
+            COTDPBase oDP = sSymbol == null ? null : CWorld.SymbolData(sSymbol) as COTDPBase;
+            if (oDP == null)
+                return;
+            if (oDP.OptionData == null)
+                oDP.OptionData = modUtilityMain.goOptionsDataManager.LoadOptionable(oDP.Symbol, oDP.Country, oDP.Exchange, oDP.SymbolType);
+            IWindowInfo oWindow = null;
+            modUtilityMain.goBrokerManager.TradePlanManager.ShowOptionChain(oDP, false, World().SelectedGroup?.Name, sSymbol, ref oWindow);
+            if (oWindow == null)
+                MessageBox.Show(modLocalize.TL("There is no option chain for %1.", sSymbol), modLocalize.TL("View Option Chain"), MessageBoxButtons.OK, MessageBoxIcon.Information);
         }
 
         /// <summary>Remove Group Or Symbol: the symbol right-clicked leaves its group; right-clicked on the group, the group goes.</summary>

@@ -20,6 +20,8 @@ namespace RalvaTro
             DravoNo.modMain.goMouse = new CBusy();
             DravoNo.modMain.goProcess = new VTCore100.CProcessStatus();
             VTUtility100.modUtilityMain.goGlobals = new CGlobals();
+            // The program's settings (VelmeVik.otd beside it), which its parts read and write through goGlobals.goIni.
+            VTUtility100.modUtilityMain.goGlobals.goIni = new CIni(Path.Combine(modAppUtils.AppPath, "VelmeVik.otd"));
             // The licence and entitlement broker: nothing in the program answers its requests, so every Authorized… reads False.
             VTVotingEngine100.modVotingEngine.goSecurity = new VTVotingEngine100.CSecurity();
             VTVotingEngine100.modVotingEngine.goSecurity.Path = Path.Combine(modAppUtils.AppPath, modGlobalConstants.LICENSE_FILE);
@@ -52,6 +54,7 @@ namespace RalvaTro
             MivoLor.modNSDataMain.goSymbolListManager = new MivoLor.CSymbolListManager();
             MivoLor.modNSDataMain.goTechnicalScans = new MivoLor.CTechnicalScans(VTProcess100.modMain.goDPMgr);
             MivoLor.modNSDataMain.goFundamentalScans = new MivoLor.CFundamentalScans();
+            VTUtility100.modUtilityMain.goMarketScans = new MivoLor.CMarketScansManager();
             // The brokerage: the paper broker and the trade plan manager that runs its plans on the data and analysis services.
             VTTradePlanEngine100.modTradePlanEngine.goSecurity = VTVotingEngine100.modVotingEngine.goSecurity;
             var oBrokerManager = new VTBrokerageEngine100.CBrokerManager(VTProcess100.modMain.goDPMgr, VTProcess100.modMain.goAnalyzeServer, VTUtility100.modUtilityMain.goOTUtility);

@@ -294,6 +294,35 @@ Public Class CWorld
         Return 100.0F * (oDP.Close(nRec) - oDP.Close(nRec - 1)) / oDP.Close(nRec - 1)
     End Function
 
+    ''' <summary>
+    ''' The symbol and the nCount symbols of the data feed whose closes correlate best with its
+    ''' closes over its last nBars bars (on the dates both have bars), best first; Nothing when the
+    ''' symbol has no bars.
+    ''' </summary>
+    Public Shared Function CorrelatedSymbols(ByVal sSymbol As String, ByVal nCount As Integer, ByVal nBars As Integer) As List(Of String)
+        Dim oBase As CNSDPBase = SymbolData(sSymbol)
+        If oBase Is Nothing OrElse oBase.NumRec = 0 Then Return Nothing
+        Dim nFirst As Integer = Math.Max(0, oBase.NumRec - nBars)
+        Dim colCorrelations As New List(Of KeyValuePair(Of String, Single))
+        For Each sOther As String In VTProcess100.modMain.goDataServer.Symbols()
+            If String.Equals(sOther, sSymbol, StringComparison.OrdinalIgnoreCase) Then Continue For
+            Dim oOther As CNSDPBase = SymbolData(sOther)
+            If oOther Is Nothing Then Continue For
+            Dim afBase As New List(Of Single), afOther As New List(Of Single)
+            For nRec As Integer = nFirst To oBase.NumRec - 1
+                Dim nOther As Integer = oOther.FindRecordByDate(oBase.Date(nRec))
+                If nOther < 0 OrElse oOther.Date(nOther) <> oBase.Date(nRec) Then Continue For
+                afBase.Add(oBase.Close(nRec))
+                afOther.Add(oOther.Close(nOther))
+            Next
+            Dim afValues() As Single = Nothing
+            If afBase.Count < 3 OrElse Not modUtilityMain.goOTUtility.IndicatorLib.indCorrelation(0, afBase.Count - 1, afBase.ToArray(), afOther.ToArray(), afBase.Count, afValues) Then Continue For
+            colCorrelations.Add(New KeyValuePair(Of String, Single)(sOther, afValues(afBase.Count - 1)))
+        Next
+        CorrelatedSymbols = New List(Of String) From {sSymbol}
+        CorrelatedSymbols.AddRange(colCorrelations.OrderByDescending(Function(o) o.Value).Take(nCount).Select(Function(o) o.Key))
+    End Function
+
     ''' <summary>The symbol's bars from the data manager at the program's main period, as the chart book reads them; Nothing when the data has none.</summary>
     Public Shared Function SymbolData(ByVal sSymbol As String) As CNSDPBase
         Dim tResolved As tSymbol, nPeriodicity As enuPeriodicity, nCompression As Short

@@ -353,5 +353,52 @@ namespace RalvaTro.Tests
                 Assert.Equal("RSI(2) MSFT", moWorld.Clocks.Items.Single().Name);
             }
         }
+
+        /// <summary>
+        /// A correlated group (the symbol and the feed's symbol whose closes follow it best), a group
+        /// of a symbol's option contracts (the test starts behind the options licence check), and a
+        /// symbol added to the watch list.
+        /// </summary>
+        [Fact]
+        public void CorrelatedAndOptionGroupsAreAddedAndASymbolJoinsTheWatchList()
+        {
+            File.WriteAllLines(Path.Combine(msFolder, "XOM.csv"), new[] { "2024-01-10,,100,104,99,100,1000", "2024-01-11,,103,105,101,104,1000", "2024-01-12,,102,106,100,99,1000" });
+            File.WriteAllLines(Path.Combine(msFolder, "AAA.csv"), Enumerable.Range(0, 30).Select(i => string.Format("{0:yyyy-MM-dd},,{1},{2},{3},{4},1000", DateTime.Today.AddDays(i - 29), 99.5 + i % 2 * 2, 101 + i % 2 * 2, 99 + i % 2 * 2, 100 + i % 2 * 2)));
+            VTUtility100.modUtilityMain.goGlobals = new VTUtility100.CGlobals();
+            VTUtility100.modUtilityMain.goOTUtility = new CCoreLib("Default");
+            VTUtility100.modUtilityMain.goOmniDataDownload = new OmniDataDownload.COmniDataDownload(msFolder);
+            VTUtility100.modUtilityMain.goOptionsDataTracing = new VTUtility100.CTracing("OptionsData");
+            MivoLor.modNSDataMain.goSecurity = new VTVotingEngine100.CSecurity();
+            new MivoLor.CBatchDownload().Initialize(Path.Combine(msFolder, "Database"), "", "", false);
+            VTUtility100.modUtilityMain.goGlobals.EntitledForOptions = true;
+            VTUtility100.modUtilityMain.goOptionsDataManager = new MivoLor.COptionsDataManager();
+            string sMySymbols = Path.Combine(VTUtility100.modAppUtils.AppPath, "My Symbols");
+            if (Directory.Exists(sMySymbols))
+                Directory.Delete(sMySymbols, true);
+            CSector oSector = moWorld.Sectors[0];
+            using (var form = new mdiMain())
+            {
+                form.Show();
+                RightClick(form, oSector.Bounds);
+                Choose(form, "mnuPopupSector", "mnuPopupAddCorrelatedGroup", f => { f.Controls["txtSymbol"].Text = "IBM"; ((NumericUpDown)f.Controls["nudCount"]).Value = 1; });
+                Assert.Equal("IBM Correlated", oSector.Groups[0].Name);
+                Assert.Equal(new[] { "IBM", "MSFT" }, oSector.Groups[0].Symbols);
+
+                RightClick(form, oSector.Bounds);
+                Choose(form, "mnuPopupSector", "mnuPopupAddOptionGroup", Typing("AAA"));
+                Assert.Equal("AAA Options", oSector.Groups[1].Name);
+                Assert.Equal(20, oSector.Groups[1].Symbols.Count);
+
+                RightClick(form, oSector.Groups[0].CylinderBounds(1));
+                Assert.Equal("MSFT", moWorld.SelectedSymbol);
+                Choose(form, "mnuPopupGroup", "mnuPopupAddToWatchList");
+                var oWatchList = new MivoLor.CSymbolList("Watch List") { ListType = MivoLor.enuListType.enuStaticSymbolList };
+                MivoLor.TypeSymbol[] atListed = null;
+                int nListed = 0;
+                Assert.True(oWatchList.GetSymbols(ref atListed, ref nListed, false));
+                Assert.Equal("MSFT/IBM Correlated", atListed[0].sSymbol + "/" + atListed[0].sSubGroup);
+                Assert.Equal(1, nListed);
+            }
+        }
     }
 }
