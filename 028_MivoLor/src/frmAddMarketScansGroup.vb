@@ -3,24 +3,15 @@
 Public Class frmAddMarketScansGroup
     Inherits frmBase
 
-    Private ReadOnly cmbList As New ComboBox With {.Name = "cmbList", .DropDownStyle = ComboBoxStyle.DropDownList, .Location = New Drawing.Point(100, 12), .Width = 200}
+    Private ReadOnly cmbList As ComboBox
     Private ReadOnly masIds() As String
 
     Public Sub New(ByVal asNames() As String, ByVal asIds() As String)
         masIds = asIds
+        cmbList = AddLine(Me, "Market scan:", New ComboBox With {.Name = "cmbList", .DropDownStyle = ComboBoxStyle.DropDownList}, 0)
         cmbList.Items.AddRange(asNames)
         If asNames.Length > 0 Then cmbList.SelectedIndex = 0
-        Dim cmdOK As New Button With {.Name = "cmdOK", .Text = TL("OK"), .DialogResult = DialogResult.OK, .Location = New Drawing.Point(144, 44)}
-        Dim cmdCancel As New Button With {.Name = "cmdCancel", .Text = TL("Cancel"), .DialogResult = DialogResult.Cancel, .Location = New Drawing.Point(225, 44)}
-        Controls.AddRange(New Control() {New Label With {.Text = TL("Market scan:"), .Location = New Drawing.Point(12, 15), .AutoSize = True}, cmbList, cmdOK, cmdCancel})
-        AcceptButton = cmdOK
-        CancelButton = cmdCancel
-        Text = TL("Add Market Scans Group")
-        FormBorderStyle = FormBorderStyle.FixedDialog
-        MaximizeBox = False
-        MinimizeBox = False
-        StartPosition = FormStartPosition.CenterParent
-        ClientSize = New Drawing.Size(312, 78)
+        AddButtons(Me, "Add Market Scans Group", 1)
     End Sub
 
     ''' <summary>The ID of the scan chosen; Nothing when there is none.</summary>

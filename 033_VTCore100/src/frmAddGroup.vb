@@ -1,4 +1,5 @@
 Imports DravoNo
+Imports VTUtility100
 
 ''' <summary>Add Group: the name of a new group of the map and its symbols (separated by commas or spaces).</summary>
 Public Class frmAddGroup

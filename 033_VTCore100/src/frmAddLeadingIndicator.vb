@@ -1,4 +1,5 @@
 Imports DravoNo
+Imports VTUtility100
 
 ''' <summary>New Clock: the symbol of a new leading-indicator clock, its indicator and periods.</summary>
 Public Class frmAddLeadingIndicator

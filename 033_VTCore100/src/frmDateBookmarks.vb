@@ -1,4 +1,5 @@
 Imports DravoNo
+Imports VTUtility100
 
 ''' <summary>
 ''' Bookmarks: the playback's bookmarked dates. Add bookmarks the date above the list (at first the

@@ -1,4 +1,5 @@
 Imports DravoNo
+Imports VTUtility100
 
 ''' <summary>A clock's properties: its indicator's periods and the levels of its overbought and oversold zones.</summary>
 Public Class frmEditClockOptions

@@ -1,4 +1,5 @@
 Imports DravoNo
+Imports VTUtility100
 
 ''' <summary>Lab mode: the date the lab starts at (its market date) and the last date of the data it sees.</summary>
 Public Class frmLabModeBegin

@@ -1,4 +1,5 @@
 Imports DravoNo
+Imports VTUtility100
 
 ''' <summary>A symbol that the user types (Find Symbol looks for it on the map, Add Clocks puts a clock on it).</summary>
 Public Class frmSymbol

@@ -1,4 +1,5 @@
 Imports DravoNo
+Imports VTUtility100
 
 ''' <summary>Edit Transform Multiplier: the map's transform multiplier (CTransformMultiplier).</summary>
 Public Class frmTransformMultiplier
