@@ -27,11 +27,10 @@ namespace RalvaTro
             VTVotingEngine100.modVotingEngine.goSecurity.Path = Path.Combine(modAppUtils.AppPath, modGlobalConstants.LICENSE_FILE);
             VTVotingEngine100.modVotingEngine.goSecurity.Initialize();
             // The data services, one of each: the feed's data folder is a setting of VelmeVik.otd.
-            CIni oIni = new CIni(Path.Combine(modAppUtils.AppPath, "VelmeVik.otd"));
+            CIni oIni = VTUtility100.modUtilityMain.goGlobals.goIni;
             VTProcess100.modMain.goDataServer = new VTProcess100.CDataServer(VTProcess100.CDataServer.DataFolderSetting(oIni));
             // The utility object that plug-ins and the engines receive, for the profile that the settings name.
             VTUtility100.modUtilityMain.goOTUtility = new VTCore100.CCoreLib(oIni.LoadString("Profile", "Name", "Default"));
-            oIni.Dispose();
             DravoNo.modMain.goIDataServer = VTProcess100.modMain.goDataServer;
             VTProcess100.modMain.goSymbolMgr = new VTProcess100.CSymbolMgr();
             VTProcess100.modMain.goDPMgr = new VTProcess100.CDPMgr(VTProcess100.modMain.goDataServer, VTProcess100.modMain.goSymbolMgr);
