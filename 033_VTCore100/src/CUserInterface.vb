@@ -27,6 +27,32 @@ Public Class CUserInterface
         If Not moView Is Nothing Then moView.Render()
     End Sub
 
+    ''' <summary>Where the map shows its colour bar (the transform's control); empty before the map has a window.</summary>
+    Public ReadOnly Property LegendBounds() As Drawing.Rectangle
+        Get
+            Return If(moView Is Nothing, Drawing.Rectangle.Empty, moView.LegendBounds)
+        End Get
+    End Property
+
+    ''' <summary>Where the map shows the playback's control; empty before the map has a window.</summary>
+    Public ReadOnly Property PlaybackBounds() As Drawing.Rectangle
+        Get
+            Return If(moView Is Nothing, Drawing.Rectangle.Empty, moView.PlaybackBounds)
+        End Get
+    End Property
+
+    ''' <summary>Where the map shows its leading-indicator clocks; empty before the map has a window.</summary>
+    Public ReadOnly Property ClocksBounds() As Drawing.Rectangle
+        Get
+            Return If(moView Is Nothing, Drawing.Rectangle.Empty, moView.ClocksBounds)
+        End Get
+    End Property
+
+    ''' <summary>Where the map shows its nIndex'th clock; empty before the map has a window.</summary>
+    Public Function ClockBounds(ByVal nIndex As Integer) As Drawing.Rectangle
+        Return If(moView Is Nothing, Drawing.Rectangle.Empty, moView.ClockBounds(nIndex))
+    End Function
+
     Friend ReadOnly Property TranslateColors() As Integer()
         Get
             Return manTranslateColors
