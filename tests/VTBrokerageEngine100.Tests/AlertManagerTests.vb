@@ -100,6 +100,37 @@ Public Class AlertManagerTests
         Assert.Empty(New CAlertManager(Nothing, Nothing, Nothing).Alerts())
     End Sub
 
+    <Fact>
+    Public Sub AnAlertIsEditedInTheDialogAndRemovedOnceTheUserAgrees()
+        Dim oManager As New CAlertManager(Nothing, Nothing, Nothing)
+        Dim nAlertID As Integer
+        Dim nRTField As IAlertManager.enuAlertType
+        Using WhenOpen(Of frmEditAlert)(Sub(f) f.cmdSave.PerformClick())
+            Assert.True(oManager.AddRegularAlert(Nothing, 0, False, nAlertID))
+        End Using
+        Using WhenOpen(Of frmEditAlert)(Sub(f)
+                                             f.optIndicator.Checked = True
+                                             f.optLong.Checked = True
+                                             f.txtLongIndicator.Text = "Close > Open"
+                                             f.cmdSave.PerformClick()
+                                         End Sub)
+            oManager.EditAlert(nAlertID, nRTField, Nothing)
+        End Using
+        Assert.Equal(IAlertManager.enuAlertType.IndicatorAlertMap, nRTField)
+        Assert.Equal("Close > Open", New CAlertManager(Nothing, Nothing, Nothing).Alert(nAlertID).LongIndicator)
+
+        Using oAnswer As New Timer With {.Interval = 100}
+            AddHandler oAnswer.Tick, Sub()
+                                         For Each oQuestion As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Text = "Delete Alert").ToList()
+                                             oQuestion.Controls.OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = "Yes").PerformClick()
+                                         Next
+                                     End Sub
+            oAnswer.Start()
+            oManager.RemoveAlert(nAlertID, False)
+        End Using
+        Assert.Empty(oManager.Alerts())
+    End Sub
+
     Private Class CVotes
         Inherits CVoteLineBase
     End Class
