@@ -195,7 +195,7 @@ Public Interface ITradeCondition
         NoCondition = enuNone
         NoVirtual = enuNone
         TRIG_NONE = enuNone
-        enuNormal = enuNone
+        enuNormal = enuStop
         StopCondition = enuStop
         enuStandardStop = enuStop
         OmniScript = enuVBA

@@ -52,18 +52,41 @@ Namespace C1.Win.C1TrueDBGrid
             Return New C1DisplayColumn(oColumn)
         End Function
 
-        ''' <summary>Gives a column that the binding brings the layout set for its name before the binding.</summary>
+        ''' <summary>
+        ''' Gives a column that the binding brings the layout set before the binding under its caption
+        ''' (the layout's caption, its number format and style events with it).
+        ''' </summary>
         Private Sub ApplyLayoutColumn(ByVal oCol As DataGridViewColumn)
-            Dim oLayout As DataGridViewColumn = Nothing
-            If Not mcolLayoutColumns.TryGetValue(oCol.HeaderText, oLayout) Then Return
+            Dim oLayout As DataGridViewColumn = mcolLayoutColumns.Values.FirstOrDefault(Function(c) SameCaption(c.HeaderText, oCol.HeaderText))
+            If oLayout Is Nothing Then Return
+            oCol.HeaderText = oLayout.HeaderText
             oCol.Visible = oLayout.Visible
             oCol.ReadOnly = oLayout.ReadOnly
             If oLayout.Width <> New DataGridViewTextBoxColumn().Width Then oCol.Width = oLayout.Width
+            Dim oFrom As C1DataColumn.CExtras = C1DataColumn.Extras(oLayout), oTo As C1DataColumn.CExtras = C1DataColumn.Extras(oCol)
+            oTo.sNumberFormat = oFrom.sNumberFormat
+            oTo.bFetchStyle = oFrom.bFetchStyle
+            oTo.nMerge = oFrom.nMerge
+            If Not String.IsNullOrEmpty(oLayout.DefaultCellStyle.Format) Then oCol.DefaultCellStyle.Format = oLayout.DefaultCellStyle.Format
         End Sub
 
+        ''' <summary>
+        ''' A caption names the column of the field it spells, spaces and signs aside ("Current P/L" is
+        ''' the column of the field CurrentPL), as the grid's own layout joins them.
+        ''' </summary>
+        Friend Shared Function SameCaption(ByVal sCaption As String, ByVal sName As String) As Boolean
+            Dim fnLetters As Func(Of String, String) = Function(s) New String(s.Where(Function(c) Char.IsLetterOrDigit(c)).ToArray())
+            Return String.Equals(fnLetters(sCaption), fnLetters(sName), StringComparison.OrdinalIgnoreCase)
+        End Function
+
+        ''' <summary>A grid that is shown keeps the rows selected before (a DataGridView selects its first row).</summary>
         Protected Overrides Sub OnHandleCreated(ByVal e As EventArgs)
+            Dim anSelected As List(Of Integer) = SelectedRows.Cast(Of Integer)().ToList()
             MyBase.OnHandleCreated(e)
             ClearSelection()
+            For Each nRow As Integer In anSelected
+                Rows(nRow).Selected = True
+            Next
         End Sub
 
         ''' <summary>The rows the user has selected, as row indexes.</summary>
@@ -136,9 +159,14 @@ Namespace C1.Win.C1TrueDBGrid
             Return -1
         End Function
 
+        ''' <summary>
+        ''' An edit that changed the cell raises BeforeColUpdate before it is kept (Mono leaves an edited
+        ''' check box cell undirty: its edited value tells the change).
+        ''' </summary>
         Protected Overrides Sub OnCellValidating(ByVal e As DataGridViewCellValidatingEventArgs)
             MyBase.OnCellValidating(e)
-            If e.Cancel OrElse Not IsCurrentCellDirty Then Return
+            If e.Cancel Then Return
+            If Not IsCurrentCellDirty AndAlso Not (IsCurrentCellInEditMode AndAlso Not Object.Equals(e.FormattedValue, Rows(e.RowIndex).Cells(e.ColumnIndex).FormattedValue)) Then Return
             Dim oArgs As New BeforeColUpdateEventArgs(e.ColumnIndex, Rows(e.RowIndex).Cells(e.ColumnIndex).Value, New C1DisplayColumn(CType(Me, DataGridView).Columns(e.ColumnIndex)))
             RaiseEvent BeforeColUpdate(Me, oArgs)
             If oArgs.Cancel Then
@@ -341,6 +369,9 @@ Namespace C1.Win.C1TrueDBGrid
             Get
                 For Each oCol As C1DisplayColumn In Ordered()
                     If String.Equals(oCol.Name, name, StringComparison.OrdinalIgnoreCase) Then Return oCol
+                Next
+                For Each oCol As C1DisplayColumn In Ordered()
+                    If C1TrueDBGrid.SameCaption(name, oCol.Name) Then Return oCol
                 Next
                 ' Before the grid is bound, its columns are those of its layout: the settings are kept for the
                 ' column of that name that the binding brings.

@@ -24,6 +24,7 @@ Namespace C1.Win.C1TrueDBGrid
         Private moPreviewInfo As PreviewInfo
         Private mbFetchRowStyles As Boolean
         Private mbEdited As Boolean
+        Private mbInAfterColUpdate As Boolean
 
         Private Sub InitializeGridExtras()
             moColumns = New C1DataColumnCollection(Me)
@@ -79,6 +80,12 @@ Namespace C1.Win.C1TrueDBGrid
         Public Sub UpdateData()
             If IsCurrentCellDirty Then CommitEdit(DataGridViewDataErrorContexts.Commit)
             EndEdit()
+            ' The edited row is written to the data (its pending row edit ends), as when the user leaves it.
+            If DataSource IsNot Nothing AndAlso BindingContext IsNot Nothing Then BindingContext(DataSource, DataMember).EndCurrentEdit()
+            If mbEdited Then
+                mbEdited = False
+                RaiseEvent AfterUpdate(Me, EventArgs.Empty)
+            End If
         End Sub
 
         Public Property FetchRowStyles() As Boolean
@@ -201,11 +208,20 @@ Namespace C1.Win.C1TrueDBGrid
             e.CellStyle.ForeColor = oStyle.ForeColor
         End Sub
 
+        ''' <summary>
+        ''' An edited cell's value kept raises AfterColUpdate once: a handler that writes the edit to the
+        ''' data (UpdateData) commits the same value again, which raises nothing more.
+        ''' </summary>
         Protected Overrides Sub OnCellValueChanged(ByVal e As DataGridViewCellEventArgs)
             MyBase.OnCellValueChanged(e)
-            If e.RowIndex < 0 OrElse e.ColumnIndex < 0 OrElse Not IsCurrentCellInEditMode Then Return
+            If e.RowIndex < 0 OrElse e.ColumnIndex < 0 OrElse Not IsCurrentCellInEditMode OrElse mbInAfterColUpdate Then Return
             mbEdited = True
-            RaiseEvent AfterColUpdate(Me, New ColEventArgs(e.ColumnIndex, New C1DisplayColumn(MyBase.Columns(e.ColumnIndex))))
+            mbInAfterColUpdate = True
+            Try
+                RaiseEvent AfterColUpdate(Me, New ColEventArgs(e.ColumnIndex, New C1DisplayColumn(MyBase.Columns(e.ColumnIndex))))
+            Finally
+                mbInAfterColUpdate = False
+            End Try
         End Sub
 
         Protected Overrides Sub OnRowValidated(ByVal e As DataGridViewCellEventArgs)
@@ -251,6 +267,8 @@ Namespace C1.Win.C1TrueDBGrid
                     If String.Equals(oColumn.DataPropertyName, sName, StringComparison.OrdinalIgnoreCase) OrElse _
                        String.Equals(oColumn.Name, sName, StringComparison.OrdinalIgnoreCase) Then Return New C1DataColumn(oColumn)
                 Next
+                ' Before the grid is bound, a column is the layout kept for the column of that name that the binding brings.
+                If moGrid.DataSource Is Nothing AndAlso TypeOf moGrid Is C1TrueDBGrid Then Return CType(moGrid, C1TrueDBGrid).LayoutColumn(sName).DataColumn
                 Throw New ArgumentException("No such column: " & sName, "sName")
             End Get
         End Property
@@ -340,30 +358,47 @@ Namespace C1.Win.C1TrueDBGrid
             End Get
         End Property
 
-        ''' <summary>The cell's value in the current row.</summary>
+        ''' <summary>The cell's value in the current row; while the user edits the cell, the value being edited.</summary>
         Public Property Value() As Object
             Get
                 Dim nRow As Integer = CurrentRow()
                 If nRow < 0 Then Return Nothing
+                If IsEdited() Then Return moColumn.DataGridView.CurrentCell.EditedFormattedValue
                 Return CellValue(nRow)
             End Get
             Set(ByVal value As Object)
                 Dim nRow As Integer = CurrentRow()
-                If nRow >= 0 Then moColumn.DataGridView.Rows(nRow).Cells(moColumn.Index).Value = value
+                If IsEdited() Then
+                    Dim oGrid As DataGridView = moColumn.DataGridView
+                    If TypeOf oGrid.CurrentCell Is IDataGridViewEditingCell Then
+                        CType(oGrid.CurrentCell, IDataGridViewEditingCell).EditingCellFormattedValue = value
+                    ElseIf oGrid.EditingControl IsNot Nothing Then
+                        oGrid.EditingControl.Text = Convert.ToString(value)
+                    End If
+                ElseIf nRow >= 0 Then
+                    moColumn.DataGridView.Rows(nRow).Cells(moColumn.Index).Value = value
+                End If
             End Set
         End Property
 
-        ''' <summary>The cell's text in the current row, as shown.</summary>
+        ''' <summary>The cell's text in the current row, as shown (while the user edits it, as typed).</summary>
         Public Property Text() As String
             Get
                 Dim nRow As Integer = CurrentRow()
                 If nRow < 0 Then Return String.Empty
+                If IsEdited() Then Return Convert.ToString(moColumn.DataGridView.CurrentCell.EditedFormattedValue)
                 Return Convert.ToString(moColumn.DataGridView.Rows(nRow).Cells(moColumn.Index).FormattedValue)
             End Get
             Set(ByVal value As String)
                 Me.Value = value
             End Set
         End Property
+
+        ''' <summary>Whether the user is editing this column's cell in the current row.</summary>
+        Private Function IsEdited() As Boolean
+            Dim oGrid As DataGridView = moColumn.DataGridView
+            Return oGrid.IsCurrentCellInEditMode AndAlso oGrid.CurrentCell.ColumnIndex = moColumn.Index
+        End Function
 
         Private Function CurrentRow() As Integer
             Dim oCell As DataGridViewCell = moColumn.DataGridView.CurrentCell
