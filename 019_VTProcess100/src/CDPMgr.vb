@@ -183,13 +183,13 @@ Public Class CDPMgr
     End Sub
 
     ''' <summary>
-    ''' The symbol with what it leaves empty (country, exchange, type) taken from the reference symbol.
+    ''' The symbol with what it leaves empty (country, exchange, type) taken from the reference symbol (an exchange neither names is empty).
     ''' False when the feed has no bars for it.
     ''' </summary>
     Public Function ResolveSymbol(ByRef tSymbolToResolve As tSymbol, ByRef tRefSymbol As tSymbol, ByRef tSymbolResolved As tSymbol) As Boolean Implements IDataManager.ResolveSymbol, IOTDPMgr.ResolveSymbol
         tSymbolResolved = tSymbolToResolve
         If String.IsNullOrEmpty(tSymbolResolved.sCountry) Then tSymbolResolved.sCountry = tRefSymbol.sCountry
-        If String.IsNullOrEmpty(tSymbolResolved.sExchange) Then tSymbolResolved.sExchange = tRefSymbol.sExchange
+        If String.IsNullOrEmpty(tSymbolResolved.sExchange) Then tSymbolResolved.sExchange = If(tRefSymbol.sExchange, String.Empty)
         If tSymbolResolved.nSymbolType = enuSymbolType.enuSymbolTypeInvalid Then tSymbolResolved.nSymbolType = tRefSymbol.nSymbolType
         If String.IsNullOrEmpty(tSymbolResolved.sDisplaySymbol) Then tSymbolResolved.sDisplaySymbol = tSymbolResolved.sSymbol
         Return Not String.IsNullOrEmpty(tSymbolResolved.sSymbol) AndAlso moServer.HasSymbol(tSymbolResolved.sSymbol)

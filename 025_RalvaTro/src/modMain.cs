@@ -20,6 +20,8 @@ namespace RalvaTro
             DravoNo.modMain.goMouse = new CBusy();
             DravoNo.modMain.goProcess = new VTCore100.CProcessStatus();
             VTUtility100.modUtilityMain.goGlobals = new CGlobals();
+            // The main window trades and charts live: the program runs in real-time mode.
+            VTUtility100.modUtilityMain.goGlobals.Mode = enuMode.REAL_MODE;
             // The licence and entitlement broker: nothing in the program answers its requests, so every Authorized… reads False.
             VTVotingEngine100.modVotingEngine.goSecurity = new VTVotingEngine100.CSecurity();
             VTVotingEngine100.modVotingEngine.goSecurity.Path = Path.Combine(modAppUtils.AppPath, modGlobalConstants.LICENSE_FILE);

@@ -138,10 +138,14 @@ Public Class CCoreLib
         Next
     End Sub
 
-    ''' <summary>The program's current periodicity and compression.</summary>
+    ''' <summary>The program's current periodicity and compression (daily, as the charts take, where none is set).</summary>
     Public Sub GetCurrentPC(ByRef nPeriodicity As enuPeriodicity, ByRef nCompression As Short) Implements IOTUtility.GetCurrentPC
         nPeriodicity = modUtilityMain.goGlobals.MainPeriodicity
         nCompression = modUtilityMain.goGlobals.MainCompression
+        If nCompression <= 0 Then
+            nPeriodicity = enuPeriodicity.enuPeriodDaily
+            nCompression = 1
+        End If
     End Sub
 
     ''' <summary>Makes the periodicity and compression the program's current ones, and the active chart's.</summary>

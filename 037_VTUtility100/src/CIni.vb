@@ -23,6 +23,8 @@ Public Class CIni
         If File.Exists(sDBPath.Replace("\"c, Path.DirectorySeparatorChar)) Then
             moDB = oEngine.OpenDatabase(sDBPath)
         Else
+            ' A database made for the first time may be the first file of its folder (a new profile's).
+            Directory.CreateDirectory(Path.GetDirectoryName(sDBPath.Replace("\"c, Path.DirectorySeparatorChar)))
             moDB = oEngine.CreateDatabase(sDBPath, String.Empty)
         End If
         mbOwnDB = True
