@@ -29,10 +29,10 @@ namespace EvveRen
             return modAppUtils.AppPath + modGlobalConstants.PROFILE_DIR + @"\" + sProfile + modGlobalConstants.PROFILE_EXT;
         }
 
-        /// <summary>The web settings file (help and service addresses).</summary>
+        /// <summary>The web settings file (help and service addresses), within the program's folder (AppPath).</summary>
         public static string WebINIPath()
         {
-            return modAppUtils.AppPath + @"\Database\" + modGlobalConstants.WEBINI_FILE;
+            return @"\Database\" + modGlobalConstants.WEBINI_FILE;
         }
 
         /// <summary>A reader over a binary field's bytes; Nothing when the field is empty.</summary>
