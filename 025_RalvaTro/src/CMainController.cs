@@ -29,12 +29,16 @@ namespace RalvaTro
         {
         }
 
+        /// <summary>View &gt; Quick Trade: the trade plan manager's Quick Trade window, for the default broker's account.</summary>
         public void mnuViewQuickTradeClick()
         {
+            modUtilityMain.goBrokerManager?.TradePlanManager?.ShowQuickTrade(null);
         }
 
+        /// <summary>View &gt; Positions: the default broker's orders and positions, with the pending orders of its trade plans.</summary>
         public void mnuViewPositionsClick()
         {
+            (modUtilityMain.goBrokerManager?.TradePlanManager as VTTradePlanEngine100.CTradePlanManager)?.ShowPositions();
         }
 
         public void mnuViewFulcrumManagerClick()

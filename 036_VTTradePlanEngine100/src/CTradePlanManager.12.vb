@@ -173,6 +173,8 @@ Partial Public Class CTradePlanManager
         Dim nPeriodicity As enuPeriodicity = oTradePlan.Periodicity
         Dim nCompression As Short = oTradePlan.Compression
 
+        ' A plan from a trade window waits for the user's word when its data is not current.
+        If bFromUI AndAlso Not DataCurrentApproved(oTradePlan) Then Exit Sub
 
         ' A plan that is still live for the same account and symbol is replaced. The new plan
         ' keeps the old start date. Open orders on the underlyer are cancelled only when the new

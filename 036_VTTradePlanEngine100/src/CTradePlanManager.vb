@@ -133,6 +133,11 @@ Partial Public Class CTradePlanManager
             moTradeQuick = Nothing
         End If
 
+        If moTradeSummary IsNot Nothing Then
+            moTradeSummary.Close()
+            moTradeSummary = Nothing
+        End If
+
         If moTradeManager IsNot Nothing Then
             moTradeManager_SessionClosed()
         End If

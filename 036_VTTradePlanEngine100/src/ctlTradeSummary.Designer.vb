@@ -83,18 +83,16 @@ Partial Class ctlTradeSummary
         Me.tdbSummaryPendingOrders.Dock = System.Windows.Forms.DockStyle.Fill
         Me.tdbSummaryPendingOrders.ExtendRightColumn = True
         Me.tdbSummaryPendingOrders.GroupByCaption = "Drag a column header here to group by that column"
-        Me.tdbSummaryPendingOrders.Images.Add(CType(resources.GetObject("tdbSummaryPendingOrders.Images"), System.Drawing.Image))
+        Me.tdbSummaryPendingOrders.Images.Add(New System.Drawing.Bitmap(1, 1))
         Me.tdbSummaryPendingOrders.Location = New System.Drawing.Point(3, 3)
         Me.tdbSummaryPendingOrders.Name = "tdbSummaryPendingOrders"
         Me.tdbSummaryPendingOrders.PreviewInfo.Location = New System.Drawing.Point(0, 0)
         Me.tdbSummaryPendingOrders.PreviewInfo.Size = New System.Drawing.Size(0, 0)
         Me.tdbSummaryPendingOrders.PreviewInfo.ZoomFactor = 75
-        Me.tdbSummaryPendingOrders.PrintInfo.PageSettings = CType(resources.GetObject("tdbSummaryPendingOrders.PrintInfo.PageSettings"), System.Drawing.Printing.PageSettings)
         Me.tdbSummaryPendingOrders.RecordSelectors = False
         Me.tdbSummaryPendingOrders.Size = New System.Drawing.Size(541, 225)
         Me.tdbSummaryPendingOrders.TabIndex = 3
         Me.tdbSummaryPendingOrders.Text = "Pending Alerts"
-        Me.tdbSummaryPendingOrders.PropBag = resources.GetString("tdbSummaryPendingOrders.PropBag")
         '
         'tpOpenOrders
         '
@@ -117,18 +115,16 @@ Partial Class ctlTradeSummary
         Me.tdbSummaryOpenOrders.Dock = System.Windows.Forms.DockStyle.Fill
         Me.tdbSummaryOpenOrders.ExtendRightColumn = True
         Me.tdbSummaryOpenOrders.GroupByCaption = "Drag a column header here to group by that column"
-        Me.tdbSummaryOpenOrders.Images.Add(CType(resources.GetObject("tdbSummaryOpenOrders.Images"), System.Drawing.Image))
+        Me.tdbSummaryOpenOrders.Images.Add(New System.Drawing.Bitmap(1, 1))
         Me.tdbSummaryOpenOrders.Location = New System.Drawing.Point(0, 0)
         Me.tdbSummaryOpenOrders.Name = "tdbSummaryOpenOrders"
         Me.tdbSummaryOpenOrders.PreviewInfo.Location = New System.Drawing.Point(0, 0)
         Me.tdbSummaryOpenOrders.PreviewInfo.Size = New System.Drawing.Size(0, 0)
         Me.tdbSummaryOpenOrders.PreviewInfo.ZoomFactor = 75
-        Me.tdbSummaryOpenOrders.PrintInfo.PageSettings = CType(resources.GetObject("tdbSummaryOpenOrders.PrintInfo.PageSettings"), System.Drawing.Printing.PageSettings)
         Me.tdbSummaryOpenOrders.RecordSelectors = False
         Me.tdbSummaryOpenOrders.Size = New System.Drawing.Size(547, 231)
         Me.tdbSummaryOpenOrders.TabIndex = 4
         Me.tdbSummaryOpenOrders.Text = "Pending Alerts"
-        Me.tdbSummaryOpenOrders.PropBag = resources.GetString("tdbSummaryOpenOrders.PropBag")
         '
         'tpExecutedOrders
         '
@@ -154,18 +150,16 @@ Partial Class ctlTradeSummary
                     Or System.Windows.Forms.AnchorStyles.Right, System.Windows.Forms.AnchorStyles)
         Me.tdbSummaryExecutedOrders.ExtendRightColumn = True
         Me.tdbSummaryExecutedOrders.GroupByCaption = "Drag a column header here to group by that column"
-        Me.tdbSummaryExecutedOrders.Images.Add(CType(resources.GetObject("tdbSummaryExecutedOrders.Images"), System.Drawing.Image))
+        Me.tdbSummaryExecutedOrders.Images.Add(New System.Drawing.Bitmap(1, 1))
         Me.tdbSummaryExecutedOrders.Location = New System.Drawing.Point(4, 4)
         Me.tdbSummaryExecutedOrders.Name = "tdbSummaryExecutedOrders"
         Me.tdbSummaryExecutedOrders.PreviewInfo.Location = New System.Drawing.Point(0, 0)
         Me.tdbSummaryExecutedOrders.PreviewInfo.Size = New System.Drawing.Size(0, 0)
         Me.tdbSummaryExecutedOrders.PreviewInfo.ZoomFactor = 75
-        Me.tdbSummaryExecutedOrders.PrintInfo.PageSettings = CType(resources.GetObject("tdbSummaryExecutedOrders.PrintInfo.PageSettings"), System.Drawing.Printing.PageSettings)
         Me.tdbSummaryExecutedOrders.RecordSelectors = False
         Me.tdbSummaryExecutedOrders.Size = New System.Drawing.Size(540, 224)
         Me.tdbSummaryExecutedOrders.TabIndex = 4
         Me.tdbSummaryExecutedOrders.Text = "Executed Orders"
-        Me.tdbSummaryExecutedOrders.PropBag = resources.GetString("tdbSummaryExecutedOrders.PropBag")
         '
         'tpOpenPositions
         '
@@ -188,18 +182,16 @@ Partial Class ctlTradeSummary
         Me.tdbSummaryOpenPositions.Dock = System.Windows.Forms.DockStyle.Fill
         Me.tdbSummaryOpenPositions.ExtendRightColumn = True
         Me.tdbSummaryOpenPositions.GroupByCaption = "Drag a column header here to group by that column"
-        Me.tdbSummaryOpenPositions.Images.Add(CType(resources.GetObject("tdbSummaryOpenPositions.Images"), System.Drawing.Image))
+        Me.tdbSummaryOpenPositions.Images.Add(New System.Drawing.Bitmap(1, 1))
         Me.tdbSummaryOpenPositions.Location = New System.Drawing.Point(0, 0)
         Me.tdbSummaryOpenPositions.Name = "tdbSummaryOpenPositions"
         Me.tdbSummaryOpenPositions.PreviewInfo.Location = New System.Drawing.Point(0, 0)
         Me.tdbSummaryOpenPositions.PreviewInfo.Size = New System.Drawing.Size(0, 0)
         Me.tdbSummaryOpenPositions.PreviewInfo.ZoomFactor = 75
-        Me.tdbSummaryOpenPositions.PrintInfo.PageSettings = CType(resources.GetObject("tdbSummaryOpenPositions.PrintInfo.PageSettings"), System.Drawing.Printing.PageSettings)
         Me.tdbSummaryOpenPositions.RecordSelectors = False
         Me.tdbSummaryOpenPositions.Size = New System.Drawing.Size(547, 231)
         Me.tdbSummaryOpenPositions.TabIndex = 4
         Me.tdbSummaryOpenPositions.Text = "Pending Alerts"
-        Me.tdbSummaryOpenPositions.PropBag = resources.GetString("tdbSummaryOpenPositions.PropBag")
         '
         'tpClosedPositions
         '
@@ -223,18 +215,16 @@ Partial Class ctlTradeSummary
                     Or System.Windows.Forms.AnchorStyles.Right, System.Windows.Forms.AnchorStyles)
         Me.tdbSummaryClosedPositions.ExtendRightColumn = True
         Me.tdbSummaryClosedPositions.GroupByCaption = "Drag a column header here to group by that column"
-        Me.tdbSummaryClosedPositions.Images.Add(CType(resources.GetObject("tdbSummaryClosedPositions.Images"), System.Drawing.Image))
+        Me.tdbSummaryClosedPositions.Images.Add(New System.Drawing.Bitmap(1, 1))
         Me.tdbSummaryClosedPositions.Location = New System.Drawing.Point(4, 4)
         Me.tdbSummaryClosedPositions.Name = "tdbSummaryClosedPositions"
         Me.tdbSummaryClosedPositions.PreviewInfo.Location = New System.Drawing.Point(0, 0)
         Me.tdbSummaryClosedPositions.PreviewInfo.Size = New System.Drawing.Size(0, 0)
         Me.tdbSummaryClosedPositions.PreviewInfo.ZoomFactor = 75
-        Me.tdbSummaryClosedPositions.PrintInfo.PageSettings = CType(resources.GetObject("tdbSummaryClosedPositions.PrintInfo.PageSettings"), System.Drawing.Printing.PageSettings)
         Me.tdbSummaryClosedPositions.RecordSelectors = False
         Me.tdbSummaryClosedPositions.Size = New System.Drawing.Size(540, 224)
         Me.tdbSummaryClosedPositions.TabIndex = 5
         Me.tdbSummaryClosedPositions.Text = "Pending Alerts"
-        Me.tdbSummaryClosedPositions.PropBag = resources.GetString("tdbSummaryClosedPositions.PropBag")
         '
         'ctlTradeSummary
         '

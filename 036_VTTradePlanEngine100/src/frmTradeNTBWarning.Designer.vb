@@ -39,7 +39,6 @@ Partial Class frmTradeNTBWarning
         Me.lblOverview.Name = "lblOverview"
         Me.lblOverview.Size = New System.Drawing.Size(409, 59)
         Me.lblOverview.TabIndex = 1
-        Me.lblOverview.Text = resources.GetString("lblOverview.Text")
         '
         'chkDoNotShow
         '

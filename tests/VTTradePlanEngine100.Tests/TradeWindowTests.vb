@@ -93,8 +93,8 @@ Public Class TradeWindowTests
         End If
     End Sub
 
-    ''' <summary>Clicks the named button of the modal dialog of type T once it shows.</summary>
-    Private Shared Sub AnswerDialog(Of T As Form)(ByVal sButton As String)
+    ''' <summary>Clicks the named button of the modal dialog of type T once it shows; the timer stops when it has.</summary>
+    Private Shared Function AnswerDialog(Of T As Form)(ByVal sButton As String) As System.Windows.Forms.Timer
         Dim oTimer As New System.Windows.Forms.Timer With {.Interval = 50}
         AddHandler oTimer.Tick, Sub()
                                     Dim oDialog As T = OpenForm(Of T)()
@@ -103,7 +103,8 @@ Public Class TradeWindowTests
                                     Find(Of Button)(oDialog, sButton).PerformClick()
                                 End Sub
         oTimer.Start()
-    End Sub
+        Return oTimer
+    End Function
 
     Private Shared Function WaitFor(ByVal fnDone As Func(Of Boolean)) As Boolean
         For i As Integer = 1 To 100
@@ -130,9 +131,12 @@ Public Class TradeWindowTests
         TypeInto(Find(Of TextBox)(oForm, "txtOrderQuantity"), "100")
         Find(Of CheckBox)(oForm, "chkKeepOnDesktop").Checked = True
 
-        AnswerDialog(Of frmTradeConfirm)("cmdSubmit")
+        ' the test's data end in January 2024: the user goes ahead on it
+        Dim oConfirm As System.Windows.Forms.Timer = AnswerDialog(Of frmTradeConfirm)("cmdSubmit")
+        Dim oDataWarning As System.Windows.Forms.Timer = AnswerDialog(Of frmDataNotCurrent)("cmdSubmit")
         Find(Of Button)(oForm, "cmdSubmit").PerformClick()
 
+        Assert.False(oConfirm.Enabled OrElse oDataWarning.Enabled)
         Assert.Empty(mcolMessages)
         Assert.True(WaitFor(Function() Broker.OpenPositionCollection.ContainsPosition(ACCOUNT, "IBM", "US", "", enuSymbolType.enuSymbolTypeStock)))
         Assert.Equal(100.0F, Broker.OpenPositionCollection.Position(ACCOUNT, "IBM", "US", "", enuSymbolType.enuSymbolTypeStock).Position("IBM", enuSymbolType.enuSymbolTypeStock).AggregateQuantity)
@@ -152,6 +156,54 @@ Public Class TradeWindowTests
         Assert.True(WaitFor(Function() mcolMessages.Count > 0))
         Assert.Equal("Step 1, condition 1: the order has no quantity.", mcolMessages.Single)
         Assert.Equal(0, Broker.OpenOrderCollection.NumOrders + Broker.HistOrderCollection.NumOrders)
+    End Sub
+
+    ''' <summary>The shipped Default plan on IBM, entered at the market: a long position with its stop at the broker.</summary>
+    Private Sub EnterDefaultPlan()
+        Dim sError As String = String.Empty
+        Dim oDP As CNSDPBase = VTProcess100.modMain.goDPMgr.GetDP("IBM", "US", "", enuSymbolType.enuSymbolTypeStock, enuPeriodicity.enuPeriodDaily, 1)
+        Assert.True(moManager.CreateTradePlanAuto(oDP, oDP.NumRec - 1, oDP.Close(oDP.NumRec - 1), "Default", "Default", ACCOUNT, IOrder.enuOrderAction.enuBuy, 100, False, sError), sError)
+        Assert.True(WaitFor(Function() HasPosition()))
+    End Sub
+
+    Private Function HasPosition() As Boolean
+        Return Broker.OpenPositionCollection.ContainsPosition(ACCOUNT, "IBM", "US", "", enuSymbolType.enuSymbolTypeStock)
+    End Function
+
+    <Fact>
+    Public Sub PositionsListTheFilledOrderAndTheOpenPosition()
+        EnterDefaultPlan()
+
+        CType(moManager, CTradePlanManager).ShowPositions()
+
+        Dim oForm As frmTradeSummary = OpenForm(Of frmTradeSummary)()
+        Assert.Equal("IBM", Find(Of ComboBox)(oForm, "cmbSymbols").Text)
+        Dim tdbExecuted As C1.Win.C1TrueDBGrid.C1TrueDBGrid = Find(Of C1.Win.C1TrueDBGrid.C1TrueDBGrid)(oForm, "tdbSummaryExecutedOrders")
+        Assert.Equal(1, tdbExecuted.RowCount)
+        Assert.Equal("Buy", tdbExecuted.Rows(0).Cells("OrderAction").FormattedValue)
+        Dim tdbPositions As C1.Win.C1TrueDBGrid.C1TrueDBGrid = Find(Of C1.Win.C1TrueDBGrid.C1TrueDBGrid)(oForm, "tdbSummaryOpenPositions")
+        Assert.Equal(1, tdbPositions.RowCount)
+        Assert.Equal(100.0F, CSng(tdbPositions(0, "Quantity")))
+        ' the plan's stop behind the fill works at the broker
+        Dim tdbOpen As C1.Win.C1TrueDBGrid.C1TrueDBGrid = Find(Of C1.Win.C1TrueDBGrid.C1TrueDBGrid)(oForm, "tdbSummaryOpenOrders")
+        Assert.Equal(1, tdbOpen.RowCount)
+        Assert.Equal("Sell", tdbOpen.Rows(0).Cells("OrderAction").FormattedValue)
+    End Sub
+
+    <Fact>
+    Public Sub TheCloseDialogsAnswerDecidesWhetherThePlanClosesItsPosition()
+        Dim sError As String = String.Empty
+        EnterDefaultPlan()
+
+        AnswerDialog(Of frmTradeClose)("cmdCancel")
+        Assert.True(moManager.CloseTradePlan(ACCOUNT, "IBM", "US", "", enuSymbolType.enuSymbolTypeStock, True, sError), sError)
+        Assert.True(HasPosition())
+        Assert.True(moManager.HasActiveTradePlan(ACCOUNT, "IBM", "US", "", enuSymbolType.enuSymbolTypeStock))
+
+        AnswerDialog(Of frmTradeClose)("cmdSubmit")
+        Assert.True(moManager.CloseTradePlan(ACCOUNT, "IBM", "US", "", enuSymbolType.enuSymbolTypeStock, True, sError), sError)
+        Assert.True(WaitFor(Function() Not HasPosition()))
+        Assert.Equal(0, Broker.OpenOrderCollection.NumOrders)
     End Sub
 
 End Class
