@@ -43,6 +43,8 @@ Public Class ctlTradeOrdersConfirm
                     If oOrder.OrderSubmitted Then Continue For
                     Dim lbl As New Label
                     lbl.AutoSize = True
+                    ' A line takes the control's width at least, so that the dialog keeps its own.
+                    lbl.MinimumSize = New Size(Me.ClientSize.Width - lbl.Margin.Horizontal - tlpOrders.Padding.Horizontal, 0)
                     lbl.Text = oOrder.OrderSummary(oTradePlan.Started, oTradePlan.InitialQuantity, oDP, nRec, False)
                     tlpOrders.RowCount += 1
                     tlpOrders.RowStyles.Add(New RowStyle(SizeType.AutoSize))

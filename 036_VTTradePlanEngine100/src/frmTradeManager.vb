@@ -2,10 +2,13 @@ Imports DravoNo
 Imports EvveRen
 
 ''' <summary>
-''' Trade Manager: the window in which the trade plan of one symbol is chosen from a template (long
-''' or short side), looked over step by step, and submitted; its Option Finder tab hosts the option
-''' finder. The trade plan manager opens it (Initialize, ShowUI), feeds it live data (DP) and
-''' positions, and handles what it raises.
+''' Trade Manager: the window of the trade plan of one symbol. Its Trade Manager tab is the trade
+''' panel (ctlTrade: positions, the current and next step's conditions and orders, quick orders and
+''' quick stops, Submit); on its Trade Plan tab the plan is chosen from a template (long or short
+''' side) and looked over step by step; its Trade Log tab is the symbol's trade summary
+''' (ctlTradeSummary); its Option Finder tab, with the options module, hosts the option finder.
+''' The trade plan manager opens it (Initialize, ShowUI), feeds it live data (DP) and positions, and
+''' handles what it raises.
 ''' </summary>
 Public Class frmTradeManager
     Inherits DravoNo.frmBase
@@ -19,6 +22,10 @@ Public Class frmTradeManager
     Public Event OnViewQuickTrade(ByVal oDP As CNSDPBase)
 
     Friend WithEvents tabManager As TabControl
+    Friend WithEvents tabTrade As TabPage
+    Friend WithEvents ctlTrade As ctlTrade
+    Friend WithEvents tabTradeLog As TabPage
+    Friend WithEvents ctlTradeSummary As ctlTradeSummary
     Friend WithEvents tabTradePlan As TabPage
     Friend WithEvents tabOptionFinder As TabPage
     Friend WithEvents lblSymbol As Label
@@ -46,6 +53,10 @@ Public Class frmTradeManager
 
     Public Sub New()
         tabManager = New TabControl
+        tabTrade = New TabPage
+        ctlTrade = New ctlTrade
+        tabTradeLog = New TabPage
+        ctlTradeSummary = New ctlTradeSummary
         tabTradePlan = New TabPage
         tabOptionFinder = New TabPage
         lblSymbol = New Label
@@ -58,7 +69,6 @@ Public Class frmTradeManager
         cmdSubmit = New Button
         cmdQuickTrade = New Button
         cmdCancel = New Button
-        ctlOptionFinder = New ctlOptionFinder
 
         Me.SuspendLayout()
         lblSymbol.SetBounds(8, 10, 200, 20)
@@ -77,10 +87,23 @@ Public Class frmTradeManager
         cmdQuickTrade.Anchor = AnchorStyles.Bottom Or AnchorStyles.Right
         cmdCancel.Anchor = AnchorStyles.Bottom Or AnchorStyles.Right
         tabTradePlan.Controls.AddRange(New Control() {lblSymbol, cmbTemplates, optLong, optShort, lblQuantity, txtQuantity, ctlPlanViewer, cmdSubmit, cmdQuickTrade, cmdCancel})
-        ctlOptionFinder.Dock = DockStyle.Fill
-        tabOptionFinder.Controls.Add(ctlOptionFinder)
+        ctlTrade.Location = New Point(4, 4)
+        ctlTrade.Name = "ctlTrade"
+        tabTrade.AutoScroll = True
+        tabTrade.Controls.Add(ctlTrade)
+        ctlTradeSummary.Dock = DockStyle.Fill
+        ctlTradeSummary.Name = "ctlTradeSummary"
+        tabTradeLog.Controls.Add(ctlTradeSummary)
+        tabManager.TabPages.Add(tabTrade)
         tabManager.TabPages.Add(tabTradePlan)
-        tabManager.TabPages.Add(tabOptionFinder)
+        tabManager.TabPages.Add(tabTradeLog)
+        ' The option finder is the options module's: without it the window has none.
+        If modTradePlanEngine.goSecurity IsNot Nothing AndAlso modTradePlanEngine.goSecurity.AuthorizedOptionsModule() Then
+            ctlOptionFinder = New ctlOptionFinder
+            ctlOptionFinder.Dock = DockStyle.Fill
+            tabOptionFinder.Controls.Add(ctlOptionFinder)
+            tabManager.TabPages.Add(tabOptionFinder)
+        End If
         tabManager.Dock = DockStyle.Fill
         Me.Controls.Add(tabManager)
         Me.ClientSize = New Size(664, 370)
@@ -89,7 +112,9 @@ Public Class frmTradeManager
 
     Protected Overrides Sub TranslateForm()
         Me.Text = TL("Trade Manager")
+        tabTrade.Text = TL("Trade Manager")
         tabTradePlan.Text = TL("Trade Plan")
+        tabTradeLog.Text = TL("Trade Log")
         tabOptionFinder.Text = TL("Option Finder")
         optLong.Text = TL("Long")
         optShort.Text = TL("Short")
@@ -128,19 +153,73 @@ Public Class frmTradeManager
         optShort.Checked = Not oTradePlan.LongSide
         txtQuantity.Text = Math.Abs(oTradePlan.InitialQuantity).ToString()
         ctlPlanViewer.Initialize(ctlTradePlanViewer.enuViewMode.enuReadOnly, False)
+
+        ' The trade panel: its quick stop settings are the brokerage's.
+        Dim oIni As New CIni(CDBUtils.BrokerageDBPath(), CDBUtils.INITableName())
+        Try
+            ctlTrade.Initialize(oPositionManager, oSymbol, oDataManager, oDP, oOTUtility, oOrderSupport, colStops, oIni, 0)
+        Finally
+            oIni.Dispose()
+        End Try
+        ctlTrade.SetExpandCollapse(True)
+        ctlTrade.UpdateTradePlan(oTradePlan, oTradePlan.CurrentStep, 0)
+        ShowTradeLog(oIndicatorLib)
         mbLoading = False
+    End Sub
+
+    ''' <summary>The Trade Log tab: the symbol's orders and positions at the broker, with the plan's pending orders.</summary>
+    Private Sub ShowTradeLog(ByVal oIndicatorLib As CIndicatorLibBase)
+        Dim tSymbol As tSymbol
+        Dim oClient As IBrokerClient = VTUtility100.modUtilityMain.goBrokerManager.DefaultBroker
+        If oClient Is Nothing OrElse moTradePlan Is Nothing Then Exit Sub
+        tSymbol.sSymbol = moTradePlan.Symbol
+        tSymbol.sCountry = moTradePlan.Country
+        tSymbol.sExchange = moTradePlan.Exchange
+        tSymbol.nSymbolType = moTradePlan.SymbolType
+        frmTradeSummary.ShowSummary(ctlTradeSummary, oClient, moTradePlan.AccountName, tSymbol, moTradePlan, moDP, oIndicatorLib)
     End Sub
 
     ''' <summary>Shows the window on the tab the interface names, with the plan's step selected.</summary>
     Public Sub ShowUI(ByVal nTradeInterface As modBrokerageUtility.enuTradeInterface, ByVal bAddStop As Boolean, ByVal nSelectedStep As Integer, ByVal nOptionItem As Integer)
-        If nTradeInterface = modBrokerageUtility.enuTradeInterface.OptionFinderTab Then
-            tabManager.SelectedTab = tabOptionFinder
-        Else
-            tabManager.SelectedTab = tabTradePlan
-        End If
+        Select Case nTradeInterface
+            Case modBrokerageUtility.enuTradeInterface.OptionFinderTab
+                If tabManager.TabPages.Contains(tabOptionFinder) Then tabManager.SelectedTab = tabOptionFinder
+            Case modBrokerageUtility.enuTradeInterface.TradePlans
+                tabManager.SelectedTab = tabTradePlan
+            Case modBrokerageUtility.enuTradeInterface.TradeLogTab
+                tabManager.SelectedTab = tabTradeLog
+            Case Else
+                tabManager.SelectedTab = tabTrade
+        End Select
         ctlPlanViewer.DisplayTradePlan(moTradePlan, moDP, COrderUtils.DefaultRoute, nSelectedStep, -1)
+        If nOptionItem >= 0 Then ctlTrade.SetSelections(nSelectedStep, nOptionItem, -1)
         Me.Show()
         Me.BringToFront()
+        FitTradePanel()
+    End Sub
+
+    ''' <summary>The window takes the trade panel's size (its height with the expanded view, its widest line).</summary>
+    Private Sub FitTradePanel()
+        Dim nWidth As Integer = ctlTrade.ActualWidth()
+        ctlTrade.Size = New Size(nWidth, ctlTrade.ActualHeight())
+        Dim nClientWidth As Integer = nWidth + (tabManager.Width - tabTrade.ClientSize.Width) + 8
+        If Me.ClientSize.Width < nClientWidth Then Me.ClientSize = New Size(nClientWidth, Me.ClientSize.Height)
+    End Sub
+
+    Private Sub ctlTrade_OnLayoutPerformed() Handles ctlTrade.OnLayoutPerformed
+        If Not mbLoading Then FitTradePanel()
+    End Sub
+
+    Private Sub ctlTrade_OnExpandCollapse() Handles ctlTrade.OnExpand, ctlTrade.OnCollapse
+        FitTradePanel()
+    End Sub
+
+    Private Sub ctlTrade_OnSubmit() Handles ctlTrade.OnSubmit
+        SubmitPlan()
+    End Sub
+
+    Private Sub ctlTrade_OnCancel() Handles ctlTrade.OnCancel
+        RaiseEvent OnSessionClosed()
     End Sub
 
     ''' <summary>Shows a changed plan (a loaded template side, an added stop) in the window.</summary>
@@ -165,6 +244,7 @@ Public Class frmTradeManager
             RaiseEvent OnPositionCheck(moDP, moTradePlan, bApplied)
         End If
         ctlPlanViewer.DisplayTradePlan(moTradePlan, moDP, COrderUtils.DefaultRoute, moTradePlan.CurrentStep, -1)
+        ctlTrade.UpdateTradePlan(moTradePlan, moTradePlan.CurrentStep, 0)
     End Sub
 
     ''' <summary>The plan as it stands in the window, with the quantity typed in.</summary>
@@ -179,10 +259,13 @@ Public Class frmTradeManager
 
     Public Sub SetSelections(ByVal nSelectedStep As Integer, ByVal nOptionItem As Integer)
         ctlPlanViewer.SetSelectedStep(nSelectedStep)
+        ctlTrade.SetSelections(nSelectedStep, nOptionItem, -1)
     End Sub
 
     Public Sub UpdatePosition(ByVal oPositionManager As IPositionManager)
         moPositionManager = oPositionManager
+        ctlTrade.UpdatePosition(oPositionManager)
+        ctlTradeSummary.UpdatePosition(oPositionManager)
     End Sub
 
     Public Sub AddTemplate(ByVal oTemplate As ITradePlanTemplate)
@@ -227,6 +310,7 @@ Public Class frmTradeManager
         End Get
         Set(ByVal value As CNSDPBase)
             moDP = value
+            ctlTrade.DP = value
             If moTradePlan IsNot Nothing AndAlso Me.Visible Then
                 ctlPlanViewer.DisplayTradePlan(moTradePlan, moDP, COrderUtils.DefaultRoute, moTradePlan.CurrentStep, -1)
             End If
@@ -267,6 +351,10 @@ Public Class frmTradeManager
 
     ''' <summary>Ends the session: the window closes for good (Dispose), the manager keeps a fresh copy.</summary>
     Public Sub Shutdown()
+        Dim oIni As New CIni(CDBUtils.BrokerageDBPath(), CDBUtils.INITableName())
+        ctlTrade.Terminate(oIni)
+        ctlTradeSummary.Terminate(oIni)
+        oIni.Dispose()
         mbShutdown = True
         Me.Close()
         Me.Dispose()
@@ -292,8 +380,12 @@ Public Class frmTradeManager
         If optShort.Checked Then LoadSelectedTemplate()
     End Sub
 
-    ''' <summary>Validates the plan through the manager; a valid plan is submitted and the window closes.</summary>
     Private Sub cmdSubmit_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdSubmit.Click
+        SubmitPlan()
+    End Sub
+
+    ''' <summary>Validates the plan through the manager; a valid plan is submitted and the window closes.</summary>
+    Private Sub SubmitPlan()
         Dim nError As ITradePlan.enuValidationError
         Dim sError As String = String.Empty
         Dim oPlan As ITradePlan = Nothing

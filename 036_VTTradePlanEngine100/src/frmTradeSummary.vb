@@ -113,26 +113,15 @@ Public Class frmTradeSummary
         mcolSymbols.Add(tSymbol)
     End Sub
 
-    ''' <summary>
-    ''' Fills the summary with the symbol's orders and positions at the broker, and the pending
-    ''' orders of its trade plan over the plan's chart data.
-    ''' </summary>
+    ''' <summary>Shows the symbol's summary (an empty one for Nothing), its trade plan's over the plan's chart data.</summary>
     Private Sub ShowSymbol(ByVal oSymbol As Object)
-        Dim colOpenOrders As New List(Of IOrder)
-        Dim colExecutedOrders As New List(Of IOrder)
-        Dim colClosedPositions As New List(Of IPosition)
-        Dim oPositionManager As IPositionManager = Nothing
         Dim oPlan As ITradePlan = Nothing
         Dim oDP As CNSDPBase = Nothing
+        Dim t As tSymbol
 
         If oSymbol IsNot Nothing Then
-            Dim t As tSymbol = CType(oSymbol, tSymbol)
             Dim nPeriodicity As enuPeriodicity, nCompression As Short
-            colOpenOrders = moClient.OpenOrderCollection.OrdersByUnderlyer(Account, t.sSymbol, t.sCountry, t.sExchange, t.nSymbolType)
-            colExecutedOrders = moClient.HistOrderCollection.ExecutedOrdersByUnderlyer(Account, t.sSymbol, t.sCountry, t.sExchange, t.nSymbolType, Date.MinValue)
-            colClosedPositions = moClient.HistPositionCollection.SubPositionsByAccount(Account).FindAll( _
-                Function(p) p.UnderlyerSymbol = t.sSymbol AndAlso p.UnderlyerCountry = t.sCountry AndAlso p.UnderlyerExchange = t.sExchange AndAlso p.UnderlyerSymbolType = t.nSymbolType)
-            oPositionManager = moClient.OpenPositionCollection.Position(Account, t.sSymbol, t.sCountry, t.sExchange, t.nSymbolType)
+            t = CType(oSymbol, tSymbol)
             oPlan = moManager.ActiveTradePlan(Account, t.sSymbol, t.sCountry, t.sExchange, t.nSymbolType)
             If oPlan IsNot Nothing Then
                 nPeriodicity = oPlan.Periodicity
@@ -142,15 +131,38 @@ Public Class frmTradeSummary
             End If
             oDP = moDataManager.GetDP(t.sSymbol, t.sCountry, t.sExchange, t.nSymbolType, nPeriodicity, nCompression)
         End If
+        ShowSummary(ctlTradeSummary, moClient, Account, t, oPlan, oDP, moOTUtility.IndicatorLib)
+    End Sub
+
+    ''' <summary>
+    ''' Fills a trade summary with a symbol's orders and positions in an account at the broker (none
+    ''' for an empty symbol), and the pending orders of the symbol's trade plan over its chart data.
+    ''' </summary>
+    Friend Shared Sub ShowSummary(ByVal ctlSummary As ctlTradeSummary, ByVal oClient As IBrokerClient, ByVal sAccount As String, ByVal tSymbol As tSymbol, _
+                                  ByVal oPlan As ITradePlan, ByVal oDP As CNSDPBase, ByVal oIndicatorLib As CIndicatorLibBase)
+        Dim colOpenOrders As New List(Of IOrder)
+        Dim colExecutedOrders As New List(Of IOrder)
+        Dim colClosedPositions As New List(Of IPosition)
+        Dim oPositionManager As IPositionManager = Nothing
+
+        If Not String.IsNullOrEmpty(tSymbol.sSymbol) Then
+            With tSymbol
+                colOpenOrders = oClient.OpenOrderCollection.OrdersByUnderlyer(sAccount, .sSymbol, .sCountry, .sExchange, .nSymbolType)
+                colExecutedOrders = oClient.HistOrderCollection.ExecutedOrdersByUnderlyer(sAccount, .sSymbol, .sCountry, .sExchange, .nSymbolType, Date.MinValue)
+                oPositionManager = oClient.OpenPositionCollection.Position(sAccount, .sSymbol, .sCountry, .sExchange, .nSymbolType)
+            End With
+            colClosedPositions = oClient.HistPositionCollection.SubPositionsByAccount(sAccount).FindAll( _
+                Function(p) p.UnderlyerSymbol = tSymbol.sSymbol AndAlso p.UnderlyerCountry = tSymbol.sCountry AndAlso p.UnderlyerExchange = tSymbol.sExchange AndAlso p.UnderlyerSymbolType = tSymbol.nSymbolType)
+        End If
 
         Dim oIni As New VTUtility100.CIni(CDBUtils.BrokerageDBPath(), CDBUtils.INITableName())
         Try
-            ctlTradeSummary.Initialize(moClient.OrderSupport, moOTUtility.IndicatorLib, oDP, colOpenOrders, colExecutedOrders, colClosedPositions, oIni)
+            ctlSummary.Initialize(oClient.OrderSupport, oIndicatorLib, oDP, colOpenOrders, colExecutedOrders, colClosedPositions, oIni)
         Finally
             oIni.Dispose()
         End Try
-        ctlTradeSummary.UpdatePosition(oPositionManager)
-        If oPlan IsNot Nothing Then ctlTradeSummary.UpdateTradePlan(oPlan, oPlan.CurrentStep, -1)
+        ctlSummary.UpdatePosition(oPositionManager)
+        If oPlan IsNot Nothing Then ctlSummary.UpdateTradePlan(oPlan, oPlan.CurrentStep, -1)
     End Sub
 
     Private Sub cmbSymbols_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles cmbSymbols.SelectedIndexChanged

@@ -206,4 +206,22 @@ Public Class TradeWindowTests
         Assert.Equal(0, Broker.OpenOrderCollection.NumOrders)
     End Sub
 
+    <Fact>
+    Public Sub TheTradeManagerFromQuickTradeSubmitsThePlanOfItsTradePanel()
+        Dim oQuick As frmTradeQuick = QuickTradeFor("IBM")
+        oQuick.Menu.MenuItems("mnuView").MenuItems(0).PerformClick()
+
+        Dim oForm As frmTradeManager = OpenForm(Of frmTradeManager)()
+        Dim ctlTrade As ctlTrade = Find(Of ctlTrade)(oForm, "ctlTrade")
+        Assert.True(ctlTrade.Visible)
+        Assert.Equal("IBM - IBM", Find(Of Label)(ctlTrade, "lblSymbol").Text)
+        TypeInto(Find(Of TextBox)(ctlTrade, "txtOrderQuantity"), "100")
+        AnswerDialog(Of frmDataNotCurrent)("cmdSubmit")
+        Find(Of Button)(ctlTrade, "cmdSubmit").PerformClick()
+
+        Assert.Empty(mcolMessages)
+        Assert.True(WaitFor(Function() HasPosition()))
+        Assert.False(oForm.Visible)
+    End Sub
+
 End Class
