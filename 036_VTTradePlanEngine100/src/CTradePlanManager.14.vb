@@ -505,9 +505,9 @@ Partial Public Class CTradePlanManager
     End Function
 
     ''' <summary>
-    ''' Shows the chart's symbol in the Quick Trade window: the account's running plan for it, or a
-    ''' new custom plan with one order (of the action, type and price asked for) to edit and
-    ''' submit. bAddStop asks the window to add a stop.
+    ''' Shows the chart's symbol in the Quick Trade window: a new custom plan with one order (of the
+    ''' action, type and price asked for) to edit and submit, and whether the account runs a plan on
+    ''' the symbol already. bAddStop asks the window to add a stop.
     ''' </summary>
     Private Function UpdateQuickTradeInternal(ByVal oDP As CNSDPBase, ByVal nRec As Integer, ByVal dPrice As Double, ByVal nOrderAction As IOrder.enuOrderAction, _
                                               ByVal sProfile As String, ByVal bDragging As Boolean, ByVal nOrderType As IOrder.enuOrderType, _
@@ -523,14 +523,12 @@ Partial Public Class CTradePlanManager
 
         oPlan = moActiveCache.GetPlan(sAccount, oDP.Symbol, oDP.Country, oDP.Exchange, oDP.SymbolType)
         bActive = oPlan IsNot Nothing AndAlso oPlan.Started AndAlso Not oPlan.Completed
-        If bActive Then
-            oPlan = oPlan.Clone(mcolAllStops, moOTUtility)
-        Else
-            oPlan = CreateCustomPlan(moClient.OrderSupport, oDP, True, nOrderAction <> IOrder.enuOrderAction.enuSellShort AndAlso nOrderAction <> IOrder.enuOrderAction.enuSell)
-            If nOrderAction <> IOrder.enuOrderAction.enuNoAction Then oPlan.Steps(0).Conditions(0).Orders()(0).OrderAction = nOrderAction
-            If nOrderType <> IOrder.enuOrderType.enuNoOrder Then oPlan.Steps(0).Conditions(0).Orders()(0).OrderType = nOrderType
-            SetupTradePlan(oPlan, oSymbol, oDP, sProfile, bDragging, nOrderType, dPrice, sAccount)
-        End If
+        ' The window edits the one order of a new custom plan; with a running plan, Submit adds that
+        ' order to it (moTradeQuick_OSubmitOrder).
+        oPlan = CreateCustomPlan(moClient.OrderSupport, oDP, True, nOrderAction <> IOrder.enuOrderAction.enuSellShort AndAlso nOrderAction <> IOrder.enuOrderAction.enuSell)
+        If nOrderAction <> IOrder.enuOrderAction.enuNoAction Then oPlan.Steps(0).Conditions(0).Orders()(0).OrderAction = nOrderAction
+        If nOrderType <> IOrder.enuOrderType.enuNoOrder Then oPlan.Steps(0).Conditions(0).Orders()(0).OrderType = nOrderType
+        SetupTradePlan(oPlan, oSymbol, oDP, sProfile, bDragging, nOrderType, dPrice, sAccount)
         oPosManager = moClient.OpenPositionCollection.Position(sAccount, oDP.Symbol, oDP.Country, oDP.Exchange, oDP.SymbolType)
         moTradeQuick.SetTradeInfo(oPlan, oPosManager, oSymbol, moDataManager, oDP, Nothing, 0, bActive)
         moTradeQuick.Show()
@@ -897,7 +895,7 @@ Partial Public Class CTradePlanManager
     ''' <summary>Cancels the working orders of a step's conditions other than the one taken.</summary>
     Private Sub CancelStepOrders(ByVal oStep As ITradeStep, ByVal oTaken As ITradeCondition)
         Dim sError As String = String.Empty
-        For Each oCondition As ITradeCondition In oStep.Conditions
+        For Each oCondition As ITradeCondition In oStep.Conditions.ToList()
             If oCondition Is oTaken Then Continue For
             For Each oOrder As ITradePlanOrder In oCondition.OrdersCopy()
                 If oOrder.OrderSubmitted AndAlso Not oOrder.OrderFilled AndAlso Not String.IsNullOrEmpty(oOrder.OrderNumber) Then

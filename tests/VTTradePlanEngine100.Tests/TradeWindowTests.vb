@@ -224,4 +224,20 @@ Public Class TradeWindowTests
         Assert.False(oForm.Visible)
     End Sub
 
+    <Fact>
+    Public Sub QuickTradeOnASymbolWithARunningPlanAddsItsOrderToThePlan()
+        EnterDefaultPlan()
+
+        Dim oForm As frmTradeQuick = QuickTradeFor("IBM")
+        Assert.Equal("IBM - IBM", Find(Of Label)(oForm, "lblSymbol").Text)
+        Find(Of RadioButton)(oForm, "optOrderSell").Checked = True
+        TypeInto(Find(Of TextBox)(oForm, "txtOrderQuantity"), "100")
+        AnswerDialog(Of frmTradeConfirm)("cmdSubmit")
+        AnswerDialog(Of frmDataNotCurrent)("cmdSubmit")
+        Find(Of Button)(oForm, "cmdSubmit").PerformClick()
+
+        Assert.True(WaitFor(Function() Not HasPosition()))
+        Assert.Empty(mcolMessages)
+    End Sub
+
 End Class
