@@ -22,6 +22,8 @@ namespace RalvaTro
             VTUtility100.modUtilityMain.goGlobals = new CGlobals();
             // The program's settings (VelmeVik.otd beside it), which its parts read and write through goGlobals.goIni.
             VTUtility100.modUtilityMain.goGlobals.goIni = new CIni(Path.Combine(modAppUtils.AppPath, "VelmeVik.otd"));
+            // The main window trades and charts live: the program runs in real-time mode.
+            VTUtility100.modUtilityMain.goGlobals.Mode = enuMode.REAL_MODE;
             // The licence and entitlement broker: nothing in the program answers its requests, so every Authorized… reads False.
             VTVotingEngine100.modVotingEngine.goSecurity = new VTVotingEngine100.CSecurity();
             VTVotingEngine100.modVotingEngine.goSecurity.Path = Path.Combine(modAppUtils.AppPath, modGlobalConstants.LICENSE_FILE);
