@@ -262,7 +262,7 @@ namespace RalvaTro
             // The mouse takes the rectangle by the middle of its top edge and drags it three bars right and 20 pixels down.
             float fX = 0, fY = 0;
             CScaling.ConvertCoordinates(tScale, true, (oDP.get_TBO(nFirst) + oDP.get_TBO(nLast)) / 2f, fHigh, ref fX, ref fY);
-            int nX = (int)fX, nY = oChart.Window.ClientSize.Height - (int)fY;
+            int nX = (int)fX, nY = (int)fY;
             int nSpacing = (int)(tScale.tDevScale.fWidth / tScale.tUserScale.fWidth);
             bool bTaken = oChart.MouseDown(MouseButtons.Left, Keys.None, nX, nY);
             oChart.MouseMove(MouseButtons.Left, Keys.None, nX + 3 * nSpacing, nY + 20);

@@ -2,7 +2,8 @@
 ' chart plainly with GDI+: the bars of the chart's data as OHLC bars, a price scale at the right,
 ' a date scale at the bottom and the symbol's name at the top, and it is the chart's IOTPicture,
 ' on which graphs and plots draw: the user scale (bars across, prices up) and the device scale it
-' maps onto (the picture's pixels, counted from its bottom-left corner, upwards), drawing buffers
+' maps onto (the picture's pixels, across from the left and down from the top; the price zone's
+' origin is its bottom-left corner and its height runs up, negative), drawing buffers
 ' that record drawing calls and replay them, lines, boxes, polygons and text.
 Imports System.Drawing
 Imports System.Drawing.Drawing2D
@@ -68,9 +69,9 @@ Partial Public Class CChart
         Dim fWidth As Single = Math.Max(1, oSize.Width - PRICE_SCALE_WIDTH - mnChevronAreaWidth)
         Dim fHeight As Single = Math.Max(1, oSize.Height - DATE_SCALE_HEIGHT - TITLE_HEIGHT)
         mtScale.tDevScale.fOriginX = 0
-        mtScale.tDevScale.fOriginY = DATE_SCALE_HEIGHT
+        mtScale.tDevScale.fOriginY = oSize.Height - DATE_SCALE_HEIGHT
         mtScale.tDevScale.fWidth = fWidth
-        mtScale.tDevScale.fHeight = fHeight
+        mtScale.tDevScale.fHeight = -fHeight
         mtScale.bUsed = True
         mtScale.bUseThisScale = True
         mtScale.nChartZone = enuPCDChartZone.enuChartZonePricePlot
@@ -118,7 +119,7 @@ Partial Public Class CChart
     End Function
 
     Private Function Row(ByVal fDevY As Single) As Single
-        Return msSize.Height - fDevY
+        Return fDevY
     End Function
 
     Private Sub BeginDraw(ByVal g As Graphics)
@@ -142,7 +143,7 @@ Partial Public Class CChart
 
         Using oGrid As New Pen(moGridColor), oScale As New Pen(moScaleColor), oText As New SolidBrush(moScaleColor)
             ' The price scale: about one level every 40 pixels, at round steps.
-            Dim fStep As Single = RoundStep(mtScale.tUserScale.fHeight * 40 / Math.Max(1, tZone.fHeight))
+            Dim fStep As Single = RoundStep(mtScale.tUserScale.fHeight * 40 / Math.Max(1, Math.Abs(tZone.fHeight)))
             Dim fLevel As Single = CSng(Math.Ceiling(mtScale.tUserScale.fOriginY / fStep) * fStep)
             Do While fLevel <= mtScale.tUserScale.fOriginY + mtScale.tUserScale.fHeight
                 Dim nRow As Integer = CInt(Row(YUserToDev(fLevel, enuScaleTypes.enuScaleDevice)))
@@ -210,10 +211,17 @@ Partial Public Class CChart
 
     ' ---- IOTPicture: scales ----
 
-    ''' <summary>The price zone's scale; both scale types map the same way (EvenPixels rounds to whole pixels).</summary>
+    ''' <summary>
+    ''' The price zone's scale; both scale types map prices the same way (EvenPixels rounds to whole
+    ''' pixels). Across, the EvenPixels scale's device origin is the column of trade plan markers
+    ''' beside the price scale, right of the price zone, where the markers are laid out.
+    ''' </summary>
     Public ReadOnly Property UserScales(ByVal nScale As enuScaleTypes) As TypeUserScale Implements IOTPicture.UserScales
         Get
-            Return mtScale
+            If nScale <> enuScaleTypes.enuScaleEvenPixels Then Return mtScale
+            Dim tScale As TypeUserScale = mtScale
+            tScale.tDevScale.fOriginX = mtScale.tDevScale.fOriginX + mtScale.tDevScale.fWidth
+            Return tScale
         End Get
     End Property
 
@@ -268,7 +276,7 @@ Partial Public Class CChart
     Public Function WithinArea(ByVal nScale As enuScaleTypes, ByVal fX As Single, ByVal fY As Single, ByVal bUser As Boolean) As Boolean Implements IOTPicture.WithinArea
         If bUser Then CScaling.ConvertCoordinates(mtScale, True, fX, fY, fX, fY)
         With mtScale.tDevScale
-            Return fX >= .fOriginX AndAlso fX <= .fOriginX + .fWidth AndAlso fY >= .fOriginY AndAlso fY <= .fOriginY + .fHeight
+            Return fX >= .fOriginX AndAlso fX <= .fOriginX + .fWidth AndAlso fY >= Math.Min(.fOriginY, .fOriginY + .fHeight) AndAlso fY <= Math.Max(.fOriginY, .fOriginY + .fHeight)
         End With
     End Function
 
@@ -474,9 +482,9 @@ Partial Public Class CChart
         End If
     End Function
 
-    ''' <summary>Text in the box whose bottom-left corner is (fX, fY), placed in it as nFormat says.</summary>
+    ''' <summary>Text in the box from (fX, fY) to (fX + fWidth, fY + fHeight), placed in it as nFormat says.</summary>
     Public Sub Text(ByVal sText As String, ByVal fX As Single, ByVal fY As Single, ByVal fWidth As Single, ByVal fHeight As Single, ByVal nColor As Integer, ByVal oFont As Object, Optional ByVal nFormat As enuTextFormat = enuTextFormat.enuTextFormatLeftTop) Implements IOTPicture.Text
-        Dim oCorner As PointF = ToPixel(fX, fY + fHeight)
+        Dim oCorner As PointF = ToPixel(fX, If(Row(fY) <= Row(fY + fHeight), fY, fY + fHeight))
         Dim oBox As New RectangleF(oCorner.X, oCorner.Y, fWidth, fHeight)
         Dim oGdiFont As Font = ToFont(oFont)
         Draw(Sub(g)
@@ -489,8 +497,8 @@ Partial Public Class CChart
     ''' <summary>Text at (fX, fY) placed as nFormat says, cut off outside the box from fLeft to fRight and fBottom to fTop.</summary>
     Public Sub ClipText(ByVal fX As Single, ByVal fY As Single, ByVal nFormat As enuTextFormat, ByVal fLeft As Single, ByVal fRight As Single, ByVal fTop As Single, ByVal fBottom As Single, ByVal sText As String, ByVal nColor As Integer, ByVal oFont As Object) Implements IOTPicture.ClipText
         Dim oPoint As PointF = ToPixel(fX, fY)
-        Dim oTopLeft As PointF = ToPixel(fLeft, Math.Max(fTop, fBottom)), oBottomRight As PointF = ToPixel(fRight, Math.Min(fTop, fBottom))
-        Dim oClip As RectangleF = RectangleF.FromLTRB(oTopLeft.X, oTopLeft.Y, oBottomRight.X, oBottomRight.Y)
+        Dim oCorner1 As PointF = ToPixel(fLeft, fTop), oCorner2 As PointF = ToPixel(fRight, fBottom)
+        Dim oClip As RectangleF = RectangleF.FromLTRB(oCorner1.X, Math.Min(oCorner1.Y, oCorner2.Y), oCorner2.X, Math.Max(oCorner1.Y, oCorner2.Y))
         Dim oGdiFont As Font = ToFont(oFont)
         Draw(Sub(g)
                  Dim oState As GraphicsState = g.Save()

@@ -169,7 +169,11 @@ Partial Public Class CChart
     Public Sub Paint(ByVal g As Graphics, ByVal oSize As Size)
         Dim oBroker As IBrokerManager = modUtilityMain.goBrokerManager
         mnChevronAreaWidth = 0
-        If oBroker IsNot Nothing AndAlso moDP IsNot Nothing Then mnChevronAreaWidth = oBroker.ChevronAreaWidth(ChartID, Me, moDP)
+        If oBroker IsNot Nothing AndAlso moDP IsNot Nothing Then
+            ' The broker manager measures its markers on the chart's scales at this size.
+            Layout(oSize)
+            mnChevronAreaWidth = oBroker.ChevronAreaWidth(ChartID, Me, moDP)
+        End If
         Layout(oSize)
         BeginDraw(g)
         Try
@@ -252,15 +256,15 @@ Partial Public Class CChart
 
     ''' <summary>The mouse pressed at pixel (nX, nY) of the chart's window.</summary>
     Public Function MouseDown(ByVal nButtons As MouseButtons, ByVal nKeys As Keys, ByVal nX As Integer, ByVal nY As Integer) As Boolean
-        Return MouseEvent(enuMouseEvent.Down, Buttons(nButtons), KeyMasks(nKeys), nX, msSize.Height - nY)
+        Return MouseEvent(enuMouseEvent.Down, Buttons(nButtons), KeyMasks(nKeys), nX, nY)
     End Function
 
     Public Function MouseMove(ByVal nButtons As MouseButtons, ByVal nKeys As Keys, ByVal nX As Integer, ByVal nY As Integer) As Boolean
-        Return MouseEvent(enuMouseEvent.Move, Buttons(nButtons), KeyMasks(nKeys), nX, msSize.Height - nY)
+        Return MouseEvent(enuMouseEvent.Move, Buttons(nButtons), KeyMasks(nKeys), nX, nY)
     End Function
 
     Public Function MouseUp(ByVal nButtons As MouseButtons, ByVal nKeys As Keys, ByVal nX As Integer, ByVal nY As Integer) As Boolean
-        Return MouseEvent(enuMouseEvent.Up, Buttons(nButtons), KeyMasks(nKeys), nX, msSize.Height - nY)
+        Return MouseEvent(enuMouseEvent.Up, Buttons(nButtons), KeyMasks(nKeys), nX, nY)
     End Function
 
     ' ---- IOTGraphManager: the chart's own drawing objects ----
@@ -292,7 +296,13 @@ Partial Public Class CChart
 
     ''' <summary>A plug-in's plot on the chart, created by its ProgID ("Assembly.Class").</summary>
     Public Function CreateSystemPlot(ByVal oDP As IOTDP, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short, ByVal sCaption As String, ByVal sName As String, ByVal nPlotType As enuPlotType, ByVal sProgId As String, ByVal oChild As Object) As IOTSystemPlotEx Implements IOTGraphManager.CreateSystemPlot
-        Dim oPlot As CSystemPlotExBase = CType(Activator.CreateInstance(sProgId.Substring(0, sProgId.IndexOf("."c)), sProgId).Unwrap(), CSystemPlotExBase)
+        Dim oPlot As CSystemPlotExBase
+        If sProgId.IndexOf("."c) < 0 Then
+            ' A ProgID without its library names no plug-in: the child (oChild) draws on a plot of the chart's own.
+            oPlot = New CChartPlot
+        Else
+            oPlot = CType(Activator.CreateInstance(sProgId.Substring(0, sProgId.IndexOf("."c)), sProgId).Unwrap(), CSystemPlotExBase)
+        End If
         oPlot.Name = sName
         oPlot.ProgID = sProgId
         oPlot.Initialize(Me, oDP, nPeriodicity, nCompression, sCaption, nPlotType, enuPCDChartZone.enuChartZoneSystemPlot)
@@ -492,9 +502,47 @@ Partial Public Class CChart
         Return oChart
     End Function
 
-    ''' <summary>The plot that the chart hands the broker manager with its bars (a system plot of the chart's own).</summary>
+    ''' <summary>
+    ''' A system plot of the chart's own (the one it hands the broker manager with its bars, and those
+    ''' its graphs create for themselves): what is plotted over the price bars is also drawn on the
+    ''' picture of its graph manager, into whatever buffer is enabled there.
+    ''' </summary>
     Private Class CChartPlot
         Inherits CSystemPlotExBase
+
+        ''' <summary>The device point of a record's bar at the value fValue; False when there is no picture or bar.</summary>
+        Private Function DevicePoint(ByVal nRec As Integer, ByVal fValue As Single, ByRef fX As Single, ByRef fY As Single) As Boolean
+            Dim oDP As CNSDPBase = TryCast(moDP, CNSDPBase)
+            If moGraphManager Is Nothing OrElse moGraphManager.OTPicture Is Nothing OrElse oDP Is Nothing OrElse nRec < 0 OrElse nRec >= oDP.NumRec Then Return False
+            CScaling.ConvertCoordinates(moGraphManager.OTPicture.UserScales(enuScaleTypes.enuScaleDevice), True, oDP.TBO(nRec), fValue, fX, fY)
+            Return True
+        End Function
+
+        Private Sub DrawLine(ByVal nRec1 As Integer, ByVal fValue1 As Single, ByVal nRec2 As Integer, ByVal fValue2 As Single, ByVal nColor As Integer, ByVal nStyle As enuLineStyle, ByVal nWidth As Integer)
+            Dim fX1, fY1, fX2, fY2 As Single
+            If Not DevicePoint(nRec1, fValue1, fX1, fY1) OrElse Not DevicePoint(nRec2, fValue2, fX2, fY2) Then Return
+            Dim oPicture As IOTPicture = moGraphManager.OTPicture
+            oPicture.LineStyle = nStyle
+            oPicture.LineWidth = nWidth
+            oPicture.Line(0, fX1, fY1, fX2, fY2, nColor)
+            oPicture.LineStyle = enuLineStyle.enuLineStyleSolid
+            oPicture.LineWidth = 1
+        End Sub
+
+        ''' <summary>The line through the values from bar to bar; a single bar's value is drawn a bar wide.</summary>
+        Public Overrides Sub PlotPriceIndicator(ByVal nStartRec As Integer, ByVal nEndRec As Integer, ByVal afValues() As Single, ByVal nColor As Integer, ByVal nStyle As enuLineStyle, ByVal nWidth As Integer)
+            MyBase.PlotPriceIndicator(nStartRec, nEndRec, afValues, nColor, nStyle, nWidth)
+            If afValues Is Nothing OrElse afValues.Length = 0 Then Return
+            If nEndRec <= nStartRec Then DrawLine(nStartRec, afValues(0), nStartRec + 1, afValues(0), nColor, nStyle, nWidth)
+            For nRec As Integer = nStartRec To Math.Min(nEndRec, nStartRec + afValues.Length - 1) - 1
+                DrawLine(nRec, afValues(nRec - nStartRec), nRec + 1, afValues(nRec - nStartRec + 1), nColor, nStyle, nWidth)
+            Next
+        End Sub
+
+        Public Overrides Sub PlotPriceVerticalMarker(ByVal nRec As Integer, ByVal fHigh As Single, ByVal fLow As Single, ByVal nColor As Integer, ByVal nStyle As enuLineStyle, ByVal nWidth As Integer)
+            MyBase.PlotPriceVerticalMarker(nRec, fHigh, fLow, nColor, nStyle, nWidth)
+            DrawLine(nRec, fHigh, nRec, fLow, nColor, nStyle, nWidth)
+        End Sub
     End Class
 
 End Class
