@@ -337,50 +337,43 @@ Public Class CBrokerManager
 
 #Region "Charts"
 
-    ''' <summary>The trade plan graph the default broker's manager keeps for a chart (Nothing for none).</summary>
-    Private Function ChartGraph(ByVal sChartID As String) As CGraphBase
-        If TradePlanManager Is Nothing Then Return Nothing
-        Return TradePlanManager.Item(sChartID)
+    ''' <summary>The default broker's trade plan manager, which keeps a plot manager for each chart that draws.</summary>
+    Private Function ChartPlans() As VTTradePlanEngine100.CTradePlanManager
+        Return TryCast(TradePlanManager, VTTradePlanEngine100.CTradePlanManager)
     End Function
 
-    ''' <summary>The chart's trade plan graph draws itself when the chart draws.</summary>
+    ''' <summary>The chart's trade plan markers, stops and curves are drawn into its buffers.</summary>
     Public Sub DrawIntoBuffers(ByVal oDP As CNSDPBase, ByVal oPlot As CSystemPlotBase, ByVal sChartID As String) Implements IBrokerManager.DrawIntoBuffers
-        Dim oGraph As CGraphBase = ChartGraph(sChartID)
-        If oGraph Is Nothing OrElse oDP Is Nothing OrElse oDP.NumRec <= 0 Then Exit Sub
-        oGraph.Draw(0, 0, 0, 0, 0, oDP.NumRec - 1)
+        If ChartPlans() IsNot Nothing Then ChartPlans().DrawIntoBuffers(oDP, oPlot, sChartID)
     End Sub
 
     Public Sub DrawBuffers(ByVal sChartID As String) Implements IBrokerManager.DrawBuffers
-        Dim oGraph As CGraphBase = ChartGraph(sChartID)
-        If oGraph IsNot Nothing Then oGraph.Draw(0, 0, 0, 0, 0, 0)
+        If ChartPlans() IsNot Nothing Then ChartPlans().DrawBuffers(sChartID)
     End Sub
 
     Public Sub DestroyPlot(ByVal sChartID As String) Implements IBrokerManager.DestroyPlot
-        Dim oGraph As CGraphBase = ChartGraph(sChartID)
-        If oGraph IsNot Nothing Then oGraph.Terminate()
+        If ChartPlans() IsNot Nothing Then ChartPlans().DestroyPlot(sChartID)
     End Sub
 
     Public Function MouseMove(ByVal nButton As enuMouseButtons, ByVal Shift As enuKeyMasks, ByVal fX As Single, ByVal fY As Single, ByVal fOri_X As Single, ByVal fOri_Y As Single, _
                               ByVal fWidth As Single, ByVal fHeight As Single, ByVal sChartID As String) As Boolean Implements IBrokerManager.MouseMove
-        Dim oGraph As CGraphBase = ChartGraph(sChartID)
-        Return oGraph IsNot Nothing AndAlso oGraph.MouseMove(nButton, Shift, fX, fY, fOri_X, fOri_Y, fWidth, fHeight)
+        Return ChartPlans() IsNot Nothing AndAlso ChartPlans().MouseMove(nButton, Shift, fX, fY, fOri_X, fOri_Y, fWidth, fHeight, sChartID)
     End Function
 
     Public Function MouseDown(ByVal nButton As enuMouseButtons, ByVal Shift As enuKeyMasks, ByVal fX As Single, ByVal fY As Single, ByVal fOri_X As Single, ByVal fOri_Y As Single, _
                               ByVal fWidth As Single, ByVal fHeight As Single, ByVal sChartID As String) As Boolean Implements IBrokerManager.MouseDown
-        Dim oGraph As CGraphBase = ChartGraph(sChartID)
-        Return oGraph IsNot Nothing AndAlso oGraph.MouseDown(nButton, Shift, fX, fY, fOri_X, fOri_Y, fWidth, fHeight)
+        Return ChartPlans() IsNot Nothing AndAlso ChartPlans().MouseDown(nButton, Shift, fX, fY, fOri_X, fOri_Y, fWidth, fHeight, sChartID)
     End Function
 
     Public Function MouseUp(ByVal Button As enuMouseButtons, ByVal Shift As enuKeyMasks, ByVal fX As Single, ByVal fY As Single, ByVal fOri_X As Single, ByVal fOri_Y As Single, _
                             ByVal fWidth As Single, ByVal fHeight As Single, ByVal sChartID As String) As Boolean Implements IBrokerManager.MouseUp
-        Dim oGraph As CGraphBase = ChartGraph(sChartID)
-        Return oGraph IsNot Nothing AndAlso oGraph.MouseUp(Button, Shift, fX, fY, fOri_X, fOri_Y, fWidth, fHeight)
+        Return ChartPlans() IsNot Nothing AndAlso ChartPlans().MouseUp(Button, Shift, fX, fY, fOri_X, fOri_Y, fWidth, fHeight, sChartID)
     End Function
 
-    ''' <summary>No chart asks the broker manager for a chevron area: the chart's trade plan graph keeps its own.</summary>
+    ''' <summary>The width of the chart's column of trade plan markers beside its price scale (the chart's plot manager is made here, on its picture).</summary>
     Public Function ChevronAreaWidth(ByVal sChartID As String, ByVal oPicture As IOTPicture, ByVal oDP As CNSDPBase) As Integer Implements IBrokerManager.ChevronAreaWidth
-        Return 0
+        If ChartPlans() Is Nothing Then Return 0
+        Return ChartPlans().ChevronAreaWidth(sChartID, oPicture, oDP)
     End Function
 
 #End Region

@@ -644,5 +644,71 @@ Partial Public Class CTradePlanManager
     End Property
 #End Region
 
+#Region "Chart plots"
+    ''' <summary>
+    ''' The chart's plot manager, made the first time the chart asks and kept under its chart ID,
+    ''' where Item finds it; each time it is set up on the chart's picture and its bars as they are
+    ''' now, with the chart as its graph manager.
+    ''' </summary>
+    Private Function ChartPlot(ByVal sChartID As String, ByVal oPicture As IOTPicture, ByVal oDP As CNSDPBase) As CTradePlanPlotManager
+        Dim oPlot As CTradePlanPlotManager = TryCast(Item(sChartID), CTradePlanPlotManager)
+        If oPlot Is Nothing Then
+            oPlot = New CTradePlanPlotManager(Me, moDataManager, moOTUtility)
+            mcolTradePlanPlots.Add(sChartID, oPlot)
+        End If
+        oPlot.Initialize(oPicture, TryCast(oPicture, IOTGraphManager), oDP)
+        Return oPlot
+    End Function
+
+    ''' <summary>The width the chart leaves beside its price scale for the plan's markers (0 when it draws none).</summary>
+    Public Function ChevronAreaWidth(ByVal sChartID As String, ByVal oPicture As IOTPicture, ByVal oDP As CNSDPBase) As Integer
+        If oPicture Is Nothing OrElse oDP Is Nothing Then Return 0
+        Return ChartPlot(sChartID, oPicture, oDP).ChevronAreaWidth()
+    End Function
+
+    ''' <summary>Draws the plan of the chart's symbol (markers, stops, option curves) into the chart's buffers.</summary>
+    Public Sub DrawIntoBuffers(ByVal oDP As CNSDPBase, ByVal oPlot As CSystemPlotBase, ByVal sChartID As String)
+        Dim oPlotManager As CTradePlanPlotManager = TryCast(Item(sChartID), CTradePlanPlotManager)
+        If oPlotManager Is Nothing OrElse oDP Is Nothing OrElse oDP.NumRec <= 0 Then Exit Sub
+        Dim oPicture As IOTPicture = CType(oPlotManager, IOTGraphManager).OTPicture
+        If oPicture Is Nothing Then Exit Sub
+        Dim tZone As tScale = oPicture.UserScales(enuScaleTypes.enuScaleDevice).tDevScale
+        oPlotManager.Draw(tZone.fOriginX, tZone.fOriginY, tZone.fWidth, tZone.fHeight, 0, oDP.NumRec - 1)
+    End Sub
+
+    ''' <summary>Replays what DrawIntoBuffers drew for the chart.</summary>
+    Public Sub DrawBuffers(ByVal sChartID As String)
+        Dim oPlotManager As CTradePlanPlotManager = TryCast(Item(sChartID), CTradePlanPlotManager)
+        If oPlotManager IsNot Nothing Then oPlotManager.DrawBuffers()
+    End Sub
+
+    ''' <summary>The chart closed or shows other bars: its plot manager lets go of them and is dropped.</summary>
+    Public Sub DestroyPlot(ByVal sChartID As String)
+        Dim oPlotManager As CTradePlanPlotManager = TryCast(Item(sChartID), CTradePlanPlotManager)
+        If oPlotManager Is Nothing Then Exit Sub
+        mcolTradePlanPlots.Remove(sChartID)
+        oPlotManager.Terminate()
+        CType(oPlotManager, IDisposable).Dispose()
+    End Sub
+
+    Public Function MouseMove(ByVal nButton As enuMouseButtons, ByVal Shift As enuKeyMasks, ByVal fX As Single, ByVal fY As Single, ByVal fOri_X As Single, ByVal fOri_Y As Single, _
+                              ByVal fWidth As Single, ByVal fHeight As Single, ByVal sChartID As String) As Boolean
+        Dim oPlotManager As CGraphBase = Item(sChartID)
+        Return oPlotManager IsNot Nothing AndAlso oPlotManager.MouseMove(nButton, Shift, fX, fY, fOri_X, fOri_Y, fWidth, fHeight)
+    End Function
+
+    Public Function MouseDown(ByVal nButton As enuMouseButtons, ByVal Shift As enuKeyMasks, ByVal fX As Single, ByVal fY As Single, ByVal fOri_X As Single, ByVal fOri_Y As Single, _
+                              ByVal fWidth As Single, ByVal fHeight As Single, ByVal sChartID As String) As Boolean
+        Dim oPlotManager As CGraphBase = Item(sChartID)
+        Return oPlotManager IsNot Nothing AndAlso oPlotManager.MouseDown(nButton, Shift, fX, fY, fOri_X, fOri_Y, fWidth, fHeight)
+    End Function
+
+    Public Function MouseUp(ByVal Button As enuMouseButtons, ByVal Shift As enuKeyMasks, ByVal fX As Single, ByVal fY As Single, ByVal fOri_X As Single, ByVal fOri_Y As Single, _
+                            ByVal fWidth As Single, ByVal fHeight As Single, ByVal sChartID As String) As Boolean
+        Dim oPlotManager As CGraphBase = Item(sChartID)
+        Return oPlotManager IsNot Nothing AndAlso oPlotManager.MouseUp(Button, Shift, fX, fY, fOri_X, fOri_Y, fWidth, fHeight)
+    End Function
+#End Region
+
 #End Region 'Methods
 End Class 'CTradePlanManager
