@@ -37,8 +37,12 @@ namespace RalvaTro
         {
         }
 
+        /// <summary>View &gt; Fulcrum Manager: the list of the default broker's active and expired fulcrums.</summary>
         public void mnuViewFulcrumManagerClick()
         {
+            IBrokerManager oBroker = modUtilityMain.goBrokerManager;
+            if (oBroker == null || oBroker.TradePlanManager == null || oBroker.TradePlanManager.FulcrumManager == null) return;
+            oBroker.TradePlanManager.FulcrumManager.ShowFulcrumList();
         }
 
         public void mnuViewPlaybackFeatureClick()

@@ -11,7 +11,7 @@ Imports VTUtility100
 ''' </summary>
 <ComClass(CCoreLibClassID, CCoreLibInterfaceID)> _
 Public Class CCoreLib
-    Implements IOTUtility
+    Implements IOTUtility, IFulcrumNotify
 
     Private ReadOnly msProfileName As String
     Private moIndicatorLib As CIndicatorLibBase
@@ -123,6 +123,17 @@ Public Class CCoreLib
         For Each oChart As INSChart In ChartsOf(sSymbol, sCountry, sExchange, nSymbolType)
             oChart.SetDirty("RefreshChart")
         Next
+    End Sub
+
+    Private ReadOnly Property FulcrumNotifyName() As String Implements IFulcrumNotify.Name
+        Get
+            Return "Utility"
+        End Get
+    End Property
+
+    ''' <summary>A fulcrum fired (the trade-plan engine tells the utility object): its symbol's charts show it fired.</summary>
+    Public Sub FulcrumFired(ByVal oFulcrum As IFulcrum) Implements IFulcrumNotify.FulcrumFired
+        RefreshChart(oFulcrum.Symbol, oFulcrum.Country, oFulcrum.Exchange, oFulcrum.SymbolType)
     End Sub
 
     ''' <summary>Switches the charts between all sessions and the regular session (goGlobals.AllSessions) and redraws the symbol's.</summary>

@@ -151,11 +151,14 @@ Friend Class frmEditFulcrum
         Else
             RaiseEvent OnUpdateFulcrum()
         End If
+        ' The manager lets go of the editor once it has the fulcrum: the edit session is over.
+        If Not IsDisposed Then Close()
     End Sub
 
     Private Sub cmdCancel_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdCancel.Click
         mbDone = True
         RaiseEvent OnCancelEdit()
+        If Not IsDisposed Then Close()
     End Sub
 
     Private Sub SettingsChanged(ByVal sender As Object, ByVal e As EventArgs) Handles optLong.CheckedChanged, optShort.CheckedChanged, optBoth.CheckedChanged

@@ -187,7 +187,7 @@ Friend Class frmFulcrumList
         End Try
     End Sub
 
-    Private Sub tdbExpiredFulcrums_HeadClick(ByVal sender As Object, ByVal e As C1.Win.C1TrueDBGrid.ColEventArgs)
+    Private Sub tdbExpiredFulcrums_HeadClick(ByVal sender As Object, ByVal e As C1.Win.C1TrueDBGrid.ColEventArgs) Handles tdbExpiredFulcrums.HeadClick
         Dim sNativeStack As String = String.Empty
         Try
             moGridExpiredFulcrums.SelectRow(-1)
