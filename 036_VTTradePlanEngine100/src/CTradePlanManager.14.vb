@@ -976,6 +976,8 @@ Partial Public Class CTradePlanManager
             tState.nNumSteps = oPlan.Steps.Count
             tState.bOptionsOnly = oPlan.HasOptionOrders AndAlso oPlan.UnderlyerLegID < 0
             tState.fEntryLevel = CSng(oPlan.GetRecentOrderLevel(oPlan.UnderlyerLegID, oDP, nLastRec))
+            ' The position's marker stands at the underlyer's entry.
+            tState.fUnderlyerLevel = tState.fEntryLevel
             ReDim tState.anStepRecs(oPlan.Steps.Count - 1)
             For nStep As Integer = 0 To oPlan.Steps.Count - 1
                 tState.anStepRecs(nStep) = If(oPlan.Steps(nStep).Started, CTradePlanUtils.GetStepStartRec(oPlan.Steps(nStep), oDP), -1)

@@ -1794,9 +1794,10 @@ Public Class CTradePlanPlotManager
 
                         If tStateInfo.nCurrentStep > 0 Then
                             ' When bInitial is False, slot 1 shows the drag chevron at the stored
-                            ' order level, slot 0 is hidden and unmarked, and slot 1 is marked
-                            ' clicked so the move continues. When True, slot 0 keeps its own
-                            ' stored price and the order level is cleared.
+                            ' order level, slot 0 is hidden and unmarked, and slot 1 stays marked
+                            ' clicked while it is the chevron being moved, so its move continues.
+                            ' When True, slot 0 keeps its own stored price and the order level is
+                            ' cleared.
                             If Not bInitial Then
                                 nCtrlName = nInitialColor
                                 nTextColor = nNotDisplayedColor
@@ -1804,7 +1805,7 @@ Public Class CTradePlanPlotManager
                                 fLevel = mtState.fOrderLevel
                                 matTradingChevron(nType - 1).bClicked = False
                                 matTradingChevron(nType - 1).bAvailable = False
-                                matTradingChevron(nType).bClicked = True
+                                matTradingChevron(nType).bClicked = (mtState.nClicked = nType)
                             Else
                                 nCtrlName = nChevronColor
                                 nTextColor = &HFF000000
@@ -2058,7 +2059,7 @@ Public Class CTradePlanPlotManager
                 fLevel = mtState.fOrderLevel
                 matTradingChevron(nType - 1).bClicked = False
                 matTradingChevron(nType - 1).bAvailable = False
-                matTradingChevron(nType).bClicked = True
+                matTradingChevron(nType).bClicked = (mtState.nClicked = nType)
             Else
                 nCtrlName = nChevronColor
                 nTextColor = &HFF000000
@@ -3271,8 +3272,8 @@ Public Class CTradePlanPlotManager
         fPrice = matTradingChevron(nParent).fPriceDev2
 
 
-        CScaling.ConvertCoordinates(moPicture.UserScales(enuScaleTypes.enuScaleEvenPixels), True, 0, fPrice, fPriceDev, fPointer)
-        fPointer = ClipTradingChevron(fPointer, fPriceTop, fVolumeBase, bClippedTop, bClippedBottom)
+        CScaling.ConvertCoordinates(moPicture.UserScales(enuScaleTypes.enuScaleEvenPixels), True, 0, fPrice, fNeutral, fPriceDev)
+        fPriceDev = ClipTradingChevron(fPriceDev, fPriceTop, fVolumeBase, bClippedTop, bClippedBottom)
 
         fNonPriceLines = ClipTradingChevron(fSum2 + mnMaxHeightBottom, fPriceTop, fVolumeBase, bClippedTop, bClippedBottom)
 

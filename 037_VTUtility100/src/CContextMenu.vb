@@ -53,13 +53,13 @@ Imports DravoNo.modOTError
 		Dim sNativeException As String = String.Empty
 		
 		Try
-			' Show needs a Control, so a zero-size control is placed inside the host window at nX,
-			' nY and the menu opens at its origin. Initialize must run first because moContextMenu
-			' is set only there.
+			' Show needs a Control, so a zero-size control is placed inside the host window at the
+			' screen point nX, nY and the menu opens at its origin. Initialize must run first because
+			' moContextMenu is set only there.
 			Call modAppUtils.SetParent(moDummyCtl.Handle, hWnd)
 			
 			moDummyCtl.Size = New System.Drawing.Size(0, 0)
-			moDummyCtl.Location = New System.Drawing.Point(nX, nY)
+			moDummyCtl.Location = If(moDummyCtl.Parent Is Nothing, New System.Drawing.Point(nX, nY), moDummyCtl.Parent.PointToClient(New System.Drawing.Point(nX, nY)))
 			
 			moContextMenu.Show(moDummyCtl, New System.Drawing.Point(0, 0))
 		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeException)

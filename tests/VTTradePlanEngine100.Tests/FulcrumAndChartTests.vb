@@ -221,6 +221,8 @@ Public Class FulcrumAndChartTests
         Dim nNewRow As Integer = nRow + 40
         Assert.True(oChart.MouseDown(MouseButtons.Left, Keys.None, nColumn + 12, nRow))
         Assert.True(oChart.MouseMove(MouseButtons.Left, Keys.None, nColumn + 12, nNewRow))
+        ' the chart redraws while the stop is dragged
+        oChart.Render(New Size(600, 400))
         oChart.MouseUp(MouseButtons.Left, Keys.None, nColumn + 12, nNewRow)
         Dim fNewStop As Single = CSng(Broker.OpenOrderCollection.Orders.Single.StopPrice)
         Assert.True(fNewStop < fStop)
