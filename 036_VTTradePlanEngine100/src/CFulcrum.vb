@@ -60,53 +60,54 @@ Public Class CFulcrum
 
     Public Function Clone() As IFulcrum Implements IFulcrum.Clone
         Dim oClone As New CFulcrum
-        oClone.CopyProperties(Me)
+        CopyProperties(oClone)
         Return oClone
     End Function
 
+    ''' <summary>Gives oFulcrum every setting of this one (the fulcrum manager saves an edit into the stored fulcrum so).</summary>
     Public Sub CopyProperties(ByVal oFulcrum As IFulcrum) Implements IFulcrum.CopyProperties
-        m_FulcrumID = oFulcrum.FulcrumID
-        m_State = oFulcrum.State
-        m_AdjustPosition = oFulcrum.AdjustPosition
-        m_ATRPeriods = oFulcrum.ATRPeriods
-        m_ArmedCondition = oFulcrum.ArmedCondition
-        m_Broker = oFulcrum.Broker
-        m_Symbol = oFulcrum.Symbol
-        m_Country = oFulcrum.Country
-        m_Exchange = oFulcrum.Exchange
-        m_SymbolType = oFulcrum.SymbolType
-        m_Periodicity = oFulcrum.Periodicity
-        m_Compression = oFulcrum.Compression
-        m_Date1 = oFulcrum.Date1
-        m_Date2 = oFulcrum.Date2
-        m_DateActivated = oFulcrum.DateActivated
-        m_DateExpired = oFulcrum.DateExpired
-        m_DateLastAnalyzed = oFulcrum.DateLastAnalyzed
-        m_Price1 = oFulcrum.Price1
-        m_Price2 = oFulcrum.Price2
-        m_TradingCushionActive = oFulcrum.TradingCushionActive
-        m_TradingCushion = oFulcrum.TradingCushion
-        m_TradingCushionUnit = oFulcrum.TradingCushionUnit
-        m_TradingUpperCushionLevel = oFulcrum.TradingUpperCushionLevel
-        m_TradingLowerCushionLevel = oFulcrum.TradingLowerCushionLevel
-        m_FulcrumCushionActive = oFulcrum.FulcrumCushionActive
-        m_FulcrumCushion = oFulcrum.FulcrumCushion
-        m_FulcrumCushionUnit = oFulcrum.FulcrumCushionUnit
-        m_FulcrumUpperCushionLevel = oFulcrum.FulcrumUpperCushionLevel
-        m_FulcrumLowerCushionLevel = oFulcrum.FulcrumLowerCushionLevel
-        m_FulcrumLevel = oFulcrum.FulcrumLevel
-        m_RespectSignalDirection = oFulcrum.RespectSignalDirection
-        m_AlwaysActive = oFulcrum.AlwaysActive
-        m_PeriodsActive = oFulcrum.PeriodsActive
-        m_PeriodsRemaining = oFulcrum.PeriodsRemaining
-        m_AccountName = oFulcrum.AccountName
-        m_InitialQuantity = oFulcrum.InitialQuantity
-        m_TradePlan = oFulcrum.TradePlan
-        m_ArmedRule = oFulcrum.ArmedRule
-        m_TradeRule = oFulcrum.TradeRule
-        m_TradeCondition = oFulcrum.TradeCondition
-        m_ReActivateCount = oFulcrum.ReActivateCount
-        m_ArmWithinZone = oFulcrum.ArmWithinZone
+        oFulcrum.FulcrumID = m_FulcrumID
+        oFulcrum.State = m_State
+        oFulcrum.AdjustPosition = m_AdjustPosition
+        oFulcrum.ATRPeriods = m_ATRPeriods
+        oFulcrum.ArmedCondition = m_ArmedCondition
+        oFulcrum.Broker = m_Broker
+        oFulcrum.Symbol = m_Symbol
+        oFulcrum.Country = m_Country
+        oFulcrum.Exchange = m_Exchange
+        oFulcrum.SymbolType = m_SymbolType
+        oFulcrum.Periodicity = m_Periodicity
+        oFulcrum.Compression = m_Compression
+        oFulcrum.Date1 = m_Date1
+        oFulcrum.Date2 = m_Date2
+        oFulcrum.DateActivated = m_DateActivated
+        oFulcrum.DateExpired = m_DateExpired
+        oFulcrum.DateLastAnalyzed = m_DateLastAnalyzed
+        oFulcrum.Price1 = m_Price1
+        oFulcrum.Price2 = m_Price2
+        oFulcrum.TradingCushionActive = m_TradingCushionActive
+        oFulcrum.TradingCushion = m_TradingCushion
+        oFulcrum.TradingCushionUnit = m_TradingCushionUnit
+        oFulcrum.TradingUpperCushionLevel = m_TradingUpperCushionLevel
+        oFulcrum.TradingLowerCushionLevel = m_TradingLowerCushionLevel
+        oFulcrum.FulcrumCushionActive = m_FulcrumCushionActive
+        oFulcrum.FulcrumCushion = m_FulcrumCushion
+        oFulcrum.FulcrumCushionUnit = m_FulcrumCushionUnit
+        oFulcrum.FulcrumUpperCushionLevel = m_FulcrumUpperCushionLevel
+        oFulcrum.FulcrumLowerCushionLevel = m_FulcrumLowerCushionLevel
+        oFulcrum.FulcrumLevel = m_FulcrumLevel
+        oFulcrum.RespectSignalDirection = m_RespectSignalDirection
+        oFulcrum.AlwaysActive = m_AlwaysActive
+        oFulcrum.PeriodsActive = m_PeriodsActive
+        oFulcrum.PeriodsRemaining = m_PeriodsRemaining
+        oFulcrum.AccountName = m_AccountName
+        oFulcrum.InitialQuantity = m_InitialQuantity
+        oFulcrum.TradePlan = m_TradePlan
+        oFulcrum.ArmedRule = m_ArmedRule
+        oFulcrum.TradeRule = m_TradeRule
+        oFulcrum.TradeCondition = m_TradeCondition
+        oFulcrum.ReActivateCount = m_ReActivateCount
+        oFulcrum.ArmWithinZone = m_ArmWithinZone
     End Sub
 
     ''' <summary>0 when every setting matches; else the order of the first setting that differs.</summary>

@@ -31,7 +31,7 @@ Public Class CFulcrumData
         Dim oStream As New MemoryStream
         Dim oWriter As New BinaryWriter(oStream)
         Dim oData As New CFulcrum
-        oData.CopyProperties(oFulcrum)
+        oFulcrum.CopyProperties(oData)
         oData.ToBinary(oWriter)
         oRS.Fields("FulcrumID").Value = oFulcrum.FulcrumID
         oRS.Fields("Broker").Value = oFulcrum.Broker

@@ -53,15 +53,14 @@ Imports DravoNo.modOTError
 		Dim sNativeException As String = String.Empty
 		
 		Try
-			' Show needs a Control, so a zero-size control is placed inside the host window at the
-			' screen point nX, nY and the menu opens at its origin. Initialize must run first because
+			' Show needs a Control: a zero-size control is placed inside the host window, and the
+			' menu opens on the host at the screen point nX, nY. Initialize must run first because
 			' moContextMenu is set only there.
 			Call modAppUtils.SetParent(moDummyCtl.Handle, hWnd)
 			
 			moDummyCtl.Size = New System.Drawing.Size(0, 0)
-			moDummyCtl.Location = If(moDummyCtl.Parent Is Nothing, New System.Drawing.Point(nX, nY), moDummyCtl.Parent.PointToClient(New System.Drawing.Point(nX, nY)))
-			
-			moContextMenu.Show(moDummyCtl, New System.Drawing.Point(0, 0))
+			Dim oHost As Control = If(moDummyCtl.Parent, moDummyCtl)
+			moContextMenu.Show(oHost, oHost.PointToClient(New System.Drawing.Point(nX, nY)))
 		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeException)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeException, False)
 		End Try

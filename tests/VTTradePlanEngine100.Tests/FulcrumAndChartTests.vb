@@ -177,8 +177,16 @@ Public Class FulcrumAndChartTests
     End Sub
 
     <Fact>
-    Public Sub AFulcrumIsKeptInTheBrokerageAndTheNextStartRestoresIt()
-        Dim nID As Integer = DrawFulcrum(StartBrokerage(), 111)
+    Public Sub AFulcrumIsKeptInTheBrokerageAndTheNextStartRestoresItAsLastEdited()
+        Dim oStarted As ITradePlanManager = StartBrokerage()
+        Dim nID As Integer = DrawFulcrum(oStarted, 111)
+        ' edited: 75 shares
+        Dim oSymbol As INSSymbol = Nothing
+        Assert.True(moCoreLib.GetSymbolInfo("IBM", "US", oSymbol))
+        Assert.True(oStarted.FulcrumManager.EditFulcrum(nID, oSymbol, IBM(), "Default"))
+        Dim oEditor As Form = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType().Name = "frmEditFulcrum")
+        FindControl(Of TextBox)(oEditor, Function(t) True).Text = "75"
+        FindControl(Of Button)(oEditor, Function(b) b.Text = "Update").PerformClick()
 
         moBrokerManager.Shutdown()
         modTradePlanEngine.gcolTemplates = Nothing
@@ -187,7 +195,7 @@ Public Class FulcrumAndChartTests
         Assert.NotNull(oFulcrum)
         Assert.Equal(111.0F, oFulcrum.Price2)
         Assert.Equal(IFulcrum.enuFulcrumState.enuArmed, oFulcrum.State)
-        Assert.Equal(100.0F, oFulcrum.InitialQuantity)
+        Assert.Equal(75.0F, oFulcrum.InitialQuantity)
         Assert.Equal("Default", oFulcrum.TradePlan)
         Assert.True(oManager.FulcrumManager.ActiveFulcrumExists("IBM", "US", "", enuSymbolType.enuSymbolTypeStock))
 
