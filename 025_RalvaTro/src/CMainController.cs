@@ -414,82 +414,207 @@ namespace RalvaTro
         }
 
         // Map popup: playback and lab mode
-        public void mnuPopupPlaybackBookmarksClick()
+        private static CPlayback Playback()
         {
+            return World().Playback;
         }
 
+        /// <summary>The window with the map's popup menus.</summary>
+        private static frmDirectX MapWindow()
+        {
+            return Application.OpenForms.OfType<frmDirectX>().FirstOrDefault();
+        }
+
+        /// <summary>Bookmarks: the playback's bookmarked dates, kept as the dialog leaves them; the map goes to the one chosen.</summary>
+        public void mnuPopupPlaybackBookmarksClick()
+        {
+            using (var oForm = new frmDateBookmarks(Playback().Bookmarks, Playback().CurrentDate ?? System.DateTime.Today))
+            {
+                if (oForm.ShowDialog() != DialogResult.OK)
+                    return;
+                Playback().Bookmarks.Clear();
+                Playback().Bookmarks.AddRange(oForm.Bookmarks);
+                Playback().Save();
+                if (oForm.SelectedDate.HasValue)
+                    Playback().GoToDate(oForm.SelectedDate.Value);
+            }
+        }
+
+        /// <summary>
+        /// Labmode: begins lab mode at the start date given (frmLabModeBegin), where the map holds its
+        /// bar, the program's market date; the data ends at the date given. In lab mode it ends it.
+        /// </summary>
         public void mnuPopupPlaybackLabmodeClick()
         {
+            CGlobals oGlobals = modUtilityMain.goGlobals;
+            if (oGlobals.LabModeBegin)
+            {
+                oGlobals.LabModeBegin = false;
+                Playback().Stop();
+                return;
+            }
+            using (var oForm = new frmLabModeBegin(oGlobals.LabModeStartDate == default(System.DateTime) ? System.DateTime.Today : oGlobals.LabModeStartDate,
+                oGlobals.LabModeEndDataDate == default(System.DateTime) ? System.DateTime.Today : oGlobals.LabModeEndDataDate))
+            {
+                if (oForm.ShowDialog() != DialogResult.OK)
+                    return;
+                oGlobals.LabModeStartDate = oForm.StartDate;
+                oGlobals.LabModeEndDataDate = oForm.EndDataDate;
+                oGlobals.LabModeBegin = true;
+                Playback().Stop();
+                Playback().GoToDate(oForm.StartDate);
+            }
         }
 
         public void mnuPopupPlaybackPauseClick()
         {
+            Playback().Pause();
         }
 
+        /// <summary>Play: the map's bar moves on over the data of the map's symbols.</summary>
         public void mnuPopupPlaybackPlayClick()
         {
+            if (!Playback().Play())
+                MessageBox.Show(modLocalize.TL("The symbols on the map have no bars."), modLocalize.TL("Play"), MessageBoxButtons.OK, MessageBoxIcon.Information);
         }
 
+        /// <summary>Properties: the time from one bar to the next while the playback plays.</summary>
         public void mnuPopupPlaybackPropertiesClick()
         {
+            int nInterval;
+            if (int.TryParse(Interaction.InputBox(modLocalize.TL("Milliseconds from one bar to the next:"), modLocalize.TL("Playback Properties"), Playback().Interval.ToString()), out nInterval) && nInterval > 0)
+            {
+                Playback().Interval = nInterval;
+                Playback().Save();
+            }
         }
 
+        /// <summary>Stop: the map shows the symbols' last bars again.</summary>
         public void mnuPopupPlaybackStopClick()
         {
+            Playback().Stop();
         }
 
+        /// <summary>The playback's items that apply are enabled; Labmode is checked in lab mode.</summary>
         public void mnuPopupPlaybackOpening()
         {
+            frmDirectX oMap = MapWindow();
+            if (oMap == null)
+                return;
+            CPlayback.enuPlaybackState nState = Playback().State;
+            oMap.mnuPopupPlaybackPlay.Enabled = nState != CPlayback.enuPlaybackState.Playing;
+            oMap.mnuPopupPlaybackPause.Enabled = nState == CPlayback.enuPlaybackState.Playing;
+            oMap.mnuPopupPlaybackStop.Enabled = nState != CPlayback.enuPlaybackState.Stopped;
+            oMap.mnuPopupPlaybackLabmode.Checked = modUtilityMain.goGlobals.LabModeBegin;
         }
 
         // Map popup: leading-indicator clocks
+        private static CClocks Clocks()
+        {
+            return World().Clocks;
+        }
+
+        /// <summary>Add Clocks: a clock of the library folder's kind on the symbol given (at first the one right-clicked last).</summary>
         public void mnuPopupLeadingIndicatorAddClockClick(string sFolderPath)
         {
+            using (var oForm = new frmSymbol(modLocalize.TL("Add Clock"), World().SelectedSymbol ?? ""))
+                if (oForm.ShowDialog() == DialogResult.OK && oForm.Symbol.Length > 0)
+                    Clocks().Add(CClocks.FromFolder(sFolderPath, oForm.Symbol));
         }
 
         public void mnuPopupLeadingIndicatorDisableGeometryServerClick()
         {
         }
 
+        /// <summary>Enable All: every clock is computed and fires.</summary>
         public void mnuPopupLeadingIndicatorEnableAllClick()
         {
+            Clocks().Items.ForEach(c => c.Enabled = true);
+            Clocks().Changed();
         }
 
+        /// <summary>Enable: the clock right-clicked is computed and fires, or, enabled, no longer.</summary>
         public void mnuPopupLeadingIndicatorEnableClick()
         {
+            if (Clocks().Selected == null)
+                return;
+            Clocks().Selected.Enabled = !Clocks().Selected.Enabled;
+            Clocks().Changed();
         }
 
         public void mnuPopupLeadingIndicatorEnableGeometryServerClick()
         {
         }
 
+        /// <summary>New Clock: a clock of the symbol, indicator and periods given (frmAddLeadingIndicator).</summary>
         public void mnuPopupLeadingIndicatorNewClockClick()
         {
+            using (var oForm = new frmAddLeadingIndicator(World().SelectedSymbol ?? ""))
+            {
+                CClock oClock = oForm.ShowDialog() == DialogResult.OK ? oForm.Clock() : null;
+                if (oClock != null)
+                    Clocks().Add(oClock);
+            }
         }
 
+        /// <summary>Properties: the periods and zones of the clock right-clicked (frmEditClockOptions).</summary>
         public void mnuPopupLeadingIndicatorPropertiesClick()
         {
+            if (Clocks().Selected == null)
+                return;
+            using (var oForm = new frmEditClockOptions(Clocks().Selected))
+            {
+                if (oForm.ShowDialog() != DialogResult.OK)
+                    return;
+                oForm.SaveSettings();
+                Clocks().Changed();
+            }
         }
 
+        /// <summary>Remove Clock: the clock right-clicked leaves the map.</summary>
         public void mnuPopupLeadingIndicatorRemoveClockClick()
         {
+            if (Clocks().Selected != null)
+                Clocks().Remove(Clocks().Selected);
         }
 
+        /// <summary>Silence All: no clock beeps when it fires.</summary>
         public void mnuPopupLeadingIndicatorSilenceAllClick()
         {
+            Clocks().Items.ForEach(c => c.Silenced = true);
+            Clocks().Changed();
         }
 
+        /// <summary>Silence: the clock right-clicked no longer beeps when it fires, or, silenced, beeps again.</summary>
         public void mnuPopupLeadingIndicatorSilenceClick()
         {
+            if (Clocks().Selected == null)
+                return;
+            Clocks().Selected.Silenced = !Clocks().Selected.Silenced;
+            Clocks().Changed();
         }
 
         // Map popup: transform multiplier
+        /// <summary>The item shows the multiplier that the map's colours take now.</summary>
         public void mnuPopupTransformMultiplierOpening()
         {
+            frmDirectX oMap = MapWindow();
+            if (oMap != null)
+                oMap.mnuPopupEditTransformMultiplier.Text = modLocalize.TL("Edit Transform Multiplier (%1)", World().TransformMultiplier.Multiplier);
         }
 
+        /// <summary>Edit Transform Multiplier: the multiplier given (frmTransformMultiplier) colours the map from now on, and is kept.</summary>
         public void mnuPopupEditTransformMultiplierClick()
         {
+            CTransformMultiplier oMultiplier = World().TransformMultiplier;
+            using (var oForm = new frmTransformMultiplier(oMultiplier.Multiplier))
+            {
+                if (oForm.ShowDialog() != DialogResult.OK)
+                    return;
+                oMultiplier.Multiplier = oForm.Multiplier;
+                oMultiplier.Save();
+                modCore.goUserInterface.Render();
+            }
         }
 
         // Map popup: positions
@@ -577,8 +702,28 @@ namespace RalvaTro
         }
 
         // Map popup: alerts
+        /// <summary>
+        /// A new alert through the alert manager's dialog, on the symbol right-clicked on the map, else
+        /// on the symbols of the group right-clicked.
+        /// </summary>
         public void mnuPopupAddAlertClick(bool bFL)
         {
+            var oWorld = (VTCore100.CWorld)VTUtility100.modUtilityMain.goWorld;
+            int nAlertID = 0;
+            if (!string.IsNullOrEmpty(oWorld.SelectedSymbol))
+            {
+                INSSymbol oSymbol = null;
+                if (VTUtility100.modUtilityMain.goOTUtility.GetSymbolInfo(oWorld.SelectedSymbol, "", ref oSymbol))
+                    VTUtility100.modUtilityMain.goAlertManager.AddRegularAlert(oSymbol, 0, false, ref nAlertID);
+            }
+            else if (oWorld.SelectedGroup != null)
+            {
+                string[] asSymbols = oWorld.SelectedGroup.Symbols.ToArray();
+                string[] asCountries = new string[asSymbols.Length];
+                string[] asExchanges = new string[asSymbols.Length];
+                enuSymbolType[] anSymbolTypes = new enuSymbolType[asSymbols.Length];
+                VTUtility100.modUtilityMain.goAlertManager.AddGroupAlert(oWorld.SelectedGroup.Name, ref asSymbols, ref asCountries, ref asExchanges, ref anSymbolTypes, ref nAlertID);
+            }
         }
 
         public void mnuPopupAlertsDeleteAllAcknowledgedClick()
@@ -890,8 +1035,25 @@ namespace RalvaTro
         }
 
         // Map popup: sectors, groups and symbols
+        /// <summary>
+        /// Add Correlated Group: in the sector right-clicked, a group of the symbol given (at first the
+        /// one right-clicked) and the data feed's symbols whose closes correlate best with its closes.
+        /// </summary>
         public void mnuPopupAddCorrelatedGroupClick()
         {
+            CSector oSector = World().SelectedSector;
+            if (oSector == null)
+                return;
+            using (var oForm = new MivoLor.frmAddCorrelatedGroup(World().SelectedSymbol ?? ""))
+            {
+                if (oForm.ShowDialog() != DialogResult.OK || oForm.Symbol.Length == 0)
+                    return;
+                var asSymbols = CWorld.CorrelatedSymbols(oForm.Symbol, oForm.Count, oForm.Bars);
+                if (asSymbols == null)
+                    MessageBox.Show(modLocalize.TL("There are no bars for %1.", oForm.Symbol), modLocalize.TL("Add Correlated Group"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                else
+                    World().AddGroup(oSector, modLocalize.TL("%1 Correlated", oForm.Symbol), asSymbols);
+            }
         }
 
         /// <summary>Add Group: a group of the name and symbols given (Add Group dialog) in the sector right-clicked.</summary>
@@ -905,20 +1067,82 @@ namespace RalvaTro
                     World().AddGroup(oSector, oForm.GroupName, oForm.Symbols);
         }
 
+        /// <summary>Add Market Scans Group: in the sector right-clicked, a group of the members of the market scan chosen.</summary>
         public void mnuPopupAddMarketScanGroupClick()
         {
+            CSector oSector = World().SelectedSector;
+            if (oSector == null)
+                return;
+            string[] asNames = null, asIds = null;
+            if (modUtilityMain.goMarketScans.GetLists(ref asNames, ref asIds) == 0)
+            {
+                MessageBox.Show(modLocalize.TL("There are no market scans."), modLocalize.TL("Add Market Scans Group"), MessageBoxButtons.OK, MessageBoxIcon.Information);
+                return;
+            }
+            using (var oForm = new MivoLor.frmAddMarketScansGroup(asNames, asIds))
+            {
+                if (oForm.ShowDialog() != DialogResult.OK || oForm.ListId == null)
+                    return;
+                tSymbol[] atSymbols = null;
+                modUtilityMain.goMarketScans.GetListSymbols(oForm.ListId, ref atSymbols);
+                World().AddGroup(oSector, oForm.ListName, atSymbols.Select(t => t.sSymbol));
+            }
         }
 
+        /// <summary>The symbol list that the map's group popup adds to (028's static list of that name).</summary>
+        private const string WATCH_LIST = "Watch List";
+
+        /// <summary>Add To Watch List: the symbol right-clicked (on the group, its symbols) joins the watch list, under the group's name.</summary>
         public void mnuPopupAddToWatchListClick()
         {
+            CGroup oGroup = World().SelectedGroup;
+            if (oGroup == null)
+                return;
+            var oList = new MivoLor.CSymbolList(WATCH_LIST) { ListType = MivoLor.enuListType.enuStaticSymbolList };
+            MivoLor.TypeSymbol[] atListed = null;
+            int nListed = 0;
+            if (!oList.GetSymbols(ref atListed, ref nListed, false))
+                nListed = 0;
+            var colSymbols = atListed == null ? new System.Collections.Generic.List<tSymbol>() : atListed.Take(nListed)
+                .Select(t => new tSymbol { sSymbol = t.sSymbol, sCountry = t.sCountry, sExchange = t.sExchange, nSymbolType = t.nType, sSubGroup = t.sSubGroup }).ToList();
+            foreach (string sSymbol in World().SelectedSymbol != null ? new[] { World().SelectedSymbol } : oGroup.Symbols.ToArray())
+                if (!colSymbols.Any(t => string.Equals(t.sSymbol, sSymbol, System.StringComparison.OrdinalIgnoreCase)))
+                    colSymbols.Add(new tSymbol { sSymbol = sSymbol, sCountry = "US", sExchange = "", nSymbolType = enuSymbolType.enuSymbolTypeStock, sSubGroup = oGroup.Name });
+            tSymbol[] atSymbols = colSymbols.ToArray();
+            oList.UpdateSymbols(ref atSymbols, atSymbols.Length);
         }
 
+        /// <summary>
+        /// Add Option Group: in the sector right-clicked, a group of the option contracts (calls,
+        /// then puts) of the symbol given, from the option data (brought up to date first).
+        /// </summary>
         public void mnuPopupAddoptionGroupClick()
         {
+            CSector oSector = World().SelectedSector;
+            if (oSector == null)
+                return;
+            using (var oForm = new frmSymbol(modLocalize.TL("Add Option Group"), World().SelectedSymbol ?? ""))
+            {
+                if (oForm.ShowDialog() != DialogResult.OK || oForm.Symbol.Length == 0)
+                    return;
+                IOptionsDataManager oOptions = modUtilityMain.goOptionsDataManager;
+                oOptions.UpdateOptionable(oForm.Symbol, "US", "", enuSymbolType.enuSymbolTypeStock, true, false, false);
+                IOptionable oOptionable = oOptions.LoadOptionable(oForm.Symbol, "US", "", enuSymbolType.enuSymbolTypeStock);
+                var asContracts = oOptionable[true].Concat(oOptionable[false]).Select(c => c.Contract.Symbol).ToList();
+                if (asContracts.Count == 0)
+                    MessageBox.Show(modLocalize.TL("There is no option chain for %1.", oForm.Symbol), modLocalize.TL("Add Option Group"), MessageBoxButtons.OK, MessageBoxIcon.Information);
+                else
+                    World().AddGroup(oSector, modLocalize.TL("%1 Options", oForm.Symbol), asContracts);
+            }
         }
 
+        /// <summary>Close Basket: the trade-plan manager closes the positions of the basket traded as the group right-clicked.</summary>
         public void mnuPopupCloseBasketPositionsClick()
         {
+            CGroup oGroup = World().SelectedGroup;
+            IBrokerManager oBroker = modUtilityMain.goBrokerManager;
+            if (oGroup != null)
+                oBroker.TradePlanManager.CloseBasket(false, oGroup.Name, oBroker.DefaultBroker.DefaultAccount.AccountName);
         }
 
         /// <summary>Delete Sector: the sector right-clicked goes, with its groups.</summary>
@@ -975,12 +1199,33 @@ namespace RalvaTro
             return modLocalize.TL("%1: %2 bars from %3 to %4 in the data feed's folder %5.", sSymbol, oDP.NumRec, oDP.get_Date(0).ToString("d"), oDP.get_Date(oDP.NumRec - 1).ToString("d"), sFolder);
         }
 
+        /// <summary>Trade Basket: the trade-plan manager's basket window on the symbols of the group right-clicked.</summary>
         public void mnuPopupTradeBasketClick()
         {
+            CGroup oGroup = World().SelectedGroup;
+            if (oGroup == null || oGroup.Symbols.Count == 0)
+                return;
+            string[] asSymbols = oGroup.Symbols.ToArray();
+            string[] asCountries = asSymbols.Select(s => "US").ToArray();
+            string[] asExchanges = asSymbols.Select(s => "").ToArray();
+            enuSymbolType[] anSymbolTypes = asSymbols.Select(s => enuSymbolType.enuSymbolTypeStock).ToArray();
+            string[] asNames = (string[])asSymbols.Clone();
+            modUtilityMain.goBrokerManager.TradePlanManager.DisplayBasketUI(oGroup.Name, ref asSymbols, ref asCountries, ref asExchanges, ref anSymbolTypes, ref asNames);
         }
 
+        /// <summary>View Option Chain: the trade-plan manager's option chain of the symbol right-clicked, from its option data.</summary>
         public void mnuPopupViewOptionChainClick()
         {
+            string sSymbol = World().SelectedSymbol;
+            COTDPBase oDP = sSymbol == null ? null : CWorld.SymbolData(sSymbol) as COTDPBase;
+            if (oDP == null)
+                return;
+            if (oDP.OptionData == null)
+                oDP.OptionData = modUtilityMain.goOptionsDataManager.LoadOptionable(oDP.Symbol, oDP.Country, oDP.Exchange, oDP.SymbolType);
+            IWindowInfo oWindow = null;
+            modUtilityMain.goBrokerManager.TradePlanManager.ShowOptionChain(oDP, false, World().SelectedGroup?.Name, sSymbol, ref oWindow);
+            if (oWindow == null)
+                MessageBox.Show(modLocalize.TL("There is no option chain for %1.", sSymbol), modLocalize.TL("View Option Chain"), MessageBoxButtons.OK, MessageBoxIcon.Information);
         }
 
         /// <summary>Remove Group Or Symbol: the symbol right-clicked leaves its group; right-clicked on the group, the group goes.</summary>

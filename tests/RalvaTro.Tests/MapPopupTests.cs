@@ -178,5 +178,227 @@ namespace RalvaTro.Tests
                 Assert.Equal(105f, oView.Rows[1].Cells["Close"].Value);
             }
         }
+
+        /// <summary>A right-click at a point of the map (the main window's MDI area).</summary>
+        private static void RightClickAt(mdiMain form, Point oAt)
+        {
+            RightClick(form, new Rectangle(oAt.X - 2, oAt.Y - 2, 1, 1));
+        }
+
+        private static Color MapPixel(mdiMain form, Point oAt)
+        {
+            MdiClient oMap = form.Controls.OfType<MdiClient>().Single();
+            using (var oShot = new Bitmap(oMap.Width, oMap.Height))
+            {
+                oMap.DrawToBitmap(oShot, new Rectangle(Point.Empty, oMap.Size));
+                return oShot.GetPixel(oAt.X, oAt.Y);
+            }
+        }
+
+        private static void WaitFor(Func<bool> fnDone)
+        {
+            DateTime dLimit = DateTime.Now.AddSeconds(10);
+            while (!fnDone() && DateTime.Now < dLimit)
+            {
+                Application.DoEvents();
+                System.Threading.Thread.Sleep(10);
+            }
+        }
+
+        /// <summary>
+        /// The playback's control: its speed set in Properties, Play moves the map's bar on, Pause
+        /// holds it, Stop shows the last bars again; the items that apply are enabled. A date
+        /// bookmarked is kept and gone to. In lab mode the bar starts at the lab's start date and is
+        /// the program's market date.
+        /// </summary>
+        [Fact]
+        public void PlaybackPlaysPausesAndStopsTheMapsBar()
+        {
+            VTUtility100.modUtilityMain.goGlobals = new VTUtility100.CGlobals();
+            moWorld.AddGroup(moWorld.Sectors[0], "Tech", new[] { "IBM" });
+            using (var form = new mdiMain())
+            {
+                form.Show();
+                CPlayback oPlayback = moWorld.Playback;
+                Point oControl = new Point(((CUserInterface)modCore.goUserInterface).PlaybackBounds.X + 4, ((CUserInterface)modCore.goUserInterface).PlaybackBounds.Y + 4);
+                RightClickAt(form, oControl);
+                Choose(form, "mnuPopupPlayback", "mnuPopupPlaybackProperties", Typing("20"));
+                Assert.Equal(20, oPlayback.Interval);
+                RightClickAt(form, oControl);
+                Assert.False(form.mnuPopupPlaybackPause.Enabled);
+                Choose(form, "mnuPopupPlayback", "mnuPopupPlaybackPlay");
+                Assert.Equal(new DateTime(2024, 1, 10), oPlayback.CurrentDate);
+                WaitFor(() => oPlayback.CurrentDate == new DateTime(2024, 1, 11));
+                RightClickAt(form, oControl);
+                Assert.True(form.mnuPopupPlaybackPause.Enabled);
+                Choose(form, "mnuPopupPlayback", "mnuPopupPlaybackPause");
+                DateTime? dHeld = oPlayback.CurrentDate;
+                System.Threading.Thread.Sleep(100);
+                Application.DoEvents();
+                Assert.Equal(dHeld, oPlayback.CurrentDate);
+                RightClickAt(form, oControl);
+                Choose(form, "mnuPopupPlayback", "mnuPopupPlaybackStop");
+                Assert.Null(oPlayback.CurrentDate);
+                RightClickAt(form, oControl);
+                Choose(form, "mnuPopupPlayback", "mnuPopupPlaybackBookmarks", f => { ((DateTimePicker)f.Controls["dtpDate"]).Value = new DateTime(2024, 1, 11); ((Button)f.Controls["cmdAdd"]).PerformClick(); });
+                Assert.Equal(new DateTime(2024, 1, 11), oPlayback.CurrentDate);
+                var oSaved = new CWorld();
+                oSaved.Load();
+                Assert.Equal(new[] { new DateTime(2024, 1, 11) }, oSaved.Playback.Bookmarks);
+
+                RightClickAt(form, oControl);
+                Choose(form, "mnuPopupPlayback", "mnuPopupPlaybackLabmode", f => ((DateTimePicker)f.Controls["dtpStartDate"]).Value = new DateTime(2024, 1, 11));
+                Assert.True(VTUtility100.modUtilityMain.goGlobals.LabModeBegin);
+                Assert.Equal(new DateTime(2024, 1, 11), oPlayback.CurrentDate);
+                Assert.Equal(new DateTime(2024, 1, 11), VTUtility100.modUtilityMain.goGlobals.OT_Now());
+                RightClickAt(form, oControl);
+                Assert.True(form.mnuPopupPlaybackLabmode.Checked);
+                Choose(form, "mnuPopupPlayback", "mnuPopupPlaybackLabmode");
+                Assert.False(VTUtility100.modUtilityMain.goGlobals.LabModeBegin);
+                Assert.Null(oPlayback.CurrentDate);
+            }
+        }
+
+        /// <summary>The colour bar's popup shows the multiplier; the one given colours the symbols from then on and is kept.</summary>
+        [Fact]
+        public void TransformMultiplierRecoloursTheMap()
+        {
+            int[] anColors = null;
+            modCore.goTransform.CalculateContinuousColorBar(true, ref anColors);
+            modCore.goUserInterface.SetTranslateColors(anColors);
+            CGroup oGroup = moWorld.AddGroup(moWorld.Sectors[0], "Tech", new[] { "IBM" });
+            CWorld.SymbolData("IBM");
+            using (var form = new mdiMain())
+            {
+                form.Show();
+                Rectangle oCylinder = oGroup.CylinderBounds(0);
+                Point oBody = new Point(oCylinder.X + oCylinder.Width / 2, oCylinder.Y + 6);
+                Color oBefore = MapPixel(form, oBody);
+                Rectangle oLegend = ((CUserInterface)modCore.goUserInterface).LegendBounds;
+                RightClickAt(form, new Point(oLegend.X + 4, oLegend.Y + 4));
+                Assert.Equal("Edit Transform Multiplier (20)", form.mnuPopupEditTransformMultiplier.Text);
+                Choose(form, "mnuPopupTransformMultiplier", "mnuPopupEditTransformMultiplier", f => ((NumericUpDown)f.Controls["nudMultiplier"]).Value = 40);
+                Assert.NotEqual(oBefore, MapPixel(form, oBody));
+                var oSaved = new CWorld();
+                oSaved.Load();
+                Assert.Equal(40f, oSaved.TransformMultiplier.Multiplier);
+            }
+        }
+
+        /// <summary>
+        /// A clock made with New Clock (its kind kept in the clocks' library) silenced, disabled,
+        /// enabled again with Enable All, its zone set in Properties so that it fires; a clock of the
+        /// library's kind added on another symbol through Add Clocks, then removed.
+        /// </summary>
+        [Fact]
+        public void LeadingIndicatorClocksAreMadeSetFiredAndRemoved()
+        {
+            VTUtility100.modUtilityMain.goGlobals = new VTUtility100.CGlobals();
+            VTUtility100.modUtilityMain.goOTUtility = new CCoreLib("Default");
+            string sLibrary = Path.Combine(VTUtility100.modAppUtils.AppPath, "Clocks");
+            if (Directory.Exists(sLibrary))
+                Directory.Delete(sLibrary, true);
+            using (var form = new mdiMain())
+            {
+                form.Show();
+                var oUI = (CUserInterface)modCore.goUserInterface;
+                Point oBeside = new Point(oUI.ClocksBounds.X + 4, oUI.ClocksBounds.Y + 4);
+                RightClickAt(form, oBeside);
+                Assert.False(form.mnuPopupLeadingIndicatorProperties.Enabled);
+                Choose(form, "mnuPopupLeadingIndicator", "mnuPopupLeadingIndicatorNewClock", f => { f.Controls["txtSymbol"].Text = "IBM"; ((NumericUpDown)f.Controls["nudPeriods"]).Value = 2; });
+                CClock oClock = moWorld.Clocks.Items.Single();
+                Assert.Equal("RSI(2) IBM", oClock.Name);
+                Assert.True(File.Exists(Path.Combine(sLibrary, "RSI(2)", "Clock.ini")));
+
+                Point oOnClock = new Point(oUI.ClockBounds(0).X + 4, oUI.ClockBounds(0).Y + 4);
+                RightClickAt(form, oOnClock);
+                Choose(form, "mnuPopupLeadingIndicator", "mnuPopupLeadingIndicatorSilence");
+                RightClickAt(form, oOnClock);
+                Assert.True(form.mnuPopupLeadingIndicatorSilence.Checked);
+                Choose(form, "mnuPopupLeadingIndicator", "mnuPopupLeadingIndicatorEnable");
+                Assert.False(oClock.Enabled);
+                Assert.False(oClock.Update());
+                RightClickAt(form, oBeside);
+                Choose(form, "mnuPopupLeadingIndicator", "mnuPopupLeadingIndicatorEnableAll");
+                Assert.True(oClock.Enabled);
+                RightClickAt(form, oOnClock);
+                Choose(form, "mnuPopupLeadingIndicator", "mnuPopupLeadingIndicatorProperties", f => ((NumericUpDown)f.Controls["nudUpper"]).Value = 50);
+                WaitFor(() => oClock.FiredAt != default(DateTime));
+                Assert.True(oClock.Blinking());
+                Assert.Contains("Clock RSI(2) IBM fired", File.ReadAllText(Path.Combine(msFolder, "Test.log")));
+
+                RightClickAt(form, oBeside);
+                form.mnuPopupLeadingIndicator.Close();
+                Assert.Equal("RSI(2)", form.mnuPopupLeadingIndicatorAddClock0.Text);
+                var oTimer = new Timer { Interval = 100 };
+                oTimer.Tick += (s, e) =>
+                {
+                    var oDialog = Application.OpenForms.OfType<frmSymbol>().FirstOrDefault();
+                    if (oDialog == null) return;
+                    oTimer.Stop();
+                    oDialog.Controls["txtSymbol"].Text = "MSFT";
+                    ((Button)oDialog.AcceptButton).PerformClick();
+                };
+                oTimer.Start();
+                form.mnuPopupLeadingIndicatorAddClock0.PerformClick();
+                oTimer.Dispose();
+                Assert.Equal(new[] { "RSI(2) IBM", "RSI(2) MSFT" }, moWorld.Clocks.Items.Select(c => c.Name));
+                var oSaved = new CWorld();
+                oSaved.Load();
+                Assert.True(oSaved.Clocks.Items[0].Silenced);
+                Assert.Equal(50f, oSaved.Clocks.Items[0].Upper);
+
+                RightClickAt(form, oOnClock);
+                Choose(form, "mnuPopupLeadingIndicator", "mnuPopupLeadingIndicatorRemoveClock");
+                Assert.Equal("RSI(2) MSFT", moWorld.Clocks.Items.Single().Name);
+            }
+        }
+
+        /// <summary>
+        /// A correlated group (the symbol and the feed's symbol whose closes follow it best), a group
+        /// of a symbol's option contracts (the test starts behind the options licence check), and a
+        /// symbol added to the watch list.
+        /// </summary>
+        [Fact]
+        public void CorrelatedAndOptionGroupsAreAddedAndASymbolJoinsTheWatchList()
+        {
+            File.WriteAllLines(Path.Combine(msFolder, "XOM.csv"), new[] { "2024-01-10,,100,104,99,100,1000", "2024-01-11,,103,105,101,104,1000", "2024-01-12,,102,106,100,99,1000" });
+            File.WriteAllLines(Path.Combine(msFolder, "AAA.csv"), Enumerable.Range(0, 30).Select(i => string.Format("{0:yyyy-MM-dd},,{1},{2},{3},{4},1000", DateTime.Today.AddDays(i - 29), 99.5 + i % 2 * 2, 101 + i % 2 * 2, 99 + i % 2 * 2, 100 + i % 2 * 2)));
+            VTUtility100.modUtilityMain.goGlobals = new VTUtility100.CGlobals();
+            VTUtility100.modUtilityMain.goOTUtility = new CCoreLib("Default");
+            VTUtility100.modUtilityMain.goOmniDataDownload = new OmniDataDownload.COmniDataDownload(msFolder);
+            VTUtility100.modUtilityMain.goOptionsDataTracing = new VTUtility100.CTracing("OptionsData");
+            MivoLor.modNSDataMain.goSecurity = new VTVotingEngine100.CSecurity();
+            new MivoLor.CBatchDownload().Initialize(Path.Combine(msFolder, "Database"), "", "", false);
+            VTUtility100.modUtilityMain.goGlobals.EntitledForOptions = true;
+            VTUtility100.modUtilityMain.goOptionsDataManager = new MivoLor.COptionsDataManager();
+            string sMySymbols = Path.Combine(VTUtility100.modAppUtils.AppPath, "My Symbols");
+            if (Directory.Exists(sMySymbols))
+                Directory.Delete(sMySymbols, true);
+            CSector oSector = moWorld.Sectors[0];
+            using (var form = new mdiMain())
+            {
+                form.Show();
+                RightClick(form, oSector.Bounds);
+                Choose(form, "mnuPopupSector", "mnuPopupAddCorrelatedGroup", f => { f.Controls["txtSymbol"].Text = "IBM"; ((NumericUpDown)f.Controls["nudCount"]).Value = 1; });
+                Assert.Equal("IBM Correlated", oSector.Groups[0].Name);
+                Assert.Equal(new[] { "IBM", "MSFT" }, oSector.Groups[0].Symbols);
+
+                RightClick(form, oSector.Bounds);
+                Choose(form, "mnuPopupSector", "mnuPopupAddOptionGroup", Typing("AAA"));
+                Assert.Equal("AAA Options", oSector.Groups[1].Name);
+                Assert.Equal(20, oSector.Groups[1].Symbols.Count);
+
+                RightClick(form, oSector.Groups[0].CylinderBounds(1));
+                Assert.Equal("MSFT", moWorld.SelectedSymbol);
+                Choose(form, "mnuPopupGroup", "mnuPopupAddToWatchList");
+                var oWatchList = new MivoLor.CSymbolList("Watch List") { ListType = MivoLor.enuListType.enuStaticSymbolList };
+                MivoLor.TypeSymbol[] atListed = null;
+                int nListed = 0;
+                Assert.True(oWatchList.GetSymbols(ref atListed, ref nListed, false));
+                Assert.Equal("MSFT/IBM Correlated", atListed[0].sSymbol + "/" + atListed[0].sSubGroup);
+                Assert.Equal(1, nListed);
+            }
+        }
     }
 }
