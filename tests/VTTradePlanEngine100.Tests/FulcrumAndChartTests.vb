@@ -1,6 +1,5 @@
 Imports System.Drawing
 Imports System.IO
-Imports System.Threading
 Imports DravoNo
 Imports VTTradePlanEngine100
 
@@ -10,13 +9,9 @@ Imports VTTradePlanEngine100
 ''' a chart of the symbol (033), over the data manager, analysis manager and utility object.
 ''' </summary>
 Public Class FulcrumAndChartTests
-    Implements IDisposable
+    Inherits ProgramTest
 
-    Private Const ACCOUNT As String = "Paper"
-    Private ReadOnly msFolder As String = Path.Combine(Path.GetTempPath(), "FulcrumAndChartTests" & Guid.NewGuid.ToString("N"))
-    Private ReadOnly moCoreLib As VTCore100.CCoreLib
     Private ReadOnly moMain As Form
-    Private moBrokerManager As VTBrokerageEngine100.CBrokerManager
 
     ''' <summary>A fulcrum line drawn on a chart: the line through (Date1, Price1) and (Date2, Price2).</summary>
     Private Class CFulcrumLine
@@ -41,76 +36,20 @@ Public Class FulcrumAndChartTests
         End Function
     End Class
 
+    ''' <summary>The program's main window, where the charts open.</summary>
     Public Sub New()
-        Directory.CreateDirectory(msFolder)
-        modOTError.InitError(msFolder, "Fulcrum.log")
-        ClearProgramFiles()
-        ' Ten trading days from Monday 1 January 2024, closing 100, 101 … 109, each a point either side.
-        Dim colLines As New List(Of String) From {"Date,Time,Open,High,Low,Close,Volume"}
-        Dim dDay As Date = #1/1/2024#
-        For i As Integer = 0 To 9
-            colLines.Add(String.Format("{0:yyyy-MM-dd},,{1},{2},{3},{4},1000", dDay, 100 + i, 101 + i, 99 + i, 100 + i))
-            dDay = dDay.AddDays(If(dDay.DayOfWeek = DayOfWeek.Friday, 3, 1))
-        Next
-        File.WriteAllLines(Path.Combine(msFolder, "IBM.csv"), colLines)
-        File.WriteAllText(Path.Combine(msFolder, "IBM.ticks"), "")
-
-        DravoNo.modMain.goMouse = New VTUtility100.CBusy
-        DravoNo.modMain.goProcess = New VTCore100.CProcessStatus
-        VTUtility100.modUtilityMain.goGlobals = New VTUtility100.CGlobals
-        VTProcess100.modMain.goDataServer = New VTProcess100.CDataServer(msFolder)
-        DravoNo.modMain.goIDataServer = VTProcess100.modMain.goDataServer
-        VTProcess100.modMain.goDPMgr = New VTProcess100.CDPMgr(VTProcess100.modMain.goDataServer, New VTProcess100.CSymbolMgr)
-        VTProcess100.modMain.goAnalyzeServer = New VTProcess100.CAnalyzeServer(VTProcess100.modMain.goDataServer, New VTPatternEngine100.CPatternManager)
-        moCoreLib = New VTCore100.CCoreLib("Default")
-        VTUtility100.modUtilityMain.goOTUtility = moCoreLib
-        modTradePlanEngine.goSecurity = New VTVotingEngine100.CSecurity
-        modTradePlanEngine.gcolTemplates = Nothing
         moMain = New Form With {.IsMdiContainer = True, .Size = New Size(900, 600)}
         moMain.Show()
         VTUtility100.modUtilityMain.goMainWindow = New VTCore100.CWindowInfo(moMain)
     End Sub
 
-    Public Sub Dispose() Implements IDisposable.Dispose
+    Public Overrides Sub Dispose()
         moMain.Close()
-        If moBrokerManager IsNot Nothing Then moBrokerManager.Shutdown()
-        VTProcess100.modMain.goDataServer.Disconnect()
-        ClearProgramFiles()
-        Directory.Delete(msFolder, True)
+        MyBase.Dispose()
     End Sub
-
-    Private Shared Sub ClearProgramFiles()
-        File.Delete(Path.Combine(VTUtility100.modAppUtils.AppPath, "Brokerage.vtd"))
-        File.Delete(Path.Combine(VTUtility100.modAppUtils.AppPath, "PaperBroker.dat"))
-    End Sub
-
-    ''' <summary>The program's start: the broker manager, initialized, as goBrokerManager.</summary>
-    Private Function StartBrokerage() As ITradePlanManager
-        moBrokerManager = New VTBrokerageEngine100.CBrokerManager(VTProcess100.modMain.goDPMgr, VTProcess100.modMain.goAnalyzeServer, moCoreLib)
-        VTUtility100.modUtilityMain.goBrokerManager = moBrokerManager
-        moBrokerManager.Initialize(Nothing, VTProcess100.modMain.goDPMgr, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, 0)
-        Return moBrokerManager.TradePlanManager
-    End Function
 
     Private Shared Function IBM() As CNSDPBase
         Return VTProcess100.modMain.goDPMgr.GetDP("IBM", "US", "", enuSymbolType.enuSymbolTypeStock, enuPeriodicity.enuPeriodDaily, 1)
-    End Function
-
-    Private Function Broker() As IBrokerClient
-        Return moBrokerManager.DefaultBroker
-    End Function
-
-    Private Sub AppendTicks(ByVal ParamArray asTicks() As String)
-        File.AppendAllText(Path.Combine(msFolder, "IBM.ticks"), String.Join(vbLf, asTicks) & vbLf)
-    End Sub
-
-    Private Shared Function WaitFor(ByVal fnDone As Func(Of Boolean)) As Boolean
-        For i As Integer = 1 To 100
-            If fnDone() Then Return True
-            Application.DoEvents()
-            Thread.Sleep(50)
-        Next
-        Return fnDone()
     End Function
 
     Private Shared Function FindControl(Of T As Control)(ByVal oParent As Control, ByVal fnMatch As Func(Of T, Boolean)) As T
@@ -188,9 +127,7 @@ Public Class FulcrumAndChartTests
         FindControl(Of TextBox)(oEditor, Function(t) True).Text = "75"
         FindControl(Of Button)(oEditor, Function(b) b.Text = "Update").PerformClick()
 
-        moBrokerManager.Shutdown()
-        modTradePlanEngine.gcolTemplates = Nothing
-        Dim oManager As ITradePlanManager = StartBrokerage()
+        Dim oManager As ITradePlanManager = RestartBrokerage()
         Dim oFulcrum As IFulcrum = Fulcrum(oManager, nID)
         Assert.NotNull(oFulcrum)
         Assert.Equal(111.0F, oFulcrum.Price2)

@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Threading
 Imports DravoNo
 Imports VTTradePlanEngine100
 
@@ -8,81 +7,7 @@ Imports VTTradePlanEngine100
 ''' broker and trade plan manager, over the data manager, analysis manager and utility object.
 ''' </summary>
 Public Class TradePlanEngineTests
-    Implements IDisposable
-
-    Private Const ACCOUNT As String = "Paper"
-    Private ReadOnly msFolder As String = Path.Combine(Path.GetTempPath(), "TradePlanEngineTests" & Guid.NewGuid.ToString("N"))
-    Private ReadOnly moCoreLib As VTCore100.CCoreLib
-    Private moBrokerManager As VTBrokerageEngine100.CBrokerManager
-
-    Public Sub New()
-        Directory.CreateDirectory(msFolder)
-        modOTError.InitError(msFolder, "Engine.log")
-        ClearProgramFiles()
-        ' Ten trading days from Monday 1 January 2024, closing 100, 101 … 109.
-        Dim colLines As New List(Of String) From {"Date,Time,Open,High,Low,Close,Volume"}
-        Dim dDay As Date = #1/1/2024#
-        For i As Integer = 0 To 9
-            colLines.Add(String.Format("{0:yyyy-MM-dd},,{1},{2},{3},{4},1000", dDay, 100 + i, 101 + i, 99 + i, 100 + i))
-            dDay = dDay.AddDays(If(dDay.DayOfWeek = DayOfWeek.Friday, 3, 1))
-        Next
-        File.WriteAllLines(Path.Combine(msFolder, "IBM.csv"), colLines)
-        File.WriteAllText(Path.Combine(msFolder, "IBM.ticks"), "")
-
-        DravoNo.modMain.goProcess = New VTCore100.CProcessStatus
-        VTUtility100.modUtilityMain.goGlobals = New VTUtility100.CGlobals
-        VTProcess100.modMain.goDataServer = New VTProcess100.CDataServer(msFolder)
-        DravoNo.modMain.goIDataServer = VTProcess100.modMain.goDataServer
-        VTProcess100.modMain.goDPMgr = New VTProcess100.CDPMgr(VTProcess100.modMain.goDataServer, New VTProcess100.CSymbolMgr)
-        VTProcess100.modMain.goAnalyzeServer = New VTProcess100.CAnalyzeServer(VTProcess100.modMain.goDataServer, New VTPatternEngine100.CPatternManager)
-        moCoreLib = New VTCore100.CCoreLib("Default")
-        VTUtility100.modUtilityMain.goOTUtility = moCoreLib
-        modTradePlanEngine.goSecurity = New VTVotingEngine100.CSecurity
-        modTradePlanEngine.gcolTemplates = Nothing
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        If moBrokerManager IsNot Nothing Then moBrokerManager.Shutdown()
-        VTProcess100.modMain.goDataServer.Disconnect()
-        ClearProgramFiles()
-        Directory.Delete(msFolder, True)
-    End Sub
-
-    ''' <summary>The brokerage's files beside the program: its database, the paper broker's state, the templates the tests add.</summary>
-    Private Shared Sub ClearProgramFiles()
-        Dim sApp As String = VTUtility100.modAppUtils.AppPath
-        File.Delete(Path.Combine(sApp, "Brokerage.vtd"))
-        File.Delete(Path.Combine(sApp, "PaperBroker.dat"))
-        File.Delete(Path.Combine(sApp, "TradePlans", "Breakout.ott"))
-    End Sub
-
-    ''' <summary>The program's start: the broker manager, initialized, as goBrokerManager.</summary>
-    Private Function StartBrokerage() As ITradePlanManager
-        moBrokerManager = New VTBrokerageEngine100.CBrokerManager(VTProcess100.modMain.goDPMgr, VTProcess100.modMain.goAnalyzeServer, moCoreLib)
-        VTUtility100.modUtilityMain.goBrokerManager = moBrokerManager
-        moBrokerManager.Initialize(Nothing, VTProcess100.modMain.goDPMgr, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, 0)
-        Return moBrokerManager.TradePlanManager
-    End Function
-
-    Private Sub RestartBrokerage()
-        moBrokerManager.Shutdown()
-        modTradePlanEngine.gcolTemplates = Nothing
-        StartBrokerage()
-    End Sub
-
-    Private Sub AppendTicks(ByVal ParamArray asTicks() As String)
-        File.AppendAllText(Path.Combine(msFolder, "IBM.ticks"), String.Join(vbLf, asTicks) & vbLf)
-    End Sub
-
-    ''' <summary>Waits for the feed's trades, which come on this thread's message loop (the manager's windows made it the program's window thread).</summary>
-    Private Shared Function WaitFor(ByVal fnDone As Func(Of Boolean)) As Boolean
-        For i As Integer = 1 To 100
-            If fnDone() Then Return True
-            Application.DoEvents()
-            Thread.Sleep(50)
-        Next
-        Return fnDone()
-    End Function
+    Inherits ProgramTest
 
     Private Shared Function Order(ByVal nAction As IOrder.enuOrderAction, ByVal nType As IOrder.enuOrderType, ByVal dOffset As Double, _
                                   ByVal nDirection As IOrder.enuOffsetDirection) As ITradePlanOrder
@@ -139,10 +64,6 @@ Public Class TradePlanEngineTests
             oTemplate.ToBinary(oWriter)
             Return oStream.ToArray()
         End Using
-    End Function
-
-    Private Function Broker() As IBrokerClient
-        Return moBrokerManager.DefaultBroker
     End Function
 
     <Fact>
