@@ -41,8 +41,12 @@ namespace RalvaTro
             (modUtilityMain.goBrokerManager?.TradePlanManager as VTTradePlanEngine100.CTradePlanManager)?.ShowPositions();
         }
 
+        /// <summary>View &gt; Fulcrum Manager: the list of the default broker's active and expired fulcrums.</summary>
         public void mnuViewFulcrumManagerClick()
         {
+            IBrokerManager oBroker = modUtilityMain.goBrokerManager;
+            if (oBroker == null || oBroker.TradePlanManager == null || oBroker.TradePlanManager.FulcrumManager == null) return;
+            oBroker.TradePlanManager.FulcrumManager.ShowFulcrumList();
         }
 
         public void mnuViewPlaybackFeatureClick()
@@ -266,7 +270,7 @@ namespace RalvaTro
             // The mouse takes the rectangle by the middle of its top edge and drags it three bars right and 20 pixels down.
             float fX = 0, fY = 0;
             CScaling.ConvertCoordinates(tScale, true, (oDP.get_TBO(nFirst) + oDP.get_TBO(nLast)) / 2f, fHigh, ref fX, ref fY);
-            int nX = (int)fX, nY = oChart.Window.ClientSize.Height - (int)fY;
+            int nX = (int)fX, nY = (int)fY;
             int nSpacing = (int)(tScale.tDevScale.fWidth / tScale.tUserScale.fWidth);
             bool bTaken = oChart.MouseDown(MouseButtons.Left, Keys.None, nX, nY);
             oChart.MouseMove(MouseButtons.Left, Keys.None, nX + 3 * nSpacing, nY + 20);
