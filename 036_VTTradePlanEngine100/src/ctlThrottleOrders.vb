@@ -1,10 +1,10 @@
 Imports DravoNo
 
 ''' <summary>
-''' The trades of the Trade Throttle or a Trade Basket in a grid: symbol, side, quantity, last
-''' price and the funds each needs. Quantities follow the allocation the window sets (a percent of
-''' buying power per trade, or an investment method); Submit hands the ticked trades on
-''' (OnSubmitOrders), a double-click charts the symbol (OnChartSymbol).
+''' The trades of the Trade Throttle or a Trade Basket in a grid: whether each is traded, its symbol,
+''' side, quantity, last price and the funds it needs. Quantities follow the allocation the window
+''' sets (a percent of buying power per trade, or a basket's investment method); Submit hands the
+''' ticked trades on (OnSubmitOrders), a double-click charts the symbol (OnChartSymbol).
 ''' </summary>
 Public Class ctlThrottleOrders
     Inherits DravoNo.ctlBase
@@ -21,28 +21,38 @@ Public Class ctlThrottleOrders
     Private msAccount As String
     Private mbBasket As Boolean
     Private mbCloseTrades As Boolean
-    Private mdBuyingPower As Double
 
     Public Sub New()
         grdTrades = New DataGridView
         cmdSubmit = New Button
+        grdTrades.Name = "grdTrades"
         grdTrades.Dock = DockStyle.Fill
         grdTrades.AllowUserToAddRows = False
         grdTrades.AllowUserToDeleteRows = False
         grdTrades.RowHeadersVisible = False
         grdTrades.SelectionMode = DataGridViewSelectionMode.FullRowSelect
-        grdTrades.Columns.Add(New DataGridViewCheckBoxColumn() With {.Name = "Trade", .HeaderText = "Trade"})
+        grdTrades.Columns.Add(New DataGridViewCheckBoxColumn() With {.Name = "Trade", .HeaderText = "Trade", .Width = 45})
         For Each sName As String In New String() {"Symbol", "Side", "Quantity", "Last", "Funds"}
             grdTrades.Columns.Add(sName, sName)
             grdTrades.Columns(sName).ReadOnly = (sName <> "Quantity")
         Next
+        cmdSubmit.Name = "cmdSubmit"
         cmdSubmit.Dock = DockStyle.Bottom
         cmdSubmit.Text = "Submit"
         Me.Controls.Add(grdTrades)
         Me.Controls.Add(cmdSubmit)
     End Sub
 
-    ''' <summary>The broker and account the trades go to; bBasket for a Trade Basket, bCloseTrades when the trades close positions.</summary>
+    Protected Overrides Sub TranslateForm()
+        For Each oColumn As DataGridViewColumn In grdTrades.Columns
+            oColumn.HeaderText = TL(oColumn.Name)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' The broker and account the trades go to; bBasket for a Trade Basket (its quantities come
+    ''' from the investment method), bCloseTrades when the trades close positions.
+    ''' </summary>
     Public Sub Initialize(ByVal oIni As VTUtility100.CIni, ByVal sBroker As String, ByVal sAccount As String, ByVal oDataManager As IDataManager, ByVal bBasket As Boolean, ByVal bCloseTrades As Boolean)
         msBroker = sBroker
         msAccount = sAccount
@@ -50,40 +60,93 @@ Public Class ctlThrottleOrders
         mbBasket = bBasket
         mbCloseTrades = bCloseTrades
         cmdSubmit.Text = If(bCloseTrades, TL("Close"), TL("Submit"))
-        If goBrokerManager IsNot Nothing AndAlso goBrokerManager.DefaultBroker IsNot Nothing AndAlso goBrokerManager.DefaultBroker.AccountCollection.ContainsAccount(sAccount) Then
-            mdBuyingPower = goBrokerManager.DefaultBroker.AccountCollection.Account(sAccount).StockBuyingPower
-        End If
+        grdTrades.Columns("Quantity").ReadOnly = bBasket OrElse bCloseTrades
     End Sub
 
-    Private Shared ReadOnly Property goBrokerManager() As IBrokerManager
-        Get
-            Return VTUtility100.modUtilityMain.goBrokerManager
-        End Get
-    End Property
+    ''' <summary>The account the trades go to, as the broker reports it now.</summary>
+    Private Function Account() As IAccount
+        Dim oBroker As IBrokerClient = VTUtility100.modUtilityMain.goBrokerManager.DefaultBroker
+        If oBroker Is Nothing OrElse Not oBroker.AccountCollection.ContainsAccount(msAccount) Then Return Nothing
+        Return oBroker.AccountCollection.Account(msAccount)
+    End Function
 
-    ''' <summary>Shows the trades (replacing those shown).</summary>
+    ''' <summary>
+    ''' Shows the trades in place of those shown. A basket keeps each trade's own choice (bTrade);
+    ''' the throttle's trades are all ticked.
+    ''' </summary>
     Public Sub AddOrders(ByVal colTrades As SortedList(Of String, TypeThrottleTrade))
-        mcolTrades = New SortedList(Of String, TypeThrottleTrade)(colTrades)
+        mcolTrades = New SortedList(Of String, TypeThrottleTrade)
+        For Each sKey As String In colTrades.Keys
+            Dim t As TypeThrottleTrade = colTrades(sKey)
+            If Not mbBasket Then t.bTrade = True
+            mcolTrades.Add(sKey, t)
+        Next
         ShowTrades()
     End Sub
 
+    ''' <summary>The grid shows the trades: the rows are made again when the trades changed, else their values are updated.</summary>
     Private Sub ShowTrades()
-        grdTrades.Rows.Clear()
-        For Each sKey As String In mcolTrades.Keys
-            Dim t As TypeThrottleTrade = mcolTrades(sKey)
-            Dim nRow As Integer = grdTrades.Rows.Add(True, t.oSymbol.sSymbol, If(t.bLong, TL("Long"), TL("Short")), t.nQuantity, t.dLastPrice, Math.Round(t.nQuantity * t.dLastPrice, 2))
-            grdTrades.Rows(nRow).Tag = sKey
+        Dim bSame As Boolean = (grdTrades.Rows.Count = mcolTrades.Count)
+        For nRow As Integer = 0 To grdTrades.Rows.Count - 1
+            If Not bSame Then Exit For
+            bSame = CStr(grdTrades.Rows(nRow).Tag) = mcolTrades.Keys(nRow)
+        Next
+        If Not bSame Then
+            grdTrades.Rows.Clear()
+            For Each sKey As String In mcolTrades.Keys
+                grdTrades.Rows(grdTrades.Rows.Add()).Tag = sKey
+            Next
+        End If
+        For Each oRow As DataGridViewRow In grdTrades.Rows
+            Dim t As TypeThrottleTrade = mcolTrades(CStr(oRow.Tag))
+            SetCell(oRow, "Trade", t.bTrade)
+            SetCell(oRow, "Symbol", t.oSymbol.sSymbol)
+            SetCell(oRow, "Side", If(t.bLong, TL("Long"), TL("Short")))
+            SetCell(oRow, "Quantity", t.nQuantity)
+            SetCell(oRow, "Last", Math.Round(t.dLastPrice, 4))
+            SetCell(oRow, "Funds", Math.Round(t.dFundsNeeded, 2))
         Next
     End Sub
 
-    ''' <summary>Takes each trade's last price from the data manager and shows it with the funds it needs.</summary>
+    ''' <summary>A cell takes the value unless the user is editing it.</summary>
+    Private Sub SetCell(ByVal oRow As DataGridViewRow, ByVal sColumn As String, ByVal oValue As Object)
+        Dim oCell As DataGridViewCell = oRow.Cells(sColumn)
+        If oCell.IsInEditMode OrElse Object.Equals(oCell.Value, oValue) Then Exit Sub
+        oCell.Value = oValue
+    End Sub
+
+    ''' <summary>The ticks and quantities the user sets are the trades'.</summary>
+    Private Sub grdTrades_CellValueChanged(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles grdTrades.CellValueChanged
+        If e.RowIndex < 0 OrElse grdTrades.Rows(e.RowIndex).Tag Is Nothing Then Exit Sub
+        Dim sKey As String = CStr(grdTrades.Rows(e.RowIndex).Tag)
+        Dim t As TypeThrottleTrade = mcolTrades(sKey)
+        Dim oValue As Object = grdTrades.Rows(e.RowIndex).Cells(e.ColumnIndex).Value
+        Dim nQuantity As Integer
+        Select Case grdTrades.Columns(e.ColumnIndex).Name
+            Case "Trade"
+                t.bTrade = CBool(oValue)
+            Case "Quantity"
+                If Not Integer.TryParse(Convert.ToString(oValue), nQuantity) Then Exit Sub
+                t.nQuantity = nQuantity
+                t.dFundsNeeded = Math.Abs(t.nQuantity * t.dLastPrice)
+            Case Else
+                Exit Sub
+        End Select
+        mcolTrades(sKey) = t
+    End Sub
+
+    ''' <summary>A tick counts at once, not when the cell is left.</summary>
+    Private Sub grdTrades_CurrentCellDirtyStateChanged(ByVal sender As Object, ByVal e As EventArgs) Handles grdTrades.CurrentCellDirtyStateChanged
+        If TypeOf grdTrades.CurrentCell Is DataGridViewCheckBoxCell Then grdTrades.CommitEdit(DataGridViewDataErrorContexts.Commit)
+    End Sub
+
+    ''' <summary>Takes each trade's last price from the data manager, with the funds it needs.</summary>
     Public Sub UpdateLastPrices()
+        Dim dTime As Date
         If moDataManager Is Nothing Then Exit Sub
         For Each sKey As String In New List(Of String)(mcolTrades.Keys)
             Dim t As TypeThrottleTrade = mcolTrades(sKey)
-            Dim oData As IOTRTData = moDataManager.GetDataObject(t.oSymbol.sSymbol, t.oSymbol.sCountry, t.oSymbol.sExchange, t.oSymbol.nSymbolType)
-            If oData Is Nothing Then Continue For
-            Dim dLast As Double = oData.GetRTFieldDouble(enuField.enuFieldLast)
+            Dim dLast As Double = moDataManager.GetRTFieldValue(t.oSymbol.sSymbol, t.oSymbol.sCountry, t.oSymbol.sExchange, t.oSymbol.nSymbolType, enuField.enuFieldLast, True, dTime)
             If dLast > 0 Then
                 t.dLastPrice = dLast
                 t.dFundsNeeded = Math.Abs(t.nQuantity * dLast)
@@ -93,11 +156,22 @@ Public Class ctlThrottleOrders
         ShowTrades()
     End Sub
 
-    ''' <summary>Each trade's quantity becomes fPercent of the buying power at its last price.</summary>
+    ''' <summary>
+    ''' The throttle's capital: the account's buying power and what its positions hold, as the
+    ''' throttle sizes its trades.
+    ''' </summary>
+    Private Function ThrottleCapital() As Double
+        Dim oAccount As IAccount = Account()
+        If oAccount Is Nothing Then Return 0
+        Return oAccount.CurrentBP + Math.Abs(oAccount.LongPositionsValue) + Math.Abs(oAccount.ShortPositionsValue)
+    End Function
+
+    ''' <summary>Each trade's quantity becomes fPercent of the throttle's capital at its last price.</summary>
     Public Sub ModifyPercentAllocation(ByVal fPercent As Single)
+        Dim dCapital As Double = ThrottleCapital()
         For Each sKey As String In New List(Of String)(mcolTrades.Keys)
             Dim t As TypeThrottleTrade = mcolTrades(sKey)
-            If t.dLastPrice > 0 Then t.nQuantity = CInt(Math.Floor(mdBuyingPower * fPercent / 100 / t.dLastPrice))
+            If t.dLastPrice > 0 Then t.nQuantity = CInt(Math.Floor(dCapital * fPercent / 100 / t.dLastPrice))
             t.dFundsNeeded = Math.Abs(t.nQuantity * t.dLastPrice)
             mcolTrades(sKey) = t
         Next
@@ -105,13 +179,14 @@ Public Class ctlThrottleOrders
     End Sub
 
     ''' <summary>
-    ''' Spreads fTotalAllocation percent of the buying power evenly over the trades (in lots of
-    ''' nIncrements when bIncrements, an odd lot kept when bOddLots allows it); the percent per
-    ''' trade.
+    ''' Spreads fTotalAllocation percent of the throttle's capital evenly over the ticked trades (in
+    ''' lots of nIncrements when bIncrements; a trade too small for one lot keeps its odd lot when
+    ''' bOddLots); returns the percent each trade gets.
     ''' </summary>
     Public Function UseAllBP(ByVal fTotalAllocation As Single, ByVal bIncrements As Boolean, ByVal nIncrements As Integer, ByVal bOddLots As Boolean) As Single
-        If mcolTrades.Count = 0 Then Return 0
-        Dim fPercent As Single = fTotalAllocation / mcolTrades.Count
+        Dim nTrades As Integer = mcolTrades.Values.Where(Function(t) t.bTrade).Count()
+        If nTrades = 0 Then Return 0
+        Dim fPercent As Single = fTotalAllocation / nTrades
         ModifyPercentAllocation(fPercent)
         If bIncrements AndAlso nIncrements > 0 Then
             For Each sKey As String In New List(Of String)(mcolTrades.Keys)
@@ -126,18 +201,25 @@ Public Class ctlThrottleOrders
         Return fPercent
     End Function
 
-    ''' <summary>Sets the quantities by investment method: money or a percent of buying power, per symbol or for the whole basket; rounded down to lots of nRoundTo when bRound.</summary>
+    ''' <summary>
+    ''' Sets a basket's quantities by its investment method: an amount or a percent of the account's
+    ''' buying power, for each symbol or shared by the ticked ones; rounded down to lots of nRoundTo
+    ''' when bRound.
+    ''' </summary>
     Public Sub UpdateQuantities(ByVal nMethod As ITradePlanManager.enuInvestmentMethod, ByVal fValue As Single, ByVal bRound As Boolean, ByVal nRoundTo As Integer)
+        Dim oAccount As IAccount = Account()
+        Dim dBuyingPower As Double = If(oAccount Is Nothing, 0, oAccount.CurrentBP)
+        Dim nTrades As Integer = mcolTrades.Values.Where(Function(t) t.bTrade).Count()
         Dim dPerSymbol As Double
         Select Case nMethod
             Case ITradePlanManager.enuInvestmentMethod.DollarAmountPerSymbol
                 dPerSymbol = fValue
             Case ITradePlanManager.enuInvestmentMethod.DollarAmountPerBasket
-                dPerSymbol = If(mcolTrades.Count = 0, 0, fValue / mcolTrades.Count)
+                dPerSymbol = If(nTrades = 0, 0, fValue / nTrades)
             Case ITradePlanManager.enuInvestmentMethod.PercentOfBPPerSymbol
-                dPerSymbol = mdBuyingPower * fValue / 100
+                dPerSymbol = dBuyingPower * fValue / 100
             Case ITradePlanManager.enuInvestmentMethod.PercentOfBPPerBasket
-                dPerSymbol = If(mcolTrades.Count = 0, 0, mdBuyingPower * fValue / 100 / mcolTrades.Count)
+                dPerSymbol = If(nTrades = 0, 0, dBuyingPower * fValue / 100 / nTrades)
         End Select
         For Each sKey As String In New List(Of String)(mcolTrades.Keys)
             Dim t As TypeThrottleTrade = mcolTrades(sKey)
@@ -159,7 +241,7 @@ Public Class ctlThrottleOrders
         ShowTrades()
     End Sub
 
-    ''' <summary>Shows only the symbol, side and quantity columns.</summary>
+    ''' <summary>Shows only the tick, symbol, side and quantity columns.</summary>
     Public Sub CompactDisplay(ByVal bCompact As Boolean)
         grdTrades.Columns("Last").Visible = Not bCompact
         grdTrades.Columns("Funds").Visible = Not bCompact
@@ -182,21 +264,21 @@ Public Class ctlThrottleOrders
 
     Private Function TickedTrades() As SortedList(Of String, TypeThrottleTrade)
         Dim colTicked As New SortedList(Of String, TypeThrottleTrade)
-        For Each oRow As DataGridViewRow In grdTrades.Rows
-            If CBool(oRow.Cells("Trade").Value) Then
-                Dim sKey As String = CStr(oRow.Tag)
-                Dim t As TypeThrottleTrade = mcolTrades(sKey)
-                Dim nQuantity As Integer
-                If Integer.TryParse(Convert.ToString(oRow.Cells("Quantity").Value), nQuantity) Then t.nQuantity = nQuantity
-                colTicked.Add(sKey, t)
-            End If
+        grdTrades.EndEdit()
+        For Each sKey As String In mcolTrades.Keys
+            If mcolTrades(sKey).bTrade Then colTicked.Add(sKey, mcolTrades(sKey))
         Next
         Return colTicked
     End Function
 
+    ''' <summary>The ticked trades are handed on; with none ticked the user is told.</summary>
     Private Sub cmdSubmit_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdSubmit.Click
         Dim colTicked As SortedList(Of String, TypeThrottleTrade) = TickedTrades()
-        If colTicked.Count > 0 Then RaiseEvent OnSubmitOrders(colTicked, mbCloseTrades)
+        If colTicked.Count = 0 Then
+            MsgBox(TL("No symbol is selected."), MsgBoxStyle.OkOnly Or MsgBoxStyle.Information, TL("Select Symbols"))
+            Exit Sub
+        End If
+        RaiseEvent OnSubmitOrders(colTicked, mbCloseTrades)
     End Sub
 
     Private Sub grdTrades_CellDoubleClick(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles grdTrades.CellDoubleClick

@@ -121,7 +121,7 @@ Partial Friend Class frmTradeThrottle
             mbInitializing = True
 
             'Make sure that this object is unloaded when the g parent is, by making them "related"
-            Owner = goMainWindow
+            Owner = CType(Control.FromHandle(New IntPtr(goMainWindow.Handle)), Form)
             'Load symbols and update the UI.
 
             Dim loIni As New VTUtility100.CIni(EvveRen.CDBUtils.BrokerageDBPath(), EvveRen.CDBUtils.INITableName)

@@ -1,0 +1,225 @@
+Imports System.IO
+Imports System.Threading
+Imports DravoNo
+Imports VTTradePlanEngine100
+
+''' <summary>
+''' The Trade Throttle and the Trade Basket as the program joins them: the broker manager (032) with
+''' its paper broker and trade plan manager, the analysis manager's signals, the map's user interface
+''' settings and the main window.
+''' </summary>
+Public Class ThrottleBasketTests
+    Implements IDisposable
+
+    Private Const ACCOUNT As String = "Paper"
+    Private ReadOnly msFolder As String = Path.Combine(Path.GetTempPath(), "ThrottleBasketTests" & Guid.NewGuid.ToString("N"))
+    Private ReadOnly moCoreLib As VTCore100.CCoreLib
+    Private ReadOnly moMain As New Form
+    Private moBrokerManager As VTBrokerageEngine100.CBrokerManager
+    Private ReadOnly masMessages As New List(Of String)
+    Private ReadOnly moAnswer As New System.Windows.Forms.Timer With {.Interval = 100}
+
+    Public Sub New()
+        Directory.CreateDirectory(msFolder)
+        modOTError.InitError(msFolder, "Throttle.log")
+        ClearProgramFiles()
+        ' Ten trading days from Monday 1 January 2024: IBM closes 100 … 109, MSFT 200 … 209, AAPL 50 … 59.
+        For Each oSymbol In {Tuple.Create("IBM", 100), Tuple.Create("MSFT", 200), Tuple.Create("AAPL", 50)}
+            Dim colLines As New List(Of String) From {"Date,Time,Open,High,Low,Close,Volume"}
+            Dim dDay As Date = #1/1/2024#
+            For i As Integer = 0 To 9
+                Dim n As Integer = oSymbol.Item2 + i
+                colLines.Add(String.Format("{0:yyyy-MM-dd},,{1},{2},{3},{4},1000", dDay, n, n + 1, n - 1, n))
+                dDay = dDay.AddDays(If(dDay.DayOfWeek = DayOfWeek.Friday, 3, 1))
+            Next
+            File.WriteAllLines(Path.Combine(msFolder, oSymbol.Item1 & ".csv"), colLines)
+            File.WriteAllText(Path.Combine(msFolder, oSymbol.Item1 & ".ticks"), "")
+        Next
+
+        DravoNo.modMain.gdelCreatePlottable = Function(sProgId) CType(Activator.CreateInstance(sProgId.Substring(0, sProgId.IndexOf("."c)), sProgId).Unwrap(), CPlottableBase)
+        DravoNo.modMain.goProcess = New VTCore100.CProcessStatus
+        DravoNo.modMain.goMouse = New VTUtility100.CBusy
+        VTUtility100.modUtilityMain.goGlobals = New VTUtility100.CGlobals
+        VTUtility100.modUtilityMain.goGlobals.goIni = New VTUtility100.CIni(Path.Combine(msFolder, "VelmeVik.otd"))
+        VTUtility100.modUtilityMain.goGlobals.MainPeriodicity = enuPeriodicity.enuPeriodDaily
+        VTUtility100.modUtilityMain.goGlobals.MainCompression = 1
+        VTProcess100.modMain.goDataServer = New VTProcess100.CDataServer(msFolder)
+        DravoNo.modMain.goIDataServer = VTProcess100.modMain.goDataServer
+        VTProcess100.modMain.goDPMgr = New VTProcess100.CDPMgr(VTProcess100.modMain.goDataServer, New VTProcess100.CSymbolMgr)
+        VTProcess100.modMain.goAnalyzeServer = New VTProcess100.CAnalyzeServer(VTProcess100.modMain.goDataServer, New VTPatternEngine100.CPatternManager)
+        moCoreLib = New VTCore100.CCoreLib("Default")
+        VTUtility100.modUtilityMain.goOTUtility = moCoreLib
+        VTUtility100.modUtilityMain.goOTProcessCallback = New VTCore100.CProcessCallback
+        VTCore100.modCore.goUserInterface = New VTCore100.CUserInterface
+        VTUtility100.modUtilityMain.goMainWindow = New VTCore100.CWindowInfo(moMain)
+        modTradePlanEngine.goSecurity = New VTVotingEngine100.CSecurity
+        modTradePlanEngine.gcolTemplates = Nothing
+        ' The user's answer to each message box: it is read and the box closed.
+        AddHandler moAnswer.Tick, Sub()
+                                      For Each oBox As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType.Name = "MessageBoxForm").ToList()
+                                          masMessages.Add(oBox.Text)
+                                          oBox.Close()
+                                      Next
+                                  End Sub
+        moAnswer.Start()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        moAnswer.Dispose()
+        For Each oForm As Form In Application.OpenForms.Cast(Of Form).ToList()
+            If oForm IsNot moMain Then oForm.Dispose()
+        Next
+        If moBrokerManager IsNot Nothing Then moBrokerManager.Shutdown()
+        moMain.Dispose()
+        VTProcess100.modMain.goDataServer.Disconnect()
+        ClearProgramFiles()
+        Directory.Delete(msFolder, True)
+    End Sub
+
+    ''' <summary>The brokerage's files beside the program: its database, the paper broker's state, today's logs.</summary>
+    Private Shared Sub ClearProgramFiles()
+        Dim sApp As String = VTUtility100.modAppUtils.AppPath
+        File.Delete(Path.Combine(sApp, "Brokerage.vtd"))
+        File.Delete(Path.Combine(sApp, "PaperBroker.dat"))
+        File.Delete(LogFile("TradeThrottle"))
+        File.Delete(LogFile("TradeBasket"))
+        File.Delete(LogFile("ThrottleChoke"))
+    End Sub
+
+    Private Shared Function LogFile(ByVal sLog As String) As String
+        Return Path.Combine(VTUtility100.modAppUtils.AppPath, "Brokerage", "Logs", Now.ToString("MMddyy") & "_" & sLog & ".txt")
+    End Function
+
+    ''' <summary>The program's start: the broker manager, initialized, as goBrokerManager.</summary>
+    Private Function StartBrokerage() As ITradePlanManager
+        moBrokerManager = New VTBrokerageEngine100.CBrokerManager(VTProcess100.modMain.goDPMgr, VTProcess100.modMain.goAnalyzeServer, moCoreLib)
+        VTUtility100.modUtilityMain.goBrokerManager = moBrokerManager
+        moBrokerManager.Initialize(Nothing, VTProcess100.modMain.goDPMgr, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, 0)
+        Return moBrokerManager.TradePlanManager
+    End Function
+
+    Private Function Broker() As IBrokerClient
+        Return moBrokerManager.DefaultBroker
+    End Function
+
+    Private Shared Function Daily(ByVal sSymbol As String) As CNSDPBase
+        Return VTProcess100.modMain.goDPMgr.GetDP(sSymbol, "US", "NYSE", enuSymbolType.enuSymbolTypeStock, enuPeriodicity.enuPeriodDaily, 1)
+    End Function
+
+    Private Shared Function WaitFor(ByVal fnDone As Func(Of Boolean)) As Boolean
+        For i As Integer = 1 To 100
+            If fnDone() Then Return True
+            Application.DoEvents()
+            Thread.Sleep(20)
+        Next
+        Return fnDone()
+    End Function
+
+    Private Shared Function OpenForm(ByVal sText As String) As Form
+        Dim oForm As Form = Nothing
+        Assert.True(WaitFor(Function()
+                                oForm = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso f.Text = sText)
+                                Return oForm IsNot Nothing
+                            End Function), sText & " is not open")
+        Return oForm
+    End Function
+
+    Private Shared Function Find(Of T As Control)(ByVal oParent As Control, ByVal sName As String) As T
+        Return CType(oParent.Controls.Find(sName, True).Single(), T)
+    End Function
+
+    Private Class CVotes
+        Inherits CVoteLineBase
+    End Class
+
+    ''' <summary>The profile's strategy votes long on the symbol's last bar, and the analysis manager analyses it.</summary>
+    Private Shared Sub SignalLong(ByVal sSymbol As String)
+        Dim oDP As CNSDPBase = Daily(sSymbol)
+        Dim oVotes As New CVotes
+        oVotes.AddVote(oDP.NumRec - 1, 1)
+        VTProcess100.modMain.goAnalyzeServer.GetReference(sSymbol, "US", "NYSE", enuSymbolType.enuSymbolTypeStock, Nothing).AddVoteLine("Votes", enuPeriodicity.enuPeriodDaily, 1, oVotes)
+        VTProcess100.modMain.goAnalyzeServer.Analyze(oDP, oDP.NumRec - 1)
+    End Sub
+
+    Private Function Position(ByVal sSymbol As String) As Single
+        If Not Broker.OpenPositionCollection.ContainsPosition(ACCOUNT, sSymbol, "US", "NYSE", enuSymbolType.enuSymbolTypeStock) Then Return 0
+        Return Broker.OpenPositionCollection.Position(ACCOUNT, sSymbol, "US", "NYSE", enuSymbolType.enuSymbolTypeStock).Position(sSymbol, enuSymbolType.enuSymbolTypeStock).AggregateQuantity
+    End Function
+
+    ''' <summary>The map's group popup, Trade Basket: the group's symbols in the basket window.</summary>
+    Private Shared Sub TradeBasket(ByVal oManager As ITradePlanManager, ByVal sGroup As String, ByVal ParamArray asSymbols() As String)
+        Dim asCountries() As String = asSymbols.Select(Function(s) "US").ToArray()
+        Dim asExchanges() As String = asSymbols.Select(Function(s) "NYSE").ToArray()
+        Dim anSymbolTypes() As enuSymbolType = asSymbols.Select(Function(s) enuSymbolType.enuSymbolTypeStock).ToArray()
+        Dim asNames() As String = CType(asSymbols.Clone(), String())
+        oManager.DisplayBasketUI(sGroup, asSymbols, asCountries, asExchanges, anSymbolTypes, asNames)
+    End Sub
+
+    <Fact>
+    Public Sub ANewSignalIsEnteredByTheThrottleAtTheSizeOfItsAllocationAndLogged()
+        Dim oManager As ITradePlanManager = StartBrokerage()
+        SignalLong("IBM")
+        oManager.ShowTradeThrottle()
+        Dim oThrottle As Form = OpenForm("Trade Throttle")
+        ' the meters and counts show the new long signal
+        Assert.True(WaitFor(Function() Find(Of Label)(oThrottle, "lblNew").Text = "New (1/1)"))
+
+        ' longs only (1:0), 5% of the buying power a trade (the default); ENTER Trades lists the trade
+        Find(Of TrackBar)(oThrottle, "trkLSRatio").Value = 6
+        Find(Of Button)(oThrottle, "cmdTrade").PerformClick()
+        Dim oOrders As ctlThrottleOrders = oThrottle.Controls.OfType(Of ctlThrottleOrders).Single()
+        Assert.True(oOrders.Visible)
+        ' 5% of 100,000 at the last close of 109: 45 shares
+        Dim oRow As DataGridViewRow = Find(Of DataGridView)(oOrders, "grdTrades").Rows.Cast(Of DataGridViewRow).Single()
+        Assert.Equal("IBM", oRow.Cells("Symbol").Value)
+        Assert.Equal(45, CInt(oRow.Cells("Quantity").Value))
+
+        Find(Of Button)(oOrders, "cmdSubmit").PerformClick()
+        ' the default template's market entry is filled by the paper broker: 45 shares, and its plan runs
+        Assert.Equal(45.0F, Position("IBM"))
+        Assert.True(oManager.HasActiveTradePlan(ACCOUNT, "IBM", "US", "NYSE", enuSymbolType.enuSymbolTypeStock))
+        Assert.True(oManager.ThrottleTrades.Values.Single().bLong)
+        Assert.Contains("IBM, NYSE: Trade Plan (Default) submitted via Trade Throttle; Action: Buy, Quantity: 45, Last: 109.", File.ReadAllText(LogFile("TradeThrottle")))
+        Assert.Empty(masMessages)
+    End Sub
+
+    <Fact>
+    Public Sub ABasketByDollarsPerSymbolSubmitsAnOrderForEachSymbolOfTheSharesTheAmountBuys()
+        Dim oManager As ITradePlanManager = StartBrokerage()
+        TradeBasket(oManager, "Tech", "IBM", "MSFT", "AAPL")
+        Dim oBasket As Form = OpenForm("Trade Basket - Tech")
+        Find(Of RadioButton)(oBasket, "optLong").Checked = True
+        Find(Of RadioButton)(oBasket, "optDollarPerSymbol").Checked = True
+        Find(Of TextBox)(oBasket, "txtDollarPerSymbol").Text = "5000"
+        ' in lots of 10 (the default): 5000 buys 40 IBM at 109, 20 MSFT at 209, 80 AAPL at 59
+        Dim oGrid As DataGridView = Find(Of DataGridView)(oBasket, "grdTrades")
+        Assert.True(WaitFor(Function() oGrid.Rows.Cast(Of DataGridViewRow).Sum(Function(r) CInt(r.Cells("Quantity").Value)) = 140))
+
+        Find(Of Button)(oBasket, "cmdSubmit").PerformClick()
+        Assert.Equal(40.0F, Position("IBM"))
+        Assert.Equal(20.0F, Position("MSFT"))
+        Assert.Equal(80.0F, Position("AAPL"))
+        Assert.Equal(3, Broker.HistOrderCollection.Orders.Count)
+        Assert.False(oBasket.Visible)
+        Assert.Contains("MSFT, NYSE Traded Basket Symbol; Group: Tech, Quantity: 20 Price: $209", File.ReadAllText(LogFile("TradeBasket")))
+        Assert.Empty(masMessages)
+    End Sub
+
+    <Fact>
+    Public Sub ABasketWithNoSymbolToSelectSubmitsNothingAndSaysSo()
+        Dim sError As String = String.Empty
+        Dim oManager As ITradePlanManager = StartBrokerage()
+        Dim oDP As CNSDPBase = Daily("IBM")
+        Assert.True(oManager.CreateTradePlanAuto(oDP, oDP.NumRec - 1, oDP.Close(oDP.NumRec - 1), "Default", "Default", ACCOUNT, IOrder.enuOrderAction.enuBuy, 10, False, sError), sError)
+        Assert.Equal(10.0F, Position("IBM"))
+
+        ' the basket's one symbol is in trade already: it starts unselected, and nothing is left to trade
+        TradeBasket(oManager, "Held", "IBM")
+        Assert.True(WaitFor(Function() masMessages.Count = 1))
+        Assert.Equal("Trade Basket Failure", masMessages(0))
+        Assert.DoesNotContain(Application.OpenForms.Cast(Of Form), Function(f) f.Text = "Trade Basket - Held")
+        Assert.Equal(1, Broker.HistOrderCollection.Orders.Count)
+        Assert.Equal(10.0F, Position("IBM"))
+    End Sub
+
+End Class
