@@ -1209,6 +1209,12 @@ namespace RalvaTro
             modUtilityMain.goBrokerManager.TradePlanManager.DisplayBasketUI(oGroup.Name, ref asSymbols, ref asCountries, ref asExchanges, ref anSymbolTypes, ref asNames);
         }
 
+        /// <summary>Trade Throttle: the trade-plan manager's throttle window, which trades the signals of the map's symbols.</summary>
+        public void mnuPopupTradeThrottleClick()
+        {
+            modUtilityMain.goBrokerManager.TradePlanManager.ShowTradeThrottle();
+        }
+
         /// <summary>View Option Chain: the trade-plan manager's option chain of the symbol right-clicked, from its option data.</summary>
         public void mnuPopupViewOptionChainClick()
         {

@@ -180,6 +180,20 @@ namespace RalvaTro
 			}
 		}
 
+		private void mnuPopupTradeThrottle_Click(Object sender, EventArgs e)
+		{
+			string nativeEx = string.Empty;
+			try
+			{
+				modMain.goConverted.mnuPopupTradeThrottleClick();
+			}
+			catch (Exception ex) when (SetPopupProjectError(ex) && modOTError.FilterNativeException(modOTError.GetExceptionPointers(), ref nativeEx))
+			{
+				modOTError.LogError(ex, Information.Err().Number, Information.Err().Description, $"{ex.StackTrace}\r\n\r\nNATIVE EXCEPTION INFO/STACK:\r\n{nativeEx}", true);
+				ProjectData.ClearProjectError();
+			}
+		}
+
 		public void mnuPopupFindSymbol_Click(System.Object eventSender, System.EventArgs eventArgs)
 		{
 			string nativeEx = string.Empty;

@@ -83,6 +83,7 @@ namespace RalvaTro
         internal ToolStripMenuItem mnuPopupViewOptionChain;
         internal ToolStripMenuItem mnuPopupTradeBasket;
         internal ToolStripMenuItem mnuPopupCloseBasket;
+        internal ToolStripMenuItem mnuPopupTradeThrottle;
         internal ToolStripMenuItem mnuAddCorrelatedGroup;
         internal ToolStripMenuItem mnuAddMarketScansGroup;
         internal ContextMenuStrip mnuPopupData;
@@ -218,6 +219,7 @@ namespace RalvaTro
             this.mnuPopupViewOptionChain = new ToolStripMenuItem();
             this.mnuPopupTradeBasket = new ToolStripMenuItem();
             this.mnuPopupCloseBasket = new ToolStripMenuItem();
+            this.mnuPopupTradeThrottle = new ToolStripMenuItem();
             this.mnuAddCorrelatedGroup = new ToolStripMenuItem();
             this.mnuAddMarketScansGroup = new ToolStripMenuItem();
             this.mnuPopupData = new ContextMenuStrip(this.components);
@@ -374,7 +376,7 @@ namespace RalvaTro
             this.mnuPopupRenameSector.Text = modLocalize.TL("Rename Sector");
             this.mnuPopupDeleteSector.Name = "mnuPopupDeleteSector";
             this.mnuPopupDeleteSector.Text = modLocalize.TL("Delete Sector");
-            this.mnuPopupGroup.Items.AddRange(new ToolStripItem[] { this.mnuPopupRenameGroup, this.mnuRemoveGroupOrSymbol, this.mnuPopupFindSymbol, this.mnuPopupAddToWatchList, this.mnuPopupFLAddAlert, this.mnuPopupShowDataSource, this.mnuPopupViewOptionChain, this.mnuPopupTradeBasket, this.mnuPopupCloseBasket, this.mnuAddCorrelatedGroup, this.mnuAddMarketScansGroup });
+            this.mnuPopupGroup.Items.AddRange(new ToolStripItem[] { this.mnuPopupRenameGroup, this.mnuRemoveGroupOrSymbol, this.mnuPopupFindSymbol, this.mnuPopupAddToWatchList, this.mnuPopupFLAddAlert, this.mnuPopupShowDataSource, this.mnuPopupViewOptionChain, this.mnuPopupTradeBasket, this.mnuPopupCloseBasket, this.mnuPopupTradeThrottle, this.mnuAddCorrelatedGroup, this.mnuAddMarketScansGroup });
             this.mnuPopupGroup.Name = "mnuPopupGroup";
             this.mnuPopupRenameGroup.Name = "mnuPopupRenameGroup";
             this.mnuPopupRenameGroup.Text = modLocalize.TL("Rename Group");
@@ -394,6 +396,8 @@ namespace RalvaTro
             this.mnuPopupTradeBasket.Text = modLocalize.TL("Trade Basket");
             this.mnuPopupCloseBasket.Name = "mnuPopupCloseBasket";
             this.mnuPopupCloseBasket.Text = modLocalize.TL("Close Basket");
+            this.mnuPopupTradeThrottle.Name = "mnuPopupTradeThrottle";
+            this.mnuPopupTradeThrottle.Text = modLocalize.TL("Trade Throttle");
             this.mnuAddCorrelatedGroup.Name = "mnuAddCorrelatedGroup";
             this.mnuAddCorrelatedGroup.Text = modLocalize.TL("Add Correlated Group");
             this.mnuAddMarketScansGroup.Name = "mnuAddMarketScansGroup";
@@ -525,6 +529,7 @@ namespace RalvaTro
             this.mnuPopupViewOptionChain.Click += new EventHandler(this.mnuPopupViewOptionChain_Click);
             this.mnuPopupTradeBasket.Click += new EventHandler(this.mnuPopupTradeBasket_Click);
             this.mnuPopupCloseBasket.Click += new EventHandler(this.mnuPopupCloseBasket_Click);
+            this.mnuPopupTradeThrottle.Click += new EventHandler(this.mnuPopupTradeThrottle_Click);
             this.mnuAddCorrelatedGroup.Click += new EventHandler(this.mnuAddCorrelatedGroup_Click);
             this.mnuAddMarketScansGroup.Click += new EventHandler(this.mnuAddMarketScansGroup_Click);
             this.mnuPopupLoadAllData.Click += new EventHandler(this.mnuPopupLoadAllData_Click);

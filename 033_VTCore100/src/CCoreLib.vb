@@ -255,7 +255,8 @@ Public Class CCoreLib
 
     ''' <summary>
     ''' The analysed symbols with a long and with a short signal or pattern in the program's current
-    ''' period, with each one's signal and pattern direction; bOnlyPattern when no vote gave a signal.
+    ''' period, with each one's signal and pattern direction (Up for a long pattern, Down for a short one);
+    ''' bOnlyPattern when no vote gave a signal.
     ''' </summary>
     Public Sub GetCurrentSignalsAndPatterns(ByRef atLongSymbols() As tSymbol, ByRef anLongSignals() As enuSignals, ByRef anLongPatterns() As enuPatternDirection, ByRef atShortSymbols() As tSymbol, ByRef anShortSignals() As enuSignals, ByRef anShortPatterns() As enuPatternDirection, ByRef bOnlyPattern As Boolean) Implements IOTUtility.GetCurrentSignalsAndPatterns
         Dim nPeriodicity As enuPeriodicity, nCompression As Short
@@ -278,8 +279,8 @@ Public Class CCoreLib
             tSymbol.sCountry = oAnalyze.Country
             tSymbol.sExchange = oAnalyze.Exchange
             tSymbol.nSymbolType = oAnalyze.SymbolType
-            If IsLong(nSignal) OrElse nLongPattern <> 0 Then colLong.Add(Tuple.Create(tSymbol, nSignal, If(nLongPattern = 0, enuPatternDirection.enuNone, nLongPattern)))
-            If IsShort(nSignal) OrElse nShortPattern <> 0 Then colShort.Add(Tuple.Create(tSymbol, nSignal, If(nShortPattern = 0, enuPatternDirection.enuNone, nShortPattern)))
+            If IsLong(nSignal) OrElse nLongPattern <> 0 Then colLong.Add(Tuple.Create(tSymbol, nSignal, If(nLongPattern = 0, enuPatternDirection.enuNone, enuPatternDirection.Up)))
+            If IsShort(nSignal) OrElse nShortPattern <> 0 Then colShort.Add(Tuple.Create(tSymbol, nSignal, If(nShortPattern = 0, enuPatternDirection.enuNone, enuPatternDirection.Down)))
         Next
         atLongSymbols = colLong.Select(Function(o) o.Item1).ToArray()
         anLongSignals = colLong.Select(Function(o) o.Item2).ToArray()

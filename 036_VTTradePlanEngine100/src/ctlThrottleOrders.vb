@@ -36,11 +36,15 @@ Public Class ctlThrottleOrders
             grdTrades.Columns.Add(sName, sName)
             grdTrades.Columns(sName).ReadOnly = (sName <> "Quantity")
         Next
+        ' Submit sits at the bottom right, where the window's own buttons leave room beside it.
         cmdSubmit.Name = "cmdSubmit"
-        cmdSubmit.Dock = DockStyle.Bottom
+        cmdSubmit.Dock = DockStyle.Right
+        cmdSubmit.Width = 84
         cmdSubmit.Text = "Submit"
+        Dim pnlButtons As New Panel With {.Dock = DockStyle.Bottom, .Height = 26}
+        pnlButtons.Controls.Add(cmdSubmit)
         Me.Controls.Add(grdTrades)
-        Me.Controls.Add(cmdSubmit)
+        Me.Controls.Add(pnlButtons)
     End Sub
 
     Protected Overrides Sub TranslateForm()
@@ -204,13 +208,14 @@ Public Class ctlThrottleOrders
     ''' <summary>
     ''' Sets a basket's quantities by its investment method: an amount or a percent of the account's
     ''' buying power, for each symbol or shared by the ticked ones; rounded down to lots of nRoundTo
-    ''' when bRound.
+    ''' when bRound. The trades that close positions keep the positions' quantities.
     ''' </summary>
     Public Sub UpdateQuantities(ByVal nMethod As ITradePlanManager.enuInvestmentMethod, ByVal fValue As Single, ByVal bRound As Boolean, ByVal nRoundTo As Integer)
         Dim oAccount As IAccount = Account()
         Dim dBuyingPower As Double = If(oAccount Is Nothing, 0, oAccount.CurrentBP)
         Dim nTrades As Integer = mcolTrades.Values.Where(Function(t) t.bTrade).Count()
         Dim dPerSymbol As Double
+        If mbCloseTrades Then Exit Sub
         Select Case nMethod
             Case ITradePlanManager.enuInvestmentMethod.DollarAmountPerSymbol
                 dPerSymbol = fValue

@@ -45,7 +45,7 @@ Public Class CoreLibTests
         Dim bOnlyPattern As Boolean
         moCoreLib.GetCurrentSignalsAndPatterns(atLong, anLongSignals, anLongPatterns, atShort, anShortSignals, anShortPatterns, bOnlyPattern)
         Assert.Equal("IBM", atLong.Single().sSymbol)
-        Assert.Equal(enuPatternDirection.enuLongCurrent, anLongPatterns(0))
+        Assert.Equal(enuPatternDirection.Up, anLongPatterns(0))
         Assert.Empty(atShort)
         Assert.True(bOnlyPattern)
     End Sub
