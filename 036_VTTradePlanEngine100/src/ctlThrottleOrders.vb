@@ -31,7 +31,8 @@ Public Class ctlThrottleOrders
         grdTrades.AllowUserToDeleteRows = False
         grdTrades.RowHeadersVisible = False
         grdTrades.SelectionMode = DataGridViewSelectionMode.FullRowSelect
-        grdTrades.Columns.Add(New DataGridViewCheckBoxColumn() With {.Name = "Trade", .HeaderText = "Trade", .Width = 45})
+        grdTrades.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
+        grdTrades.Columns.Add(New DataGridViewCheckBoxColumn() With {.Name = "Trade", .HeaderText = "Trade", .FillWeight = 40})
         For Each sName As String In New String() {"Symbol", "Side", "Quantity", "Last", "Funds"}
             grdTrades.Columns.Add(sName, sName)
             grdTrades.Columns(sName).ReadOnly = (sName <> "Quantity")
