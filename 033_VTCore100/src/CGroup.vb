@@ -9,6 +9,11 @@ Public Class CGroup
 
     Public Property Name() As String
     Public ReadOnly Property Symbols() As New List(Of String)
+    ''' <summary>
+    ''' Where the user placed the plate in its sector (from the top left of the sector's inside);
+    ''' Nothing while the automatic layout places it.
+    ''' </summary>
+    Public Property Location() As Drawing.Point?
     ''' <summary>Where the last layout (CWorld.UpdateWorld) put the plate.</summary>
     Public Property Bounds() As Drawing.Rectangle
 

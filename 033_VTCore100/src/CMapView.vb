@@ -10,6 +10,7 @@ Imports VTUtility100
 
 ''' <summary>The map drawn flat into a window (CUserInterface.Initialize); Render draws it again.</summary>
 Friend Class CMapView
+    Implements INSAnalyzeNotify
 
     Private Const GRID_STEP As Integer = 50
 
@@ -21,6 +22,7 @@ Friend Class CMapView
     Public Sub New(ByVal oWindow As Control)
         moWindow = oWindow
         moWindow.Invalidate()
+        If Not VTProcess100.modMain.goAnalyzeServer Is Nothing Then VTProcess100.modMain.goAnalyzeServer.Notify(Me)
     End Sub
 
     Public Sub Render()
@@ -29,6 +31,36 @@ Friend Class CMapView
 
     Private Sub moWindow_Resize(ByVal sender As Object, ByVal e As EventArgs) Handles moWindow.Resize
         moWindow.Invalidate()
+    End Sub
+
+    ''' <summary>The group that the left button holds, where it took it, and whether it moved it.</summary>
+    Private moDragGroup As CGroup
+    Private moDragOffset As Size
+    Private mbDragged As Boolean
+
+    ''' <summary>The left button on a group's plate takes hold of it.</summary>
+    Private Sub moWindow_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Handles moWindow.MouseDown
+        Dim oWorld As CWorld = TryCast(modUtilityMain.goWorld, CWorld)
+        moDragGroup = Nothing
+        mbDragged = False
+        If e.Button <> MouseButtons.Left OrElse oWorld Is Nothing Then Return
+        moDragGroup = oWorld.Sectors.SelectMany(Function(s) s.Groups).FirstOrDefault(Function(g) g.Bounds.Contains(e.Location))
+        If Not moDragGroup Is Nothing Then moDragOffset = New Size(e.X - moDragGroup.Bounds.X, e.Y - moDragGroup.Bounds.Y)
+    End Sub
+
+    ''' <summary>The plate held follows the mouse in its sector.</summary>
+    Private Sub moWindow_MouseMove(ByVal sender As Object, ByVal e As MouseEventArgs) Handles moWindow.MouseMove
+        If moDragGroup Is Nothing OrElse e.Button <> MouseButtons.Left Then Return
+        If e.Location - moDragOffset = moDragGroup.Bounds.Location Then Return
+        CType(modUtilityMain.goWorld, CWorld).MoveGroup(moDragGroup, e.Location - moDragOffset)
+        mbDragged = True
+    End Sub
+
+    ''' <summary>The plate is let go where it is; the map keeps its place.</summary>
+    Private Sub moWindow_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles moWindow.MouseUp
+        If e.Button <> MouseButtons.Left OrElse moDragGroup Is Nothing Then Return
+        moDragGroup = Nothing
+        If mbDragged Then CType(modUtilityMain.goWorld, CWorld).Save()
     End Sub
 
     ''' <summary>A colour of the settings (&amp;HAABBGGRR) at the opacity fOpacity (0 to 1).</summary>
@@ -118,12 +150,57 @@ Friend Class CMapView
                         oCylinder.Inflate(-2, -2)
                         DrawShape(g, If(asCylinders(i) = oWorld.SelectedSymbol AndAlso oGroup Is oWorld.SelectedGroup, oHighLight, oMedian), ToColor(oUI.TextColor), oCylinder, oUI.CylinderShape)
                         g.DrawString(asCylinders(i), oFont, oText, oCylinder, moCentred)
+                        If CType(oUI, CUserInterface).PatternsFeature Then DrawPatterns(g, asCylinders(i), oCylinder)
                     Next
                 End Using
             Next
         Next
         DrawChartBook(g, oWorld.Book, oHighLight)
         DrawLegend(g, anBar)
+    End Sub
+
+    ''' <summary>
+    ''' The patterns that the program's analysis found on the symbol's last analysed bar in the
+    ''' program's period (daily where none is set), by their short names under the symbol: a long
+    ''' pattern in the long signal colour, a short one in the short signal colour.
+    ''' </summary>
+    Private Sub DrawPatterns(ByVal g As Graphics, ByVal sSymbol As String, ByVal oCylinder As Rectangle)
+        If VTProcess100.modMain.goAnalyzeServer Is Nothing Then Return
+        Dim oAnalyze As VTProcess100.CAnalyze = VTProcess100.modMain.goAnalyzeServer.Analyses().FirstOrDefault(Function(a) String.Equals(a.Symbol, sSymbol, StringComparison.OrdinalIgnoreCase))
+        If oAnalyze Is Nothing Then Return
+        Dim nPeriodicity As enuPeriodicity = enuPeriodicity.enuPeriodDaily
+        Dim nCompression As Short = 1
+        If modUtilityMain.goGlobals IsNot Nothing AndAlso modUtilityMain.goGlobals.MainCompression > 0 Then
+            nPeriodicity = modUtilityMain.goGlobals.MainPeriodicity
+            nCompression = modUtilityMain.goGlobals.MainCompression
+        End If
+        Dim atPatterns() As TypePatternInfo = Nothing
+        oAnalyze.GetPatternInfo(nPeriodicity, nCompression, atPatterns)
+        Dim oLine As New Rectangle(oCylinder.X, oCylinder.Y + oCylinder.Height * 2 \ 3, oCylinder.Width, oCylinder.Height \ 3)
+        For Each tPattern As TypePatternInfo In atPatterns
+            Dim bLong As Boolean = tPattern.nDirection = enuPatternDirection.enuLongCurrent OrElse tPattern.nDirection = enuPatternDirection.enuLongRecent OrElse tPattern.nDirection = enuPatternDirection.enuLongDistant
+            Using oBrush As New SolidBrush(ToColor(If(bLong, goUserInterface.LongSignalColor, goUserInterface.ShortSignalColor)))
+                g.DrawString(tPattern.sShortName, moWindow.Font, oBrush, oLine, moCentred)
+            End Using
+            oLine.Offset(0, oLine.Height)
+        Next
+    End Sub
+
+    ''' <summary>The analysis found a pattern: the map shows it (on the window's thread) while it shows the patterns.</summary>
+    Private Sub NotifyPattern(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short, ByVal sProfile As String, ByRef atPatterns() As TypePatternInfo) Implements INSAnalyzeNotify.NotifyPattern
+        If CType(goUserInterface, CUserInterface).PatternsFeature AndAlso moWindow.IsHandleCreated Then moWindow.BeginInvoke(New MethodInvoker(AddressOf moWindow.Invalidate))
+    End Sub
+
+    Private ReadOnly Property Name() As String Implements INSAnalyzeNotify.Name
+        Get
+            Return "Map"
+        End Get
+    End Property
+
+    Private Sub NotifyVote(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short, ByVal sProfile As String, ByVal sStrategy As String, ByVal nCurrentSignal As Integer, ByVal nCurrentAdv As Short, ByVal nPreviousSignal As Integer, ByVal nPreviousAdv As Short, ByVal nCurrentOP As Integer, ByVal nPreviousOP As Integer, ByVal nEnumCurrentSignal As enuSignals, ByVal nEnumPreviousSignal As enuSignals) Implements INSAnalyzeNotify.NotifyVote
+    End Sub
+
+    Private Sub NotifyThrottle() Implements INSAnalyzeNotify.NotifyThrottle
     End Sub
 
     ''' <summary>The chart book: its title, then each page's name and number of charts, the current page marked.</summary>

@@ -74,8 +74,21 @@ Public Class CUserInterface
     End Sub
 
     Private Shared Function KeptProperties() As IEnumerable(Of PropertyInfo)
-        Return GetType(IVTUserInterface).GetProperties().Where(Function(p) p.Name <> "DisplayDebugColors")
+        Return GetType(IVTUserInterface).GetProperties().Concat({GetType(CUserInterface).GetProperty("PlaybackFeature"), GetType(CUserInterface).GetProperty("PatternsFeature")}).Where(Function(p) p.Name <> "DisplayDebugColors")
     End Function
+
+    ''' <summary>
+    ''' View &gt; Reset: what the View menu shows (the playback and pattern features, the second
+    ''' list) back to the values of a first start, kept; the map is drawn again.
+    ''' </summary>
+    Public Sub ResetView()
+        Dim oDefaults As New CUserInterface
+        PlaybackFeature = oDefaults.PlaybackFeature
+        PatternsFeature = oDefaults.PatternsFeature
+        FocusList2Visible = oDefaults.FocusList2Visible
+        SaveUserPreferences()
+        Render()
+    End Sub
 
     ' The settings, at their values of a first start.
     Public Property TextColor() As Integer = &HFF000000 Implements IVTUserInterface.TextColor
@@ -122,5 +135,8 @@ Public Class CUserInterface
     Public Property FocusListGroupsOnly() As Boolean = False Implements IVTUserInterface.FocusListGroupsOnly
     Public Property FocusList2Visible() As Boolean = True Implements IVTUserInterface.FocusList2Visible
     Public Property FocusList2GroupsOnly() As Boolean = False Implements IVTUserInterface.FocusList2GroupsOnly
+    ''' <summary>Whether the map shows its playback feature and the patterns found on its symbols (View menu).</summary>
+    Public Property PlaybackFeature() As Boolean = True
+    Public Property PatternsFeature() As Boolean = True
 
 End Class

@@ -35,8 +35,9 @@ Public Class CWorld
 
     ''' <summary>
     ''' Lays out the world again: the sectors in a square, each sector's groups in the rows and
-    ''' columns that SectorPlacement asks for, GroupSpacingX/Y apart, each group's cylinders (of
-    ''' MaxRadius) in a square on its plate. With bRefresh the map is drawn again.
+    ''' columns that SectorPlacement asks for, GroupSpacingX/Y apart (a group placed by hand at its
+    ''' Location, the sector large enough to hold it), each group's cylinders (of MaxRadius) in a
+    ''' square on its plate. With bRefresh the map is drawn again.
     ''' </summary>
     Public Sub UpdateWorld(ByVal bRefresh As Boolean) Implements IWorld.UpdateWorld
         Dim aoSectorSizes As New List(Of Size)
@@ -45,7 +46,8 @@ Public Class CWorld
             Dim oInside As Size
             Dim aoPlaces As List(Of Point) = Arrange(aoGroupSizes, GroupColumns(aoGroupSizes.Count), CInt(goUserInterface.GroupSpacingX), CInt(goUserInterface.GroupSpacingY), oInside)
             For i As Integer = 0 To oSector.Groups.Count - 1
-                oSector.Groups(i).Bounds = New Rectangle(aoPlaces(i), aoGroupSizes(i))
+                oSector.Groups(i).Bounds = New Rectangle(If(oSector.Groups(i).Location, aoPlaces(i)), aoGroupSizes(i))
+                oInside = New Size(Math.Max(oInside.Width, oSector.Groups(i).Bounds.Right), Math.Max(oInside.Height, oSector.Groups(i).Bounds.Bottom))
             Next
             oSector.Bounds = New Rectangle(0, 0, Math.Max(oInside.Width, SECTOR_LEAST) + 2 * MARGIN, Math.Max(oInside.Height, SECTOR_LEAST) + SECTOR_HEADER + MARGIN)
             aoSectorSizes.Add(oSector.Bounds.Size)
@@ -123,6 +125,7 @@ Public Class CWorld
                 Dim oGroup As CGroup = oSector.AddGroup(oIni.LoadData(WORLD_SECTION, "Sector" & i & " Group" & j, String.Empty))
                 Dim sSymbols As String = oIni.LoadData(WORLD_SECTION, "Sector" & i & " Group" & j & " Symbols", String.Empty)
                 If sSymbols.Length > 0 Then oGroup.Symbols.AddRange(sSymbols.Split(","c))
+                oGroup.Location = ParseLocation(oIni.LoadData(WORLD_SECTION, "Sector" & i & " Group" & j & " Location", String.Empty))
             Next
         Next
         oIni.Dispose()
@@ -144,6 +147,7 @@ Public Class CWorld
             For j As Integer = 1 To oSector.Groups.Count
                 oIni.SaveData(WORLD_SECTION, "Sector" & i & " Group" & j, oSector.Groups(j - 1).Name)
                 oIni.SaveData(WORLD_SECTION, "Sector" & i & " Group" & j & " Symbols", String.Join(",", oSector.Groups(j - 1).Symbols))
+                If oSector.Groups(j - 1).Location.HasValue Then oIni.SaveData(WORLD_SECTION, "Sector" & i & " Group" & j & " Location", FormatLocation(oSector.Groups(j - 1).Location.Value))
             Next
         Next
         oIni.Dispose()
