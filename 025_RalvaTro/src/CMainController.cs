@@ -17,12 +17,28 @@ namespace RalvaTro
     public class CMainController
     {
         // Main menu: View
+        /// <summary>List: the main focus list (the symbols with a long signal or pattern), opened or brought to the front.</summary>
         public void mnuViewListClick()
         {
+            ShowList(false);
         }
 
+        /// <summary>List 2: the second focus list (the symbols with a short signal or pattern), opened or brought to the front.</summary>
         public void mnuViewList2Click()
         {
+            ShowList(true);
+        }
+
+        private static frmSymbolList ShowList(bool bSecond)
+        {
+            frmSymbolList oList = Application.OpenForms.OfType<frmSymbolList>().FirstOrDefault(f => f.IsSecondList == bSecond);
+            if (oList == null)
+            {
+                oList = new frmSymbolList(bSecond) { MdiParent = MainWindow() };
+                oList.Show();
+            }
+            oList.Activate();
+            return oList;
         }
 
         public void mnuViewBrokerageClick()
@@ -41,26 +57,91 @@ namespace RalvaTro
         {
         }
 
+        private static CUserInterface UserInterface()
+        {
+            return (CUserInterface)modCore.goUserInterface;
+        }
+
+        /// <summary>Playback Feature: the map shows its playback feature, or no longer; kept in the settings.</summary>
         public void mnuViewPlaybackFeatureClick()
         {
+            UserInterface().PlaybackFeature = !UserInterface().PlaybackFeature;
+            ViewChanged();
         }
 
+        /// <summary>Patterns Feature: the map shows the patterns found on its symbols, or no longer; kept in the settings.</summary>
         public void mnuViewPatternsFeatureClick()
         {
+            UserInterface().PatternsFeature = !UserInterface().PatternsFeature;
+            ViewChanged();
         }
 
+        private static void ViewChanged()
+        {
+            UserInterface().SaveUserPreferences();
+            UserInterface().Render();
+            UpdateViewItems();
+        }
+
+        /// <summary>Reset: the map's view (its features and the second list) back to its default.</summary>
         public void mnuViewResetClick()
         {
+            UserInterface().ResetView();
+            UpdateViewItems();
         }
 
+        /// <summary>The View menu's feature items are checked as the map shows the features.</summary>
+        private static void UpdateViewItems()
+        {
+            foreach (mdiMain oMain in Application.OpenForms.OfType<mdiMain>())
+                UpdateViewItems(oMain);
+        }
+
+        public static void UpdateViewItems(mdiMain oMain)
+        {
+            if (!(modCore.goUserInterface is CUserInterface))
+                return;
+            oMain.mnuViewPlaybackFeature.Checked = UserInterface().PlaybackFeature;
+            oMain.mnuViewPatternsFeature.Checked = UserInterface().PatternsFeature;
+        }
+
+        /// <summary>Check Speed: the map is laid out and drawn once in full, and a message says how long that took.</summary>
         public void mnuViewCheckSpeedClick()
         {
+            double fMilliseconds = TimeRedraw();
+            MessageBox.Show(modLocalize.TL("The map was drawn in %1 ms.", fMilliseconds.ToString("0.0")), modLocalize.TL("Check Speed"), MessageBoxButtons.OK, MessageBoxIcon.Information);
+        }
+
+        /// <summary>The milliseconds that one full redraw of the map takes: its layout and its drawing in the main window.</summary>
+        private static double TimeRedraw()
+        {
+            Control oMap = MainWindow().Controls.OfType<MdiClient>().First();
+            var oWatch = System.Diagnostics.Stopwatch.StartNew();
+            ((CWorld)modUtilityMain.goWorld).UpdateWorld(false);
+            oMap.Refresh();
+            oWatch.Stop();
+            modOTError.Log("Check Speed: the map ({0} x {1}) was drawn in {2:0.0} ms", oMap.Width, oMap.Height, oWatch.Elapsed.TotalMilliseconds);
+            return oWatch.Elapsed.TotalMilliseconds;
         }
 
         // Main menu: Tools (the data feed, the geometry server, the map's group layout, settings)
+        /// <summary>
+        /// The Tools menu opens: the data feed's items follow the feed, Enable and Disable Geometry
+        /// Server the flag, Backup Groups Location needs groups on the map and Reset Groups
+        /// Location a group placed by hand.
+        /// </summary>
         public void mnuToolsClick()
         {
             UpdateDatafeedItems();
+            bool bGeometryServer = modUtilityMain.goGlobals.GeometryServer;
+            var oWorld = modUtilityMain.goWorld as CWorld;
+            foreach (mdiMain oMain in Application.OpenForms.OfType<mdiMain>())
+            {
+                oMain.mnuToolsEnableGeometryServer.Enabled = !bGeometryServer;
+                oMain.mnuToolsDisableGeometryServer.Enabled = bGeometryServer;
+                oMain.mnuEditBackupGroupsLocation.Enabled = oWorld != null && oWorld.Sectors.Any(s => s.Groups.Count > 0);
+                oMain.mnuEditResetGroupsLocation.Enabled = oWorld != null && oWorld.Sectors.Any(s => s.Groups.Any(g => g.Location.HasValue));
+            }
         }
 
         /// <summary>Tools &gt; Initialize Datafeed: connects the data feed, which then brings the trades of the open symbols.</summary>
@@ -92,12 +173,23 @@ namespace RalvaTro
             }
         }
 
+        /// <summary>Enable Geometry Server: the map's clocks use the geometry server from now on.</summary>
         public void mnuToolsEnableGeometryServerClick()
         {
+            SetGeometryServer(true);
         }
 
+        /// <summary>Disable Geometry Server: the map's clocks stop using the geometry server.</summary>
         public void mnuToolsDisableGeometryServerClick()
         {
+            SetGeometryServer(false);
+        }
+
+        /// <summary>The program's geometry server flag (goGlobals.GeometryServer), which the map's clocks read; the map is drawn again.</summary>
+        private static void SetGeometryServer(bool bEnabled)
+        {
+            modUtilityMain.goGlobals.GeometryServer = bEnabled;
+            modCore.goUserInterface?.Render();
         }
 
         public void mnuToolsImportPriorSettingsClick()
@@ -134,32 +226,66 @@ namespace RalvaTro
                 MessageBoxButtons.OK, MessageBoxIcon.Information);
         }
 
+        /// <summary>The program's web settings file: the addresses of its help and of its web site (section URLS).</summary>
+        private static string WebIniPath()
+        {
+            return modAppUtils.AppPath + @"\Database\" + modGlobalConstants.WEBINI_FILE;
+        }
+
+        /// <summary>
+        /// Opens the address or file (a file is named from the program's folder) that the web
+        /// settings keep under sItem of section URLS, with the program the system gives it; a
+        /// message says when the settings name none or nothing opens it.
+        /// </summary>
+        private static void OpenWebItem(string sItem, string sTitle)
+        {
+            string sAddress = CIni.LoadStringFromIni(WebIniPath(), "URLS", sItem, string.Empty);
+            if (sAddress.Length == 0)
+            {
+                MessageBox.Show(modLocalize.TL("The web settings (%1) name no address for %2.", WebIniPath(), sTitle), sTitle, MessageBoxButtons.OK, MessageBoxIcon.Information);
+                return;
+            }
+            if (!sAddress.Contains("://") && !System.IO.Path.IsPathRooted(sAddress))
+                sAddress = System.IO.Path.Combine(modAppUtils.AppPath, sAddress);
+            int nResult = CUtility.ShellExecute(0, "open", sAddress, string.Empty, string.Empty, 1);
+            modOTError.Log("{0}: {1} opened: {2}", sTitle, sAddress, nResult > 32);
+            if (nResult <= 32)
+                MessageBox.Show(modLocalize.TL("No program could open %1.", sAddress), sTitle, MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+        }
+
         public void mnuHelpTutorialsClick()
         {
+            OpenWebItem("Tutorials", modLocalize.TL("Tutorials"));
         }
 
         public void mnuHelpContentsClick()
         {
+            OpenWebItem("Contents", modLocalize.TL("Contents"));
         }
 
         public void mnuHelpIndicatorsSystemsClick()
         {
+            OpenWebItem("IndicatorsSystems", modLocalize.TL("Indicators & Systems"));
         }
 
         public void mnuHelpVelmeVikHomeClick()
         {
+            OpenWebItem("VelmeVikHome", modLocalize.TL("VelmeVik Home"));
         }
 
         public void mnuHelpTechnicalSupportClick()
         {
+            OpenWebItem("TechnicalSupport", modLocalize.TL("Technical Support"));
         }
 
         public void mnuHelpForumClick()
         {
+            OpenWebItem("Forum", modLocalize.TL("Forum"));
         }
 
         public void mnuHelpNirvanaClubClick()
         {
+            OpenWebItem("NirvanaClub", modLocalize.TL("Nirvana Club"));
         }
 
         public void mnuHelpRegistrationClick()
@@ -339,10 +465,12 @@ namespace RalvaTro
 
         public void mnuTestErrorHandlingLoadSaveSolvedClick()
         {
+            new VTLoadSave100.CLoadSaveLib().TestErrorHandling(true);
         }
 
         public void mnuTestErrorHandlingLoadSaveUnsolvedClick()
         {
+            new VTLoadSave100.CLoadSaveLib().TestErrorHandling(false);
         }
 
         public void mnuTestErrorHandlingMeasureSolvedClick()
@@ -357,10 +485,12 @@ namespace RalvaTro
 
         public void mnuTestErrorHandlingReportingEngineSolvedClick()
         {
+            new VTReportingEngine100.CReportingEngineLib().TestErrorHandling(true);
         }
 
         public void mnuTestErrorHandlingReportingEngineUnsolvedClick()
         {
+            new VTReportingEngine100.CReportingEngineLib().TestErrorHandling(false);
         }
 
         public void mnuTestErrorHandlingSolvedClick()
@@ -385,12 +515,34 @@ namespace RalvaTro
         {
         }
 
+        /// <summary>Locale Reset To English: the program's culture back to US English.</summary>
         public void mnuTestLocaleResetToEnglishClick()
         {
+            SetLocale(ENGLISH_LOCALE);
         }
 
+        /// <summary>
+        /// Locale Set To International: the program's culture becomes one whose numbers and dates
+        /// are written otherwise than in English (a decimal comma, the day before the month).
+        /// </summary>
         public void mnuTestLocaleSetToInternationalClick()
         {
+            SetLocale(INTERNATIONAL_LOCALE);
+        }
+
+        private const string ENGLISH_LOCALE = "en-US";
+        private const string INTERNATIONAL_LOCALE = "de-DE";
+
+        /// <summary>The culture of this thread, of the threads started from now on, and of the map drawn again.</summary>
+        private static void SetLocale(string sName)
+        {
+            var oCulture = new System.Globalization.CultureInfo(sName);
+            System.Threading.Thread.CurrentThread.CurrentCulture = oCulture;
+            System.Threading.Thread.CurrentThread.CurrentUICulture = oCulture;
+            System.Globalization.CultureInfo.DefaultThreadCurrentCulture = oCulture;
+            System.Globalization.CultureInfo.DefaultThreadCurrentUICulture = oCulture;
+            modOTError.Log("Locale: {0} ({1:N2}, {2:d})", oCulture.Name, 1234.5, new System.DateTime(2024, 1, 31));
+            modCore.goUserInterface?.Render();
         }
 
         public void mnuTestProfilesClick()

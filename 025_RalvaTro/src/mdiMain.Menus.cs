@@ -106,6 +106,7 @@ namespace RalvaTro
         public mdiMain()
         {
             InitializeComponent();
+            CMainController.UpdateViewItems(this);
         }
 
         private void InitializeComponent()
