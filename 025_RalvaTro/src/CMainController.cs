@@ -14,7 +14,7 @@ namespace RalvaTro
     /// does it (data feed, alerts, positions, chart books, clocks, playback, the tests, ...) and is
     /// joined here as that part comes into the build; until then the member does nothing.
     /// </summary>
-    public class CMainController
+    public partial class CMainController
     {
         // Main menu: View
         /// <summary>List: the main focus list (the symbols with a long signal or pattern), opened or brought to the front.</summary>
@@ -192,8 +192,39 @@ namespace RalvaTro
             modCore.goUserInterface?.Render();
         }
 
+        /// <summary>
+        /// Import Prior Settings: the settings of the earlier install whose folder the user picks
+        /// (Import Prior Settings dialog) take the place of this install's; the map is read again
+        /// from them and drawn.
+        /// </summary>
         public void mnuToolsImportPriorSettingsClick()
         {
+            using (var oForm = new frmImportSettings())
+            {
+                if (oForm.ShowDialog() != DialogResult.OK)
+                    return;
+                string sError = null;
+                if (!frmImportSettings.ImportSettings(oForm.Folder, ref sError))
+                {
+                    MessageBox.Show(sError, modLocalize.TL("Import Prior Settings"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                    return;
+                }
+            }
+            ReloadSettings();
+        }
+
+        /// <summary>The map's look, its colours, its world and the chart book as the settings now hold them, drawn.</summary>
+        private static void ReloadSettings()
+        {
+            UserInterface().LoadUserPreferences();
+            modCore.goTransform.LoadUserPreferences(VTVotingEngine100.modVotingEngine.goSecurity.AuthorizedRT());
+            int[] anColors = null;
+            modCore.goTransform.CalculateContinuousColorBar(true, ref anColors);
+            UserInterface().SetTranslateColors(anColors);
+            World().Load();
+            World().UpdateWorld(true);
+            Book().Initialize(MainWindow());
+            UpdateViewItems();
         }
 
         /// <summary>Tools &gt; Options: the Map Properties dialog, on the live map.</summary>
@@ -203,16 +234,28 @@ namespace RalvaTro
                 oForm.ShowDialog();
         }
 
+        private const string GROUPS_LOCATION_FILTER = "Groups location (*.ini)|*.ini|All files (*.*)|*.*";
+
+        /// <summary>Backup Groups Location: the place of every group on the map is written to a file that the user picks.</summary>
         public void mnuEditBackupGroupsLocationClick()
         {
+            using (var oDialog = new SaveFileDialog { Title = modLocalize.TL("Backup Groups Location"), Filter = GROUPS_LOCATION_FILTER, InitialDirectory = modAppUtils.AppPath, FileName = "Groups Location.ini" })
+                if (oDialog.ShowDialog() == DialogResult.OK)
+                    World().BackupGroupsLocation(oDialog.FileName);
         }
 
+        /// <summary>Restore Groups Location: the groups take the places written in the file that the user picks.</summary>
         public void mnuEditRestoreGroupsLocationClick()
         {
+            using (var oDialog = new OpenFileDialog { Title = modLocalize.TL("Restore Groups Location"), Filter = GROUPS_LOCATION_FILTER, InitialDirectory = modAppUtils.AppPath })
+                if (oDialog.ShowDialog() == DialogResult.OK && World().RestoreGroupsLocation(oDialog.FileName) == 0)
+                    MessageBox.Show(modLocalize.TL("%1 holds the place of no group on the map.", oDialog.FileName), modLocalize.TL("Restore Groups Location"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
         }
 
+        /// <summary>Reset Groups Location: every group back to the automatic layout.</summary>
         public void mnuEditResetGroupsLocationClick()
         {
+            World().ResetGroupsLocation();
         }
 
         // Main menu: Help
@@ -288,21 +331,38 @@ namespace RalvaTro
             OpenWebItem("NirvanaClub", modLocalize.TL("Nirvana Club"));
         }
 
+        /// <summary>
+        /// Registration: the user ID and password of the user's account (Registration dialog),
+        /// kept in the settings where the Elite services read them; no licence comes with them.
+        /// </summary>
         public void mnuHelpRegistrationClick()
         {
+            CIni oIni = modUtilityMain.goGlobals.goIni;
+            using (var oForm = new frmNirvanaAccountSettings { UserID = oIni.LoadData("Registration", "UserID", string.Empty), Password = oIni.LoadData("Registration", "Password", string.Empty) })
+            {
+                if (oForm.ShowDialog() != DialogResult.OK)
+                    return;
+                oIni.SaveData("Registration", "UserID", oForm.UserID);
+                oIni.SaveData("Registration", "Password", oForm.Password);
+            }
         }
 
-        // Main menu: Test, the diagnostic suite
+        // Main menu: Test, the diagnostic suite (the areas' runs are in CMainController.Test.cs)
         public void mnuTestAlertsClick()
         {
+            RunArea("Alerts", TestAlerts);
         }
 
+        /// <summary>All Full Run: every area in turn, those that open windows and write files too.</summary>
         public void mnuTestAllFullRunClick()
         {
+            RunAreas(FullAreas());
         }
 
+        /// <summary>All Short Run: in turn every area that leaves no window open and writes no file.</summary>
         public void mnuTestAllShortRunClick()
         {
+            RunAreas(ShortAreas());
         }
 
         /// <summary>
@@ -419,10 +479,12 @@ namespace RalvaTro
 
         public void mnuTestDataFeedsClick()
         {
+            RunArea("Data Feeds", TestDataFeeds);
         }
 
         public void mnuTestEditListClick()
         {
+            RunArea("Edit List", TestEditList);
         }
 
         public void mnuTestErrorHandlingControlsSolvedClick()
@@ -505,14 +567,20 @@ namespace RalvaTro
 
         public void mnuTestExchangeInfoClick()
         {
+            RunArea("Exchange Info", TestExchangeInfo);
         }
 
         public void mnuTestFileMenusClick()
         {
+            RunArea("File Menus", TestFileMenus);
         }
 
+        /// <summary>Full Test: the full run, then each part's error handling (Solved) and the locale set and reset.</summary>
         public void mnuTestFullTestClick()
         {
+            RunAreas(FullAreas());
+            RunArea("Error Handling", TestErrorHandling);
+            RunArea("Locale", TestLocale);
         }
 
         /// <summary>Locale Reset To English: the program's culture back to US English.</summary>
@@ -547,18 +615,23 @@ namespace RalvaTro
 
         public void mnuTestProfilesClick()
         {
+            RunArea("Profiles", TestProfiles);
         }
 
         public void mnuTestSizingClick()
         {
+            RunArea("Sizing", TestSizing);
         }
 
+        /// <summary>Smoke: one quick area of each kind in turn: the data, the map and the charts.</summary>
         public void mnuTestSmokeClick()
         {
+            RunAreas(new[] { Area("Data Feeds", TestDataFeeds), Area("Sizing", TestSizing), Area("Chart Book", mnuTestChartBookClick) });
         }
 
         public void mnuTestTBOsClick()
         {
+            RunArea("TBOs", TestTBOs);
         }
 
         // Map popup: playback and lab mode

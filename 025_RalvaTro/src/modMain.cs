@@ -29,7 +29,8 @@ namespace RalvaTro
             VTProcess100.modMain.goDataServer = new VTProcess100.CDataServer(VTProcess100.CDataServer.DataFolderSetting(oIni));
             // The utility object that plug-ins and the engines receive, for the profile that the settings name.
             VTUtility100.modUtilityMain.goOTUtility = new VTCore100.CCoreLib(oIni.LoadString("Profile", "Name", "Default"));
-            oIni.Dispose();
+            // The same settings are the program's INI (goGlobals.goIni), e.g. its registration.
+            VTUtility100.modUtilityMain.goGlobals.goIni = oIni;
             DravoNo.modMain.goIDataServer = VTProcess100.modMain.goDataServer;
             VTProcess100.modMain.goSymbolMgr = new VTProcess100.CSymbolMgr();
             VTProcess100.modMain.goDPMgr = new VTProcess100.CDPMgr(VTProcess100.modMain.goDataServer, VTProcess100.modMain.goSymbolMgr);

@@ -138,10 +138,13 @@ Public Class CCoreLib
         Next
     End Sub
 
-    ''' <summary>The program's current periodicity and compression.</summary>
+    ''' <summary>The program's current periodicity and compression: daily where none is set.</summary>
     Public Sub GetCurrentPC(ByRef nPeriodicity As enuPeriodicity, ByRef nCompression As Short) Implements IOTUtility.GetCurrentPC
         nPeriodicity = modUtilityMain.goGlobals.MainPeriodicity
         nCompression = modUtilityMain.goGlobals.MainCompression
+        If nCompression > 0 Then Return
+        nPeriodicity = enuPeriodicity.enuPeriodDaily
+        nCompression = 1
     End Sub
 
     ''' <summary>Makes the periodicity and compression the program's current ones, and the active chart's.</summary>

@@ -165,15 +165,11 @@ Friend Class CMapView
     ''' pattern in the long signal colour, a short one in the short signal colour.
     ''' </summary>
     Private Sub DrawPatterns(ByVal g As Graphics, ByVal sSymbol As String, ByVal oCylinder As Rectangle)
-        If VTProcess100.modMain.goAnalyzeServer Is Nothing Then Return
+        If VTProcess100.modMain.goAnalyzeServer Is Nothing OrElse modUtilityMain.goOTUtility Is Nothing Then Return
         Dim oAnalyze As VTProcess100.CAnalyze = VTProcess100.modMain.goAnalyzeServer.Analyses().FirstOrDefault(Function(a) String.Equals(a.Symbol, sSymbol, StringComparison.OrdinalIgnoreCase))
         If oAnalyze Is Nothing Then Return
-        Dim nPeriodicity As enuPeriodicity = enuPeriodicity.enuPeriodDaily
-        Dim nCompression As Short = 1
-        If modUtilityMain.goGlobals IsNot Nothing AndAlso modUtilityMain.goGlobals.MainCompression > 0 Then
-            nPeriodicity = modUtilityMain.goGlobals.MainPeriodicity
-            nCompression = modUtilityMain.goGlobals.MainCompression
-        End If
+        Dim nPeriodicity As enuPeriodicity, nCompression As Short
+        modUtilityMain.goOTUtility.GetCurrentPC(nPeriodicity, nCompression)
         Dim atPatterns() As TypePatternInfo = Nothing
         oAnalyze.GetPatternInfo(nPeriodicity, nCompression, atPatterns)
         Dim oLine As New Rectangle(oCylinder.X, oCylinder.Y + oCylinder.Height * 2 \ 3, oCylinder.Width, oCylinder.Height \ 3)
