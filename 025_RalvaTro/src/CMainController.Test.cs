@@ -253,7 +253,8 @@ namespace RalvaTro
         /// <summary>
         /// Edit List: the focus lists (View &gt; List and List 2) open with the symbols that the
         /// analysis finds long and short, the second one visible while it is open; a group added to
-        /// the map's first sector, renamed and removed. The second list's setting is put back.
+        /// the map's first sector, renamed and removed. A list that was not open is closed again and
+        /// the second list's setting put back.
         /// </summary>
         private void TestEditList()
         {
@@ -263,18 +264,23 @@ namespace RalvaTro
             bool bOnlyPattern = false;
             modUtilityMain.goOTUtility.GetCurrentSignalsAndPatterns(ref atLong, ref anLongSignals, ref anLongPatterns, ref atShort, ref anShortSignals, ref anShortPatterns, ref bOnlyPattern);
             bool bList2 = UserInterface().FocusList2Visible;
+            frmSymbolList[] aoOpen = Application.OpenForms.OfType<frmSymbolList>().ToArray();
 
             mnuViewListClick();
             frmSymbolList oList = Application.OpenForms.OfType<frmSymbolList>().FirstOrDefault(f => !f.IsSecondList);
             Step(string.Format("List: the main list shows the {0} symbols with a long signal or pattern", atLong.Length), oList != null && ListHolds(oList, atLong, UserInterface().FocusListGroupsOnly));
-            oList?.Close();
+            if (oList != null && !aoOpen.Contains(oList))
+                oList.Close();
             mnuViewList2Click();
             oList = Application.OpenForms.OfType<frmSymbolList>().FirstOrDefault(f => f.IsSecondList);
             Step(string.Format("List 2: the second list shows the {0} symbols with a short signal or pattern, and is visible", atShort.Length), oList != null && ListHolds(oList, atShort, UserInterface().FocusList2GroupsOnly) && UserInterface().FocusList2Visible);
-            oList?.Close();
-            Step("List 2 closed: the second list is not visible", !UserInterface().FocusList2Visible);
-            UserInterface().FocusList2Visible = bList2;
-            UserInterface().SaveUserPreferences();
+            if (oList != null && !aoOpen.Contains(oList))
+            {
+                oList.Close();
+                Step("List 2 closed: the second list is not visible", !UserInterface().FocusList2Visible);
+                UserInterface().FocusList2Visible = bList2;
+                UserInterface().SaveUserPreferences();
+            }
 
             CSector oSector = World().Sectors.FirstOrDefault();
             if (!Step("a sector on the map", oSector != null))
