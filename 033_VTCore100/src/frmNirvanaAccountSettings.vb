@@ -1,4 +1,5 @@
 Imports DravoNo
+Imports VTUtility100
 
 ''' <summary>
 ''' Help &gt; Registration: the user ID and password of the user's account, which the Elite
