@@ -173,23 +173,22 @@ namespace RalvaTro
             }
         }
 
-        /// <summary>Enable Geometry Server: the map's clocks use the geometry server from now on.</summary>
+        /// <summary>Enable Geometry Server: the geometry server computes the map's clocks from now on.</summary>
         public void mnuToolsEnableGeometryServerClick()
         {
             SetGeometryServer(true);
         }
 
-        /// <summary>Disable Geometry Server: the map's clocks stop using the geometry server.</summary>
+        /// <summary>Disable Geometry Server: the map's clocks are no longer computed.</summary>
         public void mnuToolsDisableGeometryServerClick()
         {
             SetGeometryServer(false);
         }
 
-        /// <summary>The program's geometry server flag (goGlobals.GeometryServer), which the map's clocks read; the map is drawn again.</summary>
+        /// <summary>The program's geometry server flag (goGlobals.GeometryServer), which the map's clocks read; kept with them.</summary>
         private static void SetGeometryServer(bool bEnabled)
         {
-            modUtilityMain.goGlobals.GeometryServer = bEnabled;
-            modCore.goUserInterface?.Render();
+            World().Clocks.GeometryServer = bEnabled;
         }
 
         /// <summary>
@@ -743,8 +742,10 @@ namespace RalvaTro
                     Clocks().Add(CClocks.FromFolder(sFolderPath, oForm.Symbol));
         }
 
+        /// <summary>Disable Geometry Server: as the Tools menu's.</summary>
         public void mnuPopupLeadingIndicatorDisableGeometryServerClick()
         {
+            SetGeometryServer(false);
         }
 
         /// <summary>Enable All: every clock is computed and fires.</summary>
@@ -763,8 +764,10 @@ namespace RalvaTro
             Clocks().Changed();
         }
 
+        /// <summary>Enable Geometry Server: as the Tools menu's.</summary>
         public void mnuPopupLeadingIndicatorEnableGeometryServerClick()
         {
+            SetGeometryServer(true);
         }
 
         /// <summary>New Clock: a clock of the symbol, indicator and periods given (frmAddLeadingIndicator).</summary>

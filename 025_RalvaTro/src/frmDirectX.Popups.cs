@@ -42,8 +42,8 @@ namespace RalvaTro
 
         /// <summary>
         /// The leading-indicator menu on the clock at oAt (beside the clocks, on none): the items of
-        /// a clock apply to a clock, Enable and Silence are checked as it is; Add Clocks lists the
-        /// folders of the clocks' library.
+        /// a clock apply to a clock, Enable and Silence are checked as it is, Enable or Disable
+        /// Geometry Server as it applies; Add Clocks lists the folders of the clocks' library.
         /// </summary>
         private void ShowClockPopup(Control oMap, Point oAt)
         {
@@ -54,6 +54,8 @@ namespace RalvaTro
             mnuPopupLeadingIndicatorEnable.Enabled = mnuPopupLeadingIndicatorSilence.Enabled = mnuPopupLeadingIndicatorProperties.Enabled = mnuPopupLeadingIndicatorRemoveClock.Enabled = oClock != null;
             mnuPopupLeadingIndicatorEnable.Checked = oClock != null && oClock.Enabled;
             mnuPopupLeadingIndicatorSilence.Checked = oClock != null && oClock.Silenced;
+            mnuPopupLeadingIndicatorEnableGeometryServer.Enabled = !oClocks.GeometryServer;
+            mnuPopupLeadingIndicatorDisableGeometryServer.Enabled = oClocks.GeometryServer;
             while (mnuPopupLeadingIndicatorAddClocks.DropDownItems.Count > 1)
                 mnuPopupLeadingIndicatorAddClocks.DropDownItems.RemoveAt(1);
             var asFolders = CClocks.LibraryFolders();

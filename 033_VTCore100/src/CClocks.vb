@@ -3,8 +3,9 @@ Imports VTUtility100
 
 ''' <summary>
 ''' The leading-indicator clocks of the map (CWorld.Clocks), shown in a row beside the playback's
-''' control. Once the map has a window, every second each enabled clock is computed (and fires when
-''' its value enters a zone) and the map is drawn again while a clock blinks. The map's clocks are
+''' control. Once the map has a window, every second while the geometry server is enabled each
+''' enabled clock is computed (and fires when its value enters a zone) and the map is drawn again
+''' while a clock blinks. The map's clocks and the geometry server's flag are
 ''' kept in the [Clocks] section of the program's INI; each new clock's kind (indicator, periods
 ''' and zones) is also kept in the clocks' library, a folder of its name under Clocks beside the
 ''' program, from which Add Clocks adds a clock of that kind.
@@ -32,8 +33,22 @@ Public Class CClocks
     End Sub
 
     Private Sub moTimer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles moTimer.Tick
-        Update()
+        If modUtilityMain.goGlobals.GeometryServer Then Update()
     End Sub
+
+    ''' <summary>
+    ''' Whether the geometry server computes the clocks: the program's flag (goGlobals.GeometryServer)
+    ''' that Enable and Disable Geometry Server set, in the Tools menu and in the clocks' popup; kept.
+    ''' </summary>
+    Public Property GeometryServer() As Boolean
+        Get
+            Return modUtilityMain.goGlobals.GeometryServer
+        End Get
+        Set(ByVal value As Boolean)
+            modUtilityMain.goGlobals.GeometryServer = value
+            Changed()
+        End Set
+    End Property
 
     ''' <summary>Computes the enabled clocks (those entering a zone fire); the map is drawn again while one blinks.</summary>
     Public Sub Update()
@@ -97,6 +112,7 @@ Public Class CClocks
         For i As Integer = 1 To oIni.LoadData(CLOCKS_SECTION, "Clocks", 0)
             mcolClocks.Add(CClock.FromSettings(oIni.LoadData(CLOCKS_SECTION, "Clock" & i, String.Empty)))
         Next
+        If modUtilityMain.goGlobals IsNot Nothing Then modUtilityMain.goGlobals.GeometryServer = oIni.LoadData(CLOCKS_SECTION, "GeometryServer", True)
         oIni.Dispose()
     End Sub
 
@@ -104,6 +120,7 @@ Public Class CClocks
         Dim oIni As New CIni(SettingsPath(), "INI")
         oIni.DeleteSection(CLOCKS_SECTION)
         oIni.SaveData(CLOCKS_SECTION, "Clocks", mcolClocks.Count)
+        If modUtilityMain.goGlobals IsNot Nothing Then oIni.SaveData(CLOCKS_SECTION, "GeometryServer", modUtilityMain.goGlobals.GeometryServer)
         For i As Integer = 1 To mcolClocks.Count
             oIni.SaveData(CLOCKS_SECTION, "Clock" & i, mcolClocks(i - 1).ToSettings())
         Next

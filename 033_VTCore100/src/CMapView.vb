@@ -159,7 +159,7 @@ Friend Class CMapView
         Next
         DrawChartBook(g, oWorld.Book, oHighLight)
         DrawLegend(g, anBar)
-        DrawPlayback(g, oWorld.Playback)
+        If CType(oUI, CUserInterface).PlaybackFeature Then DrawPlayback(g, oWorld.Playback)
         DrawClocks(g, oWorld.Clocks, oHighLight)
     End Sub
 

@@ -34,10 +34,10 @@ Public Class CUserInterface
         End Get
     End Property
 
-    ''' <summary>Where the map shows the playback's control; empty before the map has a window.</summary>
+    ''' <summary>Where the map shows the playback's control; empty before the map has a window and while it hides its playback feature.</summary>
     Public ReadOnly Property PlaybackBounds() As Drawing.Rectangle
         Get
-            Return If(moView Is Nothing, Drawing.Rectangle.Empty, moView.PlaybackBounds)
+            Return If(moView Is Nothing OrElse Not PlaybackFeature, Drawing.Rectangle.Empty, moView.PlaybackBounds)
         End Get
     End Property
 

@@ -137,7 +137,8 @@ namespace RalvaTro.Tests
         }
 
         /// <summary>
-        /// View: Patterns Feature hides the patterns and is kept unchecked, Reset shows them again;
+        /// View: Playback Feature hides the playback's control and Patterns Feature the patterns, each
+        /// kept and unchecked, Reset shows them again;
         /// List shows the symbol that gapped up, List 2 the one that gapped down while it is
         /// visible; Check Speed says how long the map took to draw.
         /// </summary>
@@ -147,13 +148,19 @@ namespace RalvaTro.Tests
             foreach (string sSymbol in new[] { "IBM", "MSFT" })
                 VTProcess100.modMain.goAnalyzeServer.Analyze(CWorld.SymbolData(sSymbol), 1);
 
+            var oUI = (CUserInterface)modCore.goUserInterface;
+            Assert.False(oUI.PlaybackBounds.IsEmpty);
+            Click("mnuViewPlaybackFeature");
+            Assert.True(oUI.PlaybackBounds.IsEmpty);
+            Assert.False(KeptSettings().PlaybackFeature);
             Assert.True(Item("mnuViewPatternsFeature").Checked);
             Click("mnuViewPatternsFeature");
             Assert.False(KeptSettings().PatternsFeature);
             Assert.False(Item("mnuViewPatternsFeature").Checked);
             Click("mnuViewReset");
-            Assert.True(KeptSettings().PatternsFeature);
-            Assert.True(Item("mnuViewPatternsFeature").Checked);
+            Assert.True(KeptSettings().PatternsFeature && KeptSettings().PlaybackFeature);
+            Assert.True(Item("mnuViewPatternsFeature").Checked && Item("mnuViewPlaybackFeature").Checked);
+            Assert.False(oUI.PlaybackBounds.IsEmpty);
 
             Click("mnuViewList");
             Click("mnuViewList2");
@@ -172,8 +179,8 @@ namespace RalvaTro.Tests
         /// <summary>
         /// Tools: a group dragged on the map keeps its place; the places backed up to a file, the
         /// group dragged again, restored from the file and reset to the automatic layout; the
-        /// geometry server's items follow its flag; Import Prior Settings reads another install's
-        /// settings into the map.
+        /// geometry server's flag is kept and its items follow it; Import Prior Settings reads
+        /// another install's settings into the map.
         /// </summary>
         [Fact]
         public void ToolsBackUpRestoreAndResetTheGroupsLocationFollowTheGeometryServerAndImportSettings()
@@ -197,15 +204,17 @@ namespace RalvaTro.Tests
             Assert.Equal(oAutomatic, moGroup.Bounds.Location);
             Assert.Null(moGroup.Location);
 
+            Assert.True(modUtilityMain.goGlobals.GeometryServer);
+            Click("mnuToolsDisableGeometryServer");
+            Item("mnuTools").PerformClick();
+            Assert.False(modUtilityMain.goGlobals.GeometryServer);
+            Assert.False(modUtilityMain.goGlobals.goIni.LoadData("Clocks", "GeometryServer", true));
+            Assert.True(Item("mnuToolsEnableGeometryServer").Enabled);
+            Assert.False(Item("mnuToolsDisableGeometryServer").Enabled);
             Click("mnuToolsEnableGeometryServer");
             Item("mnuTools").PerformClick();
             Assert.True(modUtilityMain.goGlobals.GeometryServer);
             Assert.False(Item("mnuToolsEnableGeometryServer").Enabled);
-            Assert.True(Item("mnuToolsDisableGeometryServer").Enabled);
-            Click("mnuToolsDisableGeometryServer");
-            Item("mnuTools").PerformClick();
-            Assert.False(modUtilityMain.goGlobals.GeometryServer);
-            Assert.True(Item("mnuToolsEnableGeometryServer").Enabled);
 
             // An earlier install whose map has one sector, hides the patterns and draws groups apart.
             string sPrior = Path.Combine(msFolder, "Prior");

@@ -293,7 +293,7 @@ namespace RalvaTro.Tests
         [Fact]
         public void LeadingIndicatorClocksAreMadeSetFiredAndRemoved()
         {
-            VTUtility100.modUtilityMain.goGlobals = new VTUtility100.CGlobals();
+            VTUtility100.modUtilityMain.goGlobals = new VTUtility100.CGlobals { GeometryServer = true };
             VTUtility100.modUtilityMain.goOTUtility = new CCoreLib("Default");
             string sLibrary = Path.Combine(VTUtility100.modAppUtils.AppPath, "Clocks");
             if (Directory.Exists(sLibrary))
