@@ -116,11 +116,34 @@ namespace RalvaTro
             return new Point(oGroup.Bounds.X - oSector.Bounds.X, oGroup.Bounds.Y - oSector.Bounds.Y);
         }
 
-        /// <summary>Alerts: the alert manager's jobs.</summary>
+        /// <summary>
+        /// Alerts: the alert manager keeps a trendline alert added on the last two bars of the test
+        /// symbol, and deletes it again (not where the symbol has a trendline alert already).
+        /// </summary>
         private void TestAlerts()
         {
-            if (modUtilityMain.goAlertManager == null)
-                Waits("the program has no alert manager yet (032's alerts)");
+            var oAlerts = modUtilityMain.goAlertManager as VTBrokerageEngine100.CAlertManager;
+            if (!Step("the program's alert manager", oAlerts != null))
+                return;
+            string sSymbol = TestSymbol();
+            CNSDPBase oDP = sSymbol == null ? null : CWorld.SymbolData(sSymbol);
+            if (!Step("the bars of " + (sSymbol ?? "a symbol"), oDP != null && oDP.NumRec > 1))
+                return;
+            if (oAlerts.Alerts().Any(a => a.Trendline && a.Symbol == oDP.Symbol))
+            {
+                modOTError.Log("Test {0}: skipped: {1} has a trendline alert of the user's, which a new one would move", msArea, sSymbol);
+                return;
+            }
+            int nFirst = oDP.NumRec - 2, nLast = oDP.NumRec - 1;
+            short nBand = 0;
+            bool bAbove = true;
+            int nAlertID = oAlerts.AddTrendlineAlertEx(oDP.Symbol, oDP.Country, oDP.Exchange, oDP.SymbolType, oDP.Periodicity, oDP.Compression, DateTime.Now,
+                oDP.get_Date(nFirst), oDP.get_Close(nFirst), oDP.get_Date(nLast), oDP.get_Close(nLast), 0, ref nBand, ref bAbove);
+            VTBrokerageEngine100.CVTAlert oAlert = oAlerts.Alert(nAlertID);
+            Step(string.Format("a trendline alert on {0} from {1:d} at {2} to {3:d} at {4} kept as alert {5}", sSymbol, oDP.get_Date(nFirst), oDP.get_Close(nFirst), oDP.get_Date(nLast), oDP.get_Close(nLast), nAlertID),
+                oAlert != null && oAlert.Trendline && oAlert.Symbol == oDP.Symbol);
+            oAlerts.RemoveAlerts(a => a.AlertID == nAlertID);
+            Step("the alert deleted", oAlerts.Alert(nAlertID) == null);
         }
 
         /// <summary>

@@ -41,8 +41,13 @@ namespace RalvaTro
             return oList;
         }
 
+        /// <summary>Brokerage: the broker manager's account, order and position information, each in its window.</summary>
         public void mnuViewBrokerageClick()
         {
+            IBrokerManager oBroker = modUtilityMain.goBrokerManager;
+            oBroker.ShowAccountInfo();
+            oBroker.ShowOrderInfo();
+            oBroker.ShowPositionInfo();
         }
 
         public void mnuViewQuickTradeClick()

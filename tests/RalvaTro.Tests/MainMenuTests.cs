@@ -80,23 +80,25 @@ namespace RalvaTro.Tests
         {
             var colAnswers = new Queue<Action<Form>>(aoAnswers);
             Form oAnswered = null;
+            bool bToAccept = false;
             using (var oTimer = new System.Windows.Forms.Timer { Interval = 100 })
             {
                 oTimer.Tick += (s, e) =>
                 {
-                    Form oDialog = Application.OpenForms.Cast<Form>().LastOrDefault(f => f.Modal && f.Visible);
-                    if (oDialog == null || colAnswers.Count == 0)
-                        return;
-                    if (oDialog != oAnswered)
+                    if (bToAccept)
                     {
                         // The dialog is answered on one tick and accepted on the next, as a user would.
-                        oAnswered = oDialog;
-                        colAnswers.Peek()(oDialog);
+                        bToAccept = false;
+                        if (!oAnswered.IsDisposed && oAnswered.Visible && oAnswered.AcceptButton != null)
+                            oAnswered.AcceptButton.PerformClick();
                         return;
                     }
-                    colAnswers.Dequeue();
-                    if (!oDialog.IsDisposed && oDialog.Visible)
-                        ((IButtonControl)oDialog.AcceptButton).PerformClick();
+                    Form oDialog = Application.OpenForms.Cast<Form>().LastOrDefault(f => f.Modal && f.Visible && f != oAnswered);
+                    if (oDialog == null || colAnswers.Count == 0)
+                        return;
+                    oAnswered = oDialog;
+                    colAnswers.Dequeue()(oDialog);
+                    bToAccept = true;
                 };
                 oTimer.Start();
                 Item(sItem).PerformClick();
@@ -174,6 +176,33 @@ namespace RalvaTro.Tests
             string sMessage = null;
             Click("mnuViewCheckSpeed", f => sMessage = MessageText(f));
             Assert.Matches(@"^The map was drawn in \d+\.\d ms\.$", sMessage);
+        }
+
+        /// <summary>View &gt; Brokerage: the paper broker's accounts, orders and positions, each in its window.</summary>
+        [Fact]
+        public void BrokerageShowsTheBrokersAccountsOrdersAndPositions()
+        {
+            File.Delete(Path.Combine(modAppUtils.AppPath, "Brokerage.vtd"));
+            File.Delete(Path.Combine(modAppUtils.AppPath, "PaperBroker.dat"));
+            DravoNo.modMain.goProcess = new CProcessStatus();
+            VTTradePlanEngine100.modTradePlanEngine.goSecurity = VTVotingEngine100.modVotingEngine.goSecurity;
+            var oBroker = new VTBrokerageEngine100.CBrokerManager(VTProcess100.modMain.goDPMgr, VTProcess100.modMain.goAnalyzeServer, modUtilityMain.goOTUtility);
+            modUtilityMain.goBrokerManager = oBroker;
+            oBroker.Initialize(null, VTProcess100.modMain.goDPMgr, null, null, null, null, null, null, 0);
+            try
+            {
+                var colShown = new List<string>();
+                Action<Form> oRead = f => { colShown.Add(f.Text + ": " + f.Controls.OfType<TextBox>().Single().Text); f.Close(); };
+                Click("mnuViewBrokerage", oRead, oRead, oRead);
+                Assert.Equal(3, colShown.Count);
+                Assert.Matches("^Paper Broker - Accounts: .+: cash ", colShown[0]);
+                Assert.StartsWith("Paper Broker - Orders: ", colShown[1]);
+                Assert.StartsWith("Paper Broker - Positions: ", colShown[2]);
+            }
+            finally
+            {
+                oBroker.Shutdown();
+            }
         }
 
         /// <summary>
