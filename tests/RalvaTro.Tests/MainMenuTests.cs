@@ -69,7 +69,7 @@ namespace RalvaTro.Tests
 
         private static IEnumerable<ToolStripMenuItem> Items(ToolStripItemCollection colItems)
         {
-            return colItems.OfType<ToolStripMenuItem>().SelectMany(i => new[] { i }.Concat(Items(i.DropDownItems)));
+            return colItems.OfType<ToolStripMenuItem>().ToList().SelectMany(i => new[] { i }.Concat(Items(i.DropDownItems)).ToList());
         }
 
         /// <summary>
