@@ -177,8 +177,8 @@ Friend Class CMapView
 
     ''' <summary>
     ''' Each clock: a dial whose hand stands at its value (0 at the lower left, 100 at the lower
-    ''' right), its name and value; grey while disabled, flashing in the highlight colour while it
-    ''' blinks. Without clocks, their place says so.
+    ''' right), its name and value (off while the geometry server is disabled); grey while disabled,
+    ''' flashing in the highlight colour while it blinks. Without clocks, their place says so.
     ''' </summary>
     Private Sub DrawClocks(ByVal g As Graphics, ByVal oClocks As CClocks, ByVal oHighLight As Color)
         Dim oUI As IVTUserInterface = goUserInterface
@@ -192,7 +192,7 @@ Friend Class CMapView
         For i As Integer = 0 To colClocks.Count - 1
             Dim oClock As CClock = colClocks(i)
             Dim oBox As Rectangle = ClockBounds(i)
-            Dim fValue As Single? = If(oClock.Enabled, oClock.Value(), Nothing)
+            Dim fValue As Single? = If(oClock.Enabled AndAlso oClocks.GeometryServer, oClock.Value(), Nothing)
             Dim oFill As Color = If(Not oClock.Enabled, Color.LightGray, If(oClock.Blinking() AndAlso Now.Second Mod 2 = 0, oHighLight, ToColor(oUI.ControlColor, oUI.Opaqueness)))
             Using oBrush As New SolidBrush(oFill), oText As New SolidBrush(ToColor(oUI.ControlTextColor)), oPen As New Pen(ToColor(oUI.ControlTextColor))
                 g.FillRectangle(oBrush, oBox)
