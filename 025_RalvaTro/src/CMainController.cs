@@ -122,7 +122,7 @@ namespace RalvaTro
         {
             Control oMap = MainWindow().Controls.OfType<MdiClient>().First();
             var oWatch = System.Diagnostics.Stopwatch.StartNew();
-            ((CWorld)modUtilityMain.goWorld).UpdateWorld(false);
+            World().UpdateWorld(false);
             oMap.Refresh();
             oWatch.Stop();
             modOTError.Log("Check Speed: the map ({0} x {1}) was drawn in {2:0.0} ms", oMap.Width, oMap.Height, oWatch.Elapsed.TotalMilliseconds);
