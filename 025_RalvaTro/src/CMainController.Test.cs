@@ -178,11 +178,19 @@ namespace RalvaTro
         }
 
         /// <summary>
-        /// Sizing: the map's size and layout: one full redraw timed (Check Speed); the first group
-        /// moved by hand in its sector, and every group back in the automatic layout (Reset Groups
-        /// Location). The groups' places are put back.
+        /// Sizing: the sizes that the program works out: the map's (one full redraw timed, Check
+        /// Speed; the first group moved by hand in its sector, and every group back in the automatic
+        /// layout, Reset Groups Location; the groups' places are put back), and a trade's (the
+        /// quantity that a trade plan gives a trade in the test symbol, from the default account and
+        /// the profile's allocation).
         /// </summary>
         private void TestSizing()
+        {
+            TestMapSizing();
+            TestTradeSizing();
+        }
+
+        private void TestMapSizing()
         {
             Step(string.Format("Check Speed: the map drawn in {0:0.0} ms", TimeRedraw()), true);
             CGroup oGroup = World().Sectors.SelectMany(s => s.Groups).FirstOrDefault();
@@ -197,6 +205,27 @@ namespace RalvaTro
             Step(string.Format("Reset Groups Location: every group in the automatic layout, {0} at {1}", oGroup.Name, PlaceInSector(oGroup)),
                 colLocations.Keys.All(g => !g.Location.HasValue) && (colLocations[oGroup].HasValue || PlaceInSector(oGroup) == oBefore));
             PutBackLocations(colLocations);
+        }
+
+        private void TestTradeSizing()
+        {
+            IBrokerClient oBroker = modUtilityMain.goBrokerManager?.DefaultBroker;
+            if (!Step("the broker manager's default broker and account", oBroker?.DefaultAccount != null))
+                return;
+            string sSymbol = TestSymbol();
+            CNSDPBase oDP = sSymbol == null ? null : CWorld.SymbolData(sSymbol);
+            INSSymbol oSymbol = null;
+            if (!Step("the bars of " + (sSymbol ?? "a symbol"), oDP != null && oDP.NumRec > 0 && modUtilityMain.goOTUtility.GetSymbolInfo(sSymbol, "", ref oSymbol)))
+                return;
+            int nLast = oDP.NumRec - 1;
+            string sProfile = modUtilityMain.goOTUtility.ProfileName;
+            var oSize = new VTTradePlanEngine100.CTradeSize(oSymbol, oDP.get_Date(nLast), oDP.get_Close(nLast), 0, oBroker.OrderSupport(), sProfile, false);
+            oSize.UpdateAccount(oBroker.DefaultAccount.AccountName);
+            var oIni = new CIni(EvveRen.CDBUtils.ProfileDBPath(sProfile), EvveRen.CDBUtils.INITableName());
+            VTTradePlanEngine100.CTradeSize.TypeTradeSizeParameters tParams = oSize.LoadParameters(oIni, "AllocationControl", oDP);
+            oIni.Dispose();
+            double dQuantity = oSize.VTGetMethodQuantity(oDP, tParams, true);
+            Step(string.Format("a trade in {0} at {1} sized by {2} on {3}'s equity of {4:N2}: {5} shares", sSymbol, oDP.get_Close(nLast), tParams.sVTSelectedMethod, oBroker.DefaultAccount.AccountName, oSize.Equity, dQuantity), dQuantity > 0);
         }
 
         /// <summary>TBOs: the bars' time offsets of the test symbol rise with their dates.</summary>
