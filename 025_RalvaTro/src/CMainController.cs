@@ -14,19 +14,40 @@ namespace RalvaTro
     /// does it (data feed, alerts, positions, chart books, clocks, playback, the tests, ...) and is
     /// joined here as that part comes into the build; until then the member does nothing.
     /// </summary>
-    public class CMainController
+    public partial class CMainController
     {
         // Main menu: View
+        /// <summary>List: the main focus list (the symbols with a long signal or pattern), opened or brought to the front.</summary>
         public void mnuViewListClick()
         {
+            ShowList(false);
         }
 
+        /// <summary>List 2: the second focus list (the symbols with a short signal or pattern), opened or brought to the front.</summary>
         public void mnuViewList2Click()
         {
+            ShowList(true);
         }
 
+        private static frmSymbolList ShowList(bool bSecond)
+        {
+            frmSymbolList oList = Application.OpenForms.OfType<frmSymbolList>().FirstOrDefault(f => f.IsSecondList == bSecond);
+            if (oList == null)
+            {
+                oList = new frmSymbolList(bSecond) { MdiParent = MainWindow() };
+                oList.Show();
+            }
+            oList.Activate();
+            return oList;
+        }
+
+        /// <summary>Brokerage: the broker manager's account, order and position information, each in its window.</summary>
         public void mnuViewBrokerageClick()
         {
+            IBrokerManager oBroker = modUtilityMain.goBrokerManager;
+            oBroker.ShowAccountInfo();
+            oBroker.ShowOrderInfo();
+            oBroker.ShowPositionInfo();
         }
 
         /// <summary>View &gt; Quick Trade: the trade plan manager's Quick Trade window, for the default broker's account.</summary>
@@ -49,26 +70,91 @@ namespace RalvaTro
             oBroker.TradePlanManager.FulcrumManager.ShowFulcrumList();
         }
 
+        private static CUserInterface UserInterface()
+        {
+            return (CUserInterface)modCore.goUserInterface;
+        }
+
+        /// <summary>Playback Feature: the map shows its playback feature, or no longer; kept in the settings.</summary>
         public void mnuViewPlaybackFeatureClick()
         {
+            UserInterface().PlaybackFeature = !UserInterface().PlaybackFeature;
+            ViewChanged();
         }
 
+        /// <summary>Patterns Feature: the map shows the patterns found on its symbols, or no longer; kept in the settings.</summary>
         public void mnuViewPatternsFeatureClick()
         {
+            UserInterface().PatternsFeature = !UserInterface().PatternsFeature;
+            ViewChanged();
         }
 
+        private static void ViewChanged()
+        {
+            UserInterface().SaveUserPreferences();
+            UserInterface().Render();
+            UpdateViewItems();
+        }
+
+        /// <summary>Reset: the map's view (its features and the second list) back to its default.</summary>
         public void mnuViewResetClick()
         {
+            UserInterface().ResetView();
+            UpdateViewItems();
         }
 
+        /// <summary>The View menu's feature items are checked as the map shows the features.</summary>
+        private static void UpdateViewItems()
+        {
+            foreach (mdiMain oMain in Application.OpenForms.OfType<mdiMain>())
+                UpdateViewItems(oMain);
+        }
+
+        public static void UpdateViewItems(mdiMain oMain)
+        {
+            if (!(modCore.goUserInterface is CUserInterface))
+                return;
+            oMain.mnuViewPlaybackFeature.Checked = UserInterface().PlaybackFeature;
+            oMain.mnuViewPatternsFeature.Checked = UserInterface().PatternsFeature;
+        }
+
+        /// <summary>Check Speed: the map is laid out and drawn once in full, and a message says how long that took.</summary>
         public void mnuViewCheckSpeedClick()
         {
+            double fMilliseconds = TimeRedraw();
+            MessageBox.Show(modLocalize.TL("The map was drawn in %1 ms.", fMilliseconds.ToString("0.0")), modLocalize.TL("Check Speed"), MessageBoxButtons.OK, MessageBoxIcon.Information);
+        }
+
+        /// <summary>The milliseconds that one full redraw of the map takes: its layout and its drawing in the main window.</summary>
+        private static double TimeRedraw()
+        {
+            Control oMap = MainWindow().Controls.OfType<MdiClient>().First();
+            var oWatch = System.Diagnostics.Stopwatch.StartNew();
+            World().UpdateWorld(false);
+            oMap.Refresh();
+            oWatch.Stop();
+            modOTError.Log("Check Speed: the map ({0} x {1}) was drawn in {2:0.0} ms", oMap.Width, oMap.Height, oWatch.Elapsed.TotalMilliseconds);
+            return oWatch.Elapsed.TotalMilliseconds;
         }
 
         // Main menu: Tools (the data feed, the geometry server, the map's group layout, settings)
+        /// <summary>
+        /// The Tools menu opens: the data feed's items follow the feed, Enable and Disable Geometry
+        /// Server the flag, Backup Groups Location needs groups on the map and Reset Groups
+        /// Location a group placed by hand.
+        /// </summary>
         public void mnuToolsClick()
         {
             UpdateDatafeedItems();
+            bool bGeometryServer = modUtilityMain.goGlobals.GeometryServer;
+            var oWorld = modUtilityMain.goWorld as CWorld;
+            foreach (mdiMain oMain in Application.OpenForms.OfType<mdiMain>())
+            {
+                oMain.mnuToolsEnableGeometryServer.Enabled = !bGeometryServer;
+                oMain.mnuToolsDisableGeometryServer.Enabled = bGeometryServer;
+                oMain.mnuEditBackupGroupsLocation.Enabled = oWorld != null && oWorld.Sectors.Any(s => s.Groups.Count > 0);
+                oMain.mnuEditResetGroupsLocation.Enabled = oWorld != null && oWorld.Sectors.Any(s => s.Groups.Any(g => g.Location.HasValue));
+            }
         }
 
         /// <summary>Tools &gt; Initialize Datafeed: connects the data feed, which then brings the trades of the open symbols.</summary>
@@ -100,16 +186,57 @@ namespace RalvaTro
             }
         }
 
+        /// <summary>Enable Geometry Server: the geometry server computes the map's clocks from now on.</summary>
         public void mnuToolsEnableGeometryServerClick()
         {
+            SetGeometryServer(true);
         }
 
+        /// <summary>Disable Geometry Server: the map's clocks are no longer computed.</summary>
         public void mnuToolsDisableGeometryServerClick()
         {
+            SetGeometryServer(false);
         }
 
+        /// <summary>The program's geometry server flag (goGlobals.GeometryServer), which the map's clocks read; kept with them.</summary>
+        private static void SetGeometryServer(bool bEnabled)
+        {
+            World().Clocks.GeometryServer = bEnabled;
+        }
+
+        /// <summary>
+        /// Import Prior Settings: the settings of the earlier install whose folder the user picks
+        /// (Import Prior Settings dialog) take the place of this install's; the map is read again
+        /// from them and drawn.
+        /// </summary>
         public void mnuToolsImportPriorSettingsClick()
         {
+            using (var oForm = new frmImportSettings())
+            {
+                if (oForm.ShowDialog() != DialogResult.OK)
+                    return;
+                string sError = null;
+                if (!frmImportSettings.ImportSettings(oForm.Folder, ref sError))
+                {
+                    MessageBox.Show(sError, modLocalize.TL("Import Prior Settings"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                    return;
+                }
+            }
+            ReloadSettings();
+        }
+
+        /// <summary>The map's look, its colours, its world and the chart book as the settings now hold them, drawn.</summary>
+        private static void ReloadSettings()
+        {
+            UserInterface().LoadUserPreferences();
+            modCore.goTransform.LoadUserPreferences(VTVotingEngine100.modVotingEngine.goSecurity.AuthorizedRT());
+            int[] anColors = null;
+            modCore.goTransform.CalculateContinuousColorBar(true, ref anColors);
+            UserInterface().SetTranslateColors(anColors);
+            World().Load();
+            World().UpdateWorld(true);
+            Book().Initialize(MainWindow());
+            UpdateViewItems();
         }
 
         /// <summary>Tools &gt; Options: the Map Properties dialog, on the live map.</summary>
@@ -119,16 +246,28 @@ namespace RalvaTro
                 oForm.ShowDialog();
         }
 
+        private const string GROUPS_LOCATION_FILTER = "Groups location (*.ini)|*.ini|All files (*.*)|*.*";
+
+        /// <summary>Backup Groups Location: the place of every group on the map is written to a file that the user picks.</summary>
         public void mnuEditBackupGroupsLocationClick()
         {
+            using (var oDialog = new SaveFileDialog { Title = modLocalize.TL("Backup Groups Location"), Filter = GROUPS_LOCATION_FILTER, InitialDirectory = modAppUtils.AppPath, FileName = "Groups Location.ini" })
+                if (oDialog.ShowDialog() == DialogResult.OK)
+                    World().BackupGroupsLocation(oDialog.FileName);
         }
 
+        /// <summary>Restore Groups Location: the groups take the places written in the file that the user picks.</summary>
         public void mnuEditRestoreGroupsLocationClick()
         {
+            using (var oDialog = new OpenFileDialog { Title = modLocalize.TL("Restore Groups Location"), Filter = GROUPS_LOCATION_FILTER, InitialDirectory = modAppUtils.AppPath })
+                if (oDialog.ShowDialog() == DialogResult.OK && World().RestoreGroupsLocation(oDialog.FileName) == 0)
+                    MessageBox.Show(modLocalize.TL("%1 holds the place of no group on the map.", oDialog.FileName), modLocalize.TL("Restore Groups Location"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
         }
 
+        /// <summary>Reset Groups Location: every group back to the automatic layout.</summary>
         public void mnuEditResetGroupsLocationClick()
         {
+            World().ResetGroupsLocation();
         }
 
         // Main menu: Help
@@ -142,49 +281,100 @@ namespace RalvaTro
                 MessageBoxButtons.OK, MessageBoxIcon.Information);
         }
 
+        /// <summary>The program's web settings file: the addresses of its help and of its web site (section URLS).</summary>
+        private static string WebIniPath()
+        {
+            return modAppUtils.AppPath + @"\Database\" + modGlobalConstants.WEBINI_FILE;
+        }
+
+        /// <summary>
+        /// Opens the address or file (a file is named from the program's folder) that the web
+        /// settings keep under sItem of section URLS, with the program the system gives it; a
+        /// message says when the settings name none or nothing opens it.
+        /// </summary>
+        private static void OpenWebItem(string sItem, string sTitle)
+        {
+            string sAddress = CIni.LoadStringFromIni(WebIniPath(), "URLS", sItem, string.Empty);
+            if (sAddress.Length == 0)
+            {
+                MessageBox.Show(modLocalize.TL("The web settings (%1) name no address for %2.", WebIniPath(), sTitle), sTitle, MessageBoxButtons.OK, MessageBoxIcon.Information);
+                return;
+            }
+            if (!sAddress.Contains("://") && !System.IO.Path.IsPathRooted(sAddress))
+                sAddress = System.IO.Path.Combine(modAppUtils.AppPath, sAddress);
+            int nResult = CUtility.ShellExecute(0, "open", sAddress, string.Empty, string.Empty, 1);
+            modOTError.Log("{0}: {1} opened: {2}", sTitle, sAddress, nResult > 32);
+            if (nResult <= 32)
+                MessageBox.Show(modLocalize.TL("No program could open %1.", sAddress), sTitle, MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+        }
+
         public void mnuHelpTutorialsClick()
         {
+            OpenWebItem("Tutorials", modLocalize.TL("Tutorials"));
         }
 
         public void mnuHelpContentsClick()
         {
+            OpenWebItem("Contents", modLocalize.TL("Contents"));
         }
 
         public void mnuHelpIndicatorsSystemsClick()
         {
+            OpenWebItem("IndicatorsSystems", modLocalize.TL("Indicators & Systems"));
         }
 
         public void mnuHelpVelmeVikHomeClick()
         {
+            OpenWebItem("VelmeVikHome", modLocalize.TL("VelmeVik Home"));
         }
 
         public void mnuHelpTechnicalSupportClick()
         {
+            OpenWebItem("TechnicalSupport", modLocalize.TL("Technical Support"));
         }
 
         public void mnuHelpForumClick()
         {
+            OpenWebItem("Forum", modLocalize.TL("Forum"));
         }
 
         public void mnuHelpNirvanaClubClick()
         {
+            OpenWebItem("NirvanaClub", modLocalize.TL("Nirvana Club"));
         }
 
+        /// <summary>
+        /// Registration: the user ID and password of the user's account (Registration dialog),
+        /// kept in the settings where the Elite services read them; no licence comes with them.
+        /// </summary>
         public void mnuHelpRegistrationClick()
         {
+            CIni oIni = modUtilityMain.goGlobals.goIni;
+            using (var oForm = new frmNirvanaAccountSettings { UserID = oIni.LoadData("Registration", "UserID", string.Empty), Password = oIni.LoadData("Registration", "Password", string.Empty) })
+            {
+                if (oForm.ShowDialog() != DialogResult.OK)
+                    return;
+                oIni.SaveData("Registration", "UserID", oForm.UserID);
+                oIni.SaveData("Registration", "Password", oForm.Password);
+            }
         }
 
-        // Main menu: Test, the diagnostic suite
+        // Main menu: Test, the diagnostic suite (the areas' runs are in CMainController.Test.cs)
         public void mnuTestAlertsClick()
         {
+            RunArea("Alerts", TestAlerts);
         }
 
+        /// <summary>All Full Run: every area in turn, those that open windows and write files too.</summary>
         public void mnuTestAllFullRunClick()
         {
+            RunAreas(FullAreas());
         }
 
+        /// <summary>All Short Run: in turn every area that leaves no window open and writes no file.</summary>
         public void mnuTestAllShortRunClick()
         {
+            RunAreas(ShortAreas());
         }
 
         /// <summary>
@@ -301,10 +491,12 @@ namespace RalvaTro
 
         public void mnuTestDataFeedsClick()
         {
+            RunArea("Data Feeds", TestDataFeeds);
         }
 
         public void mnuTestEditListClick()
         {
+            RunArea("Edit List", TestEditList);
         }
 
         public void mnuTestErrorHandlingControlsSolvedClick()
@@ -347,10 +539,12 @@ namespace RalvaTro
 
         public void mnuTestErrorHandlingLoadSaveSolvedClick()
         {
+            new VTLoadSave100.CLoadSaveLib().TestErrorHandling(true);
         }
 
         public void mnuTestErrorHandlingLoadSaveUnsolvedClick()
         {
+            new VTLoadSave100.CLoadSaveLib().TestErrorHandling(false);
         }
 
         public void mnuTestErrorHandlingMeasureSolvedClick()
@@ -365,10 +559,12 @@ namespace RalvaTro
 
         public void mnuTestErrorHandlingReportingEngineSolvedClick()
         {
+            new VTReportingEngine100.CReportingEngineLib().TestErrorHandling(true);
         }
 
         public void mnuTestErrorHandlingReportingEngineUnsolvedClick()
         {
+            new VTReportingEngine100.CReportingEngineLib().TestErrorHandling(false);
         }
 
         public void mnuTestErrorHandlingSolvedClick()
@@ -383,38 +579,71 @@ namespace RalvaTro
 
         public void mnuTestExchangeInfoClick()
         {
+            RunArea("Exchange Info", TestExchangeInfo);
         }
 
         public void mnuTestFileMenusClick()
         {
+            RunArea("File Menus", TestFileMenus);
         }
 
+        /// <summary>Full Test: the full run, then each part's error handling (Solved) and the locale set and reset.</summary>
         public void mnuTestFullTestClick()
         {
+            RunAreas(FullAreas());
+            RunArea("Error Handling", TestErrorHandling);
+            RunArea("Locale", TestLocale);
         }
 
+        /// <summary>Locale Reset To English: the program's culture back to US English.</summary>
         public void mnuTestLocaleResetToEnglishClick()
         {
+            SetLocale(ENGLISH_LOCALE);
         }
 
+        /// <summary>
+        /// Locale Set To International: the program's culture becomes one whose numbers and dates
+        /// are written otherwise than in English (a decimal comma, the day before the month).
+        /// </summary>
         public void mnuTestLocaleSetToInternationalClick()
         {
+            SetLocale(INTERNATIONAL_LOCALE);
+        }
+
+        private const string ENGLISH_LOCALE = "en-US";
+        private const string INTERNATIONAL_LOCALE = "de-DE";
+
+        /// <summary>The culture of this thread, of the threads started from now on, and of the map drawn again.</summary>
+        private static void SetLocale(string sName)
+        {
+            var oCulture = new System.Globalization.CultureInfo(sName);
+            System.Threading.Thread.CurrentThread.CurrentCulture = oCulture;
+            System.Threading.Thread.CurrentThread.CurrentUICulture = oCulture;
+            System.Globalization.CultureInfo.DefaultThreadCurrentCulture = oCulture;
+            System.Globalization.CultureInfo.DefaultThreadCurrentUICulture = oCulture;
+            modOTError.Log("Locale: {0} ({1:N2}, {2:d})", oCulture.Name, 1234.5, new System.DateTime(2024, 1, 31));
+            modCore.goUserInterface?.Render();
         }
 
         public void mnuTestProfilesClick()
         {
+            RunArea("Profiles", TestProfiles);
         }
 
         public void mnuTestSizingClick()
         {
+            RunArea("Sizing", TestSizing);
         }
 
+        /// <summary>Smoke: one quick area of each kind in turn: the data, the map and the charts.</summary>
         public void mnuTestSmokeClick()
         {
+            RunAreas(new[] { Area("Data Feeds", TestDataFeeds), Area("Sizing", TestSizing), Area("Chart Book", mnuTestChartBookClick) });
         }
 
         public void mnuTestTBOsClick()
         {
+            RunArea("TBOs", TestTBOs);
         }
 
         // Map popup: playback and lab mode
@@ -526,8 +755,10 @@ namespace RalvaTro
                     Clocks().Add(CClocks.FromFolder(sFolderPath, oForm.Symbol));
         }
 
+        /// <summary>Disable Geometry Server: as the Tools menu's.</summary>
         public void mnuPopupLeadingIndicatorDisableGeometryServerClick()
         {
+            SetGeometryServer(false);
         }
 
         /// <summary>Enable All: every clock is computed and fires.</summary>
@@ -546,8 +777,10 @@ namespace RalvaTro
             Clocks().Changed();
         }
 
+        /// <summary>Enable Geometry Server: as the Tools menu's.</summary>
         public void mnuPopupLeadingIndicatorEnableGeometryServerClick()
         {
+            SetGeometryServer(true);
         }
 
         /// <summary>New Clock: a clock of the symbol, indicator and periods given (frmAddLeadingIndicator).</summary>

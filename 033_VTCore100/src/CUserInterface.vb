@@ -34,10 +34,10 @@ Public Class CUserInterface
         End Get
     End Property
 
-    ''' <summary>Where the map shows the playback's control; empty before the map has a window.</summary>
+    ''' <summary>Where the map shows the playback's control; empty before the map has a window and while it hides its playback feature.</summary>
     Public ReadOnly Property PlaybackBounds() As Drawing.Rectangle
         Get
-            Return If(moView Is Nothing, Drawing.Rectangle.Empty, moView.PlaybackBounds)
+            Return If(moView Is Nothing OrElse Not PlaybackFeature, Drawing.Rectangle.Empty, moView.PlaybackBounds)
         End Get
     End Property
 
@@ -100,8 +100,21 @@ Public Class CUserInterface
     End Sub
 
     Private Shared Function KeptProperties() As IEnumerable(Of PropertyInfo)
-        Return GetType(IVTUserInterface).GetProperties().Where(Function(p) p.Name <> "DisplayDebugColors")
+        Return GetType(IVTUserInterface).GetProperties().Concat({GetType(CUserInterface).GetProperty("PlaybackFeature"), GetType(CUserInterface).GetProperty("PatternsFeature")}).Where(Function(p) p.Name <> "DisplayDebugColors")
     End Function
+
+    ''' <summary>
+    ''' View &gt; Reset: what the View menu shows (the playback and pattern features, the second
+    ''' list) back to the values of a first start, kept; the map is drawn again.
+    ''' </summary>
+    Public Sub ResetView()
+        Dim oDefaults As New CUserInterface
+        PlaybackFeature = oDefaults.PlaybackFeature
+        PatternsFeature = oDefaults.PatternsFeature
+        FocusList2Visible = oDefaults.FocusList2Visible
+        SaveUserPreferences()
+        Render()
+    End Sub
 
     ' The settings, at their values of a first start.
     Public Property TextColor() As Integer = &HFF000000 Implements IVTUserInterface.TextColor
@@ -148,5 +161,8 @@ Public Class CUserInterface
     Public Property FocusListGroupsOnly() As Boolean = False Implements IVTUserInterface.FocusListGroupsOnly
     Public Property FocusList2Visible() As Boolean = True Implements IVTUserInterface.FocusList2Visible
     Public Property FocusList2GroupsOnly() As Boolean = False Implements IVTUserInterface.FocusList2GroupsOnly
+    ''' <summary>Whether the map shows its playback feature and the patterns found on its symbols (View menu).</summary>
+    Public Property PlaybackFeature() As Boolean = True
+    Public Property PatternsFeature() As Boolean = True
 
 End Class
