@@ -722,32 +722,79 @@ namespace RalvaTro
             }
         }
 
+        private static VTBrokerageEngine100.CAlertManager AlertManager()
+        {
+            return (VTBrokerageEngine100.CAlertManager)modUtilityMain.goAlertManager;
+        }
+
+        /// <summary>The alerts that oWhich picks are deleted, once the user agrees; the list right of the map shows what is left.</summary>
+        private static void DeleteAlerts(string sCaption, System.Predicate<VTBrokerageEngine100.CVTAlert> oWhich)
+        {
+            int nAlerts = AlertManager().Alerts().Count(a => oWhich(a));
+            if (nAlerts == 0 || MessageBox.Show(modLocalize.TL("Delete %1 alert(s)?", nAlerts), modLocalize.TL(sCaption), MessageBoxButtons.YesNo, MessageBoxIcon.Question) != DialogResult.Yes)
+                return;
+            AlertManager().RemoveAlerts(oWhich);
+            MapWindow()?.ShowAlerts();
+        }
+
+        private static bool Fired(VTBrokerageEngine100.CVTAlert oAlert)
+        {
+            return oAlert.Status == IAlertManager.enuAlertStatus.Alert_Triggered;
+        }
+
+        /// <summary>Delete All Acknowledged: the fired alerts the user has acknowledged.</summary>
         public void mnuPopupAlertsDeleteAllAcknowledgedClick()
         {
+            DeleteAlerts("Delete All Acknowledged", a => Fired(a) && a.Acknowledged);
         }
 
         public void mnuPopupAlertsDeleteAllClick()
         {
+            DeleteAlerts("Delete All", a => true);
         }
 
         public void mnuPopupAlertsDeleteAllFiredClick()
         {
+            DeleteAlerts("Delete All Fired", Fired);
         }
 
+        /// <summary>Delete All Unacknowledged: the fired alerts the user has not acknowledged yet.</summary>
         public void mnuPopupAlertsDeleteAllUnacknowledgedClick()
         {
+            DeleteAlerts("Delete All Unacknowledged", a => Fired(a) && !a.Acknowledged);
         }
 
+        /// <summary>Delete All Watchlist Items: the alerts on the symbols of the watch list (Add To Watch List).</summary>
         public void mnuPopupAlertsDeleteAllWatchlistItemsClick()
         {
+            var oList = new MivoLor.CSymbolList(WATCH_LIST) { ListType = MivoLor.enuListType.enuStaticSymbolList };
+            MivoLor.TypeSymbol[] atListed = null;
+            int nListed = 0;
+            if (!oList.GetSymbols(ref atListed, ref nListed, false))
+                return;
+            var colListed = new System.Collections.Generic.HashSet<string>(atListed.Take(nListed).Select(t => t.sSymbol), System.StringComparer.OrdinalIgnoreCase);
+            DeleteAlerts("Delete All Watchlist Items", a => colListed.Contains(a.Symbol));
         }
 
+        /// <summary>Delete: the alert right-clicked in the alerts' list (the alert manager asks first).</summary>
         public void mnuPopupAlertsDeleteClick()
         {
+            int? nAlertID = MapWindow()?.SelectedAlertID;
+            if (nAlertID == null)
+                return;
+            AlertManager().RemoveAlert(nAlertID.Value, false);
+            MapWindow().ShowAlerts();
         }
 
+        /// <summary>Edit: the alert right-clicked, in the alert manager's dialog.</summary>
         public void mnuPopupAlertsEditClick()
         {
+            int? nAlertID = MapWindow()?.SelectedAlertID;
+            if (nAlertID == null)
+                return;
+            var nType = AlertManager().Alert(nAlertID.Value).RTField;
+            AlertManager().EditAlert(nAlertID.Value, ref nType, null);
+            MapWindow().ShowAlerts();
         }
 
         // Map popup: data

@@ -11,16 +11,82 @@ namespace RalvaTro
     /// leading-indicator menu (the library's clock folders as the items of Add Clocks, each
     /// item's Tag its folder); one on a column header of
     /// the map's grid view opens the columns menu (each item checked while its column shows), one
-    /// on a symbol's line the data menu on that symbol (selected on the map too).
+    /// on a symbol's line the data menu on that symbol (selected on the map too). The alert
+    /// manager's alerts are listed right of the map; a right-click there opens the alerts' menu on
+    /// the alert under the mouse.
     /// </summary>
     public partial class frmDirectX
     {
+        /// <summary>The alerts, a line each (its Tag the alert's ID), as the alert manager has them.</summary>
+        public ListView AlertsList;
+        private readonly Timer moAlertsTimer = new Timer { Interval = 1000 };
+        private string msAlertsShown;
+
         private void InitializeMapPopups(CWorld oWorld)
         {
             oWorld.Grid.Initialize(this);
             oWorld.Grid.View.MouseUp += MapGrid_MouseUp;
             oWorld.Clocks.Initialize();
             mnuPopupLeadingIndicatorAddClock0.Click += mnuPopupLeadingIndicatorAddClock_Click;
+            AlertsList = new ListView { Name = "AlertsList", Dock = DockStyle.Right, Width = 300, View = View.Details, FullRowSelect = true, MultiSelect = false, HideSelection = false };
+            AlertsList.Columns.Add(DravoNo.modLocalize.TL("Symbol"), 80);
+            AlertsList.Columns.Add(DravoNo.modLocalize.TL("Alert"), 120);
+            AlertsList.Columns.Add(DravoNo.modLocalize.TL("Status"), 90);
+            Controls.Add(AlertsList);
+            // The menu bar stays across the whole window, above the alerts' list (the last docked control is laid out first).
+            MainMenuStrip?.SendToBack();
+            AlertsList.MouseUp += AlertsList_MouseUp;
+            moAlertsTimer.Tick += (sender, e) => ShowAlerts();
+            moAlertsTimer.Start();
+            ShowAlerts();
+        }
+
+        /// <summary>Lists the alert manager's alerts as they are now, when they changed (the line selected stays selected).</summary>
+        public void ShowAlerts()
+        {
+            var oManager = VTUtility100.modUtilityMain.goAlertManager as VTBrokerageEngine100.CAlertManager;
+            if (oManager == null)
+                return;
+            var aoLines = oManager.Alerts().Select(a => new ListViewItem(new[] { a.Symbol, a.TypeName, AlertStatus(a) }) { Tag = a.AlertID }).ToList();
+            string sShown = string.Join("\n", aoLines.Select(o => o.Tag + "|" + string.Join("|", o.SubItems.Cast<ListViewItem.ListViewSubItem>().Select(i => i.Text))));
+            if (sShown == msAlertsShown)
+                return;
+            msAlertsShown = sShown;
+            int? nSelected = SelectedAlertID;
+            AlertsList.Items.Clear();
+            AlertsList.Items.AddRange(aoLines.ToArray());
+            foreach (ListViewItem oLine in aoLines)
+                oLine.Selected = (int)oLine.Tag == nSelected;
+        }
+
+        private static string AlertStatus(VTBrokerageEngine100.CVTAlert oAlert)
+        {
+            switch (oAlert.Status)
+            {
+                case DravoNo.IAlertManager.enuAlertStatus.Alert_Triggered:
+                    return DravoNo.modLocalize.TL(oAlert.Acknowledged ? "Acknowledged" : "Fired");
+                case DravoNo.IAlertManager.enuAlertStatus.Alert_Expired:
+                    return DravoNo.modLocalize.TL("Expired");
+                default:
+                    return DravoNo.modLocalize.TL("Active");
+            }
+        }
+
+        /// <summary>The ID of the alert whose line is selected; null when none is.</summary>
+        public int? SelectedAlertID
+        {
+            get { return AlertsList.SelectedItems.Count == 0 ? (int?)null : (int)AlertsList.SelectedItems[0].Tag; }
+        }
+
+        private void AlertsList_MouseUp(object sender, MouseEventArgs e)
+        {
+            if (e.Button != MouseButtons.Right)
+                return;
+            ListViewItem oLine = AlertsList.GetItemAt(e.X, e.Y);
+            foreach (ListViewItem oItem in AlertsList.Items)
+                oItem.Selected = oItem == oLine;
+            mnuPopupAlertsEdit.Enabled = mnuPopupAlertsDelete.Enabled = oLine != null;
+            mnuPopupAlerts.Show(AlertsList, e.Location);
         }
 
         /// <summary>Opens the popup of the map's control at oAt, if there is one there.</summary>

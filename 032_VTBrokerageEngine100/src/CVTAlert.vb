@@ -52,6 +52,13 @@ Public Class CVTAlert
     ''' <summary>The user has seen that the alert fired.</summary>
     Public Property Acknowledged() As Boolean
 
+    ''' <summary>The name shown for the alert's type.</summary>
+    Public ReadOnly Property TypeName() As String
+        Get
+            Return CAlertUtil.AlertTypeName(RTField)
+        End Get
+    End Property
+
     Public Sub New()
         Symbol = String.Empty
         Country = String.Empty

@@ -57,7 +57,7 @@ namespace RalvaTro.Tests
             return (T)(oField != null ? oField.GetValue(form) : typeof(frmDirectX).GetProperty(sName, ANY).GetValue(form));
         }
 
-        /// <summary>Clicks the open popup's item; the dialog that it opens is answered (fields filled, then OK).</summary>
+        /// <summary>Clicks the open popup's item; the dialog that it opens is answered (fields filled, then OK where it is still open).</summary>
         private static void Choose(mdiMain form, string sPopup, string sItem, Action<Form> oAnswer = null)
         {
             var oPopup = Member<ContextMenuStrip>(form, sPopup);
@@ -72,7 +72,8 @@ namespace RalvaTro.Tests
                         return;
                     oTimer.Stop();
                     oAnswer(oDialog);
-                    ((Button)oDialog.AcceptButton).PerformClick();
+                    if (oDialog.Visible)
+                        ((Button)oDialog.AcceptButton).PerformClick();
                 };
                 if (oAnswer != null)
                     oTimer.Start();
@@ -399,6 +400,59 @@ namespace RalvaTro.Tests
                 Assert.Equal("MSFT/IBM Correlated", atListed[0].sSymbol + "/" + atListed[0].sSubGroup);
                 Assert.Equal(1, nListed);
             }
+        }
+
+        /// <summary>
+        /// Alerts made through the group popup are listed right of the map; the alerts' popup there
+        /// deletes the fired ones (once agreed), then the one right-clicked.
+        /// </summary>
+        [Fact]
+        public void AlertsAreAddedAndTheFiredOnesDeleted()
+        {
+            File.Delete(EvveRen.CDBUtils.BrokerageDBPath().Replace('\\', Path.DirectorySeparatorChar));
+            VTUtility100.modUtilityMain.goGlobals = new VTUtility100.CGlobals();
+            VTUtility100.modUtilityMain.goOTUtility = new CCoreLib("Default");
+            DravoNo.modMain.gdelCreatePlottable = sProgId => (CPlottableBase)Activator.CreateInstance(sProgId.Substring(0, sProgId.IndexOf('.')), sProgId).Unwrap();
+            VTPatternEngine100.modMain.goPatternMgr = new VTPatternEngine100.CPatternManager();
+            VTUtility100.modUtilityMain.goVote = new VTProcess100.CAnalyzeServer(VTProcess100.modMain.goDataServer, VTPatternEngine100.modMain.goPatternMgr);
+            var oManager = new VTBrokerageEngine100.CAlertManager(VTUtility100.modUtilityMain.goOTUtility, VTProcess100.modMain.goDataServer, null);
+            VTUtility100.modUtilityMain.goAlertManager = oManager;
+            CGroup oGroup = moWorld.AddGroup(moWorld.Sectors[0], "Tech", new[] { "IBM", "MSFT" });
+            Action<Form> oPatternAlert = f =>
+            {
+                ((RadioButton)f.Controls.Find("optPattern", true)[0]).Checked = true;
+                ((CheckBox)f.Controls.Find("chkPlaySound", true)[0]).Checked = false;
+                ((CheckBox)f.Controls.Find("chkMsgBox", true)[0]).Checked = false;
+                ((Button)f.Controls.Find("cmdSave", true)[0]).PerformClick();
+            };
+            using (var form = new mdiMain())
+            {
+                form.Show();
+                for (int i = 0; i < 2; i++)
+                {
+                    RightClick(form, oGroup.CylinderBounds(i));
+                    Choose(form, "mnuPopupGroup", "mnuPopupFLAddAlert", oPatternAlert);
+                }
+                Assert.Equal(new[] { "IBM", "MSFT" }, oManager.Alerts().Select(a => a.Symbol));
+                oManager.Alerts()[0].Status = IAlertManager.enuAlertStatus.Alert_Triggered;
+                form.ShowAlerts();
+                ListView oList = form.AlertsList;
+                Assert.Equal("Fired", oList.Items[0].SubItems[2].Text);
+
+                Rectangle oLine = oList.Items[1].Bounds;
+                typeof(Control).GetMethod("OnMouseUp", BindingFlags.NonPublic | BindingFlags.Instance)
+                    .Invoke(oList, new object[] { new MouseEventArgs(MouseButtons.Right, 1, oLine.X + 4, oLine.Y + 4, 0) });
+                Choose(form, "mnuPopupAlerts", "mnuPopupAlertsDeleteAllFired", f => { });
+                Assert.Equal(new[] { "MSFT" }, oManager.Alerts().Select(a => a.Symbol));
+                oLine = oList.Items[0].Bounds;
+                typeof(Control).GetMethod("OnMouseUp", BindingFlags.NonPublic | BindingFlags.Instance)
+                    .Invoke(oList, new object[] { new MouseEventArgs(MouseButtons.Right, 1, oLine.X + 4, oLine.Y + 4, 0) });
+                Assert.Equal(oManager.Alerts()[0].AlertID, form.SelectedAlertID);
+                Choose(form, "mnuPopupAlerts", "mnuPopupAlertsDelete", f => { });
+                Assert.Empty(oManager.Alerts());
+                Assert.Empty(oList.Items);
+            }
+            oManager.Dispose();
         }
     }
 }
