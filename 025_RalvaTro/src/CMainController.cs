@@ -614,12 +614,26 @@ namespace RalvaTro
         }
 
         // Map popup: positions
+        /// <summary>Close Position: the trade-plan manager closes the position right-clicked in the grid (its plan with it, once the user confirms).</summary>
         public void mnuPopupPositionsClosePositionClick()
         {
+            IPosition oPosition = World().SelectedSymbol == null ? null : CWorld.Position(World().SelectedSymbol);
+            if (oPosition == null)
+                return;
+            string sError = "";
+            if (!modUtilityMain.goBrokerManager.TradePlanManager.CloseTradePlan(oPosition.AccountName, oPosition.Symbol, oPosition.Country, oPosition.Exchange, oPosition.SymbolType, true, ref sError))
+                MessageBox.Show(sError, modLocalize.TL("Close Position"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+            Grid().Refresh();
         }
 
+        /// <summary>Properties: the position right-clicked in the grid (frmPositionOptions).</summary>
         public void mnuPopupPositionsPropertiesClick()
         {
+            IPosition oPosition = World().SelectedSymbol == null ? null : CWorld.Position(World().SelectedSymbol);
+            if (oPosition == null)
+                return;
+            using (var oForm = new frmPositionOptions(oPosition))
+                oForm.ShowDialog();
         }
 
         // Map popup: chart book

@@ -11,7 +11,8 @@ namespace RalvaTro
     /// leading-indicator menu (the library's clock folders as the items of Add Clocks, each
     /// item's Tag its folder); one on a column header of
     /// the map's grid view opens the columns menu (each item checked while its column shows), one
-    /// on a symbol's line the data menu on that symbol (selected on the map too). The alert
+    /// on a symbol's line the data menu on that symbol (selected on the map too), on its position
+    /// (the grid's Position column) the positions' menu. The alert
     /// manager's alerts are listed right of the map; a right-click there opens the alerts' menu on
     /// the alert under the mouse.
     /// </summary>
@@ -158,7 +159,13 @@ namespace RalvaTro
             else if (oHit.Type == DataGridViewHitTestType.Cell)
             {
                 oView.CurrentCell = oView.Rows[oHit.RowIndex].Cells[0];
-                oWorld.FindSymbol((string)oView.CurrentCell.Value);
+                string sSymbol = (string)oView.CurrentCell.Value;
+                oWorld.FindSymbol(sSymbol);
+                if (oView.Columns[oHit.ColumnIndex].Name == "Position" && CWorld.Position(sSymbol) != null)
+                {
+                    mnuPopupPositions.Show(oView, e.Location);
+                    return;
+                }
                 mnuPopupReload.Enabled = oWorld.SelectedSymbol != null;
                 mnuPopupData.Show(oView, e.Location);
             }

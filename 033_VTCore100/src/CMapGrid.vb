@@ -6,7 +6,8 @@ Imports VTUtility100
 ''' and the columns that the grid's popup menu shows or hides. The quote columns (name, exchange,
 ''' last price, the open, high, low, close and volume of the bar the map shows, the number of bars
 ''' to it and the average true range) are filled from the data manager for the symbols whose data
-''' is loaded; the columns of the analysis (patterns, setups, positions, indicators, strategies,
+''' is loaded, the position column with the quantity held in the default account; the columns of
+''' the analysis (patterns, setups, indicators, strategies,
 ''' the back- and forward-test figures and the time frames) stay empty, as nothing in the program
 ''' computes them for the grid.
 ''' The shown columns and the captions of the time frames are kept in the [Map Grid] section of
@@ -121,6 +122,9 @@ Public Class CMapGrid
             Case "Exchange" : Return oRecord.Exchange
             Case "LastPrice" : Return CSng(VTProcess100.modMain.goDPMgr.GetRTFieldValueEx(oRecord, enuField.enuFieldLast, True, dTime))
             Case "Bars" : Return nLast + 1
+            Case "Position"
+                Dim oPosition As IPosition = CWorld.Position(oRecord.Symbol)
+                Return If(oPosition Is Nothing, Nothing, CObj(oPosition.AggregateQuantity))
         End Select
         If nLast < 0 Then Return Nothing
         Select Case sKey

@@ -323,6 +323,13 @@ Public Class CWorld
         CorrelatedSymbols.AddRange(colCorrelations.OrderByDescending(Function(o) o.Value).Take(nCount).Select(Function(o) o.Key))
     End Function
 
+    ''' <summary>The open position in the symbol of the default broker's default account; Nothing where there is none.</summary>
+    Public Shared Function Position(ByVal sSymbol As String) As IPosition
+        Dim oBroker As IBrokerManager = modUtilityMain.goBrokerManager
+        If oBroker Is Nothing OrElse oBroker.DefaultBroker Is Nothing OrElse oBroker.DefaultBroker.DefaultAccount Is Nothing Then Return Nothing
+        Return oBroker.DefaultBroker.OpenPositionCollection.SubPositionsByAccount(oBroker.DefaultBroker.DefaultAccount.AccountName).FirstOrDefault(Function(p) String.Equals(p.Symbol, sSymbol, StringComparison.OrdinalIgnoreCase))
+    End Function
+
     ''' <summary>The symbol's bars from the data manager at the program's main period, as the chart book reads them; Nothing when the data has none.</summary>
     Public Shared Function SymbolData(ByVal sSymbol As String) As CNSDPBase
         Dim tResolved As tSymbol, nPeriodicity As enuPeriodicity, nCompression As Short

@@ -454,5 +454,62 @@ namespace RalvaTro.Tests
             }
             oManager.Dispose();
         }
+
+        /// <summary>
+        /// A position held in the default account shows in the grid's Position column; its popup
+        /// there shows its properties and closes it through the trade-plan manager (once confirmed).
+        /// </summary>
+        [Fact]
+        public void APositionInTheGridIsShownAndClosed()
+        {
+            string sApp = VTUtility100.modAppUtils.AppPath;
+            File.Delete(Path.Combine(sApp, "Brokerage.vtd"));
+            File.Delete(Path.Combine(sApp, "PaperBroker.dat"));
+            File.WriteAllText(Path.Combine(msFolder, "IBM.ticks"), "");
+            DravoNo.modMain.goProcess = new CProcessStatus();
+            VTUtility100.modUtilityMain.goGlobals = new VTUtility100.CGlobals();
+            VTUtility100.modUtilityMain.goOTUtility = new CCoreLib("Default");
+            VTProcess100.modMain.goAnalyzeServer = new VTProcess100.CAnalyzeServer(VTProcess100.modMain.goDataServer, new VTPatternEngine100.CPatternManager());
+            VTTradePlanEngine100.modTradePlanEngine.goSecurity = new VTVotingEngine100.CSecurity();
+            var oBrokerManager = new VTBrokerageEngine100.CBrokerManager(VTProcess100.modMain.goDPMgr, VTProcess100.modMain.goAnalyzeServer, VTUtility100.modUtilityMain.goOTUtility);
+            VTUtility100.modUtilityMain.goBrokerManager = oBrokerManager;
+            oBrokerManager.Initialize(null, VTProcess100.modMain.goDPMgr, null, null, null, null, null, null, 0);
+            IBrokerClient oBroker = oBrokerManager.DefaultBroker;
+            string sAccount = oBroker.DefaultAccount.AccountName;
+            moWorld.AddGroup(moWorld.Sectors[0], "Tech", new[] { "IBM" });
+            CWorld.SymbolData("IBM");
+            string sToken = null;
+            Assert.True(oBroker.PlaceOrder(new CTypePlaceOrderDetails { sAccountName = sAccount, sSymbol = "IBM", sCountry = "US", sExchange = "", nSymbolType = enuSymbolType.enuSymbolTypeStock,
+                nOrderAction = IOrder.enuOrderAction.enuBuy, nOrderType = IOrder.enuOrderType.enuMarket, nOrderTIF = IOrder.enuTimeInForce.enuDay, fQuantity = 100 }, ref sToken));
+            VTProcess100.modMain.goDataServer.Connect();
+            try
+            {
+                File.AppendAllText(Path.Combine(msFolder, "IBM.ticks"), "2024-01-12 15:00:00,106,100\n");
+                WaitFor(() => CWorld.Position("IBM") != null);
+                using (var form = new mdiMain())
+                {
+                    form.Show();
+                    DataGridView oView = moWorld.Grid.View;
+                    RightClickGrid(oView, "Open", -1);
+                    Choose(form, "mnuPopupColumns", "mnuPopupColumnsPosition");
+                    Assert.Equal(100f, oView.Rows[0].Cells["Position"].Value);
+                    RightClickGrid(oView, "Position", 0);
+                    string sQuantity = null;
+                    Choose(form, "mnuPopupPositions", "mnuPopupPositionsProperties", f => sQuantity = f.Controls["lbl2"].Text);
+                    Assert.Equal("100", sQuantity);
+                    RightClickGrid(oView, "Position", 0);
+                    Choose(form, "mnuPopupPositions", "mnuPopupPositionsClosePosition", f => ((Button)f.Controls.Find("cmdSubmit", true)[0]).PerformClick());
+                    File.AppendAllText(Path.Combine(msFolder, "IBM.ticks"), "2024-01-12 15:01:00,107,100\n");
+                    WaitFor(() => CWorld.Position("IBM") == null);
+                    Assert.Null(CWorld.Position("IBM"));
+                }
+            }
+            finally
+            {
+                oBrokerManager.Shutdown();
+                VTProcess100.modMain.goDataServer.Disconnect();
+                VTUtility100.modUtilityMain.goBrokerManager = null;
+            }
+        }
     }
 }
