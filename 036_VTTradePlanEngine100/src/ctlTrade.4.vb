@@ -65,7 +65,7 @@ Partial Public Class ctlTrade
         Dim sErrorDescription As String = String.Empty
 
         Dim sAccount As String
-        Dim oPosition As IPosition
+        Dim oPosition As IPositionManager
         Dim oPositions As IPositions
 
         Try

@@ -198,12 +198,18 @@ Public Class frmTradeManager
         FitTradePanel()
     End Sub
 
-    ''' <summary>The window takes the trade panel's size (its height with the expanded view, its widest line).</summary>
+    ''' <summary>
+    ''' The window takes the trade panel's size (its widest line, its height with the view expanded
+    ''' or collapsed) as far as the screen allows; the tab scrolls the rest.
+    ''' </summary>
     Private Sub FitTradePanel()
         Dim nWidth As Integer = ctlTrade.ActualWidth()
         ctlTrade.Size = New Size(nWidth, ctlTrade.ActualHeight())
-        Dim nClientWidth As Integer = nWidth + (tabManager.Width - tabTrade.ClientSize.Width) + 8
-        If Me.ClientSize.Width < nClientWidth Then Me.ClientSize = New Size(nClientWidth, Me.ClientSize.Height)
+        If tabManager.SelectedTab IsNot tabTrade Then Exit Sub
+        Dim oArea As Rectangle = Screen.FromControl(Me).WorkingArea
+        Dim nClientWidth As Integer = Math.Max(Me.ClientSize.Width, nWidth + (tabManager.Width - tabTrade.ClientSize.Width) + 8)
+        Dim nClientHeight As Integer = ctlTrade.Height + (tabManager.Height - tabTrade.ClientSize.Height) + 8
+        Me.ClientSize = New Size(Math.Min(nClientWidth, oArea.Width - 40), Math.Min(nClientHeight, oArea.Height - 80))
     End Sub
 
     Private Sub ctlTrade_OnLayoutPerformed() Handles ctlTrade.OnLayoutPerformed

@@ -32,6 +32,7 @@ Public Class TradeWindowTests
         Next
         File.WriteAllLines(Path.Combine(msFolder, "IBM.csv"), colLines)
 
+        DravoNo.modMain.goMouse = New VTUtility100.CBusy
         DravoNo.modMain.goProcess = New VTCore100.CProcessStatus
         VTUtility100.modUtilityMain.goGlobals = New VTUtility100.CGlobals With {.Mode = enuMode.REAL_MODE}
         VTProcess100.modMain.goDataServer = New VTProcess100.CDataServer(msFolder)
