@@ -14,19 +14,40 @@ namespace RalvaTro
     /// does it (data feed, alerts, positions, chart books, clocks, playback, the tests, ...) and is
     /// joined here as that part comes into the build; until then the member does nothing.
     /// </summary>
-    public class CMainController
+    public partial class CMainController
     {
         // Main menu: View
+        /// <summary>List: the main focus list (the symbols with a long signal or pattern), opened or brought to the front.</summary>
         public void mnuViewListClick()
         {
+            ShowList(false);
         }
 
+        /// <summary>List 2: the second focus list (the symbols with a short signal or pattern), opened or brought to the front.</summary>
         public void mnuViewList2Click()
         {
+            ShowList(true);
         }
 
+        private static frmSymbolList ShowList(bool bSecond)
+        {
+            frmSymbolList oList = Application.OpenForms.OfType<frmSymbolList>().FirstOrDefault(f => f.IsSecondList == bSecond);
+            if (oList == null)
+            {
+                oList = new frmSymbolList(bSecond) { MdiParent = MainWindow() };
+                oList.Show();
+            }
+            oList.Activate();
+            return oList;
+        }
+
+        /// <summary>Brokerage: the broker manager's account, order and position information, each in its window.</summary>
         public void mnuViewBrokerageClick()
         {
+            IBrokerManager oBroker = modUtilityMain.goBrokerManager;
+            oBroker.ShowAccountInfo();
+            oBroker.ShowOrderInfo();
+            oBroker.ShowPositionInfo();
         }
 
         /// <summary>View &gt; Quick Trade: the trade plan manager's Quick Trade window, for the default broker's account.</summary>
@@ -41,30 +62,99 @@ namespace RalvaTro
             (modUtilityMain.goBrokerManager?.TradePlanManager as VTTradePlanEngine100.CTradePlanManager)?.ShowPositions();
         }
 
+        /// <summary>View &gt; Fulcrum Manager: the list of the default broker's active and expired fulcrums.</summary>
         public void mnuViewFulcrumManagerClick()
         {
+            IBrokerManager oBroker = modUtilityMain.goBrokerManager;
+            if (oBroker == null || oBroker.TradePlanManager == null || oBroker.TradePlanManager.FulcrumManager == null) return;
+            oBroker.TradePlanManager.FulcrumManager.ShowFulcrumList();
         }
 
+        private static CUserInterface UserInterface()
+        {
+            return (CUserInterface)modCore.goUserInterface;
+        }
+
+        /// <summary>Playback Feature: the map shows its playback feature, or no longer; kept in the settings.</summary>
         public void mnuViewPlaybackFeatureClick()
         {
+            UserInterface().PlaybackFeature = !UserInterface().PlaybackFeature;
+            ViewChanged();
         }
 
+        /// <summary>Patterns Feature: the map shows the patterns found on its symbols, or no longer; kept in the settings.</summary>
         public void mnuViewPatternsFeatureClick()
         {
+            UserInterface().PatternsFeature = !UserInterface().PatternsFeature;
+            ViewChanged();
         }
 
+        private static void ViewChanged()
+        {
+            UserInterface().SaveUserPreferences();
+            UserInterface().Render();
+            UpdateViewItems();
+        }
+
+        /// <summary>Reset: the map's view (its features and the second list) back to its default.</summary>
         public void mnuViewResetClick()
         {
+            UserInterface().ResetView();
+            UpdateViewItems();
         }
 
+        /// <summary>The View menu's feature items are checked as the map shows the features.</summary>
+        private static void UpdateViewItems()
+        {
+            foreach (mdiMain oMain in Application.OpenForms.OfType<mdiMain>())
+                UpdateViewItems(oMain);
+        }
+
+        public static void UpdateViewItems(mdiMain oMain)
+        {
+            if (!(modCore.goUserInterface is CUserInterface))
+                return;
+            oMain.mnuViewPlaybackFeature.Checked = UserInterface().PlaybackFeature;
+            oMain.mnuViewPatternsFeature.Checked = UserInterface().PatternsFeature;
+        }
+
+        /// <summary>Check Speed: the map is laid out and drawn once in full, and a message says how long that took.</summary>
         public void mnuViewCheckSpeedClick()
         {
+            double fMilliseconds = TimeRedraw();
+            MessageBox.Show(modLocalize.TL("The map was drawn in %1 ms.", fMilliseconds.ToString("0.0")), modLocalize.TL("Check Speed"), MessageBoxButtons.OK, MessageBoxIcon.Information);
+        }
+
+        /// <summary>The milliseconds that one full redraw of the map takes: its layout and its drawing in the main window.</summary>
+        private static double TimeRedraw()
+        {
+            Control oMap = MainWindow().Controls.OfType<MdiClient>().First();
+            var oWatch = System.Diagnostics.Stopwatch.StartNew();
+            World().UpdateWorld(false);
+            oMap.Refresh();
+            oWatch.Stop();
+            modOTError.Log("Check Speed: the map ({0} x {1}) was drawn in {2:0.0} ms", oMap.Width, oMap.Height, oWatch.Elapsed.TotalMilliseconds);
+            return oWatch.Elapsed.TotalMilliseconds;
         }
 
         // Main menu: Tools (the data feed, the geometry server, the map's group layout, settings)
+        /// <summary>
+        /// The Tools menu opens: the data feed's items follow the feed, Enable and Disable Geometry
+        /// Server the flag, Backup Groups Location needs groups on the map and Reset Groups
+        /// Location a group placed by hand.
+        /// </summary>
         public void mnuToolsClick()
         {
             UpdateDatafeedItems();
+            bool bGeometryServer = modUtilityMain.goGlobals.GeometryServer;
+            var oWorld = modUtilityMain.goWorld as CWorld;
+            foreach (mdiMain oMain in Application.OpenForms.OfType<mdiMain>())
+            {
+                oMain.mnuToolsEnableGeometryServer.Enabled = !bGeometryServer;
+                oMain.mnuToolsDisableGeometryServer.Enabled = bGeometryServer;
+                oMain.mnuEditBackupGroupsLocation.Enabled = oWorld != null && oWorld.Sectors.Any(s => s.Groups.Count > 0);
+                oMain.mnuEditResetGroupsLocation.Enabled = oWorld != null && oWorld.Sectors.Any(s => s.Groups.Any(g => g.Location.HasValue));
+            }
         }
 
         /// <summary>Tools &gt; Initialize Datafeed: connects the data feed, which then brings the trades of the open symbols.</summary>
@@ -96,16 +186,57 @@ namespace RalvaTro
             }
         }
 
+        /// <summary>Enable Geometry Server: the geometry server computes the map's clocks from now on.</summary>
         public void mnuToolsEnableGeometryServerClick()
         {
+            SetGeometryServer(true);
         }
 
+        /// <summary>Disable Geometry Server: the map's clocks are no longer computed.</summary>
         public void mnuToolsDisableGeometryServerClick()
         {
+            SetGeometryServer(false);
         }
 
+        /// <summary>The program's geometry server flag (goGlobals.GeometryServer), which the map's clocks read; kept with them.</summary>
+        private static void SetGeometryServer(bool bEnabled)
+        {
+            World().Clocks.GeometryServer = bEnabled;
+        }
+
+        /// <summary>
+        /// Import Prior Settings: the settings of the earlier install whose folder the user picks
+        /// (Import Prior Settings dialog) take the place of this install's; the map is read again
+        /// from them and drawn.
+        /// </summary>
         public void mnuToolsImportPriorSettingsClick()
         {
+            using (var oForm = new frmImportSettings())
+            {
+                if (oForm.ShowDialog() != DialogResult.OK)
+                    return;
+                string sError = null;
+                if (!frmImportSettings.ImportSettings(oForm.Folder, ref sError))
+                {
+                    MessageBox.Show(sError, modLocalize.TL("Import Prior Settings"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                    return;
+                }
+            }
+            ReloadSettings();
+        }
+
+        /// <summary>The map's look, its colours, its world and the chart book as the settings now hold them, drawn.</summary>
+        private static void ReloadSettings()
+        {
+            UserInterface().LoadUserPreferences();
+            modCore.goTransform.LoadUserPreferences(VTVotingEngine100.modVotingEngine.goSecurity.AuthorizedRT());
+            int[] anColors = null;
+            modCore.goTransform.CalculateContinuousColorBar(true, ref anColors);
+            UserInterface().SetTranslateColors(anColors);
+            World().Load();
+            World().UpdateWorld(true);
+            Book().Initialize(MainWindow());
+            UpdateViewItems();
         }
 
         /// <summary>Tools &gt; Options: the Map Properties dialog, on the live map.</summary>
@@ -115,16 +246,28 @@ namespace RalvaTro
                 oForm.ShowDialog();
         }
 
+        private const string GROUPS_LOCATION_FILTER = "Groups location (*.ini)|*.ini|All files (*.*)|*.*";
+
+        /// <summary>Backup Groups Location: the place of every group on the map is written to a file that the user picks.</summary>
         public void mnuEditBackupGroupsLocationClick()
         {
+            using (var oDialog = new SaveFileDialog { Title = modLocalize.TL("Backup Groups Location"), Filter = GROUPS_LOCATION_FILTER, InitialDirectory = modAppUtils.AppPath, FileName = "Groups Location.ini" })
+                if (oDialog.ShowDialog() == DialogResult.OK)
+                    World().BackupGroupsLocation(oDialog.FileName);
         }
 
+        /// <summary>Restore Groups Location: the groups take the places written in the file that the user picks.</summary>
         public void mnuEditRestoreGroupsLocationClick()
         {
+            using (var oDialog = new OpenFileDialog { Title = modLocalize.TL("Restore Groups Location"), Filter = GROUPS_LOCATION_FILTER, InitialDirectory = modAppUtils.AppPath })
+                if (oDialog.ShowDialog() == DialogResult.OK && World().RestoreGroupsLocation(oDialog.FileName) == 0)
+                    MessageBox.Show(modLocalize.TL("%1 holds the place of no group on the map.", oDialog.FileName), modLocalize.TL("Restore Groups Location"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
         }
 
+        /// <summary>Reset Groups Location: every group back to the automatic layout.</summary>
         public void mnuEditResetGroupsLocationClick()
         {
+            World().ResetGroupsLocation();
         }
 
         // Main menu: Help
@@ -138,49 +281,100 @@ namespace RalvaTro
                 MessageBoxButtons.OK, MessageBoxIcon.Information);
         }
 
+        /// <summary>The program's web settings file: the addresses of its help and of its web site (section URLS).</summary>
+        private static string WebIniPath()
+        {
+            return modAppUtils.AppPath + @"\Database\" + modGlobalConstants.WEBINI_FILE;
+        }
+
+        /// <summary>
+        /// Opens the address or file (a file is named from the program's folder) that the web
+        /// settings keep under sItem of section URLS, with the program the system gives it; a
+        /// message says when the settings name none or nothing opens it.
+        /// </summary>
+        private static void OpenWebItem(string sItem, string sTitle)
+        {
+            string sAddress = CIni.LoadStringFromIni(WebIniPath(), "URLS", sItem, string.Empty);
+            if (sAddress.Length == 0)
+            {
+                MessageBox.Show(modLocalize.TL("The web settings (%1) name no address for %2.", WebIniPath(), sTitle), sTitle, MessageBoxButtons.OK, MessageBoxIcon.Information);
+                return;
+            }
+            if (!sAddress.Contains("://") && !System.IO.Path.IsPathRooted(sAddress))
+                sAddress = System.IO.Path.Combine(modAppUtils.AppPath, sAddress);
+            int nResult = CUtility.ShellExecute(0, "open", sAddress, string.Empty, string.Empty, 1);
+            modOTError.Log("{0}: {1} opened: {2}", sTitle, sAddress, nResult > 32);
+            if (nResult <= 32)
+                MessageBox.Show(modLocalize.TL("No program could open %1.", sAddress), sTitle, MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+        }
+
         public void mnuHelpTutorialsClick()
         {
+            OpenWebItem("Tutorials", modLocalize.TL("Tutorials"));
         }
 
         public void mnuHelpContentsClick()
         {
+            OpenWebItem("Contents", modLocalize.TL("Contents"));
         }
 
         public void mnuHelpIndicatorsSystemsClick()
         {
+            OpenWebItem("IndicatorsSystems", modLocalize.TL("Indicators & Systems"));
         }
 
         public void mnuHelpVelmeVikHomeClick()
         {
+            OpenWebItem("VelmeVikHome", modLocalize.TL("VelmeVik Home"));
         }
 
         public void mnuHelpTechnicalSupportClick()
         {
+            OpenWebItem("TechnicalSupport", modLocalize.TL("Technical Support"));
         }
 
         public void mnuHelpForumClick()
         {
+            OpenWebItem("Forum", modLocalize.TL("Forum"));
         }
 
         public void mnuHelpNirvanaClubClick()
         {
+            OpenWebItem("NirvanaClub", modLocalize.TL("Nirvana Club"));
         }
 
+        /// <summary>
+        /// Registration: the user ID and password of the user's account (Registration dialog),
+        /// kept in the settings where the Elite services read them; no licence comes with them.
+        /// </summary>
         public void mnuHelpRegistrationClick()
         {
+            CIni oIni = modUtilityMain.goGlobals.goIni;
+            using (var oForm = new frmNirvanaAccountSettings { UserID = oIni.LoadData("Registration", "UserID", string.Empty), Password = oIni.LoadData("Registration", "Password", string.Empty) })
+            {
+                if (oForm.ShowDialog() != DialogResult.OK)
+                    return;
+                oIni.SaveData("Registration", "UserID", oForm.UserID);
+                oIni.SaveData("Registration", "Password", oForm.Password);
+            }
         }
 
-        // Main menu: Test, the diagnostic suite
+        // Main menu: Test, the diagnostic suite (the areas' runs are in CMainController.Test.cs)
         public void mnuTestAlertsClick()
         {
+            RunArea("Alerts", TestAlerts);
         }
 
+        /// <summary>All Full Run: every area in turn, those that open windows and write files too.</summary>
         public void mnuTestAllFullRunClick()
         {
+            RunAreas(FullAreas());
         }
 
+        /// <summary>All Short Run: in turn every area that leaves no window open and writes no file.</summary>
         public void mnuTestAllShortRunClick()
         {
+            RunAreas(ShortAreas());
         }
 
         /// <summary>
@@ -266,7 +460,7 @@ namespace RalvaTro
             // The mouse takes the rectangle by the middle of its top edge and drags it three bars right and 20 pixels down.
             float fX = 0, fY = 0;
             CScaling.ConvertCoordinates(tScale, true, (oDP.get_TBO(nFirst) + oDP.get_TBO(nLast)) / 2f, fHigh, ref fX, ref fY);
-            int nX = (int)fX, nY = oChart.Window.ClientSize.Height - (int)fY;
+            int nX = (int)fX, nY = (int)fY;
             int nSpacing = (int)(tScale.tDevScale.fWidth / tScale.tUserScale.fWidth);
             bool bTaken = oChart.MouseDown(MouseButtons.Left, Keys.None, nX, nY);
             oChart.MouseMove(MouseButtons.Left, Keys.None, nX + 3 * nSpacing, nY + 20);
@@ -297,10 +491,12 @@ namespace RalvaTro
 
         public void mnuTestDataFeedsClick()
         {
+            RunArea("Data Feeds", TestDataFeeds);
         }
 
         public void mnuTestEditListClick()
         {
+            RunArea("Edit List", TestEditList);
         }
 
         public void mnuTestErrorHandlingControlsSolvedClick()
@@ -343,10 +539,12 @@ namespace RalvaTro
 
         public void mnuTestErrorHandlingLoadSaveSolvedClick()
         {
+            new VTLoadSave100.CLoadSaveLib().TestErrorHandling(true);
         }
 
         public void mnuTestErrorHandlingLoadSaveUnsolvedClick()
         {
+            new VTLoadSave100.CLoadSaveLib().TestErrorHandling(false);
         }
 
         public void mnuTestErrorHandlingMeasureSolvedClick()
@@ -361,10 +559,12 @@ namespace RalvaTro
 
         public void mnuTestErrorHandlingReportingEngineSolvedClick()
         {
+            new VTReportingEngine100.CReportingEngineLib().TestErrorHandling(true);
         }
 
         public void mnuTestErrorHandlingReportingEngineUnsolvedClick()
         {
+            new VTReportingEngine100.CReportingEngineLib().TestErrorHandling(false);
         }
 
         public void mnuTestErrorHandlingSolvedClick()
@@ -379,117 +579,279 @@ namespace RalvaTro
 
         public void mnuTestExchangeInfoClick()
         {
+            RunArea("Exchange Info", TestExchangeInfo);
         }
 
         public void mnuTestFileMenusClick()
         {
+            RunArea("File Menus", TestFileMenus);
         }
 
+        /// <summary>Full Test: the full run, then each part's error handling (Solved) and the locale set and reset.</summary>
         public void mnuTestFullTestClick()
         {
+            RunAreas(FullAreas());
+            RunArea("Error Handling", TestErrorHandling);
+            RunArea("Locale", TestLocale);
         }
 
+        /// <summary>Locale Reset To English: the program's culture back to US English.</summary>
         public void mnuTestLocaleResetToEnglishClick()
         {
+            SetLocale(ENGLISH_LOCALE);
         }
 
+        /// <summary>
+        /// Locale Set To International: the program's culture becomes one whose numbers and dates
+        /// are written otherwise than in English (a decimal comma, the day before the month).
+        /// </summary>
         public void mnuTestLocaleSetToInternationalClick()
         {
+            SetLocale(INTERNATIONAL_LOCALE);
+        }
+
+        private const string ENGLISH_LOCALE = "en-US";
+        private const string INTERNATIONAL_LOCALE = "de-DE";
+
+        /// <summary>The culture of this thread, of the threads started from now on, and of the map drawn again.</summary>
+        private static void SetLocale(string sName)
+        {
+            var oCulture = new System.Globalization.CultureInfo(sName);
+            System.Threading.Thread.CurrentThread.CurrentCulture = oCulture;
+            System.Threading.Thread.CurrentThread.CurrentUICulture = oCulture;
+            System.Globalization.CultureInfo.DefaultThreadCurrentCulture = oCulture;
+            System.Globalization.CultureInfo.DefaultThreadCurrentUICulture = oCulture;
+            modOTError.Log("Locale: {0} ({1:N2}, {2:d})", oCulture.Name, 1234.5, new System.DateTime(2024, 1, 31));
+            modCore.goUserInterface?.Render();
         }
 
         public void mnuTestProfilesClick()
         {
+            RunArea("Profiles", TestProfiles);
         }
 
         public void mnuTestSizingClick()
         {
+            RunArea("Sizing", TestSizing);
         }
 
+        /// <summary>Smoke: one quick area of each kind in turn: the data, the map and the charts.</summary>
         public void mnuTestSmokeClick()
         {
+            RunAreas(new[] { Area("Data Feeds", TestDataFeeds), Area("Sizing", TestSizing), Area("Chart Book", mnuTestChartBookClick) });
         }
 
         public void mnuTestTBOsClick()
         {
+            RunArea("TBOs", TestTBOs);
         }
 
         // Map popup: playback and lab mode
-        public void mnuPopupPlaybackBookmarksClick()
+        private static CPlayback Playback()
         {
+            return World().Playback;
         }
 
+        /// <summary>The window with the map's popup menus.</summary>
+        private static frmDirectX MapWindow()
+        {
+            return Application.OpenForms.OfType<frmDirectX>().FirstOrDefault();
+        }
+
+        /// <summary>Bookmarks: the playback's bookmarked dates, kept as the dialog leaves them; the map goes to the one chosen.</summary>
+        public void mnuPopupPlaybackBookmarksClick()
+        {
+            using (var oForm = new frmDateBookmarks(Playback().Bookmarks, Playback().CurrentDate ?? System.DateTime.Today))
+            {
+                if (oForm.ShowDialog() != DialogResult.OK)
+                    return;
+                Playback().Bookmarks.Clear();
+                Playback().Bookmarks.AddRange(oForm.Bookmarks);
+                Playback().Save();
+                if (oForm.SelectedDate.HasValue)
+                    Playback().GoToDate(oForm.SelectedDate.Value);
+            }
+        }
+
+        /// <summary>
+        /// Labmode: begins lab mode at the start date given (frmLabModeBegin), where the map holds its
+        /// bar, the program's market date; the data ends at the date given. In lab mode it ends it.
+        /// </summary>
         public void mnuPopupPlaybackLabmodeClick()
         {
+            CGlobals oGlobals = modUtilityMain.goGlobals;
+            if (oGlobals.LabModeBegin)
+            {
+                oGlobals.LabModeBegin = false;
+                Playback().Stop();
+                return;
+            }
+            using (var oForm = new frmLabModeBegin(oGlobals.LabModeStartDate == default(System.DateTime) ? System.DateTime.Today : oGlobals.LabModeStartDate,
+                oGlobals.LabModeEndDataDate == default(System.DateTime) ? System.DateTime.Today : oGlobals.LabModeEndDataDate))
+            {
+                if (oForm.ShowDialog() != DialogResult.OK)
+                    return;
+                oGlobals.LabModeStartDate = oForm.StartDate;
+                oGlobals.LabModeEndDataDate = oForm.EndDataDate;
+                oGlobals.LabModeBegin = true;
+                Playback().Stop();
+                Playback().GoToDate(oForm.StartDate);
+            }
         }
 
         public void mnuPopupPlaybackPauseClick()
         {
+            Playback().Pause();
         }
 
+        /// <summary>Play: the map's bar moves on over the data of the map's symbols.</summary>
         public void mnuPopupPlaybackPlayClick()
         {
+            if (!Playback().Play())
+                MessageBox.Show(modLocalize.TL("The symbols on the map have no bars."), modLocalize.TL("Play"), MessageBoxButtons.OK, MessageBoxIcon.Information);
         }
 
+        /// <summary>Properties: the time from one bar to the next while the playback plays.</summary>
         public void mnuPopupPlaybackPropertiesClick()
         {
+            int nInterval;
+            if (int.TryParse(Interaction.InputBox(modLocalize.TL("Milliseconds from one bar to the next:"), modLocalize.TL("Playback Properties"), Playback().Interval.ToString()), out nInterval) && nInterval > 0)
+            {
+                Playback().Interval = nInterval;
+                Playback().Save();
+            }
         }
 
+        /// <summary>Stop: the map shows the symbols' last bars again.</summary>
         public void mnuPopupPlaybackStopClick()
         {
+            Playback().Stop();
         }
 
+        /// <summary>The playback's items that apply are enabled; Labmode is checked in lab mode.</summary>
         public void mnuPopupPlaybackOpening()
         {
+            frmDirectX oMap = MapWindow();
+            if (oMap == null)
+                return;
+            CPlayback.enuPlaybackState nState = Playback().State;
+            oMap.mnuPopupPlaybackPlay.Enabled = nState != CPlayback.enuPlaybackState.Playing;
+            oMap.mnuPopupPlaybackPause.Enabled = nState == CPlayback.enuPlaybackState.Playing;
+            oMap.mnuPopupPlaybackStop.Enabled = nState != CPlayback.enuPlaybackState.Stopped;
+            oMap.mnuPopupPlaybackLabmode.Checked = modUtilityMain.goGlobals.LabModeBegin;
         }
 
         // Map popup: leading-indicator clocks
+        private static CClocks Clocks()
+        {
+            return World().Clocks;
+        }
+
+        /// <summary>Add Clocks: a clock of the library folder's kind on the symbol given (at first the one right-clicked last).</summary>
         public void mnuPopupLeadingIndicatorAddClockClick(string sFolderPath)
         {
+            using (var oForm = new frmSymbol(modLocalize.TL("Add Clock"), World().SelectedSymbol ?? ""))
+                if (oForm.ShowDialog() == DialogResult.OK && oForm.Symbol.Length > 0)
+                    Clocks().Add(CClocks.FromFolder(sFolderPath, oForm.Symbol));
         }
 
+        /// <summary>Disable Geometry Server: as the Tools menu's.</summary>
         public void mnuPopupLeadingIndicatorDisableGeometryServerClick()
         {
+            SetGeometryServer(false);
         }
 
+        /// <summary>Enable All: every clock is computed and fires.</summary>
         public void mnuPopupLeadingIndicatorEnableAllClick()
         {
+            Clocks().Items.ForEach(c => c.Enabled = true);
+            Clocks().Changed();
         }
 
+        /// <summary>Enable: the clock right-clicked is computed and fires, or, enabled, no longer.</summary>
         public void mnuPopupLeadingIndicatorEnableClick()
         {
+            if (Clocks().Selected == null)
+                return;
+            Clocks().Selected.Enabled = !Clocks().Selected.Enabled;
+            Clocks().Changed();
         }
 
+        /// <summary>Enable Geometry Server: as the Tools menu's.</summary>
         public void mnuPopupLeadingIndicatorEnableGeometryServerClick()
         {
+            SetGeometryServer(true);
         }
 
+        /// <summary>New Clock: a clock of the symbol, indicator and periods given (frmAddLeadingIndicator).</summary>
         public void mnuPopupLeadingIndicatorNewClockClick()
         {
+            using (var oForm = new frmAddLeadingIndicator(World().SelectedSymbol ?? ""))
+            {
+                CClock oClock = oForm.ShowDialog() == DialogResult.OK ? oForm.Clock() : null;
+                if (oClock != null)
+                    Clocks().Add(oClock);
+            }
         }
 
+        /// <summary>Properties: the periods and zones of the clock right-clicked (frmEditClockOptions).</summary>
         public void mnuPopupLeadingIndicatorPropertiesClick()
         {
+            if (Clocks().Selected == null)
+                return;
+            using (var oForm = new frmEditClockOptions(Clocks().Selected))
+            {
+                if (oForm.ShowDialog() != DialogResult.OK)
+                    return;
+                oForm.SaveSettings();
+                Clocks().Changed();
+            }
         }
 
+        /// <summary>Remove Clock: the clock right-clicked leaves the map.</summary>
         public void mnuPopupLeadingIndicatorRemoveClockClick()
         {
+            if (Clocks().Selected != null)
+                Clocks().Remove(Clocks().Selected);
         }
 
+        /// <summary>Silence All: no clock beeps when it fires.</summary>
         public void mnuPopupLeadingIndicatorSilenceAllClick()
         {
+            Clocks().Items.ForEach(c => c.Silenced = true);
+            Clocks().Changed();
         }
 
+        /// <summary>Silence: the clock right-clicked no longer beeps when it fires, or, silenced, beeps again.</summary>
         public void mnuPopupLeadingIndicatorSilenceClick()
         {
+            if (Clocks().Selected == null)
+                return;
+            Clocks().Selected.Silenced = !Clocks().Selected.Silenced;
+            Clocks().Changed();
         }
 
         // Map popup: transform multiplier
+        /// <summary>The item shows the multiplier that the map's colours take now.</summary>
         public void mnuPopupTransformMultiplierOpening()
         {
+            frmDirectX oMap = MapWindow();
+            if (oMap != null)
+                oMap.mnuPopupEditTransformMultiplier.Text = modLocalize.TL("Edit Transform Multiplier (%1)", World().TransformMultiplier.Multiplier);
         }
 
+        /// <summary>Edit Transform Multiplier: the multiplier given (frmTransformMultiplier) colours the map from now on, and is kept.</summary>
         public void mnuPopupEditTransformMultiplierClick()
         {
+            CTransformMultiplier oMultiplier = World().TransformMultiplier;
+            using (var oForm = new frmTransformMultiplier(oMultiplier.Multiplier))
+            {
+                if (oForm.ShowDialog() != DialogResult.OK)
+                    return;
+                oMultiplier.Multiplier = oForm.Multiplier;
+                oMultiplier.Save();
+                modCore.goUserInterface.Render();
+            }
         }
 
         // Map popup: positions
@@ -577,8 +939,28 @@ namespace RalvaTro
         }
 
         // Map popup: alerts
+        /// <summary>
+        /// A new alert through the alert manager's dialog, on the symbol right-clicked on the map, else
+        /// on the symbols of the group right-clicked.
+        /// </summary>
         public void mnuPopupAddAlertClick(bool bFL)
         {
+            var oWorld = (VTCore100.CWorld)VTUtility100.modUtilityMain.goWorld;
+            int nAlertID = 0;
+            if (!string.IsNullOrEmpty(oWorld.SelectedSymbol))
+            {
+                INSSymbol oSymbol = null;
+                if (VTUtility100.modUtilityMain.goOTUtility.GetSymbolInfo(oWorld.SelectedSymbol, "", ref oSymbol))
+                    VTUtility100.modUtilityMain.goAlertManager.AddRegularAlert(oSymbol, 0, false, ref nAlertID);
+            }
+            else if (oWorld.SelectedGroup != null)
+            {
+                string[] asSymbols = oWorld.SelectedGroup.Symbols.ToArray();
+                string[] asCountries = new string[asSymbols.Length];
+                string[] asExchanges = new string[asSymbols.Length];
+                enuSymbolType[] anSymbolTypes = new enuSymbolType[asSymbols.Length];
+                VTUtility100.modUtilityMain.goAlertManager.AddGroupAlert(oWorld.SelectedGroup.Name, ref asSymbols, ref asCountries, ref asExchanges, ref anSymbolTypes, ref nAlertID);
+            }
         }
 
         public void mnuPopupAlertsDeleteAllAcknowledgedClick()
@@ -890,8 +1272,25 @@ namespace RalvaTro
         }
 
         // Map popup: sectors, groups and symbols
+        /// <summary>
+        /// Add Correlated Group: in the sector right-clicked, a group of the symbol given (at first the
+        /// one right-clicked) and the data feed's symbols whose closes correlate best with its closes.
+        /// </summary>
         public void mnuPopupAddCorrelatedGroupClick()
         {
+            CSector oSector = World().SelectedSector;
+            if (oSector == null)
+                return;
+            using (var oForm = new MivoLor.frmAddCorrelatedGroup(World().SelectedSymbol ?? ""))
+            {
+                if (oForm.ShowDialog() != DialogResult.OK || oForm.Symbol.Length == 0)
+                    return;
+                var asSymbols = CWorld.CorrelatedSymbols(oForm.Symbol, oForm.Count, oForm.Bars);
+                if (asSymbols == null)
+                    MessageBox.Show(modLocalize.TL("There are no bars for %1.", oForm.Symbol), modLocalize.TL("Add Correlated Group"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                else
+                    World().AddGroup(oSector, modLocalize.TL("%1 Correlated", oForm.Symbol), asSymbols);
+            }
         }
 
         /// <summary>Add Group: a group of the name and symbols given (Add Group dialog) in the sector right-clicked.</summary>
@@ -905,20 +1304,82 @@ namespace RalvaTro
                     World().AddGroup(oSector, oForm.GroupName, oForm.Symbols);
         }
 
+        /// <summary>Add Market Scans Group: in the sector right-clicked, a group of the members of the market scan chosen.</summary>
         public void mnuPopupAddMarketScanGroupClick()
         {
+            CSector oSector = World().SelectedSector;
+            if (oSector == null)
+                return;
+            string[] asNames = null, asIds = null;
+            if (modUtilityMain.goMarketScans.GetLists(ref asNames, ref asIds) == 0)
+            {
+                MessageBox.Show(modLocalize.TL("There are no market scans."), modLocalize.TL("Add Market Scans Group"), MessageBoxButtons.OK, MessageBoxIcon.Information);
+                return;
+            }
+            using (var oForm = new MivoLor.frmAddMarketScansGroup(asNames, asIds))
+            {
+                if (oForm.ShowDialog() != DialogResult.OK || oForm.ListId == null)
+                    return;
+                tSymbol[] atSymbols = null;
+                modUtilityMain.goMarketScans.GetListSymbols(oForm.ListId, ref atSymbols);
+                World().AddGroup(oSector, oForm.ListName, atSymbols.Select(t => t.sSymbol));
+            }
         }
 
+        /// <summary>The symbol list that the map's group popup adds to (028's static list of that name).</summary>
+        private const string WATCH_LIST = "Watch List";
+
+        /// <summary>Add To Watch List: the symbol right-clicked (on the group, its symbols) joins the watch list, under the group's name.</summary>
         public void mnuPopupAddToWatchListClick()
         {
+            CGroup oGroup = World().SelectedGroup;
+            if (oGroup == null)
+                return;
+            var oList = new MivoLor.CSymbolList(WATCH_LIST) { ListType = MivoLor.enuListType.enuStaticSymbolList };
+            MivoLor.TypeSymbol[] atListed = null;
+            int nListed = 0;
+            if (!oList.GetSymbols(ref atListed, ref nListed, false))
+                nListed = 0;
+            var colSymbols = atListed == null ? new System.Collections.Generic.List<tSymbol>() : atListed.Take(nListed)
+                .Select(t => new tSymbol { sSymbol = t.sSymbol, sCountry = t.sCountry, sExchange = t.sExchange, nSymbolType = t.nType, sSubGroup = t.sSubGroup }).ToList();
+            foreach (string sSymbol in World().SelectedSymbol != null ? new[] { World().SelectedSymbol } : oGroup.Symbols.ToArray())
+                if (!colSymbols.Any(t => string.Equals(t.sSymbol, sSymbol, System.StringComparison.OrdinalIgnoreCase)))
+                    colSymbols.Add(new tSymbol { sSymbol = sSymbol, sCountry = "US", sExchange = "", nSymbolType = enuSymbolType.enuSymbolTypeStock, sSubGroup = oGroup.Name });
+            tSymbol[] atSymbols = colSymbols.ToArray();
+            oList.UpdateSymbols(ref atSymbols, atSymbols.Length);
         }
 
+        /// <summary>
+        /// Add Option Group: in the sector right-clicked, a group of the option contracts (calls,
+        /// then puts) of the symbol given, from the option data (brought up to date first).
+        /// </summary>
         public void mnuPopupAddoptionGroupClick()
         {
+            CSector oSector = World().SelectedSector;
+            if (oSector == null)
+                return;
+            using (var oForm = new frmSymbol(modLocalize.TL("Add Option Group"), World().SelectedSymbol ?? ""))
+            {
+                if (oForm.ShowDialog() != DialogResult.OK || oForm.Symbol.Length == 0)
+                    return;
+                IOptionsDataManager oOptions = modUtilityMain.goOptionsDataManager;
+                oOptions.UpdateOptionable(oForm.Symbol, "US", "", enuSymbolType.enuSymbolTypeStock, true, false, false);
+                IOptionable oOptionable = oOptions.LoadOptionable(oForm.Symbol, "US", "", enuSymbolType.enuSymbolTypeStock);
+                var asContracts = oOptionable[true].Concat(oOptionable[false]).Select(c => c.Contract.Symbol).ToList();
+                if (asContracts.Count == 0)
+                    MessageBox.Show(modLocalize.TL("There is no option chain for %1.", oForm.Symbol), modLocalize.TL("Add Option Group"), MessageBoxButtons.OK, MessageBoxIcon.Information);
+                else
+                    World().AddGroup(oSector, modLocalize.TL("%1 Options", oForm.Symbol), asContracts);
+            }
         }
 
+        /// <summary>Close Basket: the trade-plan manager closes the positions of the basket traded as the group right-clicked.</summary>
         public void mnuPopupCloseBasketPositionsClick()
         {
+            CGroup oGroup = World().SelectedGroup;
+            IBrokerManager oBroker = modUtilityMain.goBrokerManager;
+            if (oGroup != null)
+                oBroker.TradePlanManager.CloseBasket(false, oGroup.Name, oBroker.DefaultBroker.DefaultAccount.AccountName);
         }
 
         /// <summary>Delete Sector: the sector right-clicked goes, with its groups.</summary>
@@ -975,12 +1436,39 @@ namespace RalvaTro
             return modLocalize.TL("%1: %2 bars from %3 to %4 in the data feed's folder %5.", sSymbol, oDP.NumRec, oDP.get_Date(0).ToString("d"), oDP.get_Date(oDP.NumRec - 1).ToString("d"), sFolder);
         }
 
+        /// <summary>Trade Basket: the trade-plan manager's basket window on the symbols of the group right-clicked.</summary>
         public void mnuPopupTradeBasketClick()
         {
+            CGroup oGroup = World().SelectedGroup;
+            if (oGroup == null || oGroup.Symbols.Count == 0)
+                return;
+            string[] asSymbols = oGroup.Symbols.ToArray();
+            string[] asCountries = asSymbols.Select(s => "US").ToArray();
+            string[] asExchanges = asSymbols.Select(s => "").ToArray();
+            enuSymbolType[] anSymbolTypes = asSymbols.Select(s => enuSymbolType.enuSymbolTypeStock).ToArray();
+            string[] asNames = (string[])asSymbols.Clone();
+            modUtilityMain.goBrokerManager.TradePlanManager.DisplayBasketUI(oGroup.Name, ref asSymbols, ref asCountries, ref asExchanges, ref anSymbolTypes, ref asNames);
         }
 
+        /// <summary>Trade Throttle: the trade-plan manager's throttle window, which trades the signals of the map's symbols.</summary>
+        public void mnuPopupTradeThrottleClick()
+        {
+            modUtilityMain.goBrokerManager.TradePlanManager.ShowTradeThrottle();
+        }
+
+        /// <summary>View Option Chain: the trade-plan manager's option chain of the symbol right-clicked, from its option data.</summary>
         public void mnuPopupViewOptionChainClick()
         {
+            string sSymbol = World().SelectedSymbol;
+            COTDPBase oDP = sSymbol == null ? null : CWorld.SymbolData(sSymbol) as COTDPBase;
+            if (oDP == null)
+                return;
+            if (oDP.OptionData == null)
+                oDP.OptionData = modUtilityMain.goOptionsDataManager.LoadOptionable(oDP.Symbol, oDP.Country, oDP.Exchange, oDP.SymbolType);
+            IWindowInfo oWindow = null;
+            modUtilityMain.goBrokerManager.TradePlanManager.ShowOptionChain(oDP, false, World().SelectedGroup?.Name, sSymbol, ref oWindow);
+            if (oWindow == null)
+                MessageBox.Show(modLocalize.TL("There is no option chain for %1.", sSymbol), modLocalize.TL("View Option Chain"), MessageBoxButtons.OK, MessageBoxIcon.Information);
         }
 
         /// <summary>Remove Group Or Symbol: the symbol right-clicked leaves its group; right-clicked on the group, the group goes.</summary>

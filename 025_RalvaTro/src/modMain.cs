@@ -20,6 +20,8 @@ namespace RalvaTro
             DravoNo.modMain.goMouse = new CBusy();
             DravoNo.modMain.goProcess = new VTCore100.CProcessStatus();
             VTUtility100.modUtilityMain.goGlobals = new CGlobals();
+            // The program's settings (VelmeVik.otd beside it), which its parts read and write through goGlobals.goIni.
+            VTUtility100.modUtilityMain.goGlobals.goIni = new CIni(Path.Combine(modAppUtils.AppPath, "VelmeVik.otd"));
             // The main window trades and charts live: the program runs in real-time mode.
             VTUtility100.modUtilityMain.goGlobals.Mode = enuMode.REAL_MODE;
             // The licence and entitlement broker: nothing in the program answers its requests, so every Authorized… reads False.
@@ -27,17 +29,20 @@ namespace RalvaTro
             VTVotingEngine100.modVotingEngine.goSecurity.Path = Path.Combine(modAppUtils.AppPath, modGlobalConstants.LICENSE_FILE);
             VTVotingEngine100.modVotingEngine.goSecurity.Initialize();
             // The data services, one of each: the feed's data folder is a setting of VelmeVik.otd.
-            CIni oIni = new CIni(Path.Combine(modAppUtils.AppPath, "VelmeVik.otd"));
+            CIni oIni = VTUtility100.modUtilityMain.goGlobals.goIni;
             VTProcess100.modMain.goDataServer = new VTProcess100.CDataServer(VTProcess100.CDataServer.DataFolderSetting(oIni));
             // The utility object that plug-ins and the engines receive, for the profile that the settings name.
             VTUtility100.modUtilityMain.goOTUtility = new VTCore100.CCoreLib(oIni.LoadString("Profile", "Name", "Default"));
-            oIni.Dispose();
             DravoNo.modMain.goIDataServer = VTProcess100.modMain.goDataServer;
             VTProcess100.modMain.goSymbolMgr = new VTProcess100.CSymbolMgr();
             VTProcess100.modMain.goDPMgr = new VTProcess100.CDPMgr(VTProcess100.modMain.goDataServer, VTProcess100.modMain.goSymbolMgr);
             VTPatternEngine100.modMain.goPatternMgr = new VTPatternEngine100.CPatternManager();
             VTProcess100.modMain.goAnalyzeServer = new VTProcess100.CAnalyzeServer(VTProcess100.modMain.goDataServer, VTPatternEngine100.modMain.goPatternMgr);
             VTProcess100.modMain.goAnalyzeServer.ProfileName = VTUtility100.modUtilityMain.goOTUtility.ProfileName;
+            // The strategies are those of the analysis server's vote lines; the alerts fire on what it and the data server find.
+            VTUtility100.modUtilityMain.goVote = VTProcess100.modMain.goAnalyzeServer;
+            VTUtility100.modUtilityMain.goOTProcessCallback = new VTCore100.CProcessCallback();
+            VTUtility100.modUtilityMain.goAlertManager = new VTBrokerageEngine100.CAlertManager(VTUtility100.modUtilityMain.goOTUtility, VTProcess100.modMain.goDataServer, VTProcess100.modMain.goAnalyzeServer);
             // The data library (028): the vendor's downloads over the feed's files, its own data under Database, option data and symbol lists.
             string sDatabase = Path.Combine(modAppUtils.AppPath, "Database");
             VTUtility100.modUtilityMain.goOmniDataDownload = new OmniDataDownload.COmniDataDownload(VTProcess100.modMain.goDataServer.DataFolder);
@@ -54,6 +59,9 @@ namespace RalvaTro
             MivoLor.modNSDataMain.goSymbolListManager = new MivoLor.CSymbolListManager();
             MivoLor.modNSDataMain.goTechnicalScans = new MivoLor.CTechnicalScans(VTProcess100.modMain.goDPMgr);
             MivoLor.modNSDataMain.goFundamentalScans = new MivoLor.CFundamentalScans();
+            VTUtility100.modUtilityMain.goMarketScans = new MivoLor.CMarketScansManager();
+            // Publishing to the Elite Trader server is on when the common settings (Nirvana.INI, [OmniVest] Publisher=1) say so.
+            VTUtility100.modUtilityMain.goGlobals.OmniVestPublisher = CIni.LoadStringFromIni(Path.Combine(new CUtility().GetDirectoryCommonApplicationData(), "Nirvana.INI"), "OmniVest", "Publisher", "0") == "1";
             // The brokerage: the paper broker and the trade plan manager that runs its plans on the data and analysis services.
             VTTradePlanEngine100.modTradePlanEngine.goSecurity = VTVotingEngine100.modVotingEngine.goSecurity;
             var oBrokerManager = new VTBrokerageEngine100.CBrokerManager(VTProcess100.modMain.goDPMgr, VTProcess100.modMain.goAnalyzeServer, VTUtility100.modUtilityMain.goOTUtility);

@@ -11,7 +11,7 @@ Imports VTUtility100
 ''' </summary>
 <ComClass(CCoreLibClassID, CCoreLibInterfaceID)> _
 Public Class CCoreLib
-    Implements IOTUtility
+    Implements IOTUtility, IFulcrumNotify
 
     Private ReadOnly msProfileName As String
     Private moIndicatorLib As CIndicatorLibBase
@@ -123,6 +123,17 @@ Public Class CCoreLib
         For Each oChart As INSChart In ChartsOf(sSymbol, sCountry, sExchange, nSymbolType)
             oChart.SetDirty("RefreshChart")
         Next
+    End Sub
+
+    Private ReadOnly Property FulcrumNotifyName() As String Implements IFulcrumNotify.Name
+        Get
+            Return "Utility"
+        End Get
+    End Property
+
+    ''' <summary>A fulcrum fired (the trade-plan engine tells the utility object): its symbol's charts show it fired.</summary>
+    Public Sub FulcrumFired(ByVal oFulcrum As IFulcrum) Implements IFulcrumNotify.FulcrumFired
+        RefreshChart(oFulcrum.Symbol, oFulcrum.Country, oFulcrum.Exchange, oFulcrum.SymbolType)
     End Sub
 
     ''' <summary>Switches the charts between all sessions and the regular session (goGlobals.AllSessions) and redraws the symbol's.</summary>
@@ -259,7 +270,8 @@ Public Class CCoreLib
 
     ''' <summary>
     ''' The analysed symbols with a long and with a short signal or pattern in the program's current
-    ''' period, with each one's signal and pattern direction; bOnlyPattern when no vote gave a signal.
+    ''' period, with each one's signal and pattern direction (Up for a long pattern, Down for a short one);
+    ''' bOnlyPattern when no vote gave a signal.
     ''' </summary>
     Public Sub GetCurrentSignalsAndPatterns(ByRef atLongSymbols() As tSymbol, ByRef anLongSignals() As enuSignals, ByRef anLongPatterns() As enuPatternDirection, ByRef atShortSymbols() As tSymbol, ByRef anShortSignals() As enuSignals, ByRef anShortPatterns() As enuPatternDirection, ByRef bOnlyPattern As Boolean) Implements IOTUtility.GetCurrentSignalsAndPatterns
         Dim nPeriodicity As enuPeriodicity, nCompression As Short
@@ -282,8 +294,8 @@ Public Class CCoreLib
             tSymbol.sCountry = oAnalyze.Country
             tSymbol.sExchange = oAnalyze.Exchange
             tSymbol.nSymbolType = oAnalyze.SymbolType
-            If IsLong(nSignal) OrElse nLongPattern <> 0 Then colLong.Add(Tuple.Create(tSymbol, nSignal, If(nLongPattern = 0, enuPatternDirection.enuNone, nLongPattern)))
-            If IsShort(nSignal) OrElse nShortPattern <> 0 Then colShort.Add(Tuple.Create(tSymbol, nSignal, If(nShortPattern = 0, enuPatternDirection.enuNone, nShortPattern)))
+            If IsLong(nSignal) OrElse nLongPattern <> 0 Then colLong.Add(Tuple.Create(tSymbol, nSignal, If(nLongPattern = 0, enuPatternDirection.enuNone, enuPatternDirection.Up)))
+            If IsShort(nSignal) OrElse nShortPattern <> 0 Then colShort.Add(Tuple.Create(tSymbol, nSignal, If(nShortPattern = 0, enuPatternDirection.enuNone, enuPatternDirection.Down)))
         Next
         atLongSymbols = colLong.Select(Function(o) o.Item1).ToArray()
         anLongSignals = colLong.Select(Function(o) o.Item2).ToArray()
@@ -347,8 +359,10 @@ Public Class CCoreLib
         SymbolTraded(oOrder.Symbol, oOrder.Country, oOrder.Exchange, oOrder.SymbolType)
     End Sub
 
+    ''' <summary>An executed order also goes to the Elite Trader server when its account trades into Elite.</summary>
     Public Sub OrderExecuted(ByVal oOrder As IOrder) Implements IOTUtility.OrderExecuted
         SymbolTraded(oOrder.Symbol, oOrder.Country, oOrder.Exchange, oOrder.SymbolType)
+        If modUtilityMain.goBrokerManager IsNot Nothing Then modUtilityMain.goBrokerManager.SendOrderAndPositionToOmniVest(oOrder, Nothing)
     End Sub
 
     Public Sub OrderReplacePlaced(ByVal oOrder As IOrder) Implements IOTUtility.OrderReplacePlaced

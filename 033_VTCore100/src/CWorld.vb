@@ -21,6 +21,12 @@ Public Class CWorld
     Public ReadOnly Property Book() As New CBook
     ''' <summary>The grid view of the map's symbols, shown under the map.</summary>
     Public ReadOnly Property Grid() As New CMapGrid
+    ''' <summary>The playback, which moves the bar that the map shows.</summary>
+    Public ReadOnly Property Playback() As New CPlayback(Me)
+    ''' <summary>How a symbol's change becomes its colour on the map.</summary>
+    Public ReadOnly Property TransformMultiplier() As New CTransformMultiplier
+    ''' <summary>The leading-indicator clocks, shown beside the playback's control.</summary>
+    Public ReadOnly Property Clocks() As New CClocks
     ''' <summary>The area that the last layout covers.</summary>
     Public Property Bounds() As Rectangle
 
@@ -37,8 +43,9 @@ Public Class CWorld
 
     ''' <summary>
     ''' Lays out the world again: the sectors in a square, each sector's groups in the rows and
-    ''' columns that SectorPlacement asks for, GroupSpacingX/Y apart, each group's cylinders (of
-    ''' MaxRadius) in a square on its plate. With bRefresh the map is drawn again.
+    ''' columns that SectorPlacement asks for, GroupSpacingX/Y apart (a group placed by hand at its
+    ''' Location, the sector large enough to hold it), each group's cylinders (of MaxRadius) in a
+    ''' square on its plate. With bRefresh the map is drawn again.
     ''' </summary>
     Public Sub UpdateWorld(ByVal bRefresh As Boolean) Implements IWorld.UpdateWorld
         Dim aoSectorSizes As New List(Of Size)
@@ -47,7 +54,8 @@ Public Class CWorld
             Dim oInside As Size
             Dim aoPlaces As List(Of Point) = Arrange(aoGroupSizes, GroupColumns(aoGroupSizes.Count), CInt(goUserInterface.GroupSpacingX), CInt(goUserInterface.GroupSpacingY), oInside)
             For i As Integer = 0 To oSector.Groups.Count - 1
-                oSector.Groups(i).Bounds = New Rectangle(aoPlaces(i), aoGroupSizes(i))
+                oSector.Groups(i).Bounds = New Rectangle(If(oSector.Groups(i).Location, aoPlaces(i)), aoGroupSizes(i))
+                oInside = New Size(Math.Max(oInside.Width, oSector.Groups(i).Bounds.Right), Math.Max(oInside.Height, oSector.Groups(i).Bounds.Bottom))
             Next
             oSector.Bounds = New Rectangle(0, 0, Math.Max(oInside.Width, SECTOR_LEAST) + 2 * MARGIN, Math.Max(oInside.Height, SECTOR_LEAST) + SECTOR_HEADER + MARGIN)
             aoSectorSizes.Add(oSector.Bounds.Size)
@@ -126,11 +134,15 @@ Public Class CWorld
                 Dim oGroup As CGroup = oSector.AddGroup(oIni.LoadData(WORLD_SECTION, "Sector" & i & " Group" & j, String.Empty))
                 Dim sSymbols As String = oIni.LoadData(WORLD_SECTION, "Sector" & i & " Group" & j & " Symbols", String.Empty)
                 If sSymbols.Length > 0 Then oGroup.Symbols.AddRange(sSymbols.Split(","c))
+                oGroup.Location = ParseLocation(oIni.LoadData(WORLD_SECTION, "Sector" & i & " Group" & j & " Location", String.Empty))
             Next
         Next
         oIni.Dispose()
         Book.Load()
         Grid.Load()
+        Playback.Load()
+        TransformMultiplier.Load()
+        Clocks.Load()
         If Sectors.Count = 0 Then
             AddSector(modLocalize.TL("Default"))
             Save()
@@ -148,6 +160,7 @@ Public Class CWorld
             For j As Integer = 1 To oSector.Groups.Count
                 oIni.SaveData(WORLD_SECTION, "Sector" & i & " Group" & j, oSector.Groups(j - 1).Name)
                 oIni.SaveData(WORLD_SECTION, "Sector" & i & " Group" & j & " Symbols", String.Join(",", oSector.Groups(j - 1).Symbols))
+                If oSector.Groups(j - 1).Location.HasValue Then oIni.SaveData(WORLD_SECTION, "Sector" & i & " Group" & j & " Location", FormatLocation(oSector.Groups(j - 1).Location.Value))
             Next
         Next
         oIni.Dispose()
@@ -263,6 +276,56 @@ Public Class CWorld
             If oChart.Window IsNot Nothing Then oChart.Window.Invalidate()
         Next
     End Sub
+
+    ''' <summary>The symbol's record where the data manager holds it (its data is loaded); Nothing where it does not.</summary>
+    Public Shared Function LoadedRecord(ByVal sSymbol As String) As IOTRTData
+        Dim tResolved As tSymbol, nPeriodicity As enuPeriodicity, nCompression As Short
+        If Not ResolveSymbol(sSymbol, tResolved, nPeriodicity, nCompression) Then Return Nothing
+        If Not VTProcess100.modMain.goDPMgr.ContainsDataObject(tResolved.sSymbol, tResolved.sCountry, tResolved.sExchange, tResolved.nSymbolType) Then Return Nothing
+        Return VTProcess100.modMain.goDPMgr.GetDataObject(tResolved.sSymbol, tResolved.sCountry, tResolved.sExchange, tResolved.nSymbolType)
+    End Function
+
+    ''' <summary>
+    ''' The change in percent of the symbol's close at the playback's bar (its last bar while the
+    ''' playback is stopped) from the bar before; Nothing where its data is not loaded or has no bar before.
+    ''' </summary>
+    Public Function SymbolChange(ByVal sSymbol As String) As Single?
+        If LoadedRecord(sSymbol) Is Nothing Then Return Nothing
+        Dim oDP As CNSDPBase = SymbolData(sSymbol)
+        If oDP Is Nothing Then Return Nothing
+        Dim nRec As Integer = If(Playback.CurrentDate.HasValue, oDP.FindRecordByDate(Playback.CurrentDate.Value), oDP.NumRec - 1)
+        If nRec < 1 OrElse oDP.Close(nRec - 1) = 0 Then Return Nothing
+        Return 100.0F * (oDP.Close(nRec) - oDP.Close(nRec - 1)) / oDP.Close(nRec - 1)
+    End Function
+
+    ''' <summary>
+    ''' The symbol and the nCount symbols of the data feed whose closes correlate best with its
+    ''' closes over its last nBars bars (on the dates both have bars), best first; Nothing when the
+    ''' symbol has no bars.
+    ''' </summary>
+    Public Shared Function CorrelatedSymbols(ByVal sSymbol As String, ByVal nCount As Integer, ByVal nBars As Integer) As List(Of String)
+        Dim oBase As CNSDPBase = SymbolData(sSymbol)
+        If oBase Is Nothing OrElse oBase.NumRec = 0 Then Return Nothing
+        Dim nFirst As Integer = Math.Max(0, oBase.NumRec - nBars)
+        Dim colCorrelations As New List(Of KeyValuePair(Of String, Single))
+        For Each sOther As String In VTProcess100.modMain.goDataServer.Symbols()
+            If String.Equals(sOther, sSymbol, StringComparison.OrdinalIgnoreCase) Then Continue For
+            Dim oOther As CNSDPBase = SymbolData(sOther)
+            If oOther Is Nothing Then Continue For
+            Dim afBase As New List(Of Single), afOther As New List(Of Single)
+            For nRec As Integer = nFirst To oBase.NumRec - 1
+                Dim nOther As Integer = oOther.FindRecordByDate(oBase.Date(nRec))
+                If nOther < 0 OrElse oOther.Date(nOther) <> oBase.Date(nRec) Then Continue For
+                afBase.Add(oBase.Close(nRec))
+                afOther.Add(oOther.Close(nOther))
+            Next
+            Dim afValues() As Single = Nothing
+            If afBase.Count < 3 OrElse Not modUtilityMain.goOTUtility.IndicatorLib.indCorrelation(0, afBase.Count - 1, afBase.ToArray(), afOther.ToArray(), afBase.Count, afValues) Then Continue For
+            colCorrelations.Add(New KeyValuePair(Of String, Single)(sOther, afValues(afBase.Count - 1)))
+        Next
+        CorrelatedSymbols = New List(Of String) From {sSymbol}
+        CorrelatedSymbols.AddRange(colCorrelations.OrderByDescending(Function(o) o.Value).Take(nCount).Select(Function(o) o.Key))
+    End Function
 
     ''' <summary>The symbol's bars from the data manager at the program's main period, as the chart book reads them; Nothing when the data has none.</summary>
     Public Shared Function SymbolData(ByVal sSymbol As String) As CNSDPBase
