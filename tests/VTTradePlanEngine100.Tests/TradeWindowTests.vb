@@ -1,4 +1,3 @@
-Imports System.IO
 Imports System.Reflection
 Imports System.Threading
 Imports DravoNo
@@ -9,45 +8,16 @@ Imports VTTradePlanEngine100
 ''' positions window and the engine's dialogs, over the broker manager (032) with its paper broker.
 ''' </summary>
 Public Class TradeWindowTests
-    Implements IDisposable
+    Inherits ProgramTest
 
-    Private Const ACCOUNT As String = "Paper"
-    Private ReadOnly msFolder As String = Path.Combine(Path.GetTempPath(), "TradeWindowTests" & Guid.NewGuid.ToString("N"))
-    Private ReadOnly moCoreLib As VTCore100.CCoreLib
-    Private ReadOnly moBrokerManager As VTBrokerageEngine100.CBrokerManager
     Private ReadOnly moManager As ITradePlanManager
     Private ReadOnly mcolMessages As New List(Of String)
     Private ReadOnly moMessageTimer As New System.Windows.Forms.Timer With {.Interval = 50}
 
     Public Sub New()
-        Directory.CreateDirectory(msFolder)
-        modOTError.InitError(msFolder, "Windows.log")
-        ClearProgramFiles()
-        ' Ten trading days from Monday 1 January 2024, closing 100, 101 … 109.
-        Dim colLines As New List(Of String) From {"Date,Time,Open,High,Low,Close,Volume"}
-        Dim dDay As Date = #1/1/2024#
-        For i As Integer = 0 To 9
-            colLines.Add(String.Format("{0:yyyy-MM-dd},,{1},{2},{3},{4},1000", dDay, 100 + i, 101 + i, 99 + i, 100 + i))
-            dDay = dDay.AddDays(If(dDay.DayOfWeek = DayOfWeek.Friday, 3, 1))
-        Next
-        File.WriteAllLines(Path.Combine(msFolder, "IBM.csv"), colLines)
-
-        DravoNo.modMain.goMouse = New VTUtility100.CBusy
-        DravoNo.modMain.goProcess = New VTCore100.CProcessStatus
-        VTUtility100.modUtilityMain.goGlobals = New VTUtility100.CGlobals With {.Mode = enuMode.REAL_MODE}
-        VTProcess100.modMain.goDataServer = New VTProcess100.CDataServer(msFolder)
-        DravoNo.modMain.goIDataServer = VTProcess100.modMain.goDataServer
-        VTProcess100.modMain.goDPMgr = New VTProcess100.CDPMgr(VTProcess100.modMain.goDataServer, New VTProcess100.CSymbolMgr)
-        VTProcess100.modMain.goAnalyzeServer = New VTProcess100.CAnalyzeServer(VTProcess100.modMain.goDataServer, New VTPatternEngine100.CPatternManager)
-        moCoreLib = New VTCore100.CCoreLib("Default")
-        VTUtility100.modUtilityMain.goOTUtility = moCoreLib
-        modTradePlanEngine.goSecurity = New VTVotingEngine100.CSecurity
-        modTradePlanEngine.gcolTemplates = Nothing
-        ' The program's start: the broker manager with its paper broker and trade plan manager.
-        moBrokerManager = New VTBrokerageEngine100.CBrokerManager(VTProcess100.modMain.goDPMgr, VTProcess100.modMain.goAnalyzeServer, moCoreLib)
-        VTUtility100.modUtilityMain.goBrokerManager = moBrokerManager
-        moBrokerManager.Initialize(Nothing, VTProcess100.modMain.goDPMgr, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, 0)
-        moManager = moBrokerManager.TradePlanManager
+        ' The program runs in real-time mode (the start sets it).
+        VTUtility100.modUtilityMain.goGlobals.Mode = enuMode.REAL_MODE
+        moManager = StartBrokerage()
         ' The message boxes the windows show are read and closed as they come (Mono's message box is a form).
         AddHandler moMessageTimer.Tick, Sub()
                                             For Each oBox As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType().Name = "MessageBoxForm").ToList()
@@ -58,25 +28,13 @@ Public Class TradeWindowTests
         moMessageTimer.Start()
     End Sub
 
-    Public Sub Dispose() Implements IDisposable.Dispose
+    Public Overrides Sub Dispose()
         moMessageTimer.Dispose()
-        moBrokerManager.Shutdown()
+        MyBase.Dispose()
         For Each oForm As Form In Application.OpenForms.Cast(Of Form).ToList()
             oForm.Dispose()
         Next
-        ClearProgramFiles()
-        If Environment.GetEnvironmentVariable("TRD_KEEP") Is Nothing Then Directory.Delete(msFolder, True)
     End Sub
-
-    Private Shared Sub ClearProgramFiles()
-        Dim sApp As String = VTUtility100.modAppUtils.AppPath
-        File.Delete(Path.Combine(sApp, "Brokerage.vtd"))
-        File.Delete(Path.Combine(sApp, "PaperBroker.dat"))
-    End Sub
-
-    Private Function Broker() As IBrokerClient
-        Return moBrokerManager.DefaultBroker
-    End Function
 
     Private Shared Function OpenForm(Of T As Form)() As T
         Return Application.OpenForms.OfType(Of T)().SingleOrDefault(Function(f) f.Visible)
@@ -105,15 +63,6 @@ Public Class TradeWindowTests
                                 End Sub
         oTimer.Start()
         Return oTimer
-    End Function
-
-    Private Shared Function WaitFor(ByVal fnDone As Func(Of Boolean)) As Boolean
-        For i As Integer = 1 To 100
-            If fnDone() Then Return True
-            Application.DoEvents()
-            Thread.Sleep(50)
-        Next
-        Return fnDone()
     End Function
 
     ''' <summary>View &gt; Quick Trade, then a symbol typed in its order control with Enter.</summary>
