@@ -62,12 +62,12 @@ Public Enum enuSymbolType
     enuSecurity = enuSymbolTypeStock
     enuActive = enuSymbolTypeStock
     enuClassification = enuSymbolTypeGroup
+    CryptoCFD = enuSymbolTypeStock
+    FutureCFD = enuSymbolTypeFuture
     ' Members the other parts use that this list lacked
     SYMBOL_BATS_ETFS = 15
     SYMBOL_NYSE_EURONEXT_ETFS = 16
     SYMBOL_INDEXOPTION = 17
-    CryptoCFD = 18
-    FutureCFD = 19
     BUILDING_BLOCKS = 20
     CASH_CONTRIBUTION = 21
     enuOptionSpread = 22
@@ -78,7 +78,7 @@ Public Enum enuSymbolType
     enuMergerAdjusted = 27
     enuCombination = 29
     enuFundDerivative = 30
-    SymbolType_OptionPointer = 31
+    SymbolType_OptionPointer = enuSymbolTypeOption
     enuImplVol = 32
     enuOptionsModeled = 33
     enuFundamental = 34

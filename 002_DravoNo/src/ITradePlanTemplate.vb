@@ -37,7 +37,7 @@ Public Interface ITradePlanTemplate
         Instrument = 11
         Trades = 12
         RiskManagement = 13
-        enuTradePlan = 14
+        enuTradePlan = enuAll
         enuPreTradeAnalysis = 15
         enuManualOrder = 16
     End Enum

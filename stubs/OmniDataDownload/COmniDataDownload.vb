@@ -23,6 +23,8 @@ Public Class COmniDataDownload
     Private Const VOLATILITY_BARS As Integer = 20
     Private Const STRIKES_AROUND As Integer = 2
     Private Const EXPIRATIONS As Integer = 2
+    ''' <summary>The shares one listed equity option is for.</summary>
+    Private Const CONTRACT_UNIT As Integer = 100
 
     Private Structure TypeDailyBar
         Public dDate As Date
@@ -260,7 +262,7 @@ Public Class COmniDataDownload
                 If fStrike <= 0 Then Continue For
                 For Each bCall As Boolean In {True, False}
                     Dim sOption As String = sSymbol.PadRight(6) & dExpiration.ToString("yyMMdd", CultureInfo.InvariantCulture) & If(bCall, "C", "P") & CLng(fStrike * 1000).ToString("00000000")
-                    Dim oOption As New COption(sOption, sSymbol, bCall, fStrike, dExpiration)
+                    Dim oOption As New COption(sOption, sSymbol, bCall, fStrike, dExpiration) With {.Unit = CONTRACT_UNIT}
                     Dim fLast As Single = Value(bCall, tBar.fClose, fStrike, fRate, fIV, tBar.dDate, dExpiration)
                     Dim fPrev As Single = If(nIndex > 0, Value(bCall, colBars(nIndex - 1).fClose, fStrike, fRate, fIV, colBars(nIndex - 1).dDate, dExpiration), fLast)
                     Dim fDelta, fGamma, fTheta, fVega As Single

@@ -148,6 +148,10 @@ Public Class CPaperBrokerClient
                 .AccountName = oOrderDetails.sAccountName
                 .Symbol = oOrderDetails.sSymbol
                 .Country = If(oOrderDetails.sCountry, String.Empty)
+                ' It prices from the symbol's daily data (its last trade, else the last day's close):
+                ' its orders, and the positions they open, are in that period.
+                .Periodicity = enuPeriodicity.enuPeriodDaily
+                .Compression = 1
                 .Exchange = If(oOrderDetails.sExchange, String.Empty)
                 .SymbolType = oOrderDetails.nSymbolType
                 .OptionContract = oOrderDetails.oOptionContract
