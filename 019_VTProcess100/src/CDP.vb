@@ -18,6 +18,7 @@ Public Class CDP
         SymbolType = oRTData.SymbolType
         SetPeriod(nPeriodicity, nCompression)
         TradePeriodPC = New CTradePeriod(Me)
+        SetCalculation(CStr(CInt(enuDPCalculationType.enuDPCalculationTypeVolatility)), New CVolatility)
     End Sub
 
     Friend Sub SetPeriod(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short)
@@ -30,6 +31,29 @@ Public Class CDP
     Public ReadOnly Property RTData() As CRTData
         Get
             Return moRTData
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The symbol's options (chain and modeled history) from the program's options data manager,
+    ''' taken on first use; it answers for a user not entitled to option data with no options.
+    ''' </summary>
+    Public Overrides Property OptionData() As IOptionable
+        Get
+            If MyBase.OptionData Is Nothing AndAlso modUtilityMain.goOptionsDataManager IsNot Nothing Then
+                MyBase.OptionData = modUtilityMain.goOptionsDataManager.LoadOptionable(Symbol, Country, Exchange, SymbolType)
+            End If
+            Return MyBase.OptionData
+        End Get
+        Set(ByVal value As IOptionable)
+            MyBase.OptionData = value
+        End Set
+    End Property
+
+    ''' <summary>Whether the symbol has options: its option data says so.</summary>
+    Public Overrides ReadOnly Property SupportsOptions() As Boolean
+        Get
+            Return OptionData IsNot Nothing AndAlso OptionData.SupportsOptions
         End Get
     End Property
 

@@ -40,12 +40,22 @@ Public MustInherit Class CDrawBase
         mbDragging = False
     End Sub
 
-    ''' <summary>The value last set under nPropID; Nothing for a property never set.</summary>
+    ''' <summary>
+    ''' The value last set under nPropID; Nothing for a property never set. The option finder's
+    ''' target (enuTargetPoints, TargetArea, TradeDirection) is the drawing's TargetPoints.
+    ''' </summary>
     Public Overrides Function GetProperties(ByVal nPropID As Short) As Object
         Dim oValue As Object = Nothing
+        If nPropID = enuIOTGraphProperty.enuTargetPoints OrElse nPropID = IOTGraph.enuGraphUtilityType.TargetArea OrElse nPropID = enuOPProperties.TradeDirection Then
+            If IsEmpty OrElse Not TypeOf moDP Is IOTDP Then Return Nothing
+            Return TargetPoints()
+        End If
         mcolProperties.TryGetValue(nPropID, oValue)
         Return oValue
     End Function
+
+    ''' <summary>The target the drawing marks, as points (TBO of the chart's data, price).</summary>
+    Protected MustOverride Function TargetPoints() As Drawing.PointF()
 
     Public Overrides Sub SetProperties(ByVal nPropID As Short, ByVal Value As Object)
         mcolProperties(nPropID) = Value

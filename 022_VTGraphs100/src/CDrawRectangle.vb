@@ -27,4 +27,22 @@ Public Class CDrawRectangle
             Segment(fX1, f1, fX2, f1), Segment(fX2, f1, fX2, f2), Segment(fX2, f2, fX1, f2), Segment(fX1, f2, fX1, f1)}
     End Function
 
+    Protected Overrides Function TargetPoints() As Drawing.PointF()
+        Return Points(BarProperty(enuOPProperties.Date1), ValueProperty(enuOPProperties.Value1), BarProperty(enuOPProperties.Date2), ValueProperty(enuOPProperties.Value2))
+    End Function
+
+    ''' <summary>
+    ''' A range target as the option finder takes it: 3 by 3 points from (fTBO1, f1) to (fTBO2, f2),
+    ''' point 3 * i + j at the i-th time and the j-th price (point 0 is the first corner, 8 the other).
+    ''' </summary>
+    Public Shared Function Points(ByVal fTBO1 As Single, ByVal f1 As Single, ByVal fTBO2 As Single, ByVal f2 As Single) As Drawing.PointF()
+        Dim aPoints(8) As Drawing.PointF
+        For i As Integer = 0 To 2
+            For j As Integer = 0 To 2
+                aPoints(3 * i + j) = New Drawing.PointF(fTBO1 + (fTBO2 - fTBO1) * i / 2, f1 + (f2 - f1) * j / 2)
+            Next
+        Next
+        Return aPoints
+    End Function
+
 End Class

@@ -33,4 +33,13 @@ Public Class CDrawTarget
             Tuple.Create(fLeft, fY - fHalf, fLeft, fY + fHalf)}
     End Function
 
+    Protected Overrides Function TargetPoints() As Drawing.PointF()
+        Return Points(BarProperty(enuOPProperties.Date1), ValueProperty(enuOPProperties.Value1))
+    End Function
+
+    ''' <summary>A point target as the option finder takes it: the one point (fTBO, fValue).</summary>
+    Public Shared Function Points(ByVal fTBO As Single, ByVal fValue As Single) As Drawing.PointF()
+        Return New Drawing.PointF() {New Drawing.PointF(fTBO, fValue)}
+    End Function
+
 End Class

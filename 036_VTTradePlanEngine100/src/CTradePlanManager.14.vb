@@ -493,8 +493,10 @@ Partial Public Class CTradePlanManager
         Dim colOrders As New List(Of IOrder)
         Dim colPositions As New List(Of IPosition)
         GetOrdersPositions(colParentOrders, colOrders, colPositions, oDP)
-        moDataManager.Notify(oDP.Symbol, oDP.Country, oDP.Exchange, oDP.SymbolType, Me)
         If moTradeManagerCopy Is Nothing Then moTradeManagerCopy = New frmTradeManager
+        ' The Trade Manager has its Option Finder tab only with the options module.
+        If moTradeManagerCopy.ctlOptionFinder Is Nothing Then Return False
+        moDataManager.Notify(oDP.Symbol, oDP.Country, oDP.Exchange, oDP.SymbolType, Me)
         moTradeManager = moTradeManagerCopy
         moTradeManager.Initialize(Me, colTemplates, oPlan, oPosManager, oSymbol, moDataManager, oDP, moOTUtility.IndicatorLib, moOTUtility, _
                                   oOrderSupport, mcolAllStops, colParentOrders, colOrders, colPositions, CInt(fQuantity))

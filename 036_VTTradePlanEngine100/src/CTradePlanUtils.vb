@@ -399,7 +399,8 @@ Friend Class CTradePlanUtils
             oPositionInfo.StockPriceAtEntry = dEntryPrice
             oPositionInfo.Quantity = fInitialQuantity * (oLegInfo.QuantityPercent / 100.0F)
 
-        ElseIf oLegInfo.OrderClass = DravoNo.IOrder.enuOrderClass.OrderClass_Option OrElse _
+        ElseIf oLegInfo.OrderClass = DravoNo.IOrder.enuOrderClass.enuCall OrElse oLegInfo.OrderClass = DravoNo.IOrder.enuOrderClass.enuPut OrElse _
+            oLegInfo.OrderClass = DravoNo.IOrder.enuOrderClass.OrderClass_Option OrElse _
             oLegInfo.OrderClass = DravoNo.IOrder.enuOrderClass.OrderClass_SimulatedOption Then
 
             ' An option leg gets a position only when the leg has a contract and the chain

@@ -51,6 +51,69 @@ Partial Public Class ctlOptionFinder
         End Try
     End Sub
 
+    ''' <summary>The twin of txtMaxRisk_Leave: a valid max margin is kept in the settings.</summary>
+    Private Sub txtMaxMargin_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtMaxMargin.Leave
+        Dim sNativeStack As String = String.Empty
+        Try
+            Dim oIni As VTUtility100.CIni
+
+            oIni = New VTUtility100.CIni(CDBUtils.BrokerageDBPath, CDBUtils.INITableName)
+
+            If ValidateControls() Then
+                oIni.SaveData("OptionFinderSettings", "CalcMarginMax", moSettings.CalcMarginMax)
+            End If
+
+            oIni.Dispose()
+
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeStack)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Money boxes take digits, a decimal point and control keys; the underlier's quantity, digits
+    ''' and control keys only.
+    ''' </summary>
+    Private Sub Numeric_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtMaxMargin.KeyPress, txtMaxRisk.KeyPress, txtUnderlierQuantity.KeyPress
+        Dim sNativeStack As String = String.Empty
+        Try
+            If e.KeyChar = "."c AndAlso sender IsNot txtUnderlierQuantity Then
+                '  Allow '.'
+            ElseIf Char.IsDigit(e.KeyChar) OrElse Char.IsControl(e.KeyChar) Then
+                '  Allow all digits and editorial control characters.
+            Else
+                e.Handled = True
+            End If
+
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeStack)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
+        End Try
+    End Sub
+
+    ''' <summary>Until the finder has run, its results (and the trade buttons) are not there to use.</summary>
+    Private Sub ctlOptionFinder_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        Dim sNativeStack As String = String.Empty
+        Try
+            EnableFinderUI(mlistResults IsNot Nothing)
+
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeStack)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
+        End Try
+    End Sub
+
+    ''' <summary>The grids lay themselves out; their rows keep their height and the selected ones stay in view.</summary>
+    Private Sub ctlOptionFinder_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
+        Dim sNativeStack As String = String.Empty
+        Try
+            If mdvPositions Is Nothing Then Exit Sub
+            UpdatePositionGridRowSize()
+            KeepSelectedRowsInView()
+
+        Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeStack)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
+        End Try
+    End Sub
+
     Private Sub chkPlansShow_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkPlansShow.CheckedChanged
         Dim sNativeStack As String = String.Empty
         Try
@@ -390,7 +453,7 @@ Partial Public Class ctlOptionFinder
         End Try
     End Sub
 
-    Private Sub tdbPositions_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tdbPositions.DoubleClick
+    Private Sub tdbPositions_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tdbPositions.DoubleClick, tdbPlans.DoubleClick
         Dim sNativeStack As String = String.Empty
         Dim bAllOpt As Boolean
         Try
@@ -405,7 +468,7 @@ Partial Public Class ctlOptionFinder
             mea = TryCast(e, System.Windows.Forms.MouseEventArgs)
 
             If Not mea Is Nothing Then
-                nRow = tdbPositions.RowContaining(mea.Y)
+                nRow = CType(sender, C1.Win.C1TrueDBGrid.C1TrueDBGrid).RowContaining(mea.Y)
 
                 ' A double-click outside any row is ignored. nRow only checks that a row was hit;
                 ' GetPlan picks the plan on its own.

@@ -65,7 +65,7 @@ Partial Public Class ctlOptionFinder
 
     End Sub
 
-    Private Sub ctlOptionChain_SelectedContract(ByVal colPositions As System.Collections.Generic.SortedList(Of String, CPositionInfo))
+    Private Sub ctlOptionChain_SelectedContract(ByVal colPositions As System.Collections.Generic.SortedList(Of String, CPositionInfo)) Handles ctlOptionChain.SelectedContract
         Const ksMETHOD As String = "ctlOptionChain_SelectedContract"
         Dim sNativeErrInfo As String = String.Empty
         Dim bMargined As Boolean
@@ -143,7 +143,7 @@ Partial Public Class ctlOptionFinder
 
     End Sub
 
-    Private Sub optTarget_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles optPoint.Click, optDouble.Click, optRange.Click
+    Private Sub optTarget_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles optPoint.Click, optDouble.Click, optRange.Click, optBullish.Click, optBearish.Click, optNeutral.Click
         Const ksMETHOD As String = "optTarget_Click"
         Dim sNativeErrInfo As String = String.Empty
         Dim bRunFinder As Boolean
@@ -285,7 +285,7 @@ Partial Public Class ctlOptionFinder
 
     End Sub
 
-    Private Sub cmdUnderlier_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdResetUnderlier.Click
+    Private Sub cmdUnderlier_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdResetUnderlier.Click, cmdBuyUnderlier.Click, cmdSellUnderlier.Click
         Const ksMETHOD As String = "cmdUnderlier_Click"
         Dim sNativeErrInfo As String = String.Empty
 
@@ -355,7 +355,7 @@ Partial Public Class ctlOptionFinder
     End Sub
 
 
-    Private Sub moGridPlans_SelectionChanged()
+    Private Sub moGridPlans_SelectionChanged() Handles moGridPlans.SelectionChanged
         Const ksMETHOD As String = "moGridPlans_SelectionChanged"
         Dim sNativeErrInfo As String = String.Empty
         Dim nSel As Integer
@@ -464,7 +464,7 @@ Partial Public Class ctlOptionFinder
 
     End Sub
 
-    Private Sub moGridPositions_SelectionChanged()
+    Private Sub moGridPositions_SelectionChanged() Handles moGridPositions.SelectionChanged
         Const ksMETHOD As String = "moGridPositions_SelectionChanged"
         Dim sNativeErrInfo As String = String.Empty
 

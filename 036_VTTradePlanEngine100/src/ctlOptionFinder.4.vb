@@ -127,10 +127,8 @@ Partial Public Class ctlOptionFinder
 			'' option chain
 			ctlOptionChain.Initialize(oDP, oDP.NumRec - 1, Nothing, mcolAllPositions)
 			lblChainLastUpdated.Text = oDP.OptionData.LastUpdated.ToString
-			' The quote time is read as US Eastern time and shown in local time. The Windows zone
-			' id "Eastern Standard Time" covers both standard and daylight time, and
-			' FindSystemTimeZoneById throws if the id is not installed.
-			lblChainLastChange.Text = TimeZoneInfo.ConvertTime(oDP.OptionData.MostRecentQuoteTime, TimeZoneInfo.FindSystemTimeZoneById("Eastern Standard Time"), TimeZoneInfo.Local).ToString
+			' The quote time is read as US Eastern time and shown in local time.
+			lblChainLastChange.Text = TimeZoneInfo.ConvertTime(oDP.OptionData.MostRecentQuoteTime, EasternTimeZone(), TimeZoneInfo.Local).ToString
 
 			'' volatility 
 			If Not goSecurity.AuthorizedOptionsModule2 Then
@@ -186,7 +184,7 @@ Partial Public Class ctlOptionFinder
 			'' option chain
 			ctlOptionChain.Initialize(moDP, moDP.NumRec - 1, Nothing, mcolAllPositions)
 			lblChainLastUpdated.Text = moDP.OptionData.LastUpdated.ToString
-			lblChainLastChange.Text = TimeZoneInfo.ConvertTime(moDP.OptionData.MostRecentQuoteTime, TimeZoneInfo.FindSystemTimeZoneById("Eastern Standard Time"), TimeZoneInfo.Local).ToString
+			lblChainLastChange.Text = TimeZoneInfo.ConvertTime(moDP.OptionData.MostRecentQuoteTime, EasternTimeZone(), TimeZoneInfo.Local).ToString
 
 		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeException)
 			' The filter runs before the stack unwinds, which is when GetExceptionPointers still
@@ -206,7 +204,7 @@ Partial Public Class ctlOptionFinder
 			'' option chain
 			ctlOptionChain.RefreshChain(moDP.OptionData.MostRecentQuoteTime)
 			lblChainLastUpdated.Text = moDP.OptionData.LastUpdated.ToString
-			lblChainLastChange.Text = TimeZoneInfo.ConvertTime(moDP.OptionData.MostRecentQuoteTime, TimeZoneInfo.FindSystemTimeZoneById("Eastern Standard Time"), TimeZoneInfo.Local).ToString
+			lblChainLastChange.Text = TimeZoneInfo.ConvertTime(moDP.OptionData.MostRecentQuoteTime, EasternTimeZone(), TimeZoneInfo.Local).ToString
 
 		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeException)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeException, False)
@@ -218,7 +216,7 @@ Partial Public Class ctlOptionFinder
 		Try
 			'' option chain's times
 			lblChainLastUpdated.Text = moDP.OptionData.LastUpdated.ToString
-			lblChainLastChange.Text = TimeZoneInfo.ConvertTime(moDP.OptionData.MostRecentQuoteTime, TimeZoneInfo.FindSystemTimeZoneById("Eastern Standard Time"), TimeZoneInfo.Local).ToString
+			lblChainLastChange.Text = TimeZoneInfo.ConvertTime(moDP.OptionData.MostRecentQuoteTime, EasternTimeZone(), TimeZoneInfo.Local).ToString
 
 		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeException)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeException, False)
@@ -721,6 +719,18 @@ Partial Public Class ctlOptionFinder
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeException, False)
         End Try
 
+    End Function
+
+    ''' <summary>
+    ''' US Eastern time, standard and daylight: "Eastern Standard Time" where the system names its
+    ''' zones as Windows does, "America/New_York" where it uses the IANA names.
+    ''' </summary>
+    Private Shared Function EasternTimeZone() As TimeZoneInfo
+        Try
+            Return TimeZoneInfo.FindSystemTimeZoneById("Eastern Standard Time")
+        Catch ex As TimeZoneNotFoundException
+            Return TimeZoneInfo.FindSystemTimeZoneById("America/New_York")
+        End Try
     End Function
 
 End Class

@@ -117,7 +117,7 @@ Partial Public Class ctlOptionFinder
 
   End Sub
 
-  Private Sub cmdAnimateVolatility_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+  Private Sub cmdAnimateVolatility_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAnimateVolatility.Click
     Dim sErrorDescription As String = String.Empty
 
     Try
@@ -140,7 +140,7 @@ Partial Public Class ctlOptionFinder
     End Try
   End Sub
 
-  Private Sub ProcessTimer()
+  Private Sub ProcessTimer() Handles Timer1.Tick
     Dim sErrorDescription As String = String.Empty
 
     Try
@@ -166,7 +166,7 @@ Partial Public Class ctlOptionFinder
     End Try
   End Sub
 
-  Private Sub FramesPerSec_Scroll(ByVal sender As Object, ByVal e As System.Windows.Forms.ScrollEventArgs)
+  Private Sub FramesPerSec_Scroll(ByVal sender As Object, ByVal e As System.Windows.Forms.ScrollEventArgs) Handles sbAnimationSpeed.Scroll
     Dim sErrorDescription As String = String.Empty
 
     ' For example, a scrollbar value of 4 frames per second gives a 250 ms interval.
@@ -180,7 +180,7 @@ Partial Public Class ctlOptionFinder
     End Try
   End Sub
 
-  Private Sub optCallPut_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+  Private Sub optCallPut_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles optCall.CheckedChanged, optPut.CheckedChanged
     Dim sErrorDescription As String = String.Empty
 
     Try
@@ -195,7 +195,7 @@ Partial Public Class ctlOptionFinder
     End Try
   End Sub
 
-  Private Sub c1cVolatility3D_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+  Private Sub c1cVolatility3D_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles c1cVolatility3D.MouseDown
     Dim sErrorDescription As String = String.Empty
 
     Try
@@ -214,7 +214,7 @@ Partial Public Class ctlOptionFinder
     End Try
   End Sub
 
-  Private Sub c1cVolatility3D_MouseDrag(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+  Private Sub c1cVolatility3D_MouseDrag(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles c1cVolatility3D.MouseMove
     Dim sErrorDescription As String = String.Empty
 
     Try
@@ -235,7 +235,7 @@ Partial Public Class ctlOptionFinder
     c1cVolatility3D.ChartArea.View.RotationX = CInt(mn3dChartRotXY - (ZTicks / 2))
   End Sub
 
-  Private Sub c1cVolatility3D_MouseUp()
+  Private Sub c1cVolatility3D_MouseUp() Handles c1cVolatility3D.MouseUp
     Dim sErrorDescription As String = String.Empty
 
     Try
@@ -251,7 +251,7 @@ Partial Public Class ctlOptionFinder
   ''' Leaving the chart ends the drag, so moving back over it later does not rotate without a new
   ''' mouse-down.
   ''' </summary>
-  Private Sub c1cVolatility3D_MouseLeft()
+  Private Sub c1cVolatility3D_MouseLeft() Handles c1cVolatility3D.MouseLeave
     Dim sErrorDescription As String = String.Empty
 
     Try
@@ -293,7 +293,7 @@ Partial Public Class ctlOptionFinder
     Return True
   End Function
 
-  Private Sub txtVolatilityLeave_Leave(ByVal sender As Object, ByVal e As System.EventArgs)
+  Private Sub txtVolatilityLeave_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtMoneynessSegs.Leave, txtMinDays.Leave, txtMaxDays.Leave, txtDaySeg.Leave
     Dim sErrorDescription As String = String.Empty
 
     Try

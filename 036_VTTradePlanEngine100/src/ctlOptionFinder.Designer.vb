@@ -256,7 +256,7 @@ Partial Class ctlOptionFinder
         Me.optDouble.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.optDouble.Appearance = System.Windows.Forms.Appearance.Button
         Me.optDouble.BackColor = System.Drawing.SystemColors.Control
-        Me.optDouble.BackgroundImage = CType(resources.GetObject("optDouble.BackgroundImage"), System.Drawing.Image)
+        Me.optDouble.BackgroundImage = New System.Drawing.Bitmap(27, 27)
         Me.optDouble.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
         Me.optDouble.Location = New System.Drawing.Point(292, 14)
         Me.optDouble.Name = "optDouble"
@@ -270,7 +270,7 @@ Partial Class ctlOptionFinder
         Me.optPoint.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.optPoint.Appearance = System.Windows.Forms.Appearance.Button
         Me.optPoint.BackColor = System.Drawing.SystemColors.Control
-        Me.optPoint.BackgroundImage = CType(resources.GetObject("optPoint.BackgroundImage"), System.Drawing.Image)
+        Me.optPoint.BackgroundImage = New System.Drawing.Bitmap(27, 27)
         Me.optPoint.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
         Me.optPoint.Location = New System.Drawing.Point(226, 14)
         Me.optPoint.Name = "optPoint"
@@ -284,7 +284,7 @@ Partial Class ctlOptionFinder
         Me.optRange.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.optRange.Appearance = System.Windows.Forms.Appearance.Button
         Me.optRange.BackColor = System.Drawing.SystemColors.Control
-        Me.optRange.BackgroundImage = CType(resources.GetObject("optRange.BackgroundImage"), System.Drawing.Image)
+        Me.optRange.BackgroundImage = New System.Drawing.Bitmap(27, 27)
         Me.optRange.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
         Me.optRange.Location = New System.Drawing.Point(259, 14)
         Me.optRange.Name = "optRange"
@@ -388,17 +388,15 @@ Partial Class ctlOptionFinder
                     Or System.Windows.Forms.AnchorStyles.Right, System.Windows.Forms.AnchorStyles)
         Me.tdbPositions.ExtendRightColumn = True
         Me.tdbPositions.GroupByCaption = "Drag a column header here to group by that column"
-        Me.tdbPositions.Images.Add(CType(resources.GetObject("tdbPositions.Images"), System.Drawing.Image))
+        Me.tdbPositions.Images.Add(New System.Drawing.Bitmap(1, 1))
         Me.tdbPositions.Location = New System.Drawing.Point(6, 16)
         Me.tdbPositions.Name = "tdbPositions"
         Me.tdbPositions.PreviewInfo.Location = New System.Drawing.Point(0, 0)
         Me.tdbPositions.PreviewInfo.Size = New System.Drawing.Size(0, 0)
         Me.tdbPositions.PreviewInfo.ZoomFactor = 75
-        Me.tdbPositions.PrintInfo.PageSettings = CType(resources.GetObject("tdbPositions.PrintInfo.PageSettings"), System.Drawing.Printing.PageSettings)
         Me.tdbPositions.RecordSelectors = False
         Me.tdbPositions.Size = New System.Drawing.Size(649, 167)
         Me.tdbPositions.TabIndex = 8
-        Me.tdbPositions.PropBag = resources.GetString("tdbPositions.PropBag")
         '
         'chkApplyFilters
         '
@@ -506,18 +504,16 @@ Partial Class ctlOptionFinder
                     Or System.Windows.Forms.AnchorStyles.Right, System.Windows.Forms.AnchorStyles)
         Me.tdbPlans.ExtendRightColumn = True
         Me.tdbPlans.GroupByCaption = "Drag a column header here to group by that column"
-        Me.tdbPlans.Images.Add(CType(resources.GetObject("tdbPlans.Images"), System.Drawing.Image))
+        Me.tdbPlans.Images.Add(New System.Drawing.Bitmap(1, 1))
         Me.tdbPlans.Location = New System.Drawing.Point(6, 44)
         Me.tdbPlans.Margin = New System.Windows.Forms.Padding(3, 3, 3, 6)
         Me.tdbPlans.Name = "tdbPlans"
         Me.tdbPlans.PreviewInfo.Location = New System.Drawing.Point(0, 0)
         Me.tdbPlans.PreviewInfo.Size = New System.Drawing.Size(0, 0)
         Me.tdbPlans.PreviewInfo.ZoomFactor = 75
-        Me.tdbPlans.PrintInfo.PageSettings = CType(resources.GetObject("tdbPlans.PrintInfo.PageSettings"), System.Drawing.Printing.PageSettings)
         Me.tdbPlans.RecordSelectors = False
         Me.tdbPlans.Size = New System.Drawing.Size(649, 186)
         Me.tdbPlans.TabIndex = 7
-        Me.tdbPlans.PropBag = resources.GetString("tdbPlans.PropBag")
         '
         'lblRankBy
         '
@@ -883,7 +879,6 @@ Partial Class ctlOptionFinder
         Me.c1cVolatility3D.BackColor = System.Drawing.Color.Transparent
         Me.c1cVolatility3D.Location = New System.Drawing.Point(-1, 3)
         Me.c1cVolatility3D.Name = "c1cVolatility3D"
-        Me.c1cVolatility3D.PropBag = resources.GetString("c1cVolatility3D.PropBag")
         Me.c1cVolatility3D.Size = New System.Drawing.Size(667, 431)
         Me.c1cVolatility3D.TabIndex = 1
         '
@@ -950,17 +945,15 @@ Partial Class ctlOptionFinder
                     Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right, System.Windows.Forms.AnchorStyles)
         Me.tdbPrices.GroupByCaption = "Drag a column header here to group by that column"
-        Me.tdbPrices.Images.Add(CType(resources.GetObject("tdbPrices.Images"), System.Drawing.Image))
+        Me.tdbPrices.Images.Add(New System.Drawing.Bitmap(1, 1))
         Me.tdbPrices.Location = New System.Drawing.Point(0, 0)
         Me.tdbPrices.Name = "tdbPrices"
         Me.tdbPrices.PreviewInfo.Location = New System.Drawing.Point(0, 0)
         Me.tdbPrices.PreviewInfo.Size = New System.Drawing.Size(0, 0)
         Me.tdbPrices.PreviewInfo.ZoomFactor = 75
-        Me.tdbPrices.PrintInfo.PageSettings = CType(resources.GetObject("tdbPrices.PrintInfo.PageSettings"), System.Drawing.Printing.PageSettings)
         Me.tdbPrices.Size = New System.Drawing.Size(661, 152)
         Me.tdbPrices.TabIndex = 0
         Me.tdbPrices.Text = "C1TrueDBGrid1"
-        Me.tdbPrices.PropBag = resources.GetString("tdbPrices.PropBag")
         '
         'mnuPosition
         '

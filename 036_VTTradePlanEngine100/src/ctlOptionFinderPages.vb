@@ -585,7 +585,7 @@ Partial Public Class ctlOptionFinder
 
 #Region "Scrollbar Handling"
 
-    Private Sub sbVolatilityScrollbarValueChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub sbVolatilityScrollbarValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles sbVolatilityScrollbar.ValueChanged
         Dim TextDescription As String = String.Empty
 
         Try
@@ -612,11 +612,14 @@ Partial Public Class ctlOptionFinder
 
 #Region "Date Picker Handling"
 
-    Private Sub dtVolatilityDate_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub dtVolatilityDate_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles dtVolatilityDate.ValueChanged
         Dim TextDescription As String = String.Empty
 
         Try
             Dim nPos As Integer
+
+            ' As for the scrollbar, a date set while the control is set up rebuilds nothing.
+            If mbInit Then Exit Sub
 
             'e.g. user has selected an invalid date, warn the user and exit this sub
             nPos = Array.IndexOf(moDP.ArrDate, dtVolatilityDate.Value)

@@ -325,6 +325,7 @@ Friend Class ctlTradePlanViewer
         Dim aDefaultSizes() As Integer = {30, 138, 455, 29, 0, 0, 0}
 
         oIni = New VTUtility100.CIni(EvveRen.CDBUtils.BrokerageDBPath(), EvveRen.CDBUtils.INITableName())
+        tdbTradePlan.SetDataBinding(mdtTradePlan, "", True)
         VTUtility100.CGrid.InitGrid(tdbTradePlan)
         ' Saved widths from the settings table override these defaults.
         VTUtility100.CGrid.LoadGrid(oIni, tdbTradePlan, aDefaultSizes)
@@ -349,7 +350,6 @@ Friend Class ctlTradePlanViewer
         tdbTradePlan.Splits(0).DisplayColumns("ConditionSummary").Locked = True
         tdbTradePlan.Splits(0).DisplayColumns("OrdersSummary").Locked = True
         tdbTradePlan.Splits(0).DisplayColumns("Next").Locked = (nViewMode <> enuViewMode.enuFullEdit)
-        tdbTradePlan.SetDataBinding(mdtTradePlan, "", True)
     End Sub
 
     ''' <summary>

@@ -72,10 +72,10 @@ Friend Class frmOptionChain
     ''' chain's record: the expiration count, the strike offset, in the money, and the contract's unit.
     ''' </summary>
     Friend Function GetValue(ByRef nExpiration As Integer, ByRef nOffset As Integer, ByRef bITM As Boolean, ByRef nUnit As Integer) As IOptionContract
-        Dim oContract As IOptionContract = ctlChain.SelectedContract
+        Dim oContract As IOptionContract = ctlChain.SelectedOption
         Dim bWeekly As Boolean
         If oContract Is Nothing Then Return Nothing
-        modOptionsUtils.GetGenericTradePlanSettings(oContract, moDP, mnRec, bITM, nExpiration, nOffset, bWeekly)
+        modOptionsUtils.GetGenericTradePlanSettings(oContract.Contract, moDP, mnRec, bITM, nExpiration, nOffset, bWeekly)
         nUnit = oContract.Contract.Unit
         Return oContract
     End Function

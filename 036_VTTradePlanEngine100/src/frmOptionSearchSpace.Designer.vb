@@ -275,19 +275,17 @@ Partial Class frmOptionSearchSpace
         Me.tdbSearchSpace.AllowSort = False
         Me.tdbSearchSpace.ExtendRightColumn = True
         Me.tdbSearchSpace.GroupByCaption = "Drag a column header here to group by that column"
-        Me.tdbSearchSpace.Images.Add(CType(resources.GetObject("tdbSearchSpace.Images"), System.Drawing.Image))
+        Me.tdbSearchSpace.Images.Add(New System.Drawing.Bitmap(1, 1))
         Me.tdbSearchSpace.Location = New System.Drawing.Point(453, 214)
         Me.tdbSearchSpace.Name = "tdbSearchSpace"
         Me.tdbSearchSpace.PreviewInfo.Location = New System.Drawing.Point(0, 0)
         Me.tdbSearchSpace.PreviewInfo.Size = New System.Drawing.Size(0, 0)
         Me.tdbSearchSpace.PreviewInfo.ZoomFactor = 75.0R
-        Me.tdbSearchSpace.PrintInfo.PageSettings = CType(resources.GetObject("tdbSearchSpace.PrintInfo.PageSettings"), System.Drawing.Printing.PageSettings)
         Me.tdbSearchSpace.RecordSelectors = False
         Me.tdbSearchSpace.RecordSelectorWidth = 16
         Me.tdbSearchSpace.Size = New System.Drawing.Size(366, 71)
         Me.tdbSearchSpace.TabIndex = 46
         Me.tdbSearchSpace.Text = "C1TrueDBGrid1"
-        Me.tdbSearchSpace.PropBag = resources.GetString("tdbSearchSpace.PropBag")
         '
         'tdbEquivalencies
         '
@@ -300,18 +298,16 @@ Partial Class frmOptionSearchSpace
         Me.tdbEquivalencies.AllowSort = False
         Me.tdbEquivalencies.ExtendRightColumn = True
         Me.tdbEquivalencies.GroupByCaption = "Drag a column header here to group by that column"
-        Me.tdbEquivalencies.Images.Add(CType(resources.GetObject("tdbEquivalencies.Images"), System.Drawing.Image))
+        Me.tdbEquivalencies.Images.Add(New System.Drawing.Bitmap(1, 1))
         Me.tdbEquivalencies.Location = New System.Drawing.Point(541, 138)
         Me.tdbEquivalencies.Name = "tdbEquivalencies"
         Me.tdbEquivalencies.PreviewInfo.Location = New System.Drawing.Point(0, 0)
         Me.tdbEquivalencies.PreviewInfo.Size = New System.Drawing.Size(0, 0)
         Me.tdbEquivalencies.PreviewInfo.ZoomFactor = 75.0R
-        Me.tdbEquivalencies.PrintInfo.PageSettings = CType(resources.GetObject("tdbEquivalencies.PrintInfo.PageSettings"), System.Drawing.Printing.PageSettings)
         Me.tdbEquivalencies.RecordSelectors = False
         Me.tdbEquivalencies.Size = New System.Drawing.Size(190, 70)
         Me.tdbEquivalencies.TabIndex = 45
         Me.tdbEquivalencies.Text = "C1TrueDBGrid1"
-        Me.tdbEquivalencies.PropBag = resources.GetString("tdbEquivalencies.PropBag")
         '
         'fraEquivalencies
         '

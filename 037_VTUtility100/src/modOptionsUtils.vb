@@ -6,7 +6,7 @@ Imports DravoNo
 Public Module modOptionsUtils
 
     ''' <summary>
-    ''' Reads back, from one contract of oDP's option chain, the generic choice that a trade plan
+    ''' Reads back, for one option of oDP's option chain, the generic choice that a trade plan
     ''' keeps for an option leg (as the order editor offers it): in or out of the money, the
     ''' expiration "C" (0) or "C +n" (n), and the strike offset "+n". At bar nRec:
     ''' bITM is True when the contract is in the money at the close (a call below it, a put above);
@@ -18,10 +18,9 @@ Public Module modOptionsUtils
     ''' False, with the ByRef values untouched, when there is no contract, no bar nRec, no chain, or
     ''' the chain lacks the contract's expiration, or that expiration is before the bar's date.
     ''' </summary>
-    Public Function GetGenericTradePlanSettings(ByVal oContract As IOptionContract, ByVal oDP As CNSDPBase, ByVal nRec As Integer, _
+    Public Function GetGenericTradePlanSettings(ByVal oOption As IOption, ByVal oDP As CNSDPBase, ByVal nRec As Integer, _
                                                 ByRef bITM As Boolean, ByRef nExpiration As Integer, ByRef nOffset As Integer, _
                                                 ByRef bUseWeeklyOptions As Boolean) As Boolean
-        Dim oOption As IOption
         Dim dicChain As SortedList(Of Date, IOptionContract())
         Dim fClose As Single
         Dim dDate As Date
@@ -30,11 +29,10 @@ Public Module modOptionsUtils
         Dim nStrikes As Integer
         Dim afSeen As New List(Of Single)
 
-        If oContract Is Nothing OrElse oContract.Contract Is Nothing Then Return False
+        If oOption Is Nothing Then Return False
         If oDP Is Nothing OrElse oDP.OptionData Is Nothing Then Return False
         If nRec < 0 OrElse nRec >= oDP.NumRec Then Return False
 
-        oOption = oContract.Contract
         fClose = oDP.Close(nRec)
         dDate = oDP.Date(nRec).Date
         If oOption.ExpirationDate.Date < dDate Then Return False
@@ -162,11 +160,12 @@ Public Module modOptionsUtils
     End Function
 
     ''' <summary>
-    ''' The option symbol of a contract (the listed form the option chains use): the underlying, the
-    ''' expiration as yyMMdd, C or P, and the strike in thousandths over eight digits.
+    ''' The option symbol of a contract in the listed (OCC) form that the option chains use: the
+    ''' underlying padded with spaces to six characters, the expiration as yyMMdd, C or P, and the
+    ''' strike in thousandths over eight digits ("IBM   150117C00100000").
     ''' </summary>
     Public Function BuildOptionName(ByVal bCall As Boolean, ByVal sUnderlying As String, ByVal dExpiration As Date, ByVal fStrike As Single) As String
-        Return sUnderlying.Trim.ToUpperInvariant & dExpiration.ToString("yyMMdd", Globalization.CultureInfo.InvariantCulture) & If(bCall, "C", "P") & _
+        Return sUnderlying.Trim.ToUpperInvariant.PadRight(6) & dExpiration.ToString("yyMMdd", Globalization.CultureInfo.InvariantCulture) & If(bCall, "C", "P") & _
                CLng(Math.Round(fStrike * 1000.0#)).ToString("00000000", Globalization.CultureInfo.InvariantCulture)
     End Function
 

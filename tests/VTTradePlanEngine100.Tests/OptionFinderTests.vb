@@ -1,0 +1,231 @@
+Imports System.IO
+Imports System.Reflection
+Imports DravoNo
+Imports VTTradePlanEngine100
+
+''' <summary>
+''' The option finder and the option tools as the program joins them: the broker manager (032) with
+''' its paper broker and trade plan manager, over the data manager and the option data (028) that the
+''' vendor stand-in makes from the feed's bars. The option data starts behind its entitlement
+''' (goGlobals.EntitledForOptions); the licence broker refuses every licence.
+''' </summary>
+Public Class OptionFinderTests
+    Implements IDisposable
+
+    Private ReadOnly msFolder As String = Path.Combine(Path.GetTempPath(), "OptionFinderTests" & Guid.NewGuid.ToString("N"))
+    Private ReadOnly moCoreLib As VTCore100.CCoreLib
+    Private ReadOnly moBrokerManager As VTBrokerageEngine100.CBrokerManager
+    Private ReadOnly moManager As ITradePlanManager
+    Private ReadOnly moDP As CNSDPBase
+    Private ReadOnly mcolMessages As New List(Of String)
+    Private ReadOnly moMessageTimer As New System.Windows.Forms.Timer With {.Interval = 50}
+
+    Public Sub New()
+        Directory.CreateDirectory(msFolder)
+        modOTError.InitError(msFolder, "Options.log")
+        ClearProgramFiles()
+        Directory.CreateDirectory(Path.Combine(VTUtility100.modAppUtils.AppPath, "PROFILES"))
+        ' Sixty weekdays up to today around 100, swinging for a volatility (the vendor's chain lists expirations from today on).
+        Dim colDays As New List(Of Date)
+        Dim dDay As Date = Today
+        While colDays.Count < 60
+            If dDay.DayOfWeek <> DayOfWeek.Saturday AndAlso dDay.DayOfWeek <> DayOfWeek.Sunday Then colDays.Insert(0, dDay)
+            dDay = dDay.AddDays(-1)
+        End While
+        Dim colLines As New List(Of String) From {"Date,Time,Open,High,Low,Close,Volume"}
+        For i As Integer = 0 To colDays.Count - 1
+            Dim fClose As Single = CSng(Math.Round(100 + 3 * Math.Sin(i / 2.0) + i * 0.05, 2))
+            colLines.Add(String.Format(Globalization.CultureInfo.InvariantCulture, "{0:yyyy-MM-dd},,{1},{2},{3},{1},1000000", colDays(i), fClose, fClose + 1, fClose - 1))
+        Next
+        File.WriteAllLines(Path.Combine(msFolder, "IBM.csv"), colLines)
+
+        DravoNo.modMain.goMouse = New VTUtility100.CBusy
+        DravoNo.modMain.goProcess = New VTCore100.CProcessStatus
+        VTUtility100.modUtilityMain.goGlobals = New VTUtility100.CGlobals With {.Mode = enuMode.REAL_MODE, .EntitledForOptions = True}
+        VTProcess100.modMain.goDataServer = New VTProcess100.CDataServer(msFolder)
+        DravoNo.modMain.goIDataServer = VTProcess100.modMain.goDataServer
+        VTProcess100.modMain.goDPMgr = New VTProcess100.CDPMgr(VTProcess100.modMain.goDataServer, New VTProcess100.CSymbolMgr)
+        VTProcess100.modMain.goAnalyzeServer = New VTProcess100.CAnalyzeServer(VTProcess100.modMain.goDataServer, New VTPatternEngine100.CPatternManager)
+        moCoreLib = New VTCore100.CCoreLib("Default")
+        VTUtility100.modUtilityMain.goOTUtility = moCoreLib
+        modTradePlanEngine.goSecurity = New VTVotingEngine100.CSecurity
+        modTradePlanEngine.gcolTemplates = Nothing
+        ' The data library as the start makes it: the vendor over the feed's files, the option data.
+        VTUtility100.modUtilityMain.goOmniDataDownload = New OmniDataDownload.COmniDataDownload(msFolder)
+        Call New MivoLor.CBatchDownload().Initialize(Path.Combine(msFolder, "Database"), "", "", False)
+        MivoLor.modNSDataMain.goSecurity = modTradePlanEngine.goSecurity
+        VTUtility100.modUtilityMain.goOptionsDataTracing = New VTUtility100.CTracing("OptionsData")
+        VTUtility100.modUtilityMain.goOptionsDataManager = New MivoLor.COptionsDataManager
+        moBrokerManager = New VTBrokerageEngine100.CBrokerManager(VTProcess100.modMain.goDPMgr, VTProcess100.modMain.goAnalyzeServer, moCoreLib)
+        VTUtility100.modUtilityMain.goBrokerManager = moBrokerManager
+        moBrokerManager.Initialize(Nothing, VTProcess100.modMain.goDPMgr, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, 0)
+        moManager = moBrokerManager.TradePlanManager
+
+        moDP = VTProcess100.modMain.goDPMgr.GetDP("IBM", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, enuPeriodicity.enuPeriodDaily, 1)
+        Assert.True(VTUtility100.modUtilityMain.goOptionsDataManager.UpdateOptionable("IBM", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, True, True, True))
+        ' The message boxes the windows show are read and closed as they come (Mono's message box is a form).
+        AddHandler moMessageTimer.Tick, Sub()
+                                            For Each oBox As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType().Name = "MessageBoxForm").ToList()
+                                                mcolMessages.Add(CStr(oBox.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(oBox)))
+                                                oBox.Close()
+                                            Next
+                                        End Sub
+        moMessageTimer.Start()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        moMessageTimer.Dispose()
+        For Each oForm As Form In Application.OpenForms.Cast(Of Form).ToList()
+            oForm.Dispose()
+        Next
+        moBrokerManager.Shutdown()
+        ClearProgramFiles()
+        Directory.Delete(msFolder, True)
+    End Sub
+
+    Private Shared Sub ClearProgramFiles()
+        Dim sApp As String = VTUtility100.modAppUtils.AppPath
+        File.Delete(Path.Combine(sApp, "Brokerage.vtd"))
+        File.Delete(Path.Combine(sApp, "PaperBroker.dat"))
+        For Each sName As String In {"Long Call", "Long Put"}
+            File.Delete(Path.Combine(sApp, "TradePlans", sName & ".ott"))
+        Next
+    End Sub
+
+    ''' <summary>An option template whose long plan buys one option (at the money, the nearest expiration) and whose short plan buys the other kind.</summary>
+    Private Function OptionTemplate(ByVal sName As String, ByVal bCall As Boolean) As ITradePlanTemplate
+        Dim oTemplate As ITradePlanTemplate = New CTradePlanTemplate
+        oTemplate.LongPlan = BuyOption(bCall)
+        oTemplate.ShortPlan = BuyOption(Not bCall)
+        oTemplate.Target = ITradePlanTemplate.enuTemplateTarget.enuOption
+        oTemplate.TemplateName = sName
+        Return oTemplate
+    End Function
+
+    Private Shared Function BuyOption(ByVal bCall As Boolean) As ITradePlan
+        Dim oPlan As ITradePlan = New CTradePlan
+        Dim oStep As ITradeStep = New CTradeStep
+        Dim oCondition As ITradeCondition = New CTradeCondition
+        Dim oOrder As ITradePlanOrder = New CTradePlanOrder
+        oOrder.OrderClass = If(bCall, IOrder.enuOrderClass.enuCall, IOrder.enuOrderClass.enuPut)
+        oOrder.OrderAction = IOrder.enuOrderAction.enuBuy
+        oOrder.OrderType = IOrder.enuOrderType.enuMarket
+        oOrder.OrderTIF = IOrder.enuTimeInForce.enuGTC
+        oOrder.QuantityPercent = 100
+        oCondition.ConditionType = ITradeCondition.enuConditionType.enuOrder
+        oCondition.VirtualType = ITradeCondition.enuVirtualType.enuNone
+        oCondition.NextStep = 1
+        oCondition.Orders().Add(oOrder)
+        oStep.Conditions.Add(oCondition)
+        oPlan.Steps.Add(oStep)
+        oPlan.Steps.Add(New CTradeStep)
+        oPlan.LongSide = True
+        oPlan.IdentifyLegs()
+        Return oPlan
+    End Function
+
+    ''' <summary>
+    ''' The Option Finder for the symbol, as the Trade Manager's Option Finder tab holds it (the tab
+    ''' is the options module's, which the licence refuses: the test starts behind that check).
+    ''' </summary>
+    Private Function OpenFinder() As ctlOptionFinder
+        Dim oForm As New Form With {.ClientSize = New Drawing.Size(700, 740)}
+        Dim oFinder As New ctlOptionFinder With {.Dock = DockStyle.Fill}
+        oForm.Controls.Add(oFinder)
+        oFinder.Initialize(moManager, moCoreLib, moDP, Nothing, "", 100, CTradePlanUtils.CreateEmptyPlan("IBM", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, enuPeriodicity.enuPeriodDaily, 1), _
+                           moBrokerManager.DefaultBroker.OrderSupport)
+        oForm.Show()
+        Return oFinder
+    End Function
+
+    <Fact>
+    Public Sub TheFinderRanksTheOptionStrategiesOnTheChainBestFirstAndTradesTheChosenOne()
+        Dim sError As String = String.Empty
+        Dim oTraded As ITradePlan = Nothing
+        Assert.True(moManager.SaveTemplate(OptionTemplate("Long Call", True), sError), sError)
+        Assert.True(moManager.SaveTemplate(OptionTemplate("Long Put", False), sError), sError)
+        Dim oFinder As ctlOptionFinder = OpenFinder()
+        AddHandler oFinder.OnTrade, Sub(p, b) oTraded = p
+
+        ' A point target (the settings': an average true range above the close, ten bars on);
+        ' ranked by the gain in money, the plans (each by its best position) come best first.
+        oFinder.optPoint.PerformClick()
+        oFinder.cmbRankBy.SelectedIndex = IOptionSearchSettings.enuOptionSearchObjective.enuGainDollar
+        oFinder.RunFinder(False, IOptionFinderSettings.enuOptionFinderDirection.enuBullish)
+        Dim adGains() As Double = Enumerable.Range(0, oFinder.tdbPlans.RowCount).Select(Function(i) CDbl(oFinder.tdbPlans(i, "GainDollar"))).ToArray
+        Assert.Equal(2, adGains.Length)
+        Assert.Equal(adGains.OrderByDescending(Function(d) d).ToArray, adGains)
+        Assert.NotEqual(adGains(0), adGains(1))
+        Assert.Equal("Long Call", CStr(oFinder.tdbPlans(0, "Template")))
+
+        ' The best plan is chosen: its leg is in the chain and the prices, and Trade raises the plan that buys it.
+        Dim oLeg As IOptionContract = oFinder.ctlOptionChain.grdChain.Rows.Cast(Of DataGridViewRow).Where(Function(r) CInt(r.Cells("Trade").Value) <> 0).Select(Function(r) CType(r.Tag, IOptionContract)).Single
+        Assert.True(oLeg.Contract.Call)
+        Assert.StartsWith("Long 1 IBM ", CStr(oFinder.tdbPrices(0, "Symbol")))
+        oFinder.cmdTrade.PerformClick()
+        Assert.NotNull(oTraded)
+        Dim oOrder As ITradePlanOrder = oTraded.Steps(0).Conditions(0).Orders()(0)
+        Assert.Equal(oLeg.Contract.Symbol, oOrder.OptionContract.Symbol)
+        Assert.Equal(IOrder.enuOrderAction.enuBuy, oOrder.OrderAction)
+        Assert.Empty(mcolMessages)
+    End Sub
+
+    <Fact>
+    Public Sub BuildOptionNameNamesEachContractOfTheChainAsTheChainWindowAndTheDumpDo()
+        Dim oWindow As IWindowInfo = Nothing
+        Dim sDump As String = Path.Combine(msFolder, "chain.csv")
+        Dim oChain As IOptionable = moDP.OptionData
+        Assert.NotEmpty(oChain.Chain(True))
+
+        For Each oContract As IOptionContract In oChain.Chain(True).Concat(oChain.Chain(False))
+            With oContract.Contract
+                Assert.Equal(.Symbol, VTUtility100.modOptionsUtils.BuildOptionName(.Call, "ibm", .ExpirationDate, .StrikePrice))
+            End With
+        Next
+
+        ' The chain window lists each contract; a quantity typed in makes a position under that name.
+        moManager.ShowOptionChain(CType(moDP, COTDPBase), False, "", "IBM", oWindow)
+        Dim oChainControl As ctlOptionChain = CType(oWindow, frmOptionChain).ctlChain
+        Dim colChosen As SortedList(Of String, CPositionInfo) = Nothing
+        AddHandler oChainControl.SelectedContract, Sub(c) colChosen = c
+        Assert.Equal(oChain.Chain(True).Count + oChain.Chain(False).Count, oChainControl.grdChain.Rows.Count)
+        Dim oRow As DataGridViewRow = oChainControl.grdChain.Rows.Cast(Of DataGridViewRow).First(Function(r) Not CType(r.Tag, IOptionContract).Contract.Call)
+        oRow.Cells("Trade").Value = -2
+        Dim oPut As IOption = CType(oRow.Tag, IOptionContract).Contract
+        Assert.Equal({oPut.Symbol}, colChosen.Keys.ToArray)
+        Assert.Equal(-2.0F * oPut.Unit, colChosen(oPut.Symbol).Quantity)
+
+        ' The dump of the nearest expiration writes each of its calls, then each of its puts, under its name.
+        Dim dExpiration As Date = oChain.GetSortedChainGroupedByDate(True, Date.MaxValue).Keys(0)
+        moManager.DumpOptionChain(CType(moDP, COTDPBase), sDump, dExpiration)
+        Dim asLines() As String = File.ReadAllLines(sDump)
+        Dim aoCalls() As IOptionContract = oChain.GetSortedChainGroupedByDate(True, Date.MaxValue)(dExpiration)
+        Assert.Equal(1 + aoCalls.Length + 1 + aoCalls.Length, asLines.Length)
+        Assert.Equal(aoCalls(0).Contract.Symbol, asLines(1).Split(","c)(2).Trim)
+        Assert.Empty(mcolMessages)
+    End Sub
+
+    <Fact>
+    Public Sub ALetterTypedIntoTheMaxRiskIsRefused()
+        Using oFinder As New ctlOptionFinder
+            Dim oLetter As New KeyPressEventArgs("a"c)
+            Dim oDigit As New KeyPressEventArgs("5"c)
+            Dim oOnKeyPress As MethodInfo = GetType(Control).GetMethod("OnKeyPress", BindingFlags.NonPublic Or BindingFlags.Instance)
+            oOnKeyPress.Invoke(oFinder.txtMaxRisk, {oLetter})
+            oOnKeyPress.Invoke(oFinder.txtMaxRisk, {oDigit})
+            Assert.True(oLetter.Handled)
+            Assert.False(oDigit.Handled)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TheMaxMarginIsSavedWhenLeftAndANewFinderReadsItBack()
+        Dim oFinder As ctlOptionFinder = OpenFinder()
+        oFinder.txtMaxMargin.Text = "2500"
+        GetType(Control).GetMethod("OnLeave", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(oFinder.txtMaxMargin, {EventArgs.Empty})
+
+        Assert.Equal("2500", OpenFinder().txtMaxMargin.Text)
+        Assert.Empty(mcolMessages)
+    End Sub
+
+End Class
