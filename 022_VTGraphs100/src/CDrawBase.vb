@@ -54,8 +54,10 @@ Public MustInherit Class CDrawBase
         Return oValue
     End Function
 
-    ''' <summary>The target the drawing marks, as points (TBO of the chart's data, price).</summary>
-    Protected MustOverride Function TargetPoints() As Drawing.PointF()
+    ''' <summary>The target the drawing marks, as points (TBO of the chart's data, price); Nothing for a drawing that marks none.</summary>
+    Protected Overridable Function TargetPoints() As Drawing.PointF()
+        Return Nothing
+    End Function
 
     Public Overrides Sub SetProperties(ByVal nPropID As Short, ByVal Value As Object)
         mcolProperties(nPropID) = Value
