@@ -126,12 +126,27 @@ Public Class CAnalyzeServer
         End Get
     End Property
 
-    ''' <summary>nNumBars new bars complete the bars before them: each of those is analysed.</summary>
+    ''' <summary>
+    ''' nNumBars new bars complete the bars before them: each of those is analysed; then the clients
+    ''' that follow many symbols at once (the trade throttle) hear that the analysis was renewed
+    ''' (NotifyThrottle).
+    ''' </summary>
     Private Sub NotifyBars(ByVal oRTData As IOTRTData, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short, ByVal nNumBars As Integer) Implements IOTDataNotify.NotifyBars
         Dim oDP As CNSDPBase = TryCast(oRTData.DP(nPeriodicity, nCompression), CNSDPBase)
+        Dim colNotify As List(Of INSAnalyzeNotify)
         If oDP Is Nothing Then Exit Sub
         For nRec As Integer = Math.Max(0, oDP.NumRec - 1 - nNumBars) To oDP.NumRec - 2
             Analyze(oDP, nRec)
+        Next
+        SyncLock mcolNotify
+            colNotify = New List(Of INSAnalyzeNotify)(mcolNotify)
+        End SyncLock
+        For Each oNotify As INSAnalyzeNotify In colNotify
+            Try
+                oNotify.NotifyThrottle()
+            Catch ex As Exception
+                modOTError.LogException(ex, False)
+            End Try
         Next
     End Sub
 

@@ -32,7 +32,7 @@ Public Class ctlThrottleOrders
         grdTrades.RowHeadersVisible = False
         grdTrades.SelectionMode = DataGridViewSelectionMode.FullRowSelect
         grdTrades.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
-        grdTrades.Columns.Add(New DataGridViewCheckBoxColumn() With {.Name = "Trade", .HeaderText = "Trade", .FillWeight = 40})
+        grdTrades.Columns.Add(New DataGridViewCheckBoxColumn() With {.Name = "Trade", .HeaderText = "Trade", .FillWeight = 50, .MinimumWidth = 45})
         For Each sName As String In New String() {"Symbol", "Side", "Quantity", "Last", "Funds"}
             grdTrades.Columns.Add(sName, sName)
             grdTrades.Columns(sName).ReadOnly = (sName <> "Quantity")
