@@ -337,7 +337,7 @@ Partial Public Class CTradePlanManager
 							If Not mcolBasketTrades.ContainsKey(sKey) Then
 								mcolBasketTrades.Add(sKey, sID)
 								goProcess.ProcessMajor = TL("%1: Submitting order %2 %3 shares...", Trade.oSymbol.sSymbol, If(Trade.bLong, "BUY", "SELL"), Trade.nQuantity)
-								Dim bStatus As Boolean = CreateThrottleTradePlanAuto(oDP, nTimeNum, dblLastPrice, sAccount, oTPT, goBrokerManager.DefaultBroker.DefaultAccount.AccountName, CType(IIf(Trade.bLong, IOrder.enuOrderAction.BUY, IOrder.enuOrderAction.SELL), IOrder.enuOrderAction), Trade.nQuantity, False, sMsg)
+								Dim bStatus As Boolean = CreateThrottleTradePlanAuto(oDP, nTimeNum, dblLastPrice, sAccount, oTPT, goBrokerManager.DefaultBroker.DefaultAccount.AccountName, CType(IIf(Trade.bLong, IOrder.enuOrderAction.BUY, IOrder.enuOrderAction.SellShort), IOrder.enuOrderAction), Trade.nQuantity, False, sMsg)
 								If bStatus Then
 									goProcess.ProcessMajor = TL("%1: Submit order %2 %3 shares completed.", Trade.oSymbol.sSymbol, If(Trade.bLong, "BUY", "SELL"), Trade.nQuantity)
 									' DoEvents lets the status text repaint between symbols during
