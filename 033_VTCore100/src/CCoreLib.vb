@@ -11,7 +11,7 @@ Imports VTUtility100
 ''' </summary>
 <ComClass(CCoreLibClassID, CCoreLibInterfaceID)> _
 Public Class CCoreLib
-    Implements IOTUtility
+    Implements IOTUtility, IFulcrumNotify
 
     Private ReadOnly msProfileName As String
     Private moIndicatorLib As CIndicatorLibBase
@@ -125,6 +125,17 @@ Public Class CCoreLib
         Next
     End Sub
 
+    Private ReadOnly Property FulcrumNotifyName() As String Implements IFulcrumNotify.Name
+        Get
+            Return "Utility"
+        End Get
+    End Property
+
+    ''' <summary>A fulcrum fired (the trade-plan engine tells the utility object): its symbol's charts show it fired.</summary>
+    Public Sub FulcrumFired(ByVal oFulcrum As IFulcrum) Implements IFulcrumNotify.FulcrumFired
+        RefreshChart(oFulcrum.Symbol, oFulcrum.Country, oFulcrum.Exchange, oFulcrum.SymbolType)
+    End Sub
+
     ''' <summary>Switches the charts between all sessions and the regular session (goGlobals.AllSessions) and redraws the symbol's.</summary>
     Public Sub SwitchSessionsView(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType) Implements IOTUtility.SwitchSessionsView
         modUtilityMain.goGlobals.AllSessions = Not modUtilityMain.goGlobals.AllSessions
@@ -138,10 +149,14 @@ Public Class CCoreLib
         Next
     End Sub
 
-    ''' <summary>The program's current periodicity and compression.</summary>
+    ''' <summary>The program's current periodicity and compression (daily, as the charts take, where none is set).</summary>
     Public Sub GetCurrentPC(ByRef nPeriodicity As enuPeriodicity, ByRef nCompression As Short) Implements IOTUtility.GetCurrentPC
         nPeriodicity = modUtilityMain.goGlobals.MainPeriodicity
         nCompression = modUtilityMain.goGlobals.MainCompression
+        If nCompression <= 0 Then
+            nPeriodicity = enuPeriodicity.enuPeriodDaily
+            nCompression = 1
+        End If
     End Sub
 
     ''' <summary>Makes the periodicity and compression the program's current ones, and the active chart's.</summary>
