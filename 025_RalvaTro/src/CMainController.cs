@@ -284,7 +284,7 @@ namespace RalvaTro
         /// <summary>The program's web settings file: the addresses of its help and of its web site (section URLS).</summary>
         private static string WebIniPath()
         {
-            return modAppUtils.AppPath + @"\Database\" + modGlobalConstants.WEBINI_FILE;
+            return modAppUtils.AppPath + EvveRen.CDBUtils.WebINIPath();
         }
 
         /// <summary>
