@@ -85,7 +85,7 @@ Public Class frmSymbolList
             lvwList.Columns.Add(modLocalize.TL("Signal"), 100)
             lvwList.Columns.Add(modLocalize.TL("Pattern"), 100)
             For i As Integer = 0 To atSymbols.Length - 1
-                lvwList.Items.Add(New ListViewItem({atSymbols(i).sSymbol, anSignals(i).ToString().Replace("enuSignals", ""), anPatterns(i).ToString().Replace("enu", "")}))
+                lvwList.Items.Add(New ListViewItem({atSymbols(i).sSymbol, anSignals(i).ToString().Replace("enuSignals", ""), If(anPatterns(i) = enuPatternDirection.enuNone, String.Empty, modLocalize.TL(If(mbSecond, "Short", "Long")))}))
             Next
         End If
         lvwList.EndUpdate()

@@ -167,8 +167,8 @@ namespace RalvaTro.Tests
             Click("mnuViewList");
             Click("mnuViewList2");
             frmSymbolList[] aoLists = moForm.MdiChildren.OfType<frmSymbolList>().OrderBy(f => f.IsSecondList).ToArray();
-            Assert.Equal(new[] { "IBM", "None", "LongCurrent" }, aoLists[0].Rows().Single());
-            Assert.Equal(new[] { "MSFT", "None", "ShortCurrent" }, aoLists[1].Rows().Single());
+            Assert.Equal(new[] { "IBM", "None", "Long" }, aoLists[0].Rows().Single());
+            Assert.Equal(new[] { "MSFT", "None", "Short" }, aoLists[1].Rows().Single());
             Assert.True(KeptSettings().FocusList2Visible);
             aoLists[1].Close();
             Assert.False(KeptSettings().FocusList2Visible);

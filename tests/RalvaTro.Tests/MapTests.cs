@@ -52,8 +52,12 @@ namespace RalvaTro.Tests
                 Form oOpened = null;
                 oClose.Tick += (s, e) =>
                 {
-                    oOpened = Application.OpenForms.OfType<frmEditMapProperties>().FirstOrDefault();
-                    ((Button)oOpened?.Controls.Find("cmdCancel", false).Single())?.PerformClick();
+                    Form oDialog = Application.OpenForms.OfType<frmEditMapProperties>().FirstOrDefault(f => f.Visible);
+                    if (oDialog == null)
+                        return;
+                    oClose.Stop();
+                    oOpened = oDialog;
+                    ((Button)oDialog.Controls.Find("cmdCancel", false).Single()).PerformClick();
                 };
                 oClose.Start();
                 form.MainMenuStrip.Items.OfType<ToolStripMenuItem>().Single(i => i.Name == "mnuTools").DropDownItems["mnuToolsOptions"].PerformClick();
