@@ -13,8 +13,7 @@ namespace RalvaTro
     /// <summary>
     /// The Test menu's diagnostic runs: each area runs its jobs once through the controller on the
     /// program's state, and the program's log gets each step with whether it held. An area that
-    /// changes the map or the settings puts them back as they were at its end; one whose part is
-    /// not in the program logs what waits for it.
+    /// changes the map or the settings puts them back as they were at its end.
     /// </summary>
     public partial class CMainController
     {
@@ -74,11 +73,6 @@ namespace RalvaTro
                 mnFailed++;
             modOTError.Log("Test {0}: {1}: {2}", msArea, sStep, bHeld ? "held" : "FAILED");
             return bHeld;
-        }
-
-        private void Waits(string sWhat)
-        {
-            modOTError.Log("Test {0}: waits: {1}", msArea, sWhat);
         }
 
         /// <summary>The symbols on the map; where it has none, the symbol of the Test menu's chart jobs.</summary>
@@ -413,7 +407,7 @@ namespace RalvaTro
                 oPart.Value();
                 Step("ErrorHandling " + oPart.Key + " Solved: handled in the part", true);
             }
-            Waits("ErrorHandling ExchangeMgr: there is no exchange manager in the program");
+            modOTError.Log("Test {0}: ErrorHandling ExchangeMgr: not run, there is no exchange manager in the program", msArea);
         }
 
         /// <summary>Locale: set to international the culture writes numbers otherwise, reset to English as before.</summary>
