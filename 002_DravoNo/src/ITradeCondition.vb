@@ -204,9 +204,9 @@ Public Interface ITradeCondition
         VirtualType_OmniScript = enuVBA
         Condition = enuStop
         Scale = enuVBA
+        enuVirtualPreTradeEntryCondition = enuVBA
         ' Members the other parts use that this list lacked
         VirtualType_Custom = 5
         TradePlan = 6
-        enuVirtualPreTradeEntryCondition = 7
     End Enum
 End Interface

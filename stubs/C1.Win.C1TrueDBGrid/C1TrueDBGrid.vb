@@ -10,6 +10,7 @@ Namespace C1.Win.C1TrueDBGrid
         Private moSelectedRows As SelectedRowCollection
         Private moSplits As SplitCollection
         Private ReadOnly mcolLayoutColumns As New Dictionary(Of String, DataGridViewColumn)(StringComparer.OrdinalIgnoreCase)
+        Private mcolOwnColumns As List(Of DataGridViewColumn)
 
         ''' <summary>Raised before an edited cell value is kept; Cancel keeps the old value.</summary>
         Public Event BeforeColUpdate As BeforeColUpdateEventHandler
@@ -26,9 +27,32 @@ Namespace C1.Win.C1TrueDBGrid
 
         ''' <summary>Binds the grid to a data source; holdFields keeps the columns the grid already has.</summary>
         Public Sub SetDataBinding(ByVal dataSource As Object, ByVal dataMember As String, Optional ByVal holdFields As Boolean = False)
-            AutoGenerateColumns = Not (holdFields AndAlso ColumnCount > 0)
+            If mcolOwnColumns Is Nothing Then mcolOwnColumns = MyBase.Columns.Cast(Of DataGridViewColumn)().ToList()
+            ' Columns that a binding made are made again for the new source (Mono drops them whatever
+            ' AutoGenerateColumns says); they keep their layout (OnColumnRemoved).
+            AutoGenerateColumns = Not (holdFields AndAlso ColumnCount > 0) OrElse MyBase.Columns.Cast(Of DataGridViewColumn)().Any(Function(c) Not mcolOwnColumns.Contains(c))
             Me.DataMember = dataMember
             Me.DataSource = dataSource
+        End Sub
+
+        ''' <summary>A column that a binding made keeps its layout for the one made again in its place (Mono makes them again when the grid is shown).</summary>
+        Protected Overrides Sub OnColumnRemoved(ByVal e As DataGridViewColumnEventArgs)
+            MyBase.OnColumnRemoved(e)
+            If mcolOwnColumns IsNot Nothing AndAlso Not mcolOwnColumns.Contains(e.Column) Then KeepLayout(e.Column)
+        End Sub
+
+        ''' <summary>Keeps a column's layout (caption, shown, locked, width, format, styles) for the column of its field that a binding brings.</summary>
+        Private Sub KeepLayout(ByVal oCol As DataGridViewColumn)
+            Dim oLayout As New DataGridViewTextBoxColumn With {.Name = oCol.DataPropertyName, .HeaderText = oCol.HeaderText, .Visible = oCol.Visible, .ReadOnly = oCol.ReadOnly, .Width = oCol.Width}
+            Dim oFrom As C1DataColumn.CExtras = C1DataColumn.Extras(oCol), oTo As C1DataColumn.CExtras = C1DataColumn.Extras(oLayout)
+            oLayout.DefaultCellStyle.Format = oCol.DefaultCellStyle.Format
+            oTo.sNumberFormat = oFrom.sNumberFormat
+            oTo.bFetchStyle = oFrom.bFetchStyle
+            oTo.nMerge = oFrom.nMerge
+            For Each sKey As String In mcolLayoutColumns.Where(Function(p) SameCaption(p.Value.HeaderText, oCol.HeaderText)).Select(Function(p) p.Key).ToList()
+                mcolLayoutColumns.Remove(sKey)
+            Next
+            mcolLayoutColumns(oCol.DataPropertyName) = oLayout
         End Sub
 
         ''' <summary>A newly bound True DBGrid has no selected rows (a DataGridView selects its first row).</summary>
@@ -172,6 +196,10 @@ Namespace C1.Win.C1TrueDBGrid
             If oArgs.Cancel Then
                 CancelEdit()
                 e.Cancel = True
+            ElseIf Not Object.Equals(CurrentCell.EditedFormattedValue, e.FormattedValue) Then
+                ' The handler changed the value being edited: that is the one kept (Mono keeps the one validated).
+                mbReplaced = True
+                moReplacement = CurrentCell.EditedFormattedValue
             End If
         End Sub
 

@@ -25,6 +25,8 @@ Namespace C1.Win.C1TrueDBGrid
         Private mbFetchRowStyles As Boolean
         Private mbEdited As Boolean
         Private mbInAfterColUpdate As Boolean
+        Private mbReplaced As Boolean
+        Private moReplacement As Object
 
         Private Sub InitializeGridExtras()
             moColumns = New C1DataColumnCollection(Me)
@@ -213,6 +215,13 @@ Namespace C1.Win.C1TrueDBGrid
         ''' data (UpdateData) commits the same value again, which raises nothing more.
         ''' </summary>
         Protected Overrides Sub OnCellValueChanged(ByVal e As DataGridViewCellEventArgs)
+            If mbReplaced AndAlso e.RowIndex >= 0 AndAlso e.ColumnIndex >= 0 Then
+                ' BeforeColUpdate changed the value being edited: the cell takes it (which raises this event again).
+                mbReplaced = False
+                Dim oCell As DataGridViewCell = Rows(e.RowIndex).Cells(e.ColumnIndex)
+                oCell.Value = oCell.ParseFormattedValue(moReplacement, oCell.InheritedStyle, Nothing, Nothing)
+                Return
+            End If
             MyBase.OnCellValueChanged(e)
             If e.RowIndex < 0 OrElse e.ColumnIndex < 0 OrElse Not IsCurrentCellInEditMode OrElse mbInAfterColUpdate Then Return
             mbEdited = True
