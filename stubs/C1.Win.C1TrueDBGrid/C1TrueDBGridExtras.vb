@@ -11,6 +11,9 @@ Namespace C1.Win.C1TrueDBGrid
 
     Partial Public Class C1TrueDBGrid
 
+        ''' <summary>What a DataGridView row needs beside its text: the grid line and the cell's margins.</summary>
+        Private Const ROW_MARGIN As Integer = 4
+
         Public Event FormatText As FormatTextEventHandler
         Public Event FetchCellStyle As FetchCellStyleEventHandler
         Public Event FetchRowStyle As FetchRowStyleEventHandler
@@ -48,7 +51,11 @@ Namespace C1.Win.C1TrueDBGrid
                 Return Rows(nRow).Cells(moColumns(sColumn).GridColumn.Index).Value
             End Get
             Set(ByVal value As Object)
-                Rows(nRow).Cells(moColumns(sColumn).GridColumn.Index).Value = value
+                Dim oCell As DataGridViewCell = Rows(nRow).Cells(moColumns(sColumn).GridColumn.Index)
+                ' Empty text in a column of numbers or dates is no value; a cell keeps a value it has
+                ' (a row style event that sets it while the grid paints changes nothing).
+                If TypeOf value Is String AndAlso CStr(value).Length = 0 AndAlso oCell.ValueType IsNot Nothing AndAlso oCell.ValueType IsNot GetType(String) Then value = DBNull.Value
+                If Not Object.Equals(oCell.Value, value) Then oCell.Value = value
             End Set
         End Property
 
@@ -100,14 +107,15 @@ Namespace C1.Win.C1TrueDBGrid
             End Set
         End Property
 
+        ''' <summary>The height of a row's text; the row takes its grid line and cell margins beside it (ROW_MARGIN).</summary>
         Public Property RowHeight() As Integer
             Get
-                Return RowTemplate.Height
+                Return RowTemplate.Height - ROW_MARGIN
             End Get
             Set(ByVal value As Integer)
-                RowTemplate.Height = value
+                RowTemplate.Height = value + ROW_MARGIN
                 For Each oRow As DataGridViewRow In Rows
-                    oRow.Height = value
+                    oRow.Height = value + ROW_MARGIN
                 Next
             End Set
         End Property
