@@ -5,7 +5,8 @@ Imports VTUtility100
 ''' The trade calculator: how much to trade by an allocation method (a fixed trade size, a fixed
 ''' amount of money, or a percent of the account's equity), the quantity it gives at the symbol's
 ''' last price, and the ratio between a spread's legs. Set Default keeps the chosen method as the
-''' profile's default (written at Terminate).
+''' profile's default (written at Terminate). The percent of equity can also be dragged on the
+''' allocation adjuster.
 ''' </summary>
 Friend Class ctlAllocation
     Inherits DravoNo.ctlBase
@@ -22,6 +23,7 @@ Friend Class ctlAllocation
     Friend WithEvents txtSpreadRatio As TextBox
     Friend WithEvents cmdVTSetDefault As Button
     Friend WithEvents lblDefaultMethod As Label
+    Friend WithEvents ctlAdjuster As ctlAllocationAdjuster
 
     Private moDP As CNSDPBase
     Private moTradePlan As ITradePlan
@@ -36,17 +38,19 @@ Friend Class ctlAllocation
         txtFixedTradeSize = New TextBox : txtFixedAmount = New TextBox : txtPercentOfEquity = New TextBox
         lblQuantity = New Label : lblSpreadRatio = New Label : txtSpreadRatio = New TextBox
         cmdVTSetDefault = New Button : lblDefaultMethod = New Label
-        fraVTMethods.SetBounds(4, 4, 300, 110)
+        ctlAdjuster = New ctlAllocationAdjuster
+        fraVTMethods.SetBounds(4, 4, 320, 150)
         optFixedTradeSize.SetBounds(8, 20, 150, 20) : txtFixedTradeSize.SetBounds(170, 20, 100, 20)
         optFixedAmount.SetBounds(8, 46, 150, 20) : txtFixedAmount.SetBounds(170, 46, 100, 20)
         optPercentOfEquity.SetBounds(8, 72, 150, 20) : txtPercentOfEquity.SetBounds(170, 72, 100, 20)
-        fraVTMethods.Controls.AddRange(New Control() {optFixedTradeSize, txtFixedTradeSize, optFixedAmount, txtFixedAmount, optPercentOfEquity, txtPercentOfEquity})
-        lblQuantity.SetBounds(4, 120, 300, 18)
-        lblSpreadRatio.SetBounds(4, 144, 90, 18) : txtSpreadRatio.SetBounds(100, 142, 60, 20)
-        cmdVTSetDefault.SetBounds(4, 170, 100, 24)
-        lblDefaultMethod.SetBounds(110, 174, 200, 18)
+        ctlAdjuster.SetBounds(284, 16, 28, 126)
+        fraVTMethods.Controls.AddRange(New Control() {optFixedTradeSize, txtFixedTradeSize, optFixedAmount, txtFixedAmount, optPercentOfEquity, txtPercentOfEquity, ctlAdjuster})
+        lblQuantity.SetBounds(4, 160, 300, 18)
+        lblSpreadRatio.SetBounds(4, 184, 90, 18) : txtSpreadRatio.SetBounds(100, 182, 60, 20)
+        cmdVTSetDefault.SetBounds(4, 210, 100, 24)
+        lblDefaultMethod.SetBounds(110, 214, 200, 18)
         Me.Controls.AddRange(New Control() {fraVTMethods, lblQuantity, lblSpreadRatio, txtSpreadRatio, cmdVTSetDefault, lblDefaultMethod})
-        Me.Size = New Size(310, 200)
+        Me.Size = New Size(330, 240)
     End Sub
 
     Protected Overrides Sub TranslateForm()
@@ -68,6 +72,7 @@ Friend Class ctlAllocation
         txtFixedTradeSize.Text = tParams.dFixedTradeSize.ToString()
         txtFixedAmount.Text = tParams.dFixedAmount.ToString()
         txtPercentOfEquity.Text = tParams.dPercentOfEQuity.ToString()
+        ctlAdjuster.Initialize(CSng(tParams.dPercentOfEQuity), 0)
         Select Case If(tParams.sVTSelectedMethod, String.Empty).ToUpper
             Case CTradeSize.METHOD_FIXED_AMOUNT.ToUpper : optFixedAmount.Checked = True
             Case CTradeSize.METHOD_PERCENT_OF_EQUITY.ToUpper : optPercentOfEquity.Checked = True
@@ -114,6 +119,12 @@ Friend Class ctlAllocation
     Private Sub Values_Changed(ByVal sender As Object, ByVal e As EventArgs) Handles optFixedTradeSize.CheckedChanged, optFixedAmount.CheckedChanged, optPercentOfEquity.CheckedChanged, _
         txtFixedTradeSize.TextChanged, txtFixedAmount.TextChanged, txtPercentOfEquity.TextChanged
         ShowQuantity()
+    End Sub
+
+    ''' <summary>The percent of equity dragged on the adjuster is the one allocated.</summary>
+    Private Sub ctlAdjuster_OnAllocationChanged(ByVal fCurrentAllocation As Single) Handles ctlAdjuster.OnAllocationChanged
+        txtPercentOfEquity.Text = Math.Round(fCurrentAllocation, 1).ToString()
+        optPercentOfEquity.Checked = True
     End Sub
 
     Public Sub GetValues(ByRef fQuantity As Single, ByRef fSpreadRatio As Single)

@@ -27,6 +27,8 @@ Partial Friend Class ctlAllocationAdjuster
     ''' Zero or less draws no used band.
     ''' </summary>
     Private mfAllocatedY As Single
+    ''' <summary>The percent already allocated, which the used band shows.</summary>
+    Private mfAllocated As Single
 
     Private mfFontPadding As Single
     Private mfPercentOffset As Single
@@ -223,6 +225,38 @@ Partial Friend Class ctlAllocationAdjuster
             oGraphics.DrawString(masLabels(iCounter), Me.Font, oFillBrush, 0, mfFontHeight * iCounter + (mfFontPadding * iCounter))
         Next
 
+    End Sub
+
+    ''' <summary>
+    ''' Shows the allocation fCurrentAllocation (a percent) on the thumb and the part fAllocated
+    ''' (a percent) already taken as the used band at the top.
+    ''' </summary>
+    Friend Sub Initialize(ByVal fCurrentAllocation As Single, ByVal fAllocated As Single)
+        mfCurrentAllocation = Math.Max(0, Math.Min(100, fCurrentAllocation))
+        mfAllocated = Math.Max(0, Math.Min(100, fAllocated))
+        SetLayout()
+    End Sub
+
+    ''' <summary>
+    ''' The scale fills the height: the labels 100 (top) to 5 (bottom) evenly spaced, a percent for
+    ''' each 1 / mfPercentOffset pixels up from the bottom; the thumb's tip at the allocation.
+    ''' </summary>
+    Private Sub SetLayout()
+        Dim fY As Single
+        If Me.Height <= 0 Then Exit Sub
+        mfFontHeight = Me.Font.GetHeight()
+        mfFontPadding = Math.Max(0, (Me.Height - masLabels.Length * mfFontHeight) / (masLabels.Length - 1))
+        mfPercentOffset = 100.0F / Me.Height
+        mfAllocatedY = mfAllocated / mfPercentOffset
+        fY = Me.Height - mfCurrentAllocation / mfPercentOffset
+        mtThumb.aoPoints = New System.Drawing.PointF() {New System.Drawing.PointF(Me.Width / 2.0F, fY), _
+                                                      New System.Drawing.PointF(Me.Width - 1, fY - Y_OFFSET), _
+                                                      New System.Drawing.PointF(Me.Width - 1, fY + Y_OFFSET)}
+        Me.Invalidate()
+    End Sub
+
+    Private Sub ctlAllocationAdjuster_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
+        SetLayout()
     End Sub
 
 #Region "Properties"
