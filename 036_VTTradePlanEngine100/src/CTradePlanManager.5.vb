@@ -356,6 +356,8 @@ Partial Public Class CTradePlanManager
         Dim colTemplates As List(Of ITradePlanTemplate)
 		Dim colTemplateNames As List(Of String)
 		Dim oWindow As IWindowInfo
+		Dim oTemplate As ITradePlanTemplate
+		Dim nEntryTypeUNUSED As ITradePlan.enuEntryType
 
 		' Nothing opens while mbDisposing is set.
 		Try 
@@ -386,6 +388,12 @@ Partial Public Class CTradePlanManager
             ' update the template names in the combo box, note that moTemplateManager changes are automatically
             ' maintained by moTemplateEditor event handler
 1154:		moTemplateEditor.UpdateTemplateList(colTemplateNames)
+
+            ' a template chosen there (Edit) or made there (New) is edited next
+1160:		If moTemplateManager IsNot Nothing AndAlso moTemplateManager.DialogResult = DialogResult.OK AndAlso moTemplateManager.Template IsNot Nothing Then
+1170:			moTemplateEditor.GetValues(oTemplate, nEntryTypeUNUSED)
+1180:			moTemplateEditor.EditTemplate(moTemplateManager.Template, 0, 0, moTemplateManager.NewTemplate, nEntryTypeUNUSED, moTemplateEditor.IsDialog, False)
+		End If
 
 1500:		Exit Sub
 

@@ -109,17 +109,15 @@ Partial Public Class ctlTradePlanEditor
         Me.tdbTPView.Dock = System.Windows.Forms.DockStyle.Fill
         Me.tdbTPView.ExtendRightColumn = True
         Me.tdbTPView.GroupByCaption = "Drag a column header here to group by that column"
-        Me.tdbTPView.Images.Add(CType(resources.GetObject("tdbTPView.Images"), System.Drawing.Image))
+        Me.tdbTPView.Images.Add(New System.Drawing.Bitmap(16, 16))
         Me.tdbTPView.Location = New System.Drawing.Point(4, 16)
         Me.tdbTPView.Name = "tdbTPView"
         Me.tdbTPView.PreviewInfo.Location = New System.Drawing.Point(0, 0)
         Me.tdbTPView.PreviewInfo.Size = New System.Drawing.Size(0, 0)
         Me.tdbTPView.PreviewInfo.ZoomFactor = 75
-        Me.tdbTPView.PrintInfo.PageSettings = CType(resources.GetObject("tdbTPView.PrintInfo.PageSettings"), System.Drawing.Printing.PageSettings)
         Me.tdbTPView.RecordSelectors = False
         Me.tdbTPView.Size = New System.Drawing.Size(653, 191)
         Me.tdbTPView.TabIndex = 0
-        Me.tdbTPView.PropBag = resources.GetString("tdbTPView.PropBag")
         '
         'fraVirtuals
         '
@@ -147,18 +145,16 @@ Partial Public Class ctlTradePlanEditor
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.tdbVirtuals.ExtendRightColumn = True
         Me.tdbVirtuals.GroupByCaption = "Drag a column header here to group by that column"
-        Me.tdbVirtuals.Images.Add(CType(resources.GetObject("tdbVirtuals.Images"), System.Drawing.Image))
+        Me.tdbVirtuals.Images.Add(New System.Drawing.Bitmap(16, 16))
         Me.tdbVirtuals.Location = New System.Drawing.Point(4, 16)
         Me.tdbVirtuals.Name = "tdbVirtuals"
         Me.tdbVirtuals.PreviewInfo.Location = New System.Drawing.Point(0, 0)
         Me.tdbVirtuals.PreviewInfo.Size = New System.Drawing.Size(0, 0)
         Me.tdbVirtuals.PreviewInfo.ZoomFactor = 75
-        Me.tdbVirtuals.PrintInfo.PageSettings = CType(resources.GetObject("tdbVirtuals.PrintInfo.PageSettings"), System.Drawing.Printing.PageSettings)
         Me.tdbVirtuals.RecordSelectors = False
         Me.tdbVirtuals.Size = New System.Drawing.Size(330, 355)
         Me.tdbVirtuals.TabIndex = 2
         Me.tdbVirtuals.Text = "C1TrueDBGrid1"
-        Me.tdbVirtuals.PropBag = resources.GetString("tdbVirtuals.PropBag")
         '
         'lblLinkVirtualsInfo
         '
@@ -378,17 +374,15 @@ Partial Public Class ctlTradePlanEditor
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.tdbStopParams.ExtendRightColumn = True
         Me.tdbStopParams.GroupByCaption = "Drag a column header here to group by that column"
-        Me.tdbStopParams.Images.Add(CType(resources.GetObject("tdbStopParams.Images"), System.Drawing.Image))
+        Me.tdbStopParams.Images.Add(New System.Drawing.Bitmap(16, 16))
         Me.tdbStopParams.Location = New System.Drawing.Point(4, 16)
         Me.tdbStopParams.Name = "tdbStopParams"
         Me.tdbStopParams.PreviewInfo.Location = New System.Drawing.Point(0, 0)
         Me.tdbStopParams.PreviewInfo.Size = New System.Drawing.Size(0, 0)
         Me.tdbStopParams.PreviewInfo.ZoomFactor = 75
-        Me.tdbStopParams.PrintInfo.PageSettings = CType(resources.GetObject("tdbStopParams.PrintInfo.PageSettings"), System.Drawing.Printing.PageSettings)
         Me.tdbStopParams.RecordSelectors = False
         Me.tdbStopParams.Size = New System.Drawing.Size(297, 90)
         Me.tdbStopParams.TabIndex = 3
-        Me.tdbStopParams.PropBag = resources.GetString("tdbStopParams.PropBag")
         '
         'fraAdjustStop
         '

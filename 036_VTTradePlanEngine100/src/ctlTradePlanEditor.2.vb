@@ -51,7 +51,7 @@ Partial Class ctlTradePlanEditor
 
 #Region "Form Load & Resize Events"
 
-    Private Sub ctlTradePlanEditor_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ctlTradePlanEditor_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.VisibleChanged
 
         Dim snNative As String = String.Empty
 
@@ -97,7 +97,7 @@ Partial Class ctlTradePlanEditor
         End Try
     End Sub
 
-    Private Sub ctlTradePlanEditor_Resize(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ctlTradePlanEditor_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
 
         Dim snNative As String = String.Empty
 

@@ -421,7 +421,7 @@ Partial Public Class ctlTradePlanEditor
         End Try
     End Sub
 
-    Private Sub chkCloseAll_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub chkCloseAll_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkCloseAll.CheckedChanged
         Dim sNativeInfo As String = String.Empty
         Try
             ' Same mbInit guard as the search checkbox: the plan is only changed by user action.

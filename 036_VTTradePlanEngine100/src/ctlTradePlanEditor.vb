@@ -105,6 +105,21 @@ Partial Public Class ctlTradePlanEditor
 #End Region
 #Region " Windows Form Designer generated code "
 
+    Public Sub New()
+        MyBase.New()
+
+        'This call is required by the Windows Form Designer.
+        InitializeComponent()
+
+        STEPCOLOR = Color.Aquamarine
+        LOCKED_COLOR = Color.LightGray
+        INVALIDCOLOR = Color.Tomato
+        mcolStopParams = New SortedList
+        mcolStopOptions = New SortedList
+        mcolOrderLegs = New SortedList(Of Integer, String)
+        mlistOrderContols = New List(Of ctlOrder)
+    End Sub
+
     'Required by the Windows Form Designer
     Private components As System.ComponentModel.IContainer
 

@@ -63,17 +63,15 @@ Partial Class frmEditCondition
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.tdbEditStopParams.ExtendRightColumn = True
         Me.tdbEditStopParams.GroupByCaption = "Drag a column header here to group by that column"
-        Me.tdbEditStopParams.Images.Add(CType(resources.GetObject("tdbEditStopParams.Images"), System.Drawing.Image))
+        Me.tdbEditStopParams.Images.Add(New System.Drawing.Bitmap(16, 16))
         Me.tdbEditStopParams.Location = New System.Drawing.Point(4, 16)
         Me.tdbEditStopParams.Name = "tdbEditStopParams"
         Me.tdbEditStopParams.PreviewInfo.Location = New System.Drawing.Point(0, 0)
         Me.tdbEditStopParams.PreviewInfo.Size = New System.Drawing.Size(0, 0)
         Me.tdbEditStopParams.PreviewInfo.ZoomFactor = 75
-        Me.tdbEditStopParams.PrintInfo.PageSettings = CType(resources.GetObject("tdbEditStopParams.PrintInfo.PageSettings"), System.Drawing.Printing.PageSettings)
         Me.tdbEditStopParams.RecordSelectors = False
         Me.tdbEditStopParams.Size = New System.Drawing.Size(249, 215)
         Me.tdbEditStopParams.TabIndex = 4
-        Me.tdbEditStopParams.PropBag = resources.GetString("tdbEditStopParams.PropBag")
         '
         'cmdClose
         '

@@ -26,7 +26,7 @@ Public Class frmTemplate
     End Sub
 
     Protected Overrides Sub TranslateForm()
-        Me.Text = TL("Save Template As")
+        Me.Text = TL("Template Name")
         lblName.Text = TL("Name")
         cmdOK.Text = TL("OK")
         cmdCancel.Text = TL("Cancel")

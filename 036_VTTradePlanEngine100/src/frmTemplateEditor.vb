@@ -4,8 +4,8 @@ Imports EvveRen
 ''' <summary>
 ''' The trade plan template editor: one template's long and short plans, each edited in a trade
 ''' plan editor on its own tab, whether the short plan is a copy of the long one, and which entries
-''' the template takes. As a dialog (IsDialog) OK hands the edits back through GetValues; otherwise
-''' Save, Save As, the template list and Manage raise the events the trade plan manager handles.
+''' the template takes. As a dialog (IsDialog) OK hands the edits back through GetValues; Save, Save
+''' As, the template chooser and Manage raise the events the trade plan manager handles.
 ''' </summary>
 Public Class frmTemplateEditor
     Inherits DravoNo.frmBase
@@ -18,7 +18,7 @@ Public Class frmTemplateEditor
     Public Event OnCloneTradePlan(ByVal oSourcePlan As ITradePlan, ByRef oClone As ITradePlan)
     Public Event OnCreateStop(ByRef oStop As CStopBase, ByVal sName As String)
 
-    Friend WithEvents cmbTemplates As ComboBox
+    Friend WithEvents ctlSource As ctlTradePlanSource
     Friend WithEvents chkCopyLong As CheckBox
     Friend WithEvents cmbEntryType As ComboBox
     Friend WithEvents tabPlans As TabControl
@@ -41,10 +41,11 @@ Public Class frmTemplateEditor
     Private mbBlockReadOnly As Boolean
     Private mbLoading As Boolean
     Private mbShutdown As Boolean
+    Private mbEditorsInitialized As Boolean
     Private mnTemplateTarget As ITradePlanTemplate.enuTemplateTarget = ITradePlanTemplate.enuTemplateTarget.enuAll
 
     Public Sub New()
-        cmbTemplates = New ComboBox
+        ctlSource = New ctlTradePlanSource
         chkCopyLong = New CheckBox
         cmbEntryType = New ComboBox
         tabPlans = New TabControl
@@ -59,13 +60,12 @@ Public Class frmTemplateEditor
         cmdCancel = New Button
 
         Me.SuspendLayout()
-        cmbTemplates.SetBounds(8, 8, 220, 21)
-        cmbTemplates.DropDownStyle = ComboBoxStyle.DropDownList
-        chkCopyLong.SetBounds(240, 8, 180, 21)
-        cmbEntryType.SetBounds(430, 8, 120, 21)
+        ctlSource.SetBounds(8, 4, 440, 48)
+        chkCopyLong.SetBounds(460, 8, 220, 21)
+        cmbEntryType.SetBounds(460, 30, 120, 21)
         cmbEntryType.DropDownStyle = ComboBoxStyle.DropDownList
         cmbEntryType.Items.AddRange(New Object() {"Net", "Longs", "Shorts"})
-        tabPlans.SetBounds(8, 36, 760, 440)
+        tabPlans.SetBounds(8, 58, 684, 682)
         tabPlans.Anchor = AnchorStyles.Top Or AnchorStyles.Left Or AnchorStyles.Right Or AnchorStyles.Bottom
         ctlLongEditor.Dock = DockStyle.Fill
         ctlShortEditor.Dock = DockStyle.Fill
@@ -73,14 +73,18 @@ Public Class frmTemplateEditor
         tabShort.Controls.Add(ctlShortEditor)
         tabPlans.TabPages.Add(tabLong)
         tabPlans.TabPages.Add(tabShort)
-        Dim nLeft As Integer = 370
+        ' The pages take their size from the tab control only once it is shown; the editors' grids
+        ' need their room before then, when the first template is put in them.
+        tabLong.Bounds = tabPlans.DisplayRectangle
+        tabShort.Bounds = tabPlans.DisplayRectangle
+        Dim nLeft As Integer = 292
         For Each cmd As Button In New Button() {cmdSave, cmdSaveAs, cmdManage, cmdOK, cmdCancel}
-            cmd.SetBounds(nLeft, 484, 75, 25)
+            cmd.SetBounds(nLeft, 748, 75, 25)
             cmd.Anchor = AnchorStyles.Bottom Or AnchorStyles.Right
             nLeft += 80
         Next
-        Me.Controls.AddRange(New Control() {cmbTemplates, chkCopyLong, cmbEntryType, tabPlans, cmdSave, cmdSaveAs, cmdManage, cmdOK, cmdCancel})
-        Me.ClientSize = New Size(776, 516)
+        Me.Controls.AddRange(New Control() {ctlSource, chkCopyLong, cmbEntryType, tabPlans, cmdSave, cmdSaveAs, cmdManage, cmdOK, cmdCancel})
+        Me.ClientSize = New Size(700, 780)
         Me.ResumeLayout(False)
     End Sub
 
@@ -110,9 +114,15 @@ Public Class frmTemplateEditor
         moOTUtility = oOTUtility
         mcolStops = colStops
         mbStrategyEdit = bStrategyEdit
-        UpdateTemplateList(colTemplates)
-        ctlLongEditor.Initialize(oOrderSupport, oOTUtility, colStops, oIni, 0, delAddParam)
-        ctlShortEditor.Initialize(oOrderSupport, oOTUtility, colStops, oIni, 0, delAddParam)
+        mbLoading = True
+        ctlSource.Initialize(If(colTemplates, New List(Of String)), String.Empty, False, goSecurity.AuthorizedOptionsModule)
+        mbLoading = False
+        ' The editors set up their grids and menus once; a form that is shown again keeps them.
+        If Not mbEditorsInitialized Then
+            ctlLongEditor.Initialize(oOrderSupport, oOTUtility, colStops, oIni, 0, delAddParam)
+            ctlShortEditor.Initialize(oOrderSupport, oOTUtility, colStops, oIni, 0, delAddParam)
+            mbEditorsInitialized = True
+        End If
         oIni.Dispose()
         cmdSave.Visible = Not bStrategyEdit
         cmdSaveAs.Visible = Not bStrategyEdit
@@ -120,16 +130,21 @@ Public Class frmTemplateEditor
         If Not String.IsNullOrEmpty(sStrategyName) Then Me.Text = TL("Trade Plan Template Editor") & " - " & sStrategyName
     End Sub
 
-    ''' <summary>Shows a template: its long and short plans in the editors, with the step and condition selected.</summary>
+    ''' <summary>
+    ''' Shows a template: its long and short plans in the editors, with the step and condition
+    ''' selected. A new template that takes the plans of one in the list (bNewTemplate) keeps its own name.
+    ''' </summary>
     Public Sub EditTemplate(ByVal oTemplate As ITradePlanTemplate, ByVal nStep As Integer, ByVal nCondition As Integer, _
                             ByVal bNewTemplate As Boolean, ByVal nEntryType As ITradePlan.enuEntryType, ByVal bDialog As Boolean, ByVal bFulcrum As Boolean)
         If oTemplate Is Nothing Then Exit Sub
         mbLoading = True
+        If bNewTemplate AndAlso mbNewTemplate AndAlso moTemplate IsNot Nothing AndAlso ctlSource.TemplateExists(oTemplate.TemplateName) Then oTemplate.TemplateName = moTemplate.TemplateName
         moTemplate = oTemplate
         mbNewTemplate = bNewTemplate
         mbDialog = bDialog
         mnTemplateTarget = oTemplate.Target
-        cmbTemplates.SelectedIndex = cmbTemplates.Items.IndexOf(oTemplate.TemplateName)
+        ctlSource.SelectTemplateByName(oTemplate.TemplateName)
+        Me.Text = TL("Trade Plan Template Editor") & " - " & oTemplate.TemplateName
         chkCopyLong.Checked = oTemplate.CopyLong
         cmbEntryType.SelectedIndex = CInt(nEntryType)
         ctlLongEditor.EditTradePlan(oTemplate.LongPlan, nStep, nCondition, False, mbBlockReadOnly, False)
@@ -157,23 +172,18 @@ Public Class frmTemplateEditor
         If cmbEntryType.SelectedIndex >= 0 Then nEntryType = CType(cmbEntryType.SelectedIndex, ITradePlan.enuEntryType)
     End Sub
 
+    ''' <summary>The templates offered in the chooser, the one being edited still chosen.</summary>
     Public Sub UpdateTemplateList(ByVal colTemplates As List(Of String))
-        Dim sSelected As Object = cmbTemplates.SelectedItem
-        mbLoading = True
-        cmbTemplates.Items.Clear()
-        If colTemplates IsNot Nothing Then
-            For Each sName As String In colTemplates
-                cmbTemplates.Items.Add(sName)
-            Next
-        End If
-        If sSelected IsNot Nothing Then cmbTemplates.SelectedIndex = cmbTemplates.Items.IndexOf(sSelected)
-        mbLoading = False
+        ctlSource.UpdateTemplateList(colTemplates)
+        If moTemplate IsNot Nothing Then ctlSource.SelectTemplateByName(moTemplate.TemplateName)
     End Sub
 
+    ''' <summary>A template saved under its name: offered in the chooser and edited as a saved one.</summary>
     Public Sub AddTemplate(ByVal oTemplate As ITradePlanTemplate)
         mbLoading = True
-        If Not cmbTemplates.Items.Contains(oTemplate.TemplateName) Then cmbTemplates.Items.Add(oTemplate.TemplateName)
-        cmbTemplates.SelectedItem = oTemplate.TemplateName
+        If Not ctlSource.TemplateExists(oTemplate.TemplateName) Then ctlSource.AddTemplate(oTemplate.TemplateName)
+        ctlSource.SelectTemplateByName(oTemplate.TemplateName)
+        Me.Text = TL("Trade Plan Template Editor") & " - " & oTemplate.TemplateName
         moTemplate = oTemplate
         mbNewTemplate = False
         mbLoading = False
@@ -207,25 +217,42 @@ Public Class frmTemplateEditor
         End Set
     End Property
 
+    ''' <summary>Keeps the editors' grid layouts and closes the form.</summary>
     Public Sub Shutdown()
         mbShutdown = True
+        If mbEditorsInitialized Then
+            Dim oIni As New VTUtility100.CIni(CDBUtils.BrokerageDBPath(), CDBUtils.INITableName())
+            ctlLongEditor.Terminate(oIni)
+            ctlShortEditor.Terminate(oIni)
+            oIni.Dispose()
+        End If
         Me.Close()
         Me.Dispose()
     End Sub
 
-    Private Sub cmbTemplates_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles cmbTemplates.SelectedIndexChanged
-        If mbLoading OrElse cmbTemplates.SelectedItem Is Nothing Then Exit Sub
-        RaiseEvent OnLoadTemplate(CStr(cmbTemplates.SelectedItem))
+    ''' <summary>The template chosen in the list is loaded into the editors (for a new template, as the plans it starts from).</summary>
+    Private Sub ctlSource_OnLoadTemplate(ByVal sTemplate As String) Handles ctlSource.OnLoadTemplate
+        If mbLoading Then Exit Sub
+        RaiseEvent OnLoadTemplate(sTemplate)
     End Sub
 
     Private Sub chkCopyLong_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles chkCopyLong.CheckedChanged
         tabShort.Enabled = Not chkCopyLong.Checked
     End Sub
 
-    ''' <summary>A new template is saved under a name (Save As); a loaded one is written over.</summary>
+    ''' <summary>
+    ''' A new template is saved under the name it was made with, and is a saved one from then on; a
+    ''' loaded one is written over. With no template there is nothing to save but under a name (Save As).
+    ''' </summary>
     Private Sub cmdSave_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdSave.Click
-        If mbNewTemplate OrElse moTemplate Is Nothing Then
+        Dim oTemplate As ITradePlanTemplate = Nothing
+        Dim nEntryType As ITradePlan.enuEntryType
+        If moTemplate Is Nothing Then
             RaiseEvent OnSaveAsTemplate()
+        ElseIf mbNewTemplate Then
+            GetValues(oTemplate, nEntryType)
+            RaiseEvent OnSaveTemplate(oTemplate)
+            AddTemplate(oTemplate)
         Else
             RaiseEvent OnUpdateTemplate()
         End If

@@ -3,7 +3,9 @@ Imports DravoNo
 ''' <summary>
 ''' The template manager: the list of trade plan templates with their targets, which one is the
 ''' default, and a summary of the selected one's plans. Edit, Delete and Set Default are handled by
-''' the trade plan manager through the events raised here.
+''' the trade plan manager through the events raised here. Edit (the template the manager loads)
+''' and New (an empty template under a name the user gives) close the manager with OK, and the
+''' template is then edited: Template, and NewTemplate when it is not saved yet.
 ''' </summary>
 Public Class frmTemplateManager
     Inherits DravoNo.frmBase
@@ -17,6 +19,7 @@ Public Class frmTemplateManager
 
     Friend WithEvents lstTemplates As ListView
     Friend WithEvents txtSummary As TextBox
+    Friend WithEvents cmdNew As Button
     Friend WithEvents cmdEdit As Button
     Friend WithEvents cmdDelete As Button
     Friend WithEvents cmdDefault As Button
@@ -26,10 +29,13 @@ Public Class frmTemplateManager
     Private msDefault As String = String.Empty
     Private moStrategy As Object
     Private mbShutdown As Boolean
+    Private moTemplate As ITradePlanTemplate
+    Private mbNewTemplate As Boolean
 
     Public Sub New()
         lstTemplates = New ListView
         txtSummary = New TextBox
+        cmdNew = New Button
         cmdEdit = New Button
         cmdDelete = New Button
         cmdDefault = New Button
@@ -45,12 +51,13 @@ Public Class frmTemplateManager
         txtSummary.Multiline = True
         txtSummary.ReadOnly = True
         txtSummary.ScrollBars = ScrollBars.Both
-        Dim nLeft As Integer = 356
-        For Each cmd As Button In New Button() {cmdEdit, cmdDelete, cmdDefault, cmdClose}
+        Dim nLeft As Integer = 276
+        For Each cmd As Button In New Button() {cmdNew, cmdEdit, cmdDelete, cmdDefault, cmdClose}
             cmd.SetBounds(nLeft, 316, 75, 25)
             nLeft += 80
         Next
-        Me.Controls.AddRange(New Control() {lstTemplates, txtSummary, cmdEdit, cmdDelete, cmdDefault, cmdClose})
+        Me.Controls.AddRange(New Control() {lstTemplates, txtSummary, cmdNew, cmdEdit, cmdDelete, cmdDefault, cmdClose})
+        Me.CancelButton = cmdClose
         Me.ClientSize = New Size(684, 348)
     End Sub
 
@@ -58,6 +65,7 @@ Public Class frmTemplateManager
         Me.Text = TL("Trade Plan Template Manager")
         lstTemplates.Columns(0).Text = TL("Template")
         lstTemplates.Columns(1).Text = TL("Target")
+        cmdNew.Text = TL("New")
         cmdEdit.Text = TL("Edit")
         cmdDelete.Text = TL("Delete")
         cmdDefault.Text = TL("Set Default")
@@ -68,8 +76,25 @@ Public Class frmTemplateManager
     Public Sub Initialize(ByVal oStrategy As Object, ByVal bAllowEdit As Boolean, ByVal nParentHandle As Integer)
         mbShutdown = False
         moStrategy = oStrategy
+        moTemplate = Nothing
+        mbNewTemplate = False
         cmdEdit.Enabled = bAllowEdit
+        cmdNew.Enabled = bAllowEdit
     End Sub
+
+    ''' <summary>The template chosen for editing (Edit or New); Nothing when the manager was closed.</summary>
+    Public ReadOnly Property Template() As ITradePlanTemplate
+        Get
+            Return moTemplate
+        End Get
+    End Property
+
+    ''' <summary>Whether Template was made with New and has not been saved.</summary>
+    Public ReadOnly Property NewTemplate() As Boolean
+        Get
+            Return mbNewTemplate
+        End Get
+    End Property
 
     ''' <summary>Whether the manager was opened for a strategy's templates.</summary>
     Public ReadOnly Property StrategyEdit() As Boolean
@@ -104,9 +129,14 @@ Public Class frmTemplateManager
         ShowSummary(oTemplate, oTemplate.CopyLong)
     End Sub
 
-    ''' <summary>Shows the template the manager loaded: the steps of its long plan and, unless it copies the long one, its short plan.</summary>
+    ''' <summary>The template that Edit asked the trade plan manager for, loaded and ready: the manager closes and it is edited.</summary>
     Public Sub EditTemplate(ByVal oTemplate As ITradePlanTemplate, ByVal bCopyLong As Boolean)
+        If oTemplate Is Nothing Then Exit Sub
         ShowSummary(oTemplate, bCopyLong)
+        moTemplate = oTemplate
+        mbNewTemplate = False
+        Me.DialogResult = DialogResult.OK
+        Me.Hide()
     End Sub
 
     Private Sub ShowSummary(ByVal oTemplate As ITradePlanTemplate, ByVal bCopyLong As Boolean)
@@ -151,6 +181,45 @@ Public Class frmTemplateManager
         If oTemplate IsNot Nothing Then RaiseEvent OnLoadTemplate(oTemplate.TemplateName)
     End Sub
 
+    ''' <summary>
+    ''' A new template under the name the user gives (one the list does not hold): its long plan
+    ''' is empty and made ready by the trade plan manager, and its short plan copies the long one.
+    ''' </summary>
+    Private Sub cmdNew_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdNew.Click
+        Dim sName As String = String.Empty
+        Dim oTemplate As ITradePlanTemplate
+        Dim oLong As ITradePlan
+        Dim oShort As ITradePlan = Nothing
+
+        Using oForm As New frmTemplate
+            If oForm.ShowDialog(Me) <> DialogResult.OK Then Exit Sub
+            oForm.GetValues(sName)
+        End Using
+        If mcolTemplates.Exists(Function(t) String.Equals(t.TemplateName, sName, StringComparison.OrdinalIgnoreCase)) Then
+            MsgBox(TL("A template named '%1' already exists.", sName), MsgBoxStyle.Information, Me.Text)
+            Exit Sub
+        End If
+
+        oLong = New CTradePlan
+        oLong.LongSide = True
+        RaiseEvent OnTemplateCreated(oLong)
+        RaiseEvent OnCloneTradePlan(oLong, oShort)
+        oShort.SetPlanDirection(IOrder.enuOrderAction.SellShort)
+        oShort.LongSide = False
+
+        oTemplate = New CTradePlanTemplate
+        oTemplate.TemplateName = sName
+        oTemplate.Target = ITradePlanTemplate.enuTemplateTarget.enuAll
+        oTemplate.CopyLong = True
+        oTemplate.LongPlan = oLong
+        oTemplate.ShortPlan = oShort
+
+        moTemplate = oTemplate
+        mbNewTemplate = True
+        Me.DialogResult = DialogResult.OK
+        Me.Hide()
+    End Sub
+
     Private Sub cmdDelete_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdDelete.Click
         Dim oTemplate As ITradePlanTemplate = SelectedTemplate()
         If oTemplate Is Nothing Then Exit Sub
@@ -169,6 +238,7 @@ Public Class frmTemplateManager
     End Sub
 
     Private Sub cmdClose_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdClose.Click
+        Me.DialogResult = DialogResult.Cancel
         Me.Hide()
     End Sub
 
