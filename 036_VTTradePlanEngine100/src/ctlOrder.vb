@@ -894,10 +894,11 @@ Public Class ctlOrder
         cmbStopUnits.Items.Clear()
         cmbLimitUnits.Items.Clear()
 
-        ' Single-leg orders and pre-orders offer units from 0 up to Percent; option classes stop
-        ' at Price. The loop depends on the declared order of enuOffsetUnit.
+        ' Single-leg orders and pre-orders offer units from 0 up to Price; option classes stop
+        ' at Price. The loop depends on the declared order of enuOffsetUnit, where Percent comes
+        ' before Points, the condition level and Price (the units new orders are given).
         If nOrderClass = DravoNo.IOrder.enuOrderClass.SingleLegOrder OrElse nOrderClass = DravoNo.IOrder.enuOrderClass.PreOrder Then
-            eMaxUnit = DravoNo.IOrder.enuOffsetUnit.Percent
+            eMaxUnit = DravoNo.IOrder.enuOffsetUnit.Price
         Else
             eMaxUnit = DravoNo.IOrder.enuOffsetUnit.Price
         End If

@@ -8,7 +8,7 @@ Imports VTTradePlanEngine100
 ''' the editor's Manage), on the brokerage that the program's start makes, with one stop plug-in
 ''' installed.
 ''' </summary>
-Public Class TemplateEditorTests
+Partial Public Class TemplateEditorTests
     Implements IDisposable
 
     Private Const FIXED_STOP_ID As String = "Tests.FixedStop"
@@ -205,7 +205,9 @@ Public Class TemplateEditorTests
                                      End Sub)
         moBrokerManager.TradePlanManager.EditTemplate("Default", False, sError)
         Assert.Equal("VBA Compiler Error: A compiler error was encountered with your VBA Script: 'Trade Plans: Line 1: Expression expected.'", sRefused)
+        ' a script condition that acts through its order, which the plan's compile takes
         Assert.Equal(ITradeCondition.enuVirtualType.enuVBA, oCondition.VirtualType)
+        Assert.Equal(ITradeCondition.enuConditionType.VBAAction, oCondition.ConditionType)
         Assert.Equal("AVG(C, 2) > AVG(C, 4)", oCondition.VBARule)
     End Sub
 
