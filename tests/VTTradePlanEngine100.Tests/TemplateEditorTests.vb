@@ -8,14 +8,11 @@ Imports VTTradePlanEngine100
 ''' the editor's Manage), on the brokerage that the program's start makes, with one stop plug-in
 ''' installed.
 ''' </summary>
-Partial Public Class TemplateEditorTests
-    Implements IDisposable
+Public Class TemplateEditorTests
+    Inherits ProgramTest
 
     Private Const FIXED_STOP_ID As String = "Tests.FixedStop"
-    Private ReadOnly msFolder As String = Path.Combine(Path.GetTempPath(), "TemplateEditorTests" & Guid.NewGuid.ToString("N"))
-    Private ReadOnly moCoreLib As VTCore100.CCoreLib
     Private ReadOnly moMain As New Form
-    Private moBrokerManager As VTBrokerageEngine100.CBrokerManager
 
     ''' <summary>A stop plug-in: a fixed distance from the entry, in points.</summary>
     Private Class CFixedStop
@@ -28,49 +25,18 @@ Partial Public Class TemplateEditorTests
         End Sub
     End Class
 
+    ''' <summary>The program's start with its main window, and one stop plug-in installed.</summary>
     Public Sub New()
-        Directory.CreateDirectory(msFolder)
-        modOTError.InitError(msFolder, "Editor.log")
-        ClearProgramFiles()
-        DravoNo.modMain.goProcess = New VTCore100.CProcessStatus
-        VTUtility100.modUtilityMain.goGlobals = New VTUtility100.CGlobals
-        VTProcess100.modMain.goDataServer = New VTProcess100.CDataServer(msFolder)
-        DravoNo.modMain.goIDataServer = VTProcess100.modMain.goDataServer
-        VTProcess100.modMain.goDPMgr = New VTProcess100.CDPMgr(VTProcess100.modMain.goDataServer, New VTProcess100.CSymbolMgr)
-        VTProcess100.modMain.goAnalyzeServer = New VTProcess100.CAnalyzeServer(VTProcess100.modMain.goDataServer, New VTPatternEngine100.CPatternManager)
-        moCoreLib = New VTCore100.CCoreLib("Default")
-        VTUtility100.modUtilityMain.goOTUtility = moCoreLib
         VTUtility100.modUtilityMain.goMainWindow = New VTCore100.CWindowInfo(moMain)
-        modTradePlanEngine.goSecurity = New VTVotingEngine100.CSecurity
         DravoNo.modMain.gdelCreatePlottable = Function(sProgID) If(sProgID = FIXED_STOP_ID, New CFixedStop, Nothing)
         moCoreLib.GetSDKCollection(IOTUtility.enuSDKCollectionType.SDKCollectionType_Stops)("Fixed Stop") = FIXED_STOP_ID
         StartBrokerage()
     End Sub
 
-    Public Sub Dispose() Implements IDisposable.Dispose
-        moBrokerManager.Shutdown()
-        VTProcess100.modMain.goDataServer.Disconnect()
+    Public Overrides Sub Dispose()
+        MyBase.Dispose()
         moMain.Dispose()
-        ClearProgramFiles()
-        Directory.Delete(msFolder, True)
     End Sub
-
-    ''' <summary>The brokerage's database and the templates the tests make, beside the program.</summary>
-    Private Shared Sub ClearProgramFiles()
-        Dim sApp As String = VTUtility100.modAppUtils.AppPath
-        File.Delete(Path.Combine(sApp, "Brokerage.vtd"))
-        File.Delete(Path.Combine(sApp, "PaperBroker.dat"))
-        File.Delete(Path.Combine(sApp, "TradePlans", "Breakout.ott"))
-    End Sub
-
-    ''' <summary>The program's start: the broker manager with its trade plan manager, which reads the templates.</summary>
-    Private Function StartBrokerage() As ITradePlanManager
-        modTradePlanEngine.gcolTemplates = Nothing
-        moBrokerManager = New VTBrokerageEngine100.CBrokerManager(VTProcess100.modMain.goDPMgr, VTProcess100.modMain.goAnalyzeServer, moCoreLib)
-        VTUtility100.modUtilityMain.goBrokerManager = moBrokerManager
-        moBrokerManager.Initialize(Nothing, VTProcess100.modMain.goDPMgr, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, 0)
-        Return moBrokerManager.TradePlanManager
-    End Function
 
     ''' <summary>When a form of type T shows (a dialog, whose ShowDialog waits; Form: a message box), oAnswer deals with it.</summary>
     Private Shared Sub Answer(Of T As Form)(ByVal oAnswer As Action(Of T))
@@ -161,8 +127,7 @@ Partial Public Class TemplateEditorTests
         Assert.True(oManager.EditTemplate("Default", False, sError), sError)
         Assert.Equal({"1 | Initial Order |  | ", " | Fixed Stop | Buy 100% Limit 1 Points Above Close Day | 2"}, colSteps)
 
-        moBrokerManager.Shutdown()
-        oManager = StartBrokerage()
+        oManager = RestartBrokerage()
         Answer(Of frmTemplateEditor)(Sub(oEditor)
                                          Answer(Of frmTemplateManager)(Sub(oTemplates)
                                                                            colListed = oTemplates.lstTemplates.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToList()
@@ -274,7 +239,6 @@ Partial Public Class TemplateEditorTests
         Dim colSelected As New List(Of String)
         Dim colShown As List(Of String) = Nothing
 
-        File.WriteAllLines(Path.Combine(msFolder, "IBM.csv"), {"Date,Time,Open,High,Low,Close,Volume", "2024-01-02,,100,101,99,100,1000", "2024-01-03,,100,102,99,101,1000"})
         VTUtility100.modUtilityMain.goGlobals.Mode = enuMode.LiveTrading
         Using oForm As New Form, oViewer As New ctlTradePlanViewer
             oForm.Controls.Add(oViewer)
