@@ -214,6 +214,11 @@ Partial Public Class CTradePlanManager
 			'save the state of the plan
 1000:		SaveNewTemplate(oTemplate)
 
+            'the trade window offers it too
+1010:		If Not moTradeManager Is Nothing AndAlso moTradeManager.PlanSubmitted = False Then
+1020:			moTradeManager.AddTemplate(oTemplate)
+		End If
+
 1030:		Exit Sub
 
 		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeInfo)

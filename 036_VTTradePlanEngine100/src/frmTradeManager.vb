@@ -30,6 +30,7 @@ Public Class frmTradeManager
     Friend WithEvents tabOptionFinder As TabPage
     Friend WithEvents lblSymbol As Label
     Friend WithEvents cmbTemplates As ComboBox
+    Friend WithEvents cmdEditTemplate As Button
     Friend WithEvents optLong As RadioButton
     Friend WithEvents optShort As RadioButton
     Friend WithEvents lblQuantity As Label
@@ -40,6 +41,7 @@ Public Class frmTradeManager
     Friend WithEvents cmdCancel As Button
     Friend WithEvents ctlOptionFinder As ctlOptionFinder
 
+    Private moManager As ITradePlanManager
     Private moTradePlan As ITradePlan
     Private moDP As CNSDPBase
     Private moSymbol As INSSymbol
@@ -61,6 +63,7 @@ Public Class frmTradeManager
         tabOptionFinder = New TabPage
         lblSymbol = New Label
         cmbTemplates = New ComboBox
+        cmdEditTemplate = New Button
         optLong = New RadioButton
         optShort = New RadioButton
         lblQuantity = New Label
@@ -74,8 +77,9 @@ Public Class frmTradeManager
         lblSymbol.SetBounds(8, 10, 200, 20)
         cmbTemplates.SetBounds(210, 6, 200, 21)
         cmbTemplates.DropDownStyle = ComboBoxStyle.DropDownList
-        optLong.SetBounds(420, 6, 60, 21)
-        optShort.SetBounds(480, 6, 60, 21)
+        cmdEditTemplate.SetBounds(414, 5, 60, 23)
+        optLong.SetBounds(480, 6, 60, 21)
+        optShort.SetBounds(540, 6, 60, 21)
         lblQuantity.SetBounds(8, 36, 60, 20)
         txtQuantity.SetBounds(70, 34, 80, 21)
         ctlPlanViewer.SetBounds(8, 62, 640, 240)
@@ -86,7 +90,7 @@ Public Class frmTradeManager
         cmdSubmit.Anchor = AnchorStyles.Bottom Or AnchorStyles.Right
         cmdQuickTrade.Anchor = AnchorStyles.Bottom Or AnchorStyles.Right
         cmdCancel.Anchor = AnchorStyles.Bottom Or AnchorStyles.Right
-        tabTradePlan.Controls.AddRange(New Control() {lblSymbol, cmbTemplates, optLong, optShort, lblQuantity, txtQuantity, ctlPlanViewer, cmdSubmit, cmdQuickTrade, cmdCancel})
+        tabTradePlan.Controls.AddRange(New Control() {lblSymbol, cmbTemplates, cmdEditTemplate, optLong, optShort, lblQuantity, txtQuantity, ctlPlanViewer, cmdSubmit, cmdQuickTrade, cmdCancel})
         ctlTrade.Location = New Point(4, 4)
         ctlTrade.Name = "ctlTrade"
         tabTrade.AutoScroll = True
@@ -118,6 +122,7 @@ Public Class frmTradeManager
         tabOptionFinder.Text = TL("Option Finder")
         optLong.Text = TL("Long")
         optShort.Text = TL("Short")
+        cmdEditTemplate.Text = TL("Edit")
         lblQuantity.Text = TL("Quantity")
         cmdSubmit.Text = TL("Submit")
         cmdQuickTrade.Text = TL("Quick Trade")
@@ -137,6 +142,7 @@ Public Class frmTradeManager
         mbLoading = True
         mbShutdown = False
         mbPlanSubmitted = False
+        moManager = oManager
         moTradePlan = oTradePlan
         moDP = oDP
         moSymbol = oSymbol
@@ -372,6 +378,18 @@ Public Class frmTradeManager
         If mbLoading OrElse cmbTemplates.SelectedItem Is Nothing Then Exit Sub
         If moDP IsNot Nothing AndAlso moDP.NumRec > 0 Then dLastClose = moDP.Close(moDP.NumRec - 1)
         RaiseEvent OnLoadTemplate(CStr(cmbTemplates.SelectedItem), moOTUtility.ProfileName, optLong.Checked, dLastClose, bCopyLongPlan)
+    End Sub
+
+    ''' <summary>
+    ''' The chosen template in the template editor (whose Manage opens the template manager); what
+    ''' is saved there reaches this window through the trade plan manager.
+    ''' </summary>
+    Private Sub cmdEditTemplate_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdEditTemplate.Click
+        Dim sError As String = String.Empty
+        If cmbTemplates.SelectedItem Is Nothing OrElse moManager Is Nothing Then Exit Sub
+        If Not moManager.EditTemplate(CStr(cmbTemplates.SelectedItem), False, sError) AndAlso sError.Length > 0 Then
+            MsgBox(sError, MsgBoxStyle.Information, Me.Text)
+        End If
     End Sub
 
     Private Sub cmbTemplates_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles cmbTemplates.SelectedIndexChanged

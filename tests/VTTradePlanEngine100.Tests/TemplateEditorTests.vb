@@ -102,9 +102,10 @@ Public Class TemplateEditorTests
     End Sub
 
     ''' <summary>
-    ''' A template made in the editor (New in the manager): a step whose entry condition has the
-    ''' stop with its distance changed, and the step's order. Save writes it, and after the next
-    ''' start the template manager lists it and opens it in the editor with the same steps.
+    ''' A template made in the editor that the trade manager's window opens (Edit beside its template
+    ''' list; New in the editor's template manager): a step whose entry condition has the stop with
+    ''' its distance changed, and the step's order. Save writes it and the window offers it; after
+    ''' the next start the template manager lists it and opens it in the editor with the same steps.
     ''' </summary>
     <Fact>
     Public Sub ATemplateMadeInTheEditorIsSavedAndANewTemplateManagerReadsItBack()
@@ -112,6 +113,15 @@ Public Class TemplateEditorTests
         Dim sError As String = String.Empty
         Dim colSteps As List(Of String) = Nothing
         Dim colListed As List(Of String) = Nothing, colRead As List(Of String) = Nothing
+
+        VTUtility100.modUtilityMain.goGlobals.Mode = enuMode.REAL_MODE
+        oManager.ShowQuickTrade(Nothing)
+        Dim oQuick As frmTradeQuick = Application.OpenForms.OfType(Of frmTradeQuick)().Single()
+        Dim txtSymbol As TextBox = CType(oQuick.Controls.Find("txtOrderSymbol", True).Single(), TextBox)
+        txtSymbol.Text = "IBM"
+        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(txtSymbol, {New KeyEventArgs(Keys.Enter)})
+        oQuick.Menu.MenuItems("mnuView").MenuItems(1).PerformClick()
+        Dim oTradeManager As frmTradeManager = Application.OpenForms.OfType(Of frmTradeManager)().Single(Function(f) f.Visible)
 
         Answer(Of frmTemplateEditor)(Sub(oEditor)
                                          NewTemplate(oEditor, "Breakout")
@@ -124,8 +134,11 @@ Public Class TemplateEditorTests
                                          oEditor.cmdSave.PerformClick()
                                          oEditor.cmdOK.PerformClick()
                                      End Sub)
-        Assert.True(oManager.EditTemplate("Default", False, sError), sError)
+        oTradeManager.cmdEditTemplate.PerformClick()
         Assert.Equal({"1 | Initial Order |  | ", " | Fixed Stop | Buy 100% Limit 1 Points Above Close Day | 2"}, colSteps)
+        Assert.Contains("Breakout", oTradeManager.cmbTemplates.Items.Cast(Of String)())
+        oTradeManager.Close()
+        oQuick.Close()
 
         oManager = RestartBrokerage()
         Answer(Of frmTemplateEditor)(Sub(oEditor)
@@ -242,13 +255,15 @@ Public Class TemplateEditorTests
         VTUtility100.modUtilityMain.goGlobals.Mode = enuMode.LiveTrading
         Using oForm As New Form, oViewer As New ctlTradePlanViewer
             oForm.Controls.Add(oViewer)
-            oViewer.Initialize(ctlTradePlanViewer.enuViewMode.enuReadOnly, False)
             AddHandler oViewer.OnSelectedConditionChanged, Sub(nStep, nCondition, bLocked) colSelected.Add(nStep & "," & nCondition)
-            oViewer.DisplayTradePlan(oTemplate.LongPlan, VTProcess100.modMain.goDPMgr.GetDP("IBM", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, enuPeriodicity.enuPeriodDaily, 1), EvveRen.COrderUtils.DefaultRoute, 1, 0)
-            Assert.Equal(4, oViewer.tdbTradePlan.RowCount)
-            Assert.Equal("Sell 100% Stop 5 Percent Below Prior Fill", CStr(oViewer.tdbTradePlan.Rows(2).Cells("ConditionSummary").Value))
+            ' the trade manager's window sets its viewer up each time it is opened for a plan
+            For i As Integer = 1 To 2
+                oViewer.Initialize(ctlTradePlanViewer.enuViewMode.enuReadOnly, False)
+                oViewer.DisplayTradePlan(oTemplate.LongPlan, VTProcess100.modMain.goDPMgr.GetDP("IBM", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, enuPeriodicity.enuPeriodDaily, 1), EvveRen.COrderUtils.DefaultRoute, 1, 0)
+                Assert.Equal({"1 | Initial Order |  | ", " |  | Buy 100% Market Day | 2", "2 | Sell 100% Stop 5 Percent Below Prior Fill |  | ", " |  | Sell 100% Stop 103.55 GTC | End"}, Shown(oViewer.tdbTradePlan))
+            Next
         End Using
-        Assert.Equal({"1,0"}, colSelected)
+        Assert.Equal({"1,0", "1,0"}, colSelected)
 
         Dim oBreakout As ITradePlanTemplate = oManager.TradePlanTemplate("Default")
         oBreakout.TemplateName = "Breakout"
