@@ -122,6 +122,8 @@ Public Class TemplateEditorTests
         GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(txtSymbol, {New KeyEventArgs(Keys.Enter)})
         oQuick.Menu.MenuItems("mnuView").MenuItems(1).PerformClick()
         Dim oTradeManager As frmTradeManager = Application.OpenForms.OfType(Of frmTradeManager)().Single(Function(f) f.Visible)
+        Application.DoEvents()
+        Assert.Equal("1 | Initial Order |  | ", Shown(oTradeManager.ctlPlanViewer.tdbTradePlan).First())
 
         Answer(Of frmTemplateEditor)(Sub(oEditor)
                                          NewTemplate(oEditor, "Breakout")
