@@ -22,6 +22,7 @@ Public Class frmTemplate
         Me.AcceptButton = cmdOK
         Me.CancelButton = cmdCancel
         Me.FormBorderStyle = FormBorderStyle.FixedDialog
+        Me.StartPosition = FormStartPosition.CenterParent
         Me.ClientSize = New Size(300, 74)
     End Sub
 

@@ -222,8 +222,9 @@ Public Class frmTemplateEditor
         mbShutdown = True
         If mbEditorsInitialized Then
             Dim oIni As New VTUtility100.CIni(CDBUtils.BrokerageDBPath(), CDBUtils.INITableName())
-            ctlLongEditor.Terminate(oIni)
+            ' Both editors keep their layouts under the same names: the long plan's, which is shown first, is kept.
             ctlShortEditor.Terminate(oIni)
+            ctlLongEditor.Terminate(oIni)
             oIni.Dispose()
         End If
         Me.Close()
