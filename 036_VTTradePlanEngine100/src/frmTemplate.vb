@@ -22,11 +22,12 @@ Public Class frmTemplate
         Me.AcceptButton = cmdOK
         Me.CancelButton = cmdCancel
         Me.FormBorderStyle = FormBorderStyle.FixedDialog
+        Me.StartPosition = FormStartPosition.CenterParent
         Me.ClientSize = New Size(300, 74)
     End Sub
 
     Protected Overrides Sub TranslateForm()
-        Me.Text = TL("Save Template As")
+        Me.Text = TL("Template Name")
         lblName.Text = TL("Name")
         cmdOK.Text = TL("OK")
         cmdCancel.Text = TL("Cancel")
