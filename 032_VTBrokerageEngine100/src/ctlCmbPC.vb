@@ -7,7 +7,7 @@ Imports VTUtility100
 ''' Periodicity and Compression.
 ''' </summary>
 Public Class ctlCmbPC
-    Inherits UserControl
+    Inherits ctlBase
 
     Private WithEvents cboPC As ComboBox
     Private ReadOnly mcolPeriods As New List(Of CPeriod)
@@ -21,14 +21,6 @@ Public Class ctlCmbPC
         cboPC.Dock = DockStyle.Fill
         cboPC.DropDownStyle = ComboBoxStyle.DropDownList
         Controls.Add(cboPC)
-    End Sub
-
-    ''' <summary>Takes the place and size of the placeholder label on the label's form.</summary>
-    Public Sub SetControlSize(ByVal lblPlaceholder As Label)
-        Bounds = lblPlaceholder.Bounds
-        Anchor = lblPlaceholder.Anchor
-        TabIndex = lblPlaceholder.TabIndex
-        If lblPlaceholder.Parent IsNot Nothing AndAlso Not lblPlaceholder.Parent.Controls.Contains(Me) Then lblPlaceholder.Parent.Controls.Add(Me)
     End Sub
 
     Public Sub ResetCollection()
