@@ -10,22 +10,17 @@ Imports VTTradePlanEngine100
 ''' (goGlobals.EntitledForOptions); the licence broker refuses every licence.
 ''' </summary>
 Public Class OptionFinderTests
-    Implements IDisposable
+    Inherits ProgramTest
 
-    Private ReadOnly msFolder As String = Path.Combine(Path.GetTempPath(), "OptionFinderTests" & Guid.NewGuid.ToString("N"))
-    Private ReadOnly moCoreLib As VTCore100.CCoreLib
-    Private ReadOnly moBrokerManager As VTBrokerageEngine100.CBrokerManager
     Private ReadOnly moManager As ITradePlanManager
     Private ReadOnly moDP As CNSDPBase
-    Private ReadOnly mcolMessages As New List(Of String)
-    Private ReadOnly moMessageTimer As New System.Windows.Forms.Timer With {.Interval = 50}
 
     Public Sub New()
-        Directory.CreateDirectory(msFolder)
-        modOTError.InitError(msFolder, "Options.log")
-        ClearProgramFiles()
+        ' The program runs in real-time mode, entitled to the option data.
+        VTUtility100.modUtilityMain.goGlobals.Mode = enuMode.REAL_MODE
+        VTUtility100.modUtilityMain.goGlobals.EntitledForOptions = True
         Directory.CreateDirectory(Path.Combine(VTUtility100.modAppUtils.AppPath, "PROFILES"))
-        ' Sixty weekdays up to today around 100, swinging for a volatility (the vendor's chain lists expirations from today on).
+        ' IBM in place of the start's ten days: sixty weekdays up to today around 100, swinging for a volatility (the vendor's chain lists expirations from today on).
         Dim colDays As New List(Of Date)
         Dim dDay As Date = Today
         While colDays.Count < 60
@@ -39,58 +34,30 @@ Public Class OptionFinderTests
         Next
         File.WriteAllLines(Path.Combine(msFolder, "IBM.csv"), colLines)
 
-        DravoNo.modMain.goMouse = New VTUtility100.CBusy
-        DravoNo.modMain.goProcess = New VTCore100.CProcessStatus
-        VTUtility100.modUtilityMain.goGlobals = New VTUtility100.CGlobals With {.Mode = enuMode.REAL_MODE, .EntitledForOptions = True}
-        VTProcess100.modMain.goDataServer = New VTProcess100.CDataServer(msFolder)
-        DravoNo.modMain.goIDataServer = VTProcess100.modMain.goDataServer
-        VTProcess100.modMain.goDPMgr = New VTProcess100.CDPMgr(VTProcess100.modMain.goDataServer, New VTProcess100.CSymbolMgr)
-        VTProcess100.modMain.goAnalyzeServer = New VTProcess100.CAnalyzeServer(VTProcess100.modMain.goDataServer, New VTPatternEngine100.CPatternManager)
-        moCoreLib = New VTCore100.CCoreLib("Default")
-        VTUtility100.modUtilityMain.goOTUtility = moCoreLib
-        modTradePlanEngine.goSecurity = New VTVotingEngine100.CSecurity
-        modTradePlanEngine.gcolTemplates = Nothing
         ' The data library as the start makes it: the vendor over the feed's files, the option data.
         VTUtility100.modUtilityMain.goOmniDataDownload = New OmniDataDownload.COmniDataDownload(msFolder)
         Call New MivoLor.CBatchDownload().Initialize(Path.Combine(msFolder, "Database"), "", "", False)
         MivoLor.modNSDataMain.goSecurity = modTradePlanEngine.goSecurity
         VTUtility100.modUtilityMain.goOptionsDataTracing = New VTUtility100.CTracing("OptionsData")
         VTUtility100.modUtilityMain.goOptionsDataManager = New MivoLor.COptionsDataManager
-        moBrokerManager = New VTBrokerageEngine100.CBrokerManager(VTProcess100.modMain.goDPMgr, VTProcess100.modMain.goAnalyzeServer, moCoreLib)
-        VTUtility100.modUtilityMain.goBrokerManager = moBrokerManager
-        moBrokerManager.Initialize(Nothing, VTProcess100.modMain.goDPMgr, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, 0)
-        moManager = moBrokerManager.TradePlanManager
+        moManager = StartBrokerage()
 
         moDP = VTProcess100.modMain.goDPMgr.GetDP("IBM", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, enuPeriodicity.enuPeriodDaily, 1)
         Assert.True(VTUtility100.modUtilityMain.goOptionsDataManager.UpdateOptionable("IBM", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, True, True, True))
-        ' The message boxes the windows show are read and closed as they come (Mono's message box is a form).
-        AddHandler moMessageTimer.Tick, Sub()
-                                            For Each oBox As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType().Name = "MessageBoxForm").ToList()
-                                                mcolMessages.Add(CStr(oBox.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(oBox)))
-                                                oBox.Close()
-                                            Next
-                                        End Sub
-        moMessageTimer.Start()
+        AnswerMessageBoxes(AddressOf MessageText)
     End Sub
 
-    Public Sub Dispose() Implements IDisposable.Dispose
-        moMessageTimer.Dispose()
+    Public Overrides Sub Dispose()
         For Each oForm As Form In Application.OpenForms.Cast(Of Form).ToList()
             oForm.Dispose()
         Next
-        moBrokerManager.Shutdown()
-        ClearProgramFiles()
-        Directory.Delete(msFolder, True)
+        MyBase.Dispose()
     End Sub
 
-    Private Shared Sub ClearProgramFiles()
-        Dim sApp As String = VTUtility100.modAppUtils.AppPath
-        File.Delete(Path.Combine(sApp, "Brokerage.vtd"))
-        File.Delete(Path.Combine(sApp, "PaperBroker.dat"))
-        For Each sName As String In {"Long Call", "Long Put"}
-            File.Delete(Path.Combine(sApp, "TradePlans", sName & ".ott"))
-        Next
-    End Sub
+    ''' <summary>The option templates the tests add.</summary>
+    Protected Overrides Function ProgramFiles() As IEnumerable(Of String)
+        Return {"Long Call", "Long Put"}.Select(Function(sName) Path.Combine(VTUtility100.modAppUtils.AppPath, "TradePlans", sName & ".ott"))
+    End Function
 
     ''' <summary>An option template whose long plan buys one option (at the money, the nearest expiration) and whose short plan buys the other kind.</summary>
     Private Function OptionTemplate(ByVal sName As String, ByVal bCall As Boolean) As ITradePlanTemplate

@@ -54,7 +54,7 @@ Public Class TemplateEditorTests
     Private Shared Function Message(ByVal oAction As Action) As String
         Dim sText As String = Nothing
         Answer(Of Form)(Sub(oBox)
-                            sText = oBox.Text & ": " & CStr(oBox.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(oBox))
+                            sText = oBox.Text & ": " & MessageText(oBox)
                             oBox.Close()
                         End Sub)
         oAction()

@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Threading
 Imports DravoNo
 Imports VTTradePlanEngine100
 
@@ -9,110 +8,45 @@ Imports VTTradePlanEngine100
 ''' settings and the main window.
 ''' </summary>
 Public Class ThrottleBasketTests
-    Implements IDisposable
+    Inherits ProgramTest
 
-    Private Const ACCOUNT As String = "Paper"
-    Private ReadOnly msFolder As String = Path.Combine(Path.GetTempPath(), "ThrottleBasketTests" & Guid.NewGuid.ToString("N"))
-    Private ReadOnly moCoreLib As VTCore100.CCoreLib
     Private ReadOnly moMain As New Form
-    Private moBrokerManager As VTBrokerageEngine100.CBrokerManager
-    Private ReadOnly masMessages As New List(Of String)
-    Private ReadOnly moAnswer As New System.Windows.Forms.Timer With {.Interval = 100}
 
     Public Sub New()
-        Directory.CreateDirectory(msFolder)
-        modOTError.InitError(msFolder, "Throttle.log")
-        ClearProgramFiles()
-        ' Ten trading days from Monday 1 January 2024: IBM closes 100 … 109, MSFT 200 … 209, AAPL 50 … 59.
-        For Each oSymbol In {Tuple.Create("IBM", 100), Tuple.Create("MSFT", 200), Tuple.Create("AAPL", 50)}
-            Dim colLines As New List(Of String) From {"Date,Time,Open,High,Low,Close,Volume"}
-            Dim dDay As Date = #1/1/2024#
-            For i As Integer = 0 To 9
-                Dim n As Integer = oSymbol.Item2 + i
-                colLines.Add(String.Format("{0:yyyy-MM-dd},,{1},{2},{3},{4},1000", dDay, n, n + 1, n - 1, n))
-                dDay = dDay.AddDays(If(dDay.DayOfWeek = DayOfWeek.Friday, 3, 1))
-            Next
-            File.WriteAllLines(Path.Combine(msFolder, oSymbol.Item1 & ".csv"), colLines)
-            File.WriteAllText(Path.Combine(msFolder, oSymbol.Item1 & ".ticks"), "")
-        Next
+        ' On the same days as IBM: MSFT closes 200 … 209, AAPL 50 … 59.
+        WriteBars("MSFT", 200)
+        WriteBars("AAPL", 50)
 
         DravoNo.modMain.gdelCreatePlottable = Function(sProgId) CType(Activator.CreateInstance(sProgId.Substring(0, sProgId.IndexOf("."c)), sProgId).Unwrap(), CPlottableBase)
-        DravoNo.modMain.goProcess = New VTCore100.CProcessStatus
-        DravoNo.modMain.goMouse = New VTUtility100.CBusy
-        VTUtility100.modUtilityMain.goGlobals = New VTUtility100.CGlobals
         VTUtility100.modUtilityMain.goGlobals.goIni = New VTUtility100.CIni(Path.Combine(msFolder, "VelmeVik.otd"))
         VTUtility100.modUtilityMain.goGlobals.MainPeriodicity = enuPeriodicity.enuPeriodDaily
         VTUtility100.modUtilityMain.goGlobals.MainCompression = 1
-        VTProcess100.modMain.goDataServer = New VTProcess100.CDataServer(msFolder)
-        DravoNo.modMain.goIDataServer = VTProcess100.modMain.goDataServer
-        VTProcess100.modMain.goDPMgr = New VTProcess100.CDPMgr(VTProcess100.modMain.goDataServer, New VTProcess100.CSymbolMgr)
-        VTProcess100.modMain.goAnalyzeServer = New VTProcess100.CAnalyzeServer(VTProcess100.modMain.goDataServer, New VTPatternEngine100.CPatternManager)
-        moCoreLib = New VTCore100.CCoreLib("Default")
-        VTUtility100.modUtilityMain.goOTUtility = moCoreLib
         VTUtility100.modUtilityMain.goOTProcessCallback = New VTCore100.CProcessCallback
         VTCore100.modCore.goUserInterface = New VTCore100.CUserInterface
         VTUtility100.modUtilityMain.goMainWindow = New VTCore100.CWindowInfo(moMain)
-        modTradePlanEngine.goSecurity = New VTVotingEngine100.CSecurity
-        modTradePlanEngine.gcolTemplates = Nothing
-        ' The user's answer to each message box: it is read and the box closed.
-        AddHandler moAnswer.Tick, Sub()
-                                      For Each oBox As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType.Name = "MessageBoxForm").ToList()
-                                          masMessages.Add(oBox.Text)
-                                          oBox.Close()
-                                      Next
-                                  End Sub
-        moAnswer.Start()
+        ' The user's answer to each message box: its title is read and the box closed.
+        AnswerMessageBoxes(Function(oBox) oBox.Text)
     End Sub
 
-    Public Sub Dispose() Implements IDisposable.Dispose
-        moAnswer.Dispose()
+    Public Overrides Sub Dispose()
         For Each oForm As Form In Application.OpenForms.Cast(Of Form).ToList()
             If oForm IsNot moMain Then oForm.Dispose()
         Next
-        If moBrokerManager IsNot Nothing Then moBrokerManager.Shutdown()
+        MyBase.Dispose()
         moMain.Dispose()
-        VTProcess100.modMain.goDataServer.Disconnect()
-        ClearProgramFiles()
-        Directory.Delete(msFolder, True)
     End Sub
 
-    ''' <summary>The brokerage's files beside the program: its database, the paper broker's state, today's logs.</summary>
-    Private Shared Sub ClearProgramFiles()
-        Dim sApp As String = VTUtility100.modAppUtils.AppPath
-        File.Delete(Path.Combine(sApp, "Brokerage.vtd"))
-        File.Delete(Path.Combine(sApp, "PaperBroker.dat"))
-        File.Delete(LogFile("TradeThrottle"))
-        File.Delete(LogFile("TradeBasket"))
-        File.Delete(LogFile("ThrottleChoke"))
-    End Sub
+    ''' <summary>Today's logs of the throttle and the basket.</summary>
+    Protected Overrides Function ProgramFiles() As IEnumerable(Of String)
+        Return {LogFile("TradeThrottle"), LogFile("TradeBasket"), LogFile("ThrottleChoke")}
+    End Function
 
     Private Shared Function LogFile(ByVal sLog As String) As String
         Return Path.Combine(VTUtility100.modAppUtils.AppPath, "Brokerage", "Logs", Now.ToString("MMddyy") & "_" & sLog & ".txt")
     End Function
 
-    ''' <summary>The program's start: the broker manager, initialized, as goBrokerManager.</summary>
-    Private Function StartBrokerage() As ITradePlanManager
-        moBrokerManager = New VTBrokerageEngine100.CBrokerManager(VTProcess100.modMain.goDPMgr, VTProcess100.modMain.goAnalyzeServer, moCoreLib)
-        VTUtility100.modUtilityMain.goBrokerManager = moBrokerManager
-        moBrokerManager.Initialize(Nothing, VTProcess100.modMain.goDPMgr, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, 0)
-        Return moBrokerManager.TradePlanManager
-    End Function
-
-    Private Function Broker() As IBrokerClient
-        Return moBrokerManager.DefaultBroker
-    End Function
-
     Private Shared Function Daily(ByVal sSymbol As String) As CNSDPBase
         Return VTProcess100.modMain.goDPMgr.GetDP(sSymbol, "US", "NYSE", enuSymbolType.enuSymbolTypeStock, enuPeriodicity.enuPeriodDaily, 1)
-    End Function
-
-    Private Shared Function WaitFor(ByVal fnDone As Func(Of Boolean)) As Boolean
-        For i As Integer = 1 To 100
-            If fnDone() Then Return True
-            Application.DoEvents()
-            Thread.Sleep(20)
-        Next
-        Return fnDone()
     End Function
 
     Private Shared Function OpenForm(ByVal sText As String) As Form
@@ -180,7 +114,7 @@ Public Class ThrottleBasketTests
         Assert.True(oManager.HasActiveTradePlan(ACCOUNT, "IBM", "US", "NYSE", enuSymbolType.enuSymbolTypeStock))
         Assert.True(oManager.ThrottleTrades.Values.Single().bLong)
         Assert.Contains("IBM, NYSE: Trade Plan (Default) submitted via Trade Throttle; Action: Buy, Quantity: 45, Last: 109.", File.ReadAllText(LogFile("TradeThrottle")))
-        Assert.Empty(masMessages)
+        Assert.Empty(mcolMessages)
     End Sub
 
     <Fact>
@@ -202,7 +136,7 @@ Public Class ThrottleBasketTests
         Assert.Equal(3, Broker.HistOrderCollection.Orders.Count)
         Assert.False(oBasket.Visible)
         Assert.Contains("MSFT, NYSE Traded Basket Symbol; Group: Tech, Quantity: 20 Price: $209", File.ReadAllText(LogFile("TradeBasket")))
-        Assert.Empty(masMessages)
+        Assert.Empty(mcolMessages)
     End Sub
 
     <Fact>
@@ -215,8 +149,8 @@ Public Class ThrottleBasketTests
 
         ' the basket's one symbol is in trade already: it starts unselected, and nothing is left to trade
         TradeBasket(oManager, "Held", "IBM")
-        Assert.True(WaitFor(Function() masMessages.Count = 1))
-        Assert.Equal("Trade Basket Failure", masMessages(0))
+        Assert.True(WaitFor(Function() mcolMessages.Count = 1))
+        Assert.Equal("Trade Basket Failure", mcolMessages(0))
         Assert.DoesNotContain(Application.OpenForms.Cast(Of Form), Function(f) f.Text = "Trade Basket - Held")
         Assert.Equal(1, Broker.HistOrderCollection.Orders.Count)
         Assert.Equal(10.0F, Position("IBM"))

@@ -11,25 +11,15 @@ Public Class TradeWindowTests
     Inherits ProgramTest
 
     Private ReadOnly moManager As ITradePlanManager
-    Private ReadOnly mcolMessages As New List(Of String)
-    Private ReadOnly moMessageTimer As New System.Windows.Forms.Timer With {.Interval = 50}
 
     Public Sub New()
         ' The program runs in real-time mode (the start sets it).
         VTUtility100.modUtilityMain.goGlobals.Mode = enuMode.REAL_MODE
         moManager = StartBrokerage()
-        ' The message boxes the windows show are read and closed as they come (Mono's message box is a form).
-        AddHandler moMessageTimer.Tick, Sub()
-                                            For Each oBox As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType().Name = "MessageBoxForm").ToList()
-                                                mcolMessages.Add(CStr(oBox.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(oBox)))
-                                                oBox.Close()
-                                            Next
-                                        End Sub
-        moMessageTimer.Start()
+        AnswerMessageBoxes(AddressOf MessageText)
     End Sub
 
     Public Overrides Sub Dispose()
-        moMessageTimer.Dispose()
         MyBase.Dispose()
         For Each oForm As Form In Application.OpenForms.Cast(Of Form).ToList()
             oForm.Dispose()
