@@ -38,7 +38,7 @@ namespace RalvaTro
         /// <summary>Every area: the short ones, then the lists, the chart book, the charts and the file menus.</summary>
         private KeyValuePair<string, Action>[] FullAreas()
         {
-            return ShortAreas().Concat(new[] { Area("Edit List", TestEditList), Area("Chart Book", mnuTestChartBookClick), Area("Charting", mnuTestChartingClick), Area("File Menus", TestFileMenus) }).ToArray();
+            return ShortAreas().Concat(new[] { Area("Edit List", TestEditList), Area("Chart Book", TestChartBook), Area("Charting", TestCharting), Area("File Menus", TestFileMenus) }).ToArray();
         }
 
         private void RunAreas(IEnumerable<KeyValuePair<string, Action>> colAreas)

@@ -380,66 +380,77 @@ namespace RalvaTro
         /// <summary>
         /// Test &gt; Chart Book: the chart book's popup jobs once, on a symbol of the map (the one
         /// right-clicked last, else the first on the map, else the first of the data feed), each
-        /// step's result in the program's log: a new page, a chart added, the layout copied to a
-        /// new page, that page renamed, printed to a file and deleted, then the new page deleted.
+        /// step and whether it held in the program's log: a new page, a chart added, the layout
+        /// copied to a new page, that page renamed, printed to a file and deleted, then the new
+        /// page deleted.
         /// </summary>
         public void mnuTestChartBookClick()
         {
+            RunArea("Chart Book", TestChartBook);
+        }
+
+        private void TestChartBook()
+        {
             CBook oBook = Book();
             string sSymbol = TestSymbol();
-            modOTError.Log("Test Chart Book: symbol {0}", sSymbol);
+            int nPages = oBook.Pages.Count;
             CPage oPage = oBook.NewPage();
-            modOTError.Log("New Page: '{0}' is the current page of {1}", oPage.Name, oBook.Pages.Count);
+            Step(string.Format("New Page: '{0}' is the current page of {1}", oPage.Name, oBook.Pages.Count), oBook.CurrentPage == oPage && oBook.Pages.Count == nPages + 1);
             CChart oChart = oBook.AddChart(sSymbol);
-            if (oChart == null)
+            if (!Step(oChart == null ? string.Format("Add: no bars for {0}", sSymbol) : string.Format("Add: '{0}' holds {1}, {2} bars, window open: {3}", oPage.Name, oChart.Caption(), oChart.Data.NumRec, oChart.Window != null),
+                oChart != null && oPage.Charts.Contains(oChart) && oChart.Window != null))
             {
-                modOTError.Log("Add: no bars for {0}", sSymbol);
                 oBook.DeletePage(oPage);
                 return;
             }
-            modOTError.Log("Add: '{0}' holds {1}, {2} bars, window open: {3}", oPage.Name, oChart.Caption(), oChart.Data.NumRec, oChart.Window != null);
             CPage oCopy = oBook.CopyLayout();
-            modOTError.Log("Copy Layout: '{0}' holds {1} at {2}; '{3}' closed: {4}", oCopy.Name, string.Join(", ", oCopy.Charts.ConvertAll(c => c.Caption())), oCopy.Charts[0].Bounds, oPage.Name, oChart.Window == null);
-            oBook.RenamePage(oCopy, modLocalize.TL("Test Page"));
-            modOTError.Log("Rename: '{0}'", oCopy.Name);
+            Step(string.Format("Copy Layout: '{0}' holds {1} at {2}; '{3}' closed: {4}", oCopy.Name, string.Join(", ", oCopy.Charts.ConvertAll(c => c.Caption())), oCopy.Charts[0].Bounds, oPage.Name, oChart.Window == null),
+                oCopy.Charts.Count == 1 && oCopy.Charts[0].Caption() == oChart.Caption() && oCopy.Charts[0].Bounds == oChart.Bounds && oChart.Window == null);
+            string sName = modLocalize.TL("Test Page");
+            oBook.RenamePage(oCopy, sName);
+            Step(string.Format("Rename: '{0}'", oCopy.Name), oCopy.Name == sName);
             string sFile = System.IO.Path.Combine(modAppUtils.AppPath, "Prints", oCopy.Name + ".ps");
             try
             {
                 PrintPage(oCopy, sFile);
-                modOTError.Log("Print: {0} ({1} bytes)", sFile, new System.IO.FileInfo(sFile).Length);
+                Step(string.Format("Print: {0} ({1} bytes)", sFile, new System.IO.FileInfo(sFile).Length), new System.IO.FileInfo(sFile).Length > 0);
             }
             catch (System.Exception ex)
             {
-                modOTError.Log("Print: failed: {0}", ex.Message);
+                Step("Print: " + ex.Message, false);
             }
             CChart oCopied = oCopy.Charts[0];
             oBook.DeletePage(oCopy);
-            modOTError.Log("Delete: {0} pages, its chart closed: {1}, current page '{2}'", oBook.Pages.Count, oCopied.Window == null, oBook.CurrentPage?.Name);
+            Step(string.Format("Delete: {0} pages, its chart closed: {1}, current page '{2}'", oBook.Pages.Count, oCopied.Window == null, oBook.CurrentPage?.Name),
+                !oBook.Pages.Contains(oCopy) && oCopied.Window == null);
             oBook.DeletePage(oPage);
-            modOTError.Log("Delete: {0} pages, current page '{1}'", oBook.Pages.Count, oBook.CurrentPage?.Name);
+            Step(string.Format("Delete: {0} pages, current page '{1}'", oBook.Pages.Count, oBook.CurrentPage?.Name), oBook.Pages.Count == nPages);
         }
 
         /// <summary>
         /// Test &gt; Charting: a chart of the test symbol (see Test &gt; Chart Book) opens with its
         /// bars; a rectangle (022) over its last ten bars is drawn on it, dragged with the mouse by
         /// its top edge and drawn again; the broker manager's trade-plan plots are asked for it.
-        /// Each step's result goes to the program's log; the chart stays open.
+        /// Each step and whether it held go to the program's log; the chart stays open.
         /// </summary>
         public void mnuTestChartingClick()
         {
+            RunArea("Charting", TestCharting);
+        }
+
+        private void TestCharting()
+        {
             string sSymbol = TestSymbol();
             CChart oChart = CChart.OfSymbol(sSymbol);
-            if (oChart == null)
-            {
-                modOTError.Log("Test Charting: no bars for {0}", sSymbol);
+            if (!Step("the bars of " + sSymbol, oChart != null))
                 return;
-            }
             oChart.Bounds = new System.Drawing.Rectangle(Book().Bounds.Right + 10, Book().Bounds.Top, oChart.Bounds.Width, oChart.Bounds.Height);
             oChart.Open(MainWindow());
             oChart.Window.Refresh();
             CNSDPBase oDP = oChart.Data;
             TypeUserScale tScale = oChart.get_UserScales(enuScaleTypes.enuScaleDevice);
-            modOTError.Log("Test Charting: {0} open with {1} bars, showing {2} (prices {3:0.##} to {4:0.##})", oChart.Caption(), oDP.NumRec, oChart.NumRec, tScale.tUserScale.fOriginY, tScale.tUserScale.fOriginY + tScale.tUserScale.fHeight);
+            Step(string.Format("{0} open with {1} bars, showing {2} (prices {3:0.##} to {4:0.##})", oChart.Caption(), oDP.NumRec, oChart.NumRec, tScale.tUserScale.fOriginY, tScale.tUserScale.fOriginY + tScale.tUserScale.fHeight),
+                oChart.Window != null && oDP.NumRec > 0 && oChart.NumRec > 0);
 
             int nFirst = System.Math.Max(0, oDP.NumRec - 10), nLast = oDP.NumRec - 1;
             float fLow = float.MaxValue, fHigh = float.MinValue;
@@ -455,7 +466,7 @@ namespace RalvaTro
             oRectangle.SetProperties((short)VTGraphs100.enuOPProperties.Value2, fHigh);
             oChart.AddGraph(oRectangle, enuPCDChartZone.enuChartZonePricePlot);
             oChart.Window.Refresh();
-            modOTError.Log("Drawing object: {0} from {1:d} at {2} to {3:d} at {4}", oRectangle.Name, oDP.get_Date(nFirst), fLow, oDP.get_Date(nLast), fHigh);
+            Step(string.Format("Drawing object: {0} from {1:d} at {2} to {3:d} at {4}", oRectangle.Name, oDP.get_Date(nFirst), fLow, oDP.get_Date(nLast), fHigh), oChart.Graphs.Contains(oRectangle));
 
             // The mouse takes the rectangle by the middle of its top edge and drags it three bars right and 20 pixels down.
             float fX = 0, fY = 0;
@@ -466,16 +477,15 @@ namespace RalvaTro
             oChart.MouseMove(MouseButtons.Left, Keys.None, nX + 3 * nSpacing, nY + 20);
             oChart.MouseUp(MouseButtons.Left, Keys.None, nX + 3 * nSpacing, nY + 20);
             oChart.Window.Refresh();
-            modOTError.Log("Mouse: taken {0}; now from {1:d} at {2} to {3:d} at {4}, still on the chart: {5}", bTaken,
-                oRectangle.GetProperties((short)VTGraphs100.enuOPProperties.Date1), oRectangle.GetProperties((short)VTGraphs100.enuOPProperties.Value1),
+            object oDate1 = oRectangle.GetProperties((short)VTGraphs100.enuOPProperties.Date1);
+            Step(string.Format("Mouse: taken {0}; now from {1:d} at {2} to {3:d} at {4}, still on the chart: {5}", bTaken,
+                oDate1, oRectangle.GetProperties((short)VTGraphs100.enuOPProperties.Value1),
                 oRectangle.GetProperties((short)VTGraphs100.enuOPProperties.Date2), oRectangle.GetProperties((short)VTGraphs100.enuOPProperties.Value2),
-                oChart.Graphs.Contains(oRectangle));
+                oChart.Graphs.Contains(oRectangle)), bTaken && !Equals(oDate1, oDP.get_Date(nFirst)) && oChart.Graphs.Contains(oRectangle));
 
             IBrokerManager oBroker = modUtilityMain.goBrokerManager;
-            if (oBroker == null)
-                modOTError.Log("Trade plans: there is no broker manager");
-            else
-                modOTError.Log("Trade plans: the broker manager drew for chart {0}, chevron area {1} pixels", oChart.ChartID, oBroker.ChevronAreaWidth(oChart.ChartID, oChart, oDP));
+            if (Step("the broker manager", oBroker != null))
+                Step(string.Format("Trade plans: the broker manager drew for chart {0}, chevron area {1} pixels", oChart.ChartID, oBroker.ChevronAreaWidth(oChart.ChartID, oChart, oDP)), true);
         }
 
         /// <summary>The symbol of the Test menu's chart jobs: the one right-clicked last on the map, else the first on the map, else the data feed's first.</summary>
@@ -638,7 +648,7 @@ namespace RalvaTro
         /// <summary>Smoke: one quick area of each kind in turn: the data, the map and the charts.</summary>
         public void mnuTestSmokeClick()
         {
-            RunAreas(new[] { Area("Data Feeds", TestDataFeeds), Area("Sizing", TestSizing), Area("Chart Book", mnuTestChartBookClick) });
+            RunAreas(new[] { Area("Data Feeds", TestDataFeeds), Area("Sizing", TestSizing), Area("Chart Book", TestChartBook) });
         }
 
         public void mnuTestTBOsClick()
