@@ -223,8 +223,8 @@ namespace RalvaTro.Tests
                 CPlayback oPlayback = moWorld.Playback;
                 Point oControl = new Point(((CUserInterface)modCore.goUserInterface).PlaybackBounds.X + 4, ((CUserInterface)modCore.goUserInterface).PlaybackBounds.Y + 4);
                 RightClickAt(form, oControl);
-                Choose(form, "mnuPopupPlayback", "mnuPopupPlaybackProperties", Typing("20"));
-                Assert.Equal(20, oPlayback.Interval);
+                Choose(form, "mnuPopupPlayback", "mnuPopupPlaybackProperties", Typing("300"));
+                Assert.Equal(300, oPlayback.Interval);
                 RightClickAt(form, oControl);
                 Assert.False(form.mnuPopupPlaybackPause.Enabled);
                 Choose(form, "mnuPopupPlayback", "mnuPopupPlaybackPlay");
