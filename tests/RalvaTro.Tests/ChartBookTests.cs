@@ -22,6 +22,7 @@ namespace RalvaTro.Tests
             VTProcess100.modMain.goDataServer = new VTProcess100.CDataServer(msFolder);
             VTProcess100.modMain.goDPMgr = new VTProcess100.CDPMgr(VTProcess100.modMain.goDataServer, new VTProcess100.CSymbolMgr());
             VTVotingEngine100.modVotingEngine.goSecurity = new VTVotingEngine100.CSecurity();
+            VTUtility100.modUtilityMain.goGlobals = new VTUtility100.CGlobals();
             modCore.goTransform = new CTransform();
             modCore.goTransform.LoadUserPreferences(false);
             modCore.goUserInterface = new CUserInterface();

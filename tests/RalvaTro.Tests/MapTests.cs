@@ -20,6 +20,7 @@ namespace RalvaTro.Tests
         {
             File.Delete(Path.Combine(VTUtility100.modAppUtils.AppPath, "VelmeVik.otd"));
             VTVotingEngine100.modVotingEngine.goSecurity = new VTVotingEngine100.CSecurity();
+            VTUtility100.modUtilityMain.goGlobals = new VTUtility100.CGlobals();
             modCore.goTransform = new CTransform();
             modCore.goTransform.LoadUserPreferences(false);
             modCore.goUserInterface = new CUserInterface();
