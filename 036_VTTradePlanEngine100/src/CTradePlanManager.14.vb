@@ -381,6 +381,31 @@ Partial Public Class CTradePlanManager
     End Function
 
     ''' <summary>
+    ''' The plan for an order from a chart: the default template's side for the action (a custom
+    ''' plan when there is none), set up on the chart's symbol (oSymbol); Nothing, with sError, when
+    ''' the symbol is not known.
+    ''' </summary>
+    Private Function ChartOrderPlan(ByVal oOrderSupport As IOrderSupport, ByVal oDP As CNSDPBase, ByVal dEntryPrice As Double, ByVal nOrderAction As IOrder.enuOrderAction, _
+                                    ByVal sProfile As String, ByVal bDragging As Boolean, ByVal nOrderType As IOrder.enuOrderType, _
+                                    ByRef oSymbol As INSSymbol, ByRef sError As String) As ITradePlan
+        Dim oTemplate As ITradePlanTemplate
+        Dim oPlan As ITradePlan
+
+        If Not moOTUtility.GetSymbolInfo(oDP.Symbol, oDP.Country, oSymbol) OrElse oSymbol Is Nothing Then
+            sError = TL("Could not obtain symbol information for the symbol. " & vbCrLf & "Ensure this is not a composite chart or custom symbol of some kind.")
+            Return Nothing
+        End If
+        oTemplate = DetermineTemplate(msDefaultTemplate, sProfile, oDP)
+        If oTemplate Is Nothing Then
+            oPlan = CreateCustomPlan(oOrderSupport, oDP, False, nOrderAction = IOrder.enuOrderAction.enuBuy)
+        Else
+            oPlan = If(nOrderAction = IOrder.enuOrderAction.enuBuy, oTemplate.LongPlan, oTemplate.ShortPlan)
+        End If
+        SetupTradePlan(oPlan, oSymbol, oDP, sProfile, bDragging, nOrderType, dEntryPrice, String.Empty)
+        Return oPlan
+    End Function
+
+    ''' <summary>
     ''' Opens the trade plan of a chart for the user: in the Trade Manager, or in the Quick Trade
     ''' window for the quick interface, with a plan from the default template (or a custom one when
     ''' there is none).
@@ -389,7 +414,6 @@ Partial Public Class CTradePlanManager
                                              ByVal nOrderAction As IOrder.enuOrderAction, ByVal sProfile As String, ByVal bDragging As Boolean, _
                                              ByVal nTradeInterface As modBrokerageUtility.enuTradeInterface, ByVal nOrderType As IOrder.enuOrderType, ByRef sError As String) As Boolean
         Dim oSymbol As INSSymbol = Nothing
-        Dim oTemplate As ITradePlanTemplate
         Dim oPlan As ITradePlan
         Dim oPosManager As IPositionManager
         Dim colTemplates As List(Of String)
@@ -403,17 +427,8 @@ Partial Public Class CTradePlanManager
             Return UpdateQuickTradeInternal(oDP, nEntryRec, dEntryPrice, nOrderAction, sProfile, bDragging, nOrderType, False, moClient.DefaultAccount.AccountName)
         End If
 
-        If Not moOTUtility.GetSymbolInfo(oDP.Symbol, oDP.Country, oSymbol) OrElse oSymbol Is Nothing Then
-            sError = TL("Could not obtain symbol information for the symbol. " & vbCrLf & "Ensure this is not a composite chart or custom symbol of some kind.")
-            Return False
-        End If
-        oTemplate = DetermineTemplate(msDefaultTemplate, sProfile, oDP)
-        If oTemplate Is Nothing Then
-            oPlan = CreateCustomPlan(oOrderSupport, oDP, False, nOrderAction = IOrder.enuOrderAction.enuBuy)
-        Else
-            oPlan = If(nOrderAction = IOrder.enuOrderAction.enuBuy, oTemplate.LongPlan, oTemplate.ShortPlan)
-        End If
-        SetupTradePlan(oPlan, oSymbol, oDP, sProfile, bDragging, nOrderType, dEntryPrice, String.Empty)
+        oPlan = ChartOrderPlan(oOrderSupport, oDP, dEntryPrice, nOrderAction, sProfile, bDragging, nOrderType, oSymbol, sError)
+        If oPlan Is Nothing Then Return False
         oPlan.ExtendPlan(oOrderSupport, oDP, False, Nothing)
 
         oPosManager = moClient.OpenPositionCollection.Position(oPlan.AccountName, oPlan.Symbol, oPlan.Country, oPlan.Exchange, oPlan.SymbolType)
@@ -442,20 +457,8 @@ Partial Public Class CTradePlanManager
     Private Function CreateTradePlanRemoteMode(ByVal oOrderSupport As IOrderSupport, ByVal oDP As CNSDPBase, ByVal nEntryRec As Integer, ByVal dEntryPrice As Double, _
                                                ByVal nOrderAction As IOrder.enuOrderAction, ByVal sProfile As String, ByVal bDragging As Boolean, _
                                                ByVal nOrderType As IOrder.enuOrderType, ByRef sError As String) As Boolean
-        Dim oSymbol As INSSymbol = Nothing
-        Dim oTemplate As ITradePlanTemplate = DetermineTemplate(msDefaultTemplate, sProfile, oDP)
-        Dim oPlan As ITradePlan
-
-        If Not moOTUtility.GetSymbolInfo(oDP.Symbol, oDP.Country, oSymbol) OrElse oSymbol Is Nothing Then
-            sError = TL("Could not obtain symbol information for the symbol. " & vbCrLf & "Ensure this is not a composite chart or custom symbol of some kind.")
-            Return False
-        End If
-        If oTemplate Is Nothing Then
-            oPlan = CreateCustomPlan(oOrderSupport, oDP, False, nOrderAction = IOrder.enuOrderAction.enuBuy)
-        Else
-            oPlan = If(nOrderAction = IOrder.enuOrderAction.enuBuy, oTemplate.LongPlan, oTemplate.ShortPlan)
-        End If
-        SetupTradePlan(oPlan, oSymbol, oDP, sProfile, bDragging, nOrderType, dEntryPrice, String.Empty)
+        Dim oPlan As ITradePlan = ChartOrderPlan(oOrderSupport, oDP, dEntryPrice, nOrderAction, sProfile, bDragging, nOrderType, Nothing, sError)
+        If oPlan Is Nothing Then Return False
         If moTradePlanRemoteCopy Is Nothing Then moTradePlanRemoteCopy = New frmTradePlanSetupRemote
         moTradePlanRemote = moTradePlanRemoteCopy
         ' The dialog places itself over the active chart, given in screen coordinates.
