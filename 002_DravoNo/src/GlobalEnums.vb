@@ -62,8 +62,6 @@ Public Enum enuSymbolType
     enuSecurity = enuSymbolTypeStock
     enuActive = enuSymbolTypeStock
     enuClassification = enuSymbolTypeGroup
-    CryptoCFD = enuSymbolTypeStock
-    FutureCFD = enuSymbolTypeFuture
     ' Members the other parts use that this list lacked
     SYMBOL_BATS_ETFS = 15
     SYMBOL_NYSE_EURONEXT_ETFS = 16
@@ -76,9 +74,11 @@ Public Enum enuSymbolType
     enuContinuousContainer = 25
     enuStockDividendAdjusted = 26
     enuMergerAdjusted = 27
+    CryptoCFD = 28
     enuCombination = 29
     enuFundDerivative = 30
     SymbolType_OptionPointer = enuSymbolTypeOption
+    FutureCFD = 31
     enuImplVol = 32
     enuOptionsModeled = 33
     enuFundamental = 34

@@ -114,6 +114,9 @@ Public Class ThrottleBasketTests
         Assert.True(oManager.HasActiveTradePlan(ACCOUNT, "IBM", "US", "NYSE", enuSymbolType.enuSymbolTypeStock))
         Assert.True(oManager.ThrottleTrades.Values.Single().bLong)
         Assert.Contains("IBM, NYSE: Trade Plan (Default) submitted via Trade Throttle; Action: Buy, Quantity: 45, Last: 109.", File.ReadAllText(LogFile("TradeThrottle")))
+        ' Choke: only crypto and future CFDs get a choke stop, so the stock keeps its own
+        Find(Of Button)(oThrottle, "cmdChoke").PerformClick()
+        Assert.Contains("IBM, NYSE: Failed to update choke stop. Symbol type is not supported.", File.ReadAllText(LogFile("ThrottleChoke")))
         Assert.Empty(mcolMessages)
     End Sub
 
