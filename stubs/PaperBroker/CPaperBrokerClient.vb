@@ -181,7 +181,7 @@ Public Class CPaperBrokerClient
             SetTrail(oOrder)
             moOpenOrders.AddOrder(oOrder.OrderNumber, oOrder)
             SetPending(oOrder)
-            Watch(oOrder)
+            Watch(oOrder.Symbol, oOrder.Country, oOrder.Exchange, oOrder.SymbolType)
             SaveState()
             RaiseOrder(oOrder, Sub(n) n.OrderSubmitted(oOrder))
 
@@ -448,12 +448,12 @@ Public Class CPaperBrokerClient
         Return Now
     End Function
 
-    ''' <summary>Asks the data manager for the trades of the order's symbol.</summary>
-    Private Sub Watch(ByVal oOrder As IOrder)
-        Dim sKey As String = PriceKey(oOrder.Symbol, oOrder.Country, oOrder.Exchange, oOrder.SymbolType)
+    ''' <summary>Asks the data manager for the trades of a symbol that an order or a position is in.</summary>
+    Private Sub Watch(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType)
+        Dim sKey As String = PriceKey(sSymbol, sCountry, sExchange, nSymbolType)
         If moDataManager Is Nothing OrElse mcolWatched.Contains(sKey) Then Exit Sub
         mcolWatched.Add(sKey)
-        moDataManager.NotifyTicks(oOrder.Symbol, oOrder.Country, oOrder.Exchange, oOrder.SymbolType, Me)
+        moDataManager.NotifyTicks(sSymbol, sCountry, sExchange, nSymbolType, Me)
     End Sub
 
     ''' <summary>Trades of a watched symbol: each one, in turn, may fill the working orders in it.</summary>
@@ -470,7 +470,10 @@ Public Class CPaperBrokerClient
         Price(oRTData.Symbol, oRTData.Country, oRTData.Exchange, oRTData.SymbolType, moDataManager.GetRTFieldValueEx(oRTData, enuField.enuFieldLast, True, dTime), dTime)
     End Sub
 
-    ''' <summary>A trade of a symbol at dPrice: the working orders in the symbol fill when it reaches them.</summary>
+    ''' <summary>
+    ''' A trade of a symbol at dPrice: the working orders in the symbol fill when it reaches them, and
+    ''' the open positions in it take it as their last price and profit or loss.
+    ''' </summary>
     Public Sub Price(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType, ByVal dPrice As Double, ByVal dTime As Date)
         If dPrice <= 0 Then Exit Sub
         SyncLock moLock
@@ -479,6 +482,13 @@ Public Class CPaperBrokerClient
                 If String.Equals(oOrder.Symbol, sSymbol, StringComparison.OrdinalIgnoreCase) AndAlso String.Equals(oOrder.Country, sCountry, StringComparison.OrdinalIgnoreCase) _
                    AndAlso String.Equals(oOrder.Exchange, sExchange, StringComparison.OrdinalIgnoreCase) AndAlso oOrder.SymbolType = nSymbolType Then
                     TryFill(DirectCast(oOrder, CPaperOrder), dPrice, dTime)
+                End If
+            Next
+            For Each oPosition As IPosition In moOpenPositions.SubPositions
+                If String.Equals(oPosition.Symbol, sSymbol, StringComparison.OrdinalIgnoreCase) AndAlso String.Equals(oPosition.Country, sCountry, StringComparison.OrdinalIgnoreCase) _
+                   AndAlso String.Equals(oPosition.Exchange, sExchange, StringComparison.OrdinalIgnoreCase) AndAlso oPosition.SymbolType = nSymbolType Then
+                    DirectCast(oPosition, CPaperPosition).SetLastPrice(dPrice)
+                    RaisePosition(Sub(n) n.PositionUpdatedPL(oPosition))
                 End If
             Next
         End SyncLock
@@ -910,7 +920,10 @@ Public Class CPaperBrokerClient
             Next
         End Using
         For Each oOrder As IOrder In moOpenOrders.Orders
-            Watch(oOrder)
+            Watch(oOrder.Symbol, oOrder.Country, oOrder.Exchange, oOrder.SymbolType)
+        Next
+        For Each oPosition As IPosition In moOpenPositions.SubPositions
+            Watch(oPosition.Symbol, oPosition.Country, oPosition.Exchange, oPosition.SymbolType)
         Next
     End Sub
 

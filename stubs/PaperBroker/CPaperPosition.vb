@@ -62,6 +62,11 @@ Public Class CPaperPosition
         End If
         AggregateQuantity = fOld + fSignedQuantity
         CloseableQuantity = AggregateQuantity
+        SetLastPrice(dPrice)
+    End Sub
+
+    ''' <summary>A trade in the symbol: the position's last price and its open profit or loss at it.</summary>
+    Public Sub SetLastPrice(ByVal dPrice As Double)
         LastPrice = dPrice
         CurrentPL = (dPrice - EntryPrice) * AggregateQuantity
     End Sub

@@ -124,6 +124,10 @@ Public Class TradeWindowTests
         Dim tdbPositions As C1.Win.C1TrueDBGrid.C1TrueDBGrid = Find(Of C1.Win.C1TrueDBGrid.C1TrueDBGrid)(oForm, "tdbSummaryOpenPositions")
         Assert.Equal(1, tdbPositions.RowCount)
         Assert.Equal(100.0F, CSng(tdbPositions(0, "Quantity")))
+        ' a trade moves its open profit: 100 bought at 109, last 110.5
+        VTProcess100.modMain.goDataServer.Connect()
+        AppendTicks("2024-01-12 15:00:00,110.5,100")
+        Assert.True(WaitFor(Function() CDbl(tdbPositions(0, "CurrentPL")) = 150))
         ' the plan's stop behind the fill works at the broker
         Dim tdbOpen As C1.Win.C1TrueDBGrid.C1TrueDBGrid = Find(Of C1.Win.C1TrueDBGrid.C1TrueDBGrid)(oForm, "tdbSummaryOpenOrders")
         Assert.Equal(1, tdbOpen.RowCount)
