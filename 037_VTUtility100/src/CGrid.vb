@@ -16,7 +16,7 @@ Public Class CGrid
         ''' <summary>Each click adds the row to the selection or takes it out.</summary>
         MultiSimple = 1
         enuMultiSelectSimple = MultiSimple
-        flxMultiSelect = MultiSimple
+        flxMultiSelect = enuMultiRange
         ''' <summary>A click selects one row; Ctrl+click adds or takes out a row, Shift+click takes the rows from the last one clicked.</summary>
         enuMultiRange = 2
         ''' <summary>The user's choices are ticked in the grid's check-box column; one row at a time is selected.</summary>
