@@ -139,7 +139,7 @@ Namespace Global.Editor
 
     ''' <summary>
     ''' Script text editor: a multi-line text box that raises DocumentChanged with the document
-    ''' whenever its text changes.
+    ''' whenever its text changes or is set.
     ''' </summary>
     Public Class TextEditorControl
         Inherits UserControl
@@ -169,7 +169,8 @@ Namespace Global.Editor
                 Return mtxtText.Text
             End Get
             Set(ByVal value As String)
-                mtxtText.Text = value
+                ' Setting the text replaces the document, so DocumentChanged comes even when the text stays the same.
+                If String.Equals(mtxtText.Text, value) Then mtxtText_TextChanged(mtxtText, EventArgs.Empty) Else mtxtText.Text = value
             End Set
         End Property
 
