@@ -177,13 +177,14 @@ namespace CyveVoServer
                 session.Push(() => session.SendPrices(new List<SymbolDataFieldUpdates> { UserDirectory.PriceUpdate(order.Symbol, price) }));
         }
 
-        /// <summary>Keeps the position, keyed by its strategy and symbol; a position with no closeable quantity left is closed.</summary>
+        /// <summary>Keeps the position, keyed by its strategy and symbol; a position with no closeable quantity left, or with an exit date, is closed.</summary>
         protected void StorePosition(PositionInfo position, bool bHistorical)
         {
             lock (moHost.Lock)
             {
                 UserStrategy(position.StrategyId, true);
-                moHost.Positions[position.Key] = new Published<PositionInfo> { Item = position, Historical = bHistorical, Time = DateTime.Now, Closed = position.CloseableQuantity == 0 || position.ExitDate != DateTime.MinValue };
+                // An open position has no exit date: DateTime.MinValue, or 1/1/1970 as 032's client marks it.
+                moHost.Positions[position.Key] = new Published<PositionInfo> { Item = position, Historical = bHistorical, Time = DateTime.Now, Closed = position.CloseableQuantity == 0 || position.ExitDate > new DateTime(1970, 1, 1) };
             }
         }
 

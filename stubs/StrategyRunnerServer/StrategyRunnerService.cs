@@ -329,7 +329,8 @@ namespace StrategyRunnerServer
                 if (position != null)
                 {
                     ServerStrategy strategy = UserStrategy(position.StrategyId, true);
-                    strategy.Positions[PositionKey(position)] = new Published<PublisherPosition> { Item = position, Historical = historical, Time = dNow, Closed = position.ExitDate != DateTime.MinValue };
+                    // An open position has no exit date: DateTime.MinValue, or 1/1/1970 as 032's client marks it.
+                    strategy.Positions[PositionKey(position)] = new Published<PublisherPosition> { Item = position, Historical = historical, Time = dNow, Closed = position.ExitDate > new DateTime(1970, 1, 1) };
                     if (!changed.Contains(strategy)) changed.Add(strategy);
                     if (position.LastPrice != 0) { moHost.LastPrices[position.Symbol.Key] = position.LastPrice; prices.Add(UserDirectory.PriceUpdate(position.Symbol, position.LastPrice)); }
                 }

@@ -96,6 +96,15 @@ Public Class EliteTraderTests
                                     Return moHost.Strategies(1).Orders.Values.Any(Function(p) p.Item.Symbol.Symbol = "IBM" AndAlso p.Item.Quantity = 100)
                                 End SyncLock
                             End Function))
+
+        ' A filled buy goes out with its position, which 032 marks open with the exit date 1/1/1970: the server keeps it open.
+        oDetails.nOrderType = IOrder.enuOrderType.enuMarket
+        Assert.True(moBrokerManager.DefaultBroker.PlaceOrder(oDetails, sToken))
+        Assert.True(WaitFor(Function()
+                                SyncLock moHost.Lock
+                                    Return moHost.Strategies(1).Positions.Values.Any(Function(p) Not p.Closed AndAlso p.Item.Symbol.Symbol = "IBM")
+                                End SyncLock
+                            End Function))
     End Sub
 
 End Class
