@@ -9,7 +9,8 @@ namespace CyveVoServer
         /// <summary>
         /// CyveVoServer.exe [tcpPort [users.xml]]: serves ICyveVoServer at
         /// net.tcp://127.0.0.1:tcpPort/CyveVo/tcp until Enter, or until it is ended where it has no
-        /// input. The users and strategies come from StrategyRunnerServer.xml beside it.
+        /// input. The users and strategies come from StrategyRunnerServer.xml beside it. It has no
+        /// publishers: CyveVoPublisherServer.exe serves this contract too, with theirs, on one host.
         /// </summary>
         public static int Main(string[] args)
         {

@@ -1,11 +1,11 @@
 using System;
 using System.Collections.Generic;
+using System.Diagnostics;
+using System.IO;
 using System.Linq;
 using System.Net;
 using System.Net.Sockets;
 using System.ServiceModel;
-using CyveVoPublisherServer;
-using CyveVoServer;
 using DravoNo;
 using StrategyRunner;
 using TELDAREL;
@@ -14,24 +14,30 @@ using Xunit;
 namespace CyveVo.Tests
 {
     /// <summary>
-    /// The stand-in CyveVo and CyveVo publisher servers on one host in this process, on free
-    /// loopback ports.
+    /// The stand-in CyveVo and CyveVo publisher servers started as README starts them: one
+    /// CyveVoPublisherServer.exe, which serves both contracts on one host, on free loopback ports.
     /// </summary>
     public class CyveVoFixture : IDisposable
     {
-        public readonly CyveVoHost Host = new CyveVoHost();
+        private readonly string msUsers = Path.GetTempFileName();
+        private readonly Process moServer;
         public readonly string ServerAddress, PublisherAddress;
 
         public CyveVoFixture()
         {
-            modOTError.InitError(System.IO.Path.Combine(System.IO.Path.GetTempPath(), "CyveVo.Tests"), "Test.log");
-            Host.Load("<StrategyRunnerServer>" +
+            modOTError.InitError(Path.Combine(Path.GetTempPath(), "CyveVo.Tests"), "Test.log");
+            File.WriteAllText(msUsers, "<StrategyRunnerServer>" +
                 "<Strategy Id='1' Name='Trend-Daily' ShortName='TD' Owner='publisher' />" +
                 "<User Name='publisher' Password='secret' CustNum='1001'><Account Id='1' Name='Publisher' MaxBPPercent='100' Strategies='1' /></User>" +
                 "<User Name='follower' Password='secret2' CustNum='1002'><Account Id='2' Name='Follower' MaxBPPercent='100' Strategies='1' /></User>" +
                 "</StrategyRunnerServer>");
-            ServerAddress = Host.AddService(typeof(CyveVoService), typeof(ICyveVoServer), FreePort(), "CyveVo");
-            PublisherAddress = Host.AddService(typeof(CyveVoPublisherService), typeof(ICyveVoPublisherServer), FreePort(), "CyveVoPublisher");
+            string sArgs = string.Join(" ", Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "CyveVoPublisherServer.exe"), FreePort(), FreePort(), msUsers);
+            moServer = Process.Start(new ProcessStartInfo(Process.GetCurrentProcess().MainModule.FileName, sArgs) { UseShellExecute = false, RedirectStandardInput = true, RedirectStandardOutput = true });
+            // It prints each contract's address once it serves it.
+            string[] asLines = new string[2];
+            if (!System.Threading.Tasks.Task.Run(() => { asLines[0] = moServer.StandardOutput.ReadLine(); asLines[1] = moServer.StandardOutput.ReadLine(); }).Wait(30000)) moServer.Kill();
+            PublisherAddress = asLines[0].Split(' ').Last();
+            ServerAddress = asLines[1].Split(' ').Last();
         }
 
         private static int FreePort()
@@ -45,7 +51,9 @@ namespace CyveVo.Tests
 
         public void Dispose()
         {
-            Host.Dispose();
+            moServer.StandardInput.WriteLine();
+            moServer.WaitForExit(10000);
+            File.Delete(msUsers);
         }
     }
 
