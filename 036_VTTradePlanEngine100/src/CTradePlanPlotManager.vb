@@ -2688,7 +2688,8 @@ Public Class CTradePlanPlotManager
 
     ''' <summary>
     ''' Draws one chevron into its own buffer, creating the buffer on first use. A clipped price
-    ''' chevron is not drawn. Instead, at most one up arrow and one down arrow per pass mark that
+    ''' chevron other than the drag chevron (drawn at the edge, to be dragged from there) is not
+    ''' drawn. Instead, at most one up arrow and one down arrow per pass mark that
     ''' markers lie beyond the edge; the ByRef flags are shared by the caller across all chevrons.
     ''' Unclipped chevrons get the polygon, an inner outline for initial and drag chevrons,
     ''' threshold connectors, the flag, the clipped label and the line to the last step marker.
@@ -2755,7 +2756,7 @@ Public Class CTradePlanPlotManager
         moPicture.EnableBuffer(matTradingChevron(nChevron).nBuffer, True, 0)
 
         'The square caps have no clip so they'd get drawn all the way to the axis 
-        If matTradingChevron(nChevron).nType <> enuChevronTypes.enuInitial AndAlso matTradingChevron(nChevron).nType <> enuChevronTypes.enuClose Then
+        If matTradingChevron(nChevron).nType <> enuChevronTypes.enuInitial AndAlso matTradingChevron(nChevron).nType <> enuChevronTypes.enuClose AndAlso (matTradingChevron(nChevron).nType <> enuChevronTypes.enuChevron OrElse matTradingChevron(nChevron).bFulcrum) Then
             nClip = ClipTradingChevron(matTradingChevron(nChevron).afY(0), fPriceTop, fVolumeBase, bClippedBottom, bClippedTop)
 
             'create arrowheads
