@@ -1464,7 +1464,8 @@ Public Class CTradePlanPlotManager
 #Region " Private Functions "
 
     ''' <summary>
-    ''' Starts a move when a chevron is left-clicked and marks it. Clicking the initial chevron of a
+    ''' Starts a move when a chevron is left-clicked and marks it, in mtState.nClicked too, so that
+    ''' the redraws during the move keep the mark. Clicking the initial chevron of a
     ''' completed plan first clears that plan so a new one can start. Clicking the close chevron
     ''' closes the position at once and starts no move. While already moving it changes nothing and
     ''' returns True.
@@ -1491,6 +1492,7 @@ Public Class CTradePlanPlotManager
                     Return False
                 End If
                 mbMovingTradingChevron = True
+                mtState.nClicked = nIndex
             Else
                 mbMovingTradingChevron = False
             End If

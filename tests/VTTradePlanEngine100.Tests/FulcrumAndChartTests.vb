@@ -165,6 +165,8 @@ Public Class FulcrumAndChartTests
 
         Dim nNewRow As Integer = nRow + 40
         Assert.True(oChart.MouseDown(MouseButtons.Left, Keys.None, nColumn + 12, nRow))
+        ' the chart redraws after the press too, and the drag goes on 40 pixels at once
+        oChart.Render(New Size(600, 400))
         Assert.True(oChart.MouseMove(MouseButtons.Left, Keys.None, nColumn + 12, nNewRow))
         ' the chart redraws while the stop is dragged
         oChart.Render(New Size(600, 400))
@@ -172,6 +174,20 @@ Public Class FulcrumAndChartTests
         Dim fNewStop As Single = CSng(Broker.OpenOrderCollection.Orders.Single.StopPrice)
         Assert.True(fNewStop < fStop)
         Assert.Equal(nNewRow, CInt(Math.Round(oChart.YUserToDev(fNewStop, enuScaleTypes.enuScaleDevice))))
+    End Sub
+
+    <Fact>
+    Public Sub WithNoPlanTheMarkerAtTheColumnsFootDraggedUpAtAUsersPaceOpensTheTradeManager()
+        StartBrokerage()
+        Dim oChart As VTCore100.CChart = VTCore100.CChart.OfSymbol("IBM")
+        oChart.Render(New Size(600, 400))
+        Dim nColumn As Integer = CInt(oChart.UserScales(enuScaleTypes.enuScaleEvenPixels).tDevScale.fOriginX) + 12
+        Dim nFoot As Integer = CInt(oChart.UserScales(enuScaleTypes.enuScaleDevice).tDevScale.fOriginY) - 8
+        Assert.True(oChart.MouseDown(MouseButtons.Left, Keys.None, nColumn, nFoot))
+        oChart.Render(New Size(600, 400))
+        Assert.True(oChart.MouseMove(MouseButtons.Left, Keys.None, nColumn, nFoot - 60))
+        oChart.MouseUp(MouseButtons.Left, Keys.None, nColumn, nFoot - 60)
+        Application.OpenForms.OfType(Of frmTradeManager)().Single(Function(f) f.Visible).Close()
     End Sub
 
 End Class
