@@ -81,9 +81,11 @@ Public Class CBook
         AddChart = CChart.OfSymbol(sSymbol)
         If AddChart Is Nothing Then Return Nothing
         If moCurrentPage Is Nothing Then NewPage()
-        ' Right of the book on the map, each new chart a little below and right of the page's last.
+        ' Right of the book on the map, each new chart a little below and right of the page's last,
+        ' moved back as far as it must be to stay inside the map (the main window's MDI area).
         Dim nStep As Integer = 24 * (moCurrentPage.Charts.Count Mod 10)
-        AddChart.Bounds = New Rectangle(Bounds.Right + 10 + nStep, Bounds.Top + nStep, AddChart.Bounds.Width, AddChart.Bounds.Height)
+        Dim oMap As Size = If(moWindow Is Nothing, New Size(Integer.MaxValue, Integer.MaxValue), moWindow.Controls.OfType(Of MdiClient)().First().ClientSize)
+        AddChart.Bounds = New Rectangle(Math.Max(0, Math.Min(Bounds.Right + 10 + nStep, oMap.Width - AddChart.Bounds.Width)), Math.Max(0, Math.Min(Bounds.Top + nStep, oMap.Height - AddChart.Bounds.Height)), AddChart.Bounds.Width, AddChart.Bounds.Height)
         moCurrentPage.AddChart(AddChart)
         Changed()
     End Function
