@@ -98,7 +98,7 @@ Public Class CPlayback
     ''' <summary>The next bar; at the last one the playback pauses.</summary>
     Private Sub moTimer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles moTimer.Tick
         If mnIndex + 1 >= madDates.Count Then
-            moTimer.Stop()
+            Pause()
             Return
         End If
         mnIndex += 1

@@ -210,7 +210,7 @@ namespace RalvaTro.Tests
         /// The playback's control: its speed set in Properties, Play moves the map's bar on, Pause
         /// holds it, Stop shows the last bars again; the items that apply are enabled. A date
         /// bookmarked is kept and gone to. In lab mode the bar starts at the lab's start date and is
-        /// the program's market date.
+        /// the program's market date. Played to the last bar, it pauses there and the map shows it paused.
         /// </summary>
         [Fact]
         public void PlaybackPlaysPausesAndStopsTheMapsBar()
@@ -257,6 +257,14 @@ namespace RalvaTro.Tests
                 Choose(form, "mnuPopupPlayback", "mnuPopupPlaybackLabmode");
                 Assert.False(VTUtility100.modUtilityMain.goGlobals.LabModeBegin);
                 Assert.Null(oPlayback.CurrentDate);
+
+                CPlayback.enuPlaybackState nDrawn = CPlayback.enuPlaybackState.Stopped;
+                form.Controls.OfType<MdiClient>().Single().Paint += (s, e) => nDrawn = oPlayback.State;
+                RightClickAt(form, oControl);
+                Choose(form, "mnuPopupPlayback", "mnuPopupPlaybackPlay");
+                WaitFor(() => oPlayback.State == CPlayback.enuPlaybackState.Paused && nDrawn == CPlayback.enuPlaybackState.Paused);
+                Assert.Equal(new DateTime(2024, 1, 12), oPlayback.CurrentDate);
+                Assert.Equal(CPlayback.enuPlaybackState.Paused, nDrawn);
             }
         }
 
