@@ -181,10 +181,11 @@ Public Class CWorld
         Changed()
     End Sub
 
-    ''' <summary>Removes the sector with its groups.</summary>
+    ''' <summary>Removes the sector with its groups; the last one gives way to the default sector of a first start.</summary>
     Public Sub DeleteSector(ByVal oSector As CSector)
         Sectors.Remove(oSector)
         If SelectedSector Is oSector Then ClearSelection()
+        If Sectors.Count = 0 Then AddSector(modLocalize.TL("Default"))
         Changed()
     End Sub
 

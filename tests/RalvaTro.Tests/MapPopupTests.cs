@@ -127,7 +127,13 @@ namespace RalvaTro.Tests
                 Assert.Equal("Stocks", oSector.Name);
                 RightClick(form, oSector.Bounds);
                 Choose(form, "mnuPopupSector", "mnuPopupDeleteSector");
-                Assert.Empty(moWorld.Sectors);
+                // the last sector gone, the map has the default sector of a first start, and groups are added to it
+                Assert.Equal("Default", moWorld.Sectors.Single().Name);
+                RightClick(form, moWorld.Sectors[0].Bounds);
+                Choose(form, "mnuPopupSector", "mnuPopupAddGroup", f => { f.Controls["txtName"].Text = "Software"; f.Controls["txtSymbols"].Text = "IBM"; });
+                oSaved = new CWorld();
+                oSaved.Load();
+                Assert.Equal("Software", oSaved.Sectors.Single().Groups.Single().Name);
             }
         }
             /// <summary>A right-click on the grid view, on the column's header (nRow -1) or on its cell of the line.</summary>
