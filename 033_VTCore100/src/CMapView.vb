@@ -170,9 +170,10 @@ Friend Class CMapView
         End Get
     End Property
 
-    ''' <summary>Where the map shows its nIndex'th clock.</summary>
+    ''' <summary>Where the map shows its nIndex'th clock: the clocks share the row, narrower than CLOCK_WIDTH where that many do not fit.</summary>
     Friend Function ClockBounds(ByVal nIndex As Integer) As Rectangle
-        Return New Rectangle(ClocksBounds.X + nIndex * (CLOCK_WIDTH + 8), ClocksBounds.Y, CLOCK_WIDTH, ClocksBounds.Height)
+        Dim nWidth As Integer = Math.Min(CLOCK_WIDTH, (ClocksBounds.Width + 8) \ Math.Max(1, CType(modUtilityMain.goWorld, CWorld).Clocks.Items.Count) - 8)
+        Return New Rectangle(ClocksBounds.X + nIndex * (nWidth + 8), ClocksBounds.Y, nWidth, ClocksBounds.Height)
     End Function
 
     ''' <summary>
@@ -195,6 +196,7 @@ Friend Class CMapView
             Dim fValue As Single? = If(oClock.Enabled AndAlso oClocks.GeometryServer, oClock.Value(), Nothing)
             Dim oFill As Color = If(Not oClock.Enabled, Color.LightGray, If(oClock.Blinking() AndAlso Now.Second Mod 2 = 0, oHighLight, ToColor(oUI.ControlColor, oUI.Opaqueness)))
             Using oBrush As New SolidBrush(oFill), oText As New SolidBrush(ToColor(oUI.ControlTextColor)), oPen As New Pen(ToColor(oUI.ControlTextColor))
+                g.SetClip(oBox)
                 g.FillRectangle(oBrush, oBox)
                 Dim oDial As New Rectangle(oBox.X + 3, oBox.Y + 3, oBox.Height - 6, oBox.Height - 6)
                 g.DrawEllipse(oPen, oDial)
@@ -205,6 +207,7 @@ Friend Class CMapView
                 End If
                 g.DrawString(oClock.Name, moWindow.Font, oText, oDial.Right + 3, oBox.Y + 2)
                 g.DrawString(If(fValue.HasValue, fValue.Value.ToString("0.#"), modLocalize.TL("off")) & If(oClock.Silenced, " " & modLocalize.TL("(silent)"), ""), moWindow.Font, oText, oDial.Right + 3, oBox.Y + 18)
+                g.ResetClip()
             End Using
         Next
     End Sub
