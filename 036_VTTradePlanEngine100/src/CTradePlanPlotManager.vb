@@ -1464,7 +1464,8 @@ Public Class CTradePlanPlotManager
 #Region " Private Functions "
 
     ''' <summary>
-    ''' Starts a move when a chevron is left-clicked and marks it. Clicking the initial chevron of a
+    ''' Starts a move when a chevron is left-clicked and marks it, in mtState.nClicked too, so that
+    ''' the redraws during the move keep the mark. Clicking the initial chevron of a
     ''' completed plan first clears that plan so a new one can start. Clicking the close chevron
     ''' closes the position at once and starts no move. While already moving it changes nothing and
     ''' returns True.
@@ -1491,6 +1492,7 @@ Public Class CTradePlanPlotManager
                     Return False
                 End If
                 mbMovingTradingChevron = True
+                mtState.nClicked = nIndex
             Else
                 mbMovingTradingChevron = False
             End If
@@ -2688,7 +2690,8 @@ Public Class CTradePlanPlotManager
 
     ''' <summary>
     ''' Draws one chevron into its own buffer, creating the buffer on first use. A clipped price
-    ''' chevron is not drawn. Instead, at most one up arrow and one down arrow per pass mark that
+    ''' chevron other than the drag chevron (drawn at the edge, to be dragged from there) is not
+    ''' drawn. Instead, at most one up arrow and one down arrow per pass mark that
     ''' markers lie beyond the edge; the ByRef flags are shared by the caller across all chevrons.
     ''' Unclipped chevrons get the polygon, an inner outline for initial and drag chevrons,
     ''' threshold connectors, the flag, the clipped label and the line to the last step marker.
@@ -2755,7 +2758,7 @@ Public Class CTradePlanPlotManager
         moPicture.EnableBuffer(matTradingChevron(nChevron).nBuffer, True, 0)
 
         'The square caps have no clip so they'd get drawn all the way to the axis 
-        If matTradingChevron(nChevron).nType <> enuChevronTypes.enuInitial AndAlso matTradingChevron(nChevron).nType <> enuChevronTypes.enuClose Then
+        If matTradingChevron(nChevron).nType <> enuChevronTypes.enuInitial AndAlso matTradingChevron(nChevron).nType <> enuChevronTypes.enuClose AndAlso (matTradingChevron(nChevron).nType <> enuChevronTypes.enuChevron OrElse matTradingChevron(nChevron).bFulcrum) Then
             nClip = ClipTradingChevron(matTradingChevron(nChevron).afY(0), fPriceTop, fVolumeBase, bClippedBottom, bClippedTop)
 
             'create arrowheads

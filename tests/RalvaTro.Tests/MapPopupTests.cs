@@ -127,7 +127,13 @@ namespace RalvaTro.Tests
                 Assert.Equal("Stocks", oSector.Name);
                 RightClick(form, oSector.Bounds);
                 Choose(form, "mnuPopupSector", "mnuPopupDeleteSector");
-                Assert.Empty(moWorld.Sectors);
+                // the last sector gone, the map has the default sector of a first start, and groups are added to it
+                Assert.Equal("Default", moWorld.Sectors.Single().Name);
+                RightClick(form, moWorld.Sectors[0].Bounds);
+                Choose(form, "mnuPopupSector", "mnuPopupAddGroup", f => { f.Controls["txtName"].Text = "Software"; f.Controls["txtSymbols"].Text = "IBM"; });
+                oSaved = new CWorld();
+                oSaved.Load();
+                Assert.Equal("Software", oSaved.Sectors.Single().Groups.Single().Name);
             }
         }
             /// <summary>A right-click on the grid view, on the column's header (nRow -1) or on its cell of the line.</summary>
@@ -210,7 +216,7 @@ namespace RalvaTro.Tests
         /// The playback's control: its speed set in Properties, Play moves the map's bar on, Pause
         /// holds it, Stop shows the last bars again; the items that apply are enabled. A date
         /// bookmarked is kept and gone to. In lab mode the bar starts at the lab's start date and is
-        /// the program's market date.
+        /// the program's market date. Played to the last bar, it pauses there and the map shows it paused.
         /// </summary>
         [Fact]
         public void PlaybackPlaysPausesAndStopsTheMapsBar()
@@ -257,6 +263,14 @@ namespace RalvaTro.Tests
                 Choose(form, "mnuPopupPlayback", "mnuPopupPlaybackLabmode");
                 Assert.False(VTUtility100.modUtilityMain.goGlobals.LabModeBegin);
                 Assert.Null(oPlayback.CurrentDate);
+
+                CPlayback.enuPlaybackState nDrawn = CPlayback.enuPlaybackState.Stopped;
+                form.Controls.OfType<MdiClient>().Single().Paint += (s, e) => nDrawn = oPlayback.State;
+                RightClickAt(form, oControl);
+                Choose(form, "mnuPopupPlayback", "mnuPopupPlaybackPlay");
+                WaitFor(() => oPlayback.State == CPlayback.enuPlaybackState.Paused && nDrawn == CPlayback.enuPlaybackState.Paused);
+                Assert.Equal(new DateTime(2024, 1, 12), oPlayback.CurrentDate);
+                Assert.Equal(CPlayback.enuPlaybackState.Paused, nDrawn);
             }
         }
 
