@@ -186,7 +186,13 @@ namespace RalvaTro
 
         private void TestMapSizing()
         {
-            Step(string.Format("Check Speed: the map drawn in {0:0.0} ms", TimeRedraw()), true);
+            Control oMap = MainWindow().Controls.OfType<MdiClient>().First();
+            int nDrawn = 0;
+            PaintEventHandler delDrawn = (s, e) => nDrawn++;
+            oMap.Paint += delDrawn;
+            double fMilliseconds = TimeRedraw();
+            oMap.Paint -= delDrawn;
+            Step(string.Format("Check Speed: the map drawn in {0:0.0} ms", fMilliseconds), nDrawn > 0);
             CGroup oGroup = World().Sectors.SelectMany(s => s.Groups).FirstOrDefault();
             if (!Step("a group on the map to move", oGroup != null))
                 return;
@@ -404,8 +410,16 @@ namespace RalvaTro
                 Area("Indicator", mnuTestErrorHandlingIndicatorSolvedClick), Area("Measure", mnuTestErrorHandlingMeasureSolvedClick),
                 Area("LoadSave", mnuTestErrorHandlingLoadSaveSolvedClick), Area("ReportingEngine", mnuTestErrorHandlingReportingEngineSolvedClick) })
             {
-                oPart.Value();
-                Step("ErrorHandling " + oPart.Key + " Solved: handled in the part", true);
+                Exception oEscaped = null;
+                try
+                {
+                    oPart.Value();
+                }
+                catch (Exception ex)
+                {
+                    oEscaped = ex;
+                }
+                Step("ErrorHandling " + oPart.Key + " Solved: " + (oEscaped == null ? "handled in the part" : "an error escaped: " + oEscaped.Message), oEscaped == null);
             }
             modOTError.Log("Test {0}: ErrorHandling ExchangeMgr: not run, there is no exchange manager in the program", msArea);
         }
