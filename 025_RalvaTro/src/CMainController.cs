@@ -484,8 +484,10 @@ namespace RalvaTro
                 oChart.Graphs.Contains(oRectangle)), bTaken && !Equals(oDate1, oDP.get_Date(nFirst)) && oChart.Graphs.Contains(oRectangle));
 
             IBrokerManager oBroker = modUtilityMain.goBrokerManager;
-            if (Step("the broker manager", oBroker != null))
-                Step(string.Format("Trade plans: the broker manager drew for chart {0}, chevron area {1} pixels", oChart.ChartID, oBroker.ChevronAreaWidth(oChart.ChartID, oChart, oDP)), true);
+            if (!Step("the broker manager", oBroker != null))
+                return;
+            int nWidth = oBroker.ChevronAreaWidth(oChart.ChartID, oChart, oDP);
+            Step(string.Format("Trade plans: the marker column of chart {0} is {1} pixels wide", oChart.ChartID, nWidth), nWidth > 0);
         }
 
         /// <summary>The symbol of the Test menu's chart jobs: the one right-clicked last on the map, else the first on the map, else the data feed's first.</summary>
