@@ -317,5 +317,18 @@ namespace RalvaTro.Tests
             Assert.Contains("Test Data Feeds: end, 5 steps, 0 failed", sLog);
             Assert.False(VTProcess100.modMain.goDataServer.Connected);
         }
+
+        /// <summary>Test &gt; Sizing: Check Speed holds while the map is drawn, and is logged as not held while the window is hidden and the map not drawn.</summary>
+        [Fact]
+        public void SizingLogsCheckSpeedAsNotHeldWhenTheMapIsNotDrawn()
+        {
+            Click("mnuTestSizing");
+            moForm.Hide();
+            Click("mnuTestSizing");
+            string[] asCheckSpeed = File.ReadAllLines(modOTError.LogFile).Where(l => l.Contains("Test Sizing: Check Speed: the map drawn in ")).ToArray();
+            Assert.Equal(2, asCheckSpeed.Length);
+            Assert.EndsWith(" ms: held", asCheckSpeed[0]);
+            Assert.EndsWith(" ms: FAILED", asCheckSpeed[1]);
+        }
     }
 }
