@@ -46,10 +46,11 @@ Public Class CUtility
         End Using
     End Sub
 
-    ''' <summary>Opens sFile with the program the system gives it (the managed way of shell32's ShellExecute).</summary>
+    ''' <summary>Opens sFile with the program the system gives it (the managed way of shell32's ShellExecute; on Unix, xdg-open).</summary>
     Public Shared Function ShellExecute(ByVal hWnd As Integer, ByVal sOperation As String, ByVal sFile As String, ByVal sParameters As String, ByVal sDirectory As String, ByVal nShowCmd As Integer) As Integer
-        Dim oInfo As New ProcessStartInfo(sFile, If(sParameters, String.Empty))
-        oInfo.UseShellExecute = True
+        Dim bUnix As Boolean = Environment.OSVersion.Platform = PlatformID.Unix
+        Dim oInfo As New ProcessStartInfo(If(bUnix, "xdg-open", sFile), If(bUnix, """" & sFile & """", If(sParameters, String.Empty)))
+        oInfo.UseShellExecute = Not bUnix
         If Not String.IsNullOrEmpty(sOperation) Then oInfo.Verb = sOperation
         If Not String.IsNullOrEmpty(sDirectory) Then oInfo.WorkingDirectory = sDirectory
         ' As ShellExecute answers: above 32 is success (the opener's process id), 32 or below an error code.
