@@ -487,7 +487,9 @@ namespace RalvaTro
             if (!Step("the broker manager", oBroker != null))
                 return;
             int nWidth = oBroker.ChevronAreaWidth(oChart.ChartID, oChart, oDP);
-            Step(string.Format("Trade plans: the marker column of chart {0} is {1} pixels wide", oChart.ChartID, nWidth), nWidth > 0);
+            oChart.Window.Refresh();
+            bool bDrawn = ((oBroker.TradePlanManager as VTTradePlanEngine100.CTradePlanManager)?[oChart.ChartID] as VTTradePlanEngine100.CTradePlanPlotManager)?.MarkerDrawn == true;
+            Step(string.Format("Trade plans: the marker column of chart {0} is {1} pixels wide, its markers drawn: {2}", oChart.ChartID, nWidth, bDrawn), nWidth > 0 && bDrawn);
         }
 
         /// <summary>The symbol of the Test menu's chart jobs: the one right-clicked last on the map, else the first on the map, else the data feed's first.</summary>

@@ -187,6 +187,8 @@ Public Class CTradePlanPlotManager
     ''' is True.
     ''' </summary>
     Private mbDrawn As Boolean
+    ''' <summary>Set when the last Draw put a marker into the chart, one not clipped away.</summary>
+    Private mbMarkerDrawn As Boolean
 #End Region
 
 #Region " Initialization "
@@ -617,6 +619,7 @@ Public Class CTradePlanPlotManager
                 Call DestroyBuffers()
                 Call InitializeChevrons(oState)
 
+                mbMarkerDrawn = False
                 Call DrawChevronsIntoBuffers(oState)
                 If StrComp(oState.tSymbolInfo.sExchange, DirectCast(moDP, CNSDPBase).Exchange, vbTextCompare) = 0 AndAlso oState.nPeriodicity = DirectCast(moDP, CNSDPBase).Periodicity Then
                     Call DrawStopsIntoBuffers(fOri_X, fOri_Y, fWidth, fHeight, nStartRec, nEndRec, oState.sAccountName)
@@ -2777,6 +2780,7 @@ Public Class CTradePlanPlotManager
             If bClippedTop Then Exit Sub
         End If
 
+        mbMarkerDrawn = True
         moPicture.Polygon(matTradingChevron(nChevron).afX, matTradingChevron(nChevron).afY, CHEVRON_POINTS, nBorderColor, matTradingChevron(nChevron).nFillColor)
         If matTradingChevron(nChevron).nType = enuChevronTypes.enuChevron Or matTradingChevron(nChevron).nType = enuChevronTypes.enuInitial Then
             Call CreateShadow(nChevron, afTempX, afTempY)
@@ -3573,6 +3577,13 @@ Public Class CTradePlanPlotManager
     Friend ReadOnly Property Dragging() As Boolean
         Get
             Dragging = mbDragging
+        End Get
+    End Property
+
+    ''' <summary>Whether the last draw put a marker into the chart's marker column.</summary>
+    Public ReadOnly Property MarkerDrawn() As Boolean
+        Get
+            MarkerDrawn = mbMarkerDrawn
         End Get
     End Property
 
