@@ -154,8 +154,9 @@ namespace EvveRen
         /// The price an offset gives: the reference price that the direction names (the bar's
         /// close, high, low or open, the prior bar's, or dBasePrice for a prior fill, a plain
         /// above/below or the market), moved up or down by the offset in its unit (points,
-        /// percent of the reference, or ATRs of nATRPeriods bars). A specific price is the offset
-        /// itself; a virtual level is dBasePrice. bRound rounds to the series' tick size.
+        /// percent of the reference, or ATRs of nATRPeriods bars). A specific price, or an offset
+        /// with no unit, is the offset itself; a virtual level is dBasePrice. bRound rounds to the
+        /// series' tick size.
         /// </summary>
         public static double GetPriceFromOffset(CNSDPBase oDP, int nRec, int nATRPeriods, double dOffset,
             OffsetDirection nDirection, OffsetUnit nUnit, double dBasePrice, bool bRound)
@@ -204,7 +205,7 @@ namespace EvveRen
                     break;
             }
 
-            if (nUnit == OffsetUnit.OFFSET_UNIT_SPECIFIC_PRICE)
+            if (nUnit == OffsetUnit.OFFSET_UNIT_SPECIFIC_PRICE || nUnit == OffsetUnit.enuOffsetUnitNone)
                 dPrice = dOffset;
             else if (nUnit == OffsetUnit.enuOffsetVirtualLevel)
                 dPrice = dBasePrice;

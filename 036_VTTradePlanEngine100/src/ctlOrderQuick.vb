@@ -1286,17 +1286,17 @@ Public Class ctlOrderQuick
 
     moOrderSupport.GetOrderTypeSupport(nOptionType, moTPOrder.OrderType, anOrderActions, asOrderRoutes, anOrderTIFs, bAllOrNone)
 
-    If moTPOrder.OrderType = DravoNo.IOrder.enuOrderType.LimitOnClose _
-        Or moTPOrder.OrderType = DravoNo.IOrder.enuOrderType.StopLimit Then
-      ' If the price box does not parse, the current rounded price is stored instead.
-      moTPOrder.LimitOffset = TIIf(Double.TryParse(txtOrderLimitPrice.Text, Nothing), txtOrderLimitPrice.Text, dPrice.ToString)
+    If IsLimitOrder(moTPOrder.OrderType) Then
+      ' The box holds the price (unit NotApplicable) once it was typed or set here; an offset in
+      ' another unit (a template's points below the close) stays. If the box does not parse, the
+      ' current rounded price is stored instead.
+      If moTPOrder.LimitOffsetUnit = DravoNo.IOrder.enuOffsetUnit.NotApplicable Then moTPOrder.LimitOffset = TIIf(Double.TryParse(txtOrderLimitPrice.Text, Nothing), txtOrderLimitPrice.Text, dPrice.ToString)
     Else
       moTPOrder.LimitOffset = 0
     End If
 
-    If moTPOrder.OrderType = DravoNo.IOrder.enuOrderType.StopLimit _
-        Or moTPOrder.OrderType = DravoNo.IOrder.enuOrderType.StopOnClose Then
-      moTPOrder.StopOffset = TIIf(Double.TryParse(txtOrderStopPrice.Text, Nothing), txtOrderStopPrice.Text, dPrice.ToString)
+    If IsStopOrder(moTPOrder.OrderType) Then
+      If moTPOrder.StopOffsetUnit = DravoNo.IOrder.enuOffsetUnit.NotApplicable Then moTPOrder.StopOffset = TIIf(Double.TryParse(txtOrderStopPrice.Text, Nothing), txtOrderStopPrice.Text, dPrice.ToString)
     Else
       moTPOrder.StopOffset = 0
     End If

@@ -180,4 +180,32 @@ Public Class TradeWindowTests
         Assert.Empty(mcolMessages)
     End Sub
 
+    ''' <summary>Quick Trade on the symbol: the side, the quantity, and an order type with the price typed in its box; Submit, going ahead on the test's old data.</summary>
+    Private Sub QuickOrder(ByVal sSymbol As String, ByVal bBuy As Boolean, ByVal sQuantity As String, Optional ByVal sType As String = "Market", Optional ByVal sPriceBox As String = Nothing, Optional ByVal sPrice As String = Nothing)
+        Dim oForm As frmTradeQuick = QuickTradeFor(sSymbol)
+        Find(Of RadioButton)(oForm, If(bBuy, "optOrderBuy", "optOrderSell")).Checked = True
+        TypeInto(Find(Of TextBox)(oForm, "txtOrderQuantity"), sQuantity)
+        Find(Of ComboBox)(oForm, "cmbOrderTypes").SelectedItem = sType
+        If sPriceBox IsNot Nothing Then TypeInto(Find(Of TextBox)(oForm, sPriceBox), sPrice)
+        AnswerDialog(Of frmTradeConfirm)("cmdSubmit")
+        AnswerDialog(Of frmDataNotCurrent)("cmdSubmit")
+        Find(Of Button)(oForm, "cmdSubmit").PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub QuickTradePlacesALimitOrStopOrderAtThePriceTypedAndItFillsOnlyWhenATradeCrossesIt()
+        WriteBars("MSFT", 200)
+        QuickOrder("IBM", True, "100", "Limit", "txtOrderLimitPrice", "105")
+        QuickOrder("MSFT", True, "100", "Stop", "txtOrderStopPrice", "215")
+
+        Assert.Empty(mcolMessages)
+        Assert.Equal(105.0, Broker.OpenOrderCollection.Orders.Single(Function(o) o.Symbol = "IBM").LimitPrice)
+        Assert.Equal(215.0, Broker.OpenOrderCollection.Orders.Single(Function(o) o.Symbol = "MSFT").StopPrice)
+        Assert.False(HasPosition())
+        VTProcess100.modMain.goDataServer.Connect()
+        AppendTicks("2024-01-12 15:00:00,106,100", "2024-01-12 15:01:00,104.5,100")
+        Assert.True(WaitFor(Function() HasPosition()))
+        Assert.Equal(104.5, Broker.HistOrderCollection.Orders.Single.ExecutionPrice)
+    End Sub
+
 End Class
