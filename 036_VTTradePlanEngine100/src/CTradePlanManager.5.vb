@@ -611,6 +611,8 @@ Partial Public Class CTradePlanManager
 1260:           oCondition.NextStep = nStepNum
 
                 'the current order to process into the step
+                ' its percent is of Quick Trade's own quantity (fQuantity), not this plan's: it keeps the quantity typed
+                oOrder.Quantity = Fix(oOrder.QuantityPercent / 100 * fQuantity)
 1270:           oCondition.Orders.Add(oOrder)
 
                 'add the condition to the current step so it will be processed when received by the host

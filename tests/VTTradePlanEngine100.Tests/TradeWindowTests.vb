@@ -208,4 +208,19 @@ Public Class TradeWindowTests
         Assert.Equal(104.5, Broker.HistOrderCollection.Orders.Single.ExecutionPrice)
     End Sub
 
+    <Fact>
+    Public Sub AQuickTradeOrderOnASymbolAlreadyHeldIsForTheQuantityTyped()
+        QuickOrder("IBM", True, "50")
+        Assert.True(WaitFor(Function() HasPosition()))
+
+        QuickOrder("IBM", True, "10")
+        Assert.True(WaitFor(Function() Broker.HistOrderCollection.NumOrders = 2))
+        QuickOrder("IBM", False, "50")
+        Assert.True(WaitFor(Function() Broker.HistOrderCollection.NumOrders = 3))
+
+        Assert.Equal({50.0F, 10.0F, 50.0F}, Broker.HistOrderCollection.Orders.Select(Function(o) o.Quantity).ToArray())
+        Assert.Equal(10.0F, Broker.OpenPositionCollection.Position(ACCOUNT, "IBM", "US", "", enuSymbolType.enuSymbolTypeStock).Position("IBM", enuSymbolType.enuSymbolTypeStock).AggregateQuantity)
+        Assert.Empty(mcolMessages)
+    End Sub
+
 End Class
