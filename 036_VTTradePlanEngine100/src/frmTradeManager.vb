@@ -90,6 +90,8 @@ Public Class frmTradeManager
         cmdSubmit.Anchor = AnchorStyles.Bottom Or AnchorStyles.Right
         cmdQuickTrade.Anchor = AnchorStyles.Bottom Or AnchorStyles.Right
         cmdCancel.Anchor = AnchorStyles.Bottom Or AnchorStyles.Right
+        ' The page has its size in the window before its anchored controls are added, so they stay on it.
+        tabTradePlan.Size = New Size(656, 344)
         tabTradePlan.Controls.AddRange(New Control() {lblSymbol, cmbTemplates, cmdEditTemplate, optLong, optShort, lblQuantity, txtQuantity, ctlPlanViewer, cmdSubmit, cmdQuickTrade, cmdCancel})
         ctlTrade.Location = New Point(4, 4)
         ctlTrade.Name = "ctlTrade"
