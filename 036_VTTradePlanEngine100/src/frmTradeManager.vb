@@ -246,6 +246,7 @@ Public Class frmTradeManager
             oTradePlan.Symbol = moTradePlan.Symbol
             oTradePlan.Country = moTradePlan.Country
             oTradePlan.Exchange = moTradePlan.Exchange
+            oTradePlan.SymbolType = moTradePlan.SymbolType
             oTradePlan.Periodicity = moTradePlan.Periodicity
             oTradePlan.Compression = moTradePlan.Compression
             oTradePlan.TPExchange = moTradePlan.TPExchange
@@ -255,6 +256,10 @@ Public Class frmTradeManager
         mbCopyLongPlan = bCopyLongPlan
         mbPlanSubmitted = bSubmitted
         If bNewPlan Then
+            ' The template list names the plan's template, which is not loaded again.
+            mbLoading = True
+            cmbTemplates.SelectedIndex = cmbTemplates.Items.IndexOf(moTradePlan.TradePlanBase)
+            mbLoading = False
             RaiseEvent OnPositionCheck(moDP, moTradePlan, bApplied)
         End If
         ctlPlanViewer.DisplayTradePlan(moTradePlan, moDP, COrderUtils.DefaultRoute, moTradePlan.CurrentStep, -1)
