@@ -90,6 +90,8 @@ Public Class frmTradeManager
         cmdSubmit.Anchor = AnchorStyles.Bottom Or AnchorStyles.Right
         cmdQuickTrade.Anchor = AnchorStyles.Bottom Or AnchorStyles.Right
         cmdCancel.Anchor = AnchorStyles.Bottom Or AnchorStyles.Right
+        ' The page has its size in the window before its anchored controls are added, so they stay on it.
+        tabTradePlan.Size = New Size(656, 344)
         tabTradePlan.Controls.AddRange(New Control() {lblSymbol, cmbTemplates, cmdEditTemplate, optLong, optShort, lblQuantity, txtQuantity, ctlPlanViewer, cmdSubmit, cmdQuickTrade, cmdCancel})
         ctlTrade.Location = New Point(4, 4)
         ctlTrade.Name = "ctlTrade"
@@ -244,6 +246,7 @@ Public Class frmTradeManager
             oTradePlan.Symbol = moTradePlan.Symbol
             oTradePlan.Country = moTradePlan.Country
             oTradePlan.Exchange = moTradePlan.Exchange
+            oTradePlan.SymbolType = moTradePlan.SymbolType
             oTradePlan.Periodicity = moTradePlan.Periodicity
             oTradePlan.Compression = moTradePlan.Compression
             oTradePlan.TPExchange = moTradePlan.TPExchange
@@ -253,6 +256,10 @@ Public Class frmTradeManager
         mbCopyLongPlan = bCopyLongPlan
         mbPlanSubmitted = bSubmitted
         If bNewPlan Then
+            ' The template list names the plan's template, which is not loaded again.
+            mbLoading = True
+            cmbTemplates.SelectedIndex = cmbTemplates.Items.IndexOf(moTradePlan.TradePlanBase)
+            mbLoading = False
             RaiseEvent OnPositionCheck(moDP, moTradePlan, bApplied)
         End If
         ctlPlanViewer.DisplayTradePlan(moTradePlan, moDP, COrderUtils.DefaultRoute, moTradePlan.CurrentStep, -1)
