@@ -223,6 +223,11 @@ Public Class frmTemplateManager
     Private Sub cmdDelete_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdDelete.Click
         Dim oTemplate As ITradePlanTemplate = SelectedTemplate()
         If oTemplate Is Nothing Then Exit Sub
+        ' The trade plan manager's start takes the first template when the default one has no file.
+        If mcolTemplates.Count = 1 Then
+            MsgBox(TL("The last template cannot be deleted."), MsgBoxStyle.Information, Me.Text)
+            Exit Sub
+        End If
         If MsgBox(TL("Delete the template '%1'?", oTemplate.TemplateName), MsgBoxStyle.YesNo, Me.Text) <> MsgBoxResult.Yes Then Exit Sub
         RaiseEvent OnRemoveTemplate(oTemplate.Target, oTemplate.TemplateName)
         lstTemplates.Items.RemoveAt(lstTemplates.SelectedIndices(0))

@@ -221,6 +221,29 @@ Public Class TemplateEditorTests
     End Sub
 
     ''' <summary>
+    ''' Delete in the template manager refuses the only template: its file stays, so the next start
+    ''' (which takes the first template when the default one has no file) finds it.
+    ''' </summary>
+    <Fact>
+    Public Sub TheLastTemplateIsNotDeletedAndTheNextStartFindsIt()
+        Dim sError As String = String.Empty
+        Dim sRefused As String = Nothing
+
+        Answer(Of frmTemplateEditor)(Sub(oEditor)
+                                         Answer(Of frmTemplateManager)(Sub(oManager)
+                                                                           oManager.lstTemplates.Items(0).Selected = True
+                                                                           sRefused = Message(Sub() oManager.cmdDelete.PerformClick())
+                                                                           oManager.cmdClose.PerformClick()
+                                                                       End Sub)
+                                         oEditor.cmdManage.PerformClick()
+                                         oEditor.cmdCancel.PerformClick()
+                                     End Sub)
+        moBrokerManager.TradePlanManager.EditTemplate("Default", False, sError)
+        Assert.Equal("Trade Plan Template Manager: The last template cannot be deleted.", sRefused)
+        Assert.Equal({"Default"}, RestartBrokerage().TemplateNames())
+    End Sub
+
+    ''' <summary>
     ''' The condition editor of the trade panel (frmEditCondition) on a plan's stop condition: a
     ''' parameter typed in goes to the condition's stop and is handed back through the delegate.
     ''' </summary>
