@@ -456,6 +456,13 @@ Public Class CPaperBrokerClient
         moDataManager.NotifyTicks(sSymbol, sCountry, sExchange, nSymbolType, Me)
     End Sub
 
+    ''' <summary>Whether an order's or a position's symbol (sSymbol, sCountry, sExchange, nSymbolType) is the one named after it.</summary>
+    Private Shared Function IsSymbol(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType, _
+                                     ByVal sOfSymbol As String, ByVal sOfCountry As String, ByVal sOfExchange As String, ByVal nOfSymbolType As enuSymbolType) As Boolean
+        Return String.Equals(sSymbol, sOfSymbol, StringComparison.OrdinalIgnoreCase) AndAlso String.Equals(sCountry, sOfCountry, StringComparison.OrdinalIgnoreCase) _
+               AndAlso String.Equals(sExchange, sOfExchange, StringComparison.OrdinalIgnoreCase) AndAlso nSymbolType = nOfSymbolType
+    End Function
+
     ''' <summary>Trades of a watched symbol: each one, in turn, may fill the working orders in it.</summary>
     Public Sub NotifyTrades(ByVal oRTData As IOTRTData, ByRef afTicks() As Single, ByRef adTimes() As Date) Implements IOTDataNotifyTicks.NotifyTrades
         If afTicks Is Nothing Then Exit Sub
@@ -479,14 +486,12 @@ Public Class CPaperBrokerClient
         SyncLock moLock
             mcolLastPrices(PriceKey(sSymbol, sCountry, sExchange, nSymbolType)) = New KeyValuePair(Of Double, Date)(dPrice, dTime)
             For Each oOrder As IOrder In moOpenOrders.Orders
-                If String.Equals(oOrder.Symbol, sSymbol, StringComparison.OrdinalIgnoreCase) AndAlso String.Equals(oOrder.Country, sCountry, StringComparison.OrdinalIgnoreCase) _
-                   AndAlso String.Equals(oOrder.Exchange, sExchange, StringComparison.OrdinalIgnoreCase) AndAlso oOrder.SymbolType = nSymbolType Then
+                If IsSymbol(oOrder.Symbol, oOrder.Country, oOrder.Exchange, oOrder.SymbolType, sSymbol, sCountry, sExchange, nSymbolType) Then
                     TryFill(DirectCast(oOrder, CPaperOrder), dPrice, dTime)
                 End If
             Next
             For Each oPosition As IPosition In moOpenPositions.SubPositions
-                If String.Equals(oPosition.Symbol, sSymbol, StringComparison.OrdinalIgnoreCase) AndAlso String.Equals(oPosition.Country, sCountry, StringComparison.OrdinalIgnoreCase) _
-                   AndAlso String.Equals(oPosition.Exchange, sExchange, StringComparison.OrdinalIgnoreCase) AndAlso oPosition.SymbolType = nSymbolType Then
+                If IsSymbol(oPosition.Symbol, oPosition.Country, oPosition.Exchange, oPosition.SymbolType, sSymbol, sCountry, sExchange, nSymbolType) Then
                     DirectCast(oPosition, CPaperPosition).SetLastPrice(dPrice)
                     RaisePosition(Sub(n) n.PositionUpdatedPL(oPosition))
                 End If
@@ -504,8 +509,7 @@ Public Class CPaperBrokerClient
     Public Sub ProcessSymbolPortfolio(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) Implements IBrokerClient.ProcessSymbolPortfolio
         SyncLock moLock
             For Each oOrder As IOrder In moOpenOrders.Orders
-                If String.Equals(oOrder.Symbol, sSymbol, StringComparison.OrdinalIgnoreCase) AndAlso String.Equals(oOrder.Country, sCountry, StringComparison.OrdinalIgnoreCase) _
-                   AndAlso String.Equals(oOrder.Exchange, sExchange, StringComparison.OrdinalIgnoreCase) AndAlso oOrder.SymbolType = nSymbolType Then
+                If IsSymbol(oOrder.Symbol, oOrder.Country, oOrder.Exchange, oOrder.SymbolType, sSymbol, sCountry, sExchange, nSymbolType) Then
                     TryFill(DirectCast(oOrder, CPaperOrder), CurrentPrice(oOrder), PriceTime(oOrder))
                 End If
             Next
