@@ -92,8 +92,9 @@ namespace StrategyRunner
 
 		/// <summary>
 		/// Id and SystemId both come from the SystemId column, and Profile starts as the file
-		/// column value before any fallback. Allocation is always 1.0 here. Any missing column or
-		/// null in a value-type column is logged and leaves later fields unset.
+		/// column value before any fallback. Allocation is always 1.0 here. A null date column reads
+		/// as DateTime.MinValue. Any missing column or other null in a value-type column is logged
+		/// and leaves later fields unset.
 		/// </summary>
 		public StrategyInfo(DataRow strategyRow)
 		{
@@ -112,9 +113,9 @@ namespace StrategyRunner
 			Direction = strategyRow.Field<string>("Direction");
 			Periodicity = strategyRow.Field<string>("Periodicity");
 			RunListId = strategyRow.Field<int>("RunListId");
-			LastOrderDate = strategyRow.Field<DateTime>("LastOrderDate");
-			LastPositionDate = strategyRow.Field<DateTime>("LastPositionDate");
-			LastPublished = strategyRow.Field<DateTime>("LastPublished");
+			LastOrderDate = strategyRow.Field<DateTime?>("LastOrderDate") ?? DateTime.MinValue;
+			LastPositionDate = strategyRow.Field<DateTime?>("LastPositionDate") ?? DateTime.MinValue;
+			LastPublished = strategyRow.Field<DateTime?>("LastPublished") ?? DateTime.MinValue;
 
 			RunStatus = strategyRow.Field<string>("PublishingStatus");
 			RunServer = strategyRow.Field<string>("RunServer");
@@ -747,7 +748,7 @@ namespace StrategyRunner
 
 		/// <summary>
 		/// The base constructor runs SetFromDataRow first; the trade plan name it reads lands in
-		/// the base field, not this one.
+		/// the base field and is then copied into this one.
 		/// </summary>
 		public Position(string strategyName, DataRow positionRow, bool systems)
 			: base(positionRow, systems)
@@ -755,6 +756,7 @@ namespace StrategyRunner
 		try
 		{
 			StrategyName = strategyName;
+			TradePlanName = base.TradePlanName;
 		}
 		catch (Exception e)
 		{
