@@ -153,7 +153,7 @@ namespace StrategyRunner
         {
             try
             {
-                moProxy = null;
+                AbortConnection();
 
                 // stop thread to send heart beats
                 StopKeepAliveThread();
