@@ -42,7 +42,7 @@ namespace TELDAREL
         /// <summary>
         /// Event raised when the operation is complete
         /// </summary>
-        private System.Threading.AutoResetEvent moWaitHandle;
+        private System.Threading.ManualResetEvent moWaitHandle;
 
         private System.Threading.ReaderWriterLock moSyncLock;
         #endregion
@@ -68,7 +68,7 @@ namespace TELDAREL
                 moSyncLock.AcquireWriterLock(LOCK_TIMEOUT);
                 try
                 {
-                    moWaitHandle = new System.Threading.AutoResetEvent(false);
+                    moWaitHandle = new System.Threading.ManualResetEvent(false);
                     mbCompleted = false;
                 }
                 finally
@@ -179,8 +179,8 @@ namespace TELDAREL
                 try
                 {
                     mbCompleted = true;
-                    // An AutoResetEvent releases only one waiter and then resets, so a second wait
-                    // on this handle blocks.
+                    // A ManualResetEvent stays signaled, so every later wait on this handle
+                    // returns at once.
                     moWaitHandle.Set();
                 }
                 finally
