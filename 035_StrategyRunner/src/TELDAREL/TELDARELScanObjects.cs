@@ -65,6 +65,7 @@ namespace TELDAREL
                 case enuScanDataType.Int64:             return typeof(Int64);
                 case enuScanDataType.Float:             return typeof(float);
                 case enuScanDataType.Double:            return typeof(double);
+                case enuScanDataType.Decimal:           return typeof(decimal);
                 case enuScanDataType.String:            return typeof(string);
                 case enuScanDataType.DateTime:          return typeof(DateTime);
                 default:                                throw new ArgumentOutOfRangeException("ScanDataType not recognized: " + scanType);
