@@ -25,7 +25,6 @@ public class Zip
             ICSharpCode.SharpZipLib.Zip.ZipFile oZipFileOld = null;
             ZipOutputStream oZipStream = null;
             ZipEntry oEntry = null;
-            IEnumerator oEnumerator = null;
             byte[] aoData = null;
             int nRead = 0;
             try
@@ -37,6 +36,17 @@ public class Zip
                     throw(new System.IO.FileNotFoundException("The specified file " + sFileToZip + "could not be found. Zipping aborted."));
                 }
 
+                // If we are appending, add the file to the existing Zip file in place
+                //
+                if(bAppend)
+                {
+                    oZipFileOld = new ICSharpCode.SharpZipLib.Zip.ZipFile(sZipFile);
+                    oZipFileOld.BeginUpdate();
+                    oZipFileOld.Add(sFileToZip, Path.GetFileName(sFileToZip));
+                    oZipFileOld.CommitUpdate();
+                    return;
+                }
+
                 // Create the writer stream
                 //
                 oWriter = new FileStream(sZipFile, bAppend ? FileMode.Open : FileMode.Create);
@@ -45,20 +55,6 @@ public class Zip
                 //
                 oZipStream = new ZipOutputStream(oWriter);
                 oZipStream.SetLevel(6);
-
-                // If we are appending, copy the old Zip files over to the new Zip file
-                //
-                if(bAppend)
-                {
-                    oZipFileOld = new ICSharpCode.SharpZipLib.Zip.ZipFile(oWriter);
-                    oEnumerator = oZipFileOld.GetEnumerator();
-                    do
-                    {
-                        oEntry = (ZipEntry)oEnumerator.Current;
-                        oZipStream.PutNextEntry(oEntry);
-                    }
-                    while(oEnumerator.MoveNext());
-                }
 
                 // Add the file to the Zip
                 //
@@ -88,6 +84,9 @@ public class Zip
 
                 if(oReader != null)
                     oReader.Close();
+
+                if(oZipFileOld != null)
+                    oZipFileOld.Close();
             }
         }
         catch(Exception oException)

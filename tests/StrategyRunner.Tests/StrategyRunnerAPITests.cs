@@ -268,7 +268,8 @@ namespace StrategyRunner.Tests
             Assert.Equal("AAPL", positions[0].Symbol.Symbol);
         }
 
-        /// <summary>A zip that Zip makes from files reads back with the same entries and contents.</summary>
+        /// <summary>A zip that Zip makes from files reads back with the same entries and contents, and a file
+        /// that ZipFile appends joins them.</summary>
         [Fact]
         public void ZipFilesAndUnZipRoundTrip()
         {
@@ -280,6 +281,11 @@ namespace StrategyRunner.Tests
             Zip.UnZip(Path.Combine(sDir, "x.zip"), Path.Combine(sDir, "out"));
             Assert.Equal("first", File.ReadAllText(Path.Combine(sDir, "out", "a.txt")));
             Assert.Equal("second", File.ReadAllText(Path.Combine(sDir, "out", "Sub", "b.txt")));
+            File.WriteAllText(Path.Combine(sDir, "c.txt"), "third");
+            Zip.ZipFile(Path.Combine(sDir, "x.zip"), Path.Combine(sDir, "c.txt"), true);
+            Zip.UnZip(Path.Combine(sDir, "x.zip"), Path.Combine(sDir, "out2"));
+            Assert.Equal("first", File.ReadAllText(Path.Combine(sDir, "out2", "a.txt")));
+            Assert.Equal("third", File.ReadAllText(Path.Combine(sDir, "out2", "c.txt")));
             Directory.Delete(sDir, true);
         }
     }
