@@ -2,7 +2,7 @@ Partial Public Class ctlNNSettings
     Inherits DravoNo.ctlBase
 
     ''' <summary>
-    ''' Creates the panel's controls (InitializeComponent in ctlNNSettings.2.designer.vb); the host
+    ''' Creates the panel's controls (InitializeComponent in ctlNNSettings.Layout.designer.vb); the host
     ''' then calls Initialize with the two networks.
     ''' </summary>
     Public Sub New()
