@@ -10,7 +10,8 @@ namespace RalvaTro
     /// <summary>
     /// The designer half of frmDirectX: the map's popup menus. The strips with property wrappers
     /// (frmDirectX.cs) wire their items in the setters; the sector, group, data and column menus, and the
-    /// alert items without a wrapper, are wired here to their handlers in frmDirectX.2/.3/.4.
+    /// alert items without a wrapper, are wired here to their handlers in frmDirectX.MapMenuClicks.cs,
+    /// .GroupMenuClicks.cs and .ColumnMenuClicks.cs.
     /// </summary>
     public partial class frmDirectX
     {
