@@ -1,4 +1,0 @@
-Partial Class frmEditMapProperties
-    Inherits DravoNo.frmBase
-
-End Class
