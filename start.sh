@@ -10,7 +10,7 @@ command -v xauth >/dev/null || need="$need xauth"
 if [ -n "$need" ]; then
   apt-get update -qq && DEBIAN_FRONTEND=noninteractive apt-get install -y -qq $need >/dev/null || exit 1
 fi
-dotnet build 025_RalvaTro/src/RalvaTro.csproj -nologo -v q -clp:NoSummary || exit 1
+dotnet build src/RalvaTro/RalvaTro.csproj -nologo -v q -clp:NoSummary || exit 1
 export MONO_IOMAP=all
-exe=025_RalvaTro/src/bin/Debug/RalvaTro.exe
+exe=src/RalvaTro/bin/Debug/RalvaTro.exe
 if [ -n "${DISPLAY:-}" ]; then exec mono "$exe" "$@"; else exec xvfb-run -a mono "$exe" "$@"; fi
