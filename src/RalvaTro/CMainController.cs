@@ -429,7 +429,7 @@ namespace RalvaTro
 
         /// <summary>
         /// Test &gt; Charting: a chart of the test symbol (see Test &gt; Chart Book) opens with its
-        /// bars; a rectangle (022) over its last ten bars is drawn on it, dragged with the mouse by
+        /// bars; a rectangle (VTGraphs100) over its last ten bars is drawn on it, dragged with the mouse by
         /// its top edge and drawn again; the broker manager's trade-plan plots are asked for it.
         /// Each step and whether it held go to the program's log; the chart stays open.
         /// </summary>
@@ -1401,7 +1401,7 @@ namespace RalvaTro
             }
         }
 
-        /// <summary>The symbol list that the map's group popup adds to (028's static list of that name).</summary>
+        /// <summary>The symbol list that the map's group popup adds to (MivoLor's static list of that name).</summary>
         private const string WATCH_LIST = "Watch List";
 
         /// <summary>Add To Watch List: the symbol right-clicked (on the group, its symbols) joins the watch list, under the group's name.</summary>

@@ -43,7 +43,7 @@ namespace RalvaTro
             VTUtility100.modUtilityMain.goVote = VTProcess100.modMain.goAnalyzeServer;
             VTUtility100.modUtilityMain.goOTProcessCallback = new VTCore100.CProcessCallback();
             VTUtility100.modUtilityMain.goAlertManager = new VTBrokerageEngine100.CAlertManager(VTUtility100.modUtilityMain.goOTUtility, VTProcess100.modMain.goDataServer, VTProcess100.modMain.goAnalyzeServer);
-            // The data library (028): the vendor's downloads over the feed's files, its own data under Database, option data and symbol lists.
+            // The data library (MivoLor): the vendor's downloads over the feed's files, its own data under Database, option data and symbol lists.
             string sDatabase = Path.Combine(modAppUtils.AppPath, "Database");
             VTUtility100.modUtilityMain.goOmniDataDownload = new OmniDataDownload.COmniDataDownload(VTProcess100.modMain.goDataServer.DataFolder);
             var oBatchDownload = new MivoLor.CBatchDownload();

@@ -5,7 +5,7 @@ Imports VTUtility100
 ''' The utility object (DravoNo.IOTUtility) that the program hands to its plug-ins, the trade-plan
 ''' engine, the charts and the option tools (VTUtility100.modUtilityMain.goOTUtility): the program's
 ''' mode and profile, its windows, its indicator library, the symbols and periods of its data
-''' (019's data and analysis managers), and the graphs that plug-ins put on the charts of a symbol
+''' (VTProcess100's data and analysis managers), and the graphs that plug-ins put on the charts of a symbol
 ''' and period, kept here for the charts registered with AddChart, which are told to redraw when
 ''' their symbol's graphs, orders or positions change.
 ''' </summary>
@@ -44,7 +44,7 @@ Public Class CCoreLib
         Return modUtilityMain.goGlobals.Mode = enuMode.SimData
     End Function
 
-    ''' <summary>The program's indicator library (006), made on first use.</summary>
+    ''' <summary>The program's indicator library (VTIndi100), made on first use.</summary>
     Public ReadOnly Property IndicatorLib() As CIndicatorLibBase Implements IOTUtility.IndicatorLib
         Get
             If moIndicatorLib Is Nothing Then moIndicatorLib = New VTIndi100.CIndicatorLib

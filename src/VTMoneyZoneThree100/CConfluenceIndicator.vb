@@ -4,7 +4,7 @@ Option Explicit On
 Imports DravoNo
 
 ''' <summary>
-''' What the two confluence indicators share: their ten parameters, in the order 001 passes them
+''' What the two confluence indicators share: their ten parameters, in the order VTLanguage100 passes them
 ''' (Size, Unit, Lookback EOD, Lookback RT, Boundary, ATR Periods, Confluence Lookback,
 ''' Confluence Buffer, Min Confluence, Level Duration), and GetEntryFilterData over modConfluence:
 ''' the upper line goes to longs, the lower to shorts.

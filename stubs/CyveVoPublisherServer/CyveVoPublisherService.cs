@@ -1,4 +1,4 @@
-// Stand-in for the CyveVo publisher server, which can't be had: one client session of 034's
+// Stand-in for the CyveVo publisher server, which can't be had: one client session of CyveVo's
 // ICyveVoPublisherServer, on the CyveVo stand-in's host (stubs/CyveVoServer/CyveVoHost.cs), so
 // that what a publisher publishes reaches the CyveVo server's clients served by the same host.
 using System;

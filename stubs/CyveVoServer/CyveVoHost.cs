@@ -1,4 +1,4 @@
-// Stand-in for the CyveVo servers, which can't be had: hosts 034's own contracts (ICyveVoServer,
+// Stand-in for the CyveVo servers, which can't be had: hosts CyveVo's own contracts (ICyveVoServer,
 // and ICyveVoPublisherServer for the publisher stand-in) over net.tcp on 127.0.0.1. It keeps the
 // users and strategies (StrategyRunnerServer.xml), the orders and positions placed and published,
 // the accounts' settings and trade records, and the sessions in memory; every answer is computed

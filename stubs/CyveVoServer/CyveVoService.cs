@@ -1,4 +1,4 @@
-// Stand-in for the CyveVo server (see CyveVoHost.cs): one client session of 034's ICyveVoServer.
+// Stand-in for the CyveVo server (see CyveVoHost.cs): one client session of CyveVo's ICyveVoServer.
 // The account's settings are kept as the XML the client saves, by kind, for the logged-in user;
 // the trade records (history, closed trades) as a list of XML items.
 using System;

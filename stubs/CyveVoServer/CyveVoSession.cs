@@ -183,7 +183,7 @@ namespace CyveVoServer
             lock (moHost.Lock)
             {
                 UserStrategy(position.StrategyId, true);
-                // An open position has no exit date: DateTime.MinValue, or 1/1/1970 as 032's client marks it.
+                // An open position has no exit date: DateTime.MinValue, or 1/1/1970 as VTBrokerageEngine100's client marks it.
                 moHost.Positions[position.Key] = new Published<PositionInfo> { Item = position, Historical = bHistorical, Time = DateTime.Now, Closed = position.CloseableQuantity == 0 || position.ExitDate > new DateTime(1970, 1, 1) };
             }
         }

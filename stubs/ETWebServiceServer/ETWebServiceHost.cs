@@ -1,5 +1,5 @@
 // Stand-in for the ETWebService SOAP server (the Elite Trader web service), which can't be had: hosts
-// 032's own contract (ETWebService.ETWebServiceSoap, SOAP 1.1 over HTTP) on 127.0.0.1. The users come
+// VTBrokerageEngine100's own contract (ETWebService.ETWebServiceSoap, SOAP 1.1 over HTTP) on 127.0.0.1. The users come
 // from an XML file; strategies, accounts, orders and positions are kept in memory, and every answer is
 // computed from what the clients sent. Each "EliteTrader" operation does what its twin without the prefix
 // does.

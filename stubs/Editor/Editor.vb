@@ -5,8 +5,8 @@ Imports System.Windows.Forms
 
 ' Stands in for the in-house formula editor library (namespace Editor), which is not in the
 ' repository: the attributes that mark the language library's script functions for its function
-' browser, and the text editor control that the trade plan and condition editors (036) and the
-' formula builder (008) show scripts in, here a plain multi-line text box.
+' browser, and the text editor control that the trade plan and condition editors (VTTradePlanEngine100) and the
+' formula builder (VTVBA100) show scripts in, here a plain multi-line text box.
 
 Namespace Global.Editor
 

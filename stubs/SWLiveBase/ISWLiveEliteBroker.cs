@@ -1,5 +1,5 @@
 // Stand-in for SWLiveBase, the contract library of the SWLive live-trading service, which can't be had:
-// the duplex Elite broker contract that 023's CSWLiveEliteBrokerChannel opens, and its callback, which
+// the duplex Elite broker contract that EvveRen's CSWLiveEliteBrokerChannel opens, and its callback, which
 // tells every session subscribed to an account of each change of that account's orders.
 using System.ServiceModel;
 

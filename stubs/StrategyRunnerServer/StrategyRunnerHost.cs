@@ -1,4 +1,4 @@
-// Stand-in for the StrategyRunner server, which can't be had: hosts 035's own contract
+// Stand-in for the StrategyRunner server, which can't be had: hosts StrategyRunner's own contract
 // (IStrategyRunnerServer with its callback) over net.tcp on 127.0.0.1, and takes the strategy
 // uploads over HTTP on 127.0.0.1. It keeps its users, strategies, published orders and positions,
 // sessions and subscriptions in memory; every answer is computed from what the clients sent.

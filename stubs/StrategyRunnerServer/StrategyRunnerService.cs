@@ -1,4 +1,4 @@
-// Stand-in for the StrategyRunner server: one client session of 035's IStrategyRunnerServer
+// Stand-in for the StrategyRunner server: one client session of StrategyRunner's IStrategyRunnerServer
 // (see StrategyRunnerHost.cs). A failure is thrown as a FaultException, never put into a result:
 // Mono can't serialize a FaultException inside a result.
 using System;
@@ -329,7 +329,7 @@ namespace StrategyRunnerServer
                 if (position != null)
                 {
                     ServerStrategy strategy = UserStrategy(position.StrategyId, true);
-                    // An open position has no exit date: DateTime.MinValue, or 1/1/1970 as 032's client marks it.
+                    // An open position has no exit date: DateTime.MinValue, or 1/1/1970 as VTBrokerageEngine100's client marks it.
                     strategy.Positions[PositionKey(position)] = new Published<PublisherPosition> { Item = position, Historical = historical, Time = dNow, Closed = position.ExitDate > new DateTime(1970, 1, 1) };
                     if (!changed.Contains(strategy)) changed.Add(strategy);
                     if (position.LastPrice != 0) { moHost.LastPrices[position.Symbol.Key] = position.LastPrice; prices.Add(UserDirectory.PriceUpdate(position.Symbol, position.LastPrice)); }

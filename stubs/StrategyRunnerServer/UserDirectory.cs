@@ -139,7 +139,7 @@ namespace StrategyRunnerServer
             return host;
         }
 
-        /// <summary>A Begin call's result, completed at once (with 035's TELDARELAsyncResult).</summary>
+        /// <summary>A Begin call's result, completed at once (with StrategyRunner's TELDARELAsyncResult).</summary>
         public static IAsyncResult Done<T>(T data, AsyncCallback callback, object state)
         {
             TELDARELAsyncResult<T> result = new TELDARELAsyncResult<T>(data, state, callback);

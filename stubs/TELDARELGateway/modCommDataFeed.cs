@@ -1,5 +1,5 @@
 // Part of the stand-in for the TELDAREL communication library (see CGatewayConn.cs): the connection
-// modes that its gateway client and the StrategyRunner and Elite clients (035, 032) pass.
+// modes that its gateway client and the StrategyRunner and Elite clients (StrategyRunner, VTBrokerageEngine100) pass.
 namespace TELDAREL
 {
     public static class modCommDataFeed

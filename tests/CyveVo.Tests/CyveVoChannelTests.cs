@@ -113,7 +113,7 @@ namespace CyveVo.Tests
                 Assert.Equal(IBM.Key, got.Symbol.Key);
                 Assert.Equal(new[] { 101.5m }, follower.Server.GetLastPrice(new[] { IBM }));
 
-                // Open, as 032 marks a position with no exit yet (exit date 1/1/1970).
+                // Open, as VTBrokerageEngine100 marks a position with no exit yet (exit date 1/1/1970).
                 PublisherPosition position = new PublisherPosition(1, "Publisher", "Plan", IBM) { Quantity = 100, CloseableQuantity = 100, ExitDate = new DateTime(1970, 1, 1) };
                 publisher.Server.EndPublishPosition(publisher.Server.BeginPublishPosition(position, true, null, null));
                 Assert.Equal(100, follower.Server.EndGetOpenPositions(follower.Server.BeginGetOpenPositions(null, null)).Positions.Single(p => p.Symbol.Key == IBM.Key).CloseableQuantity);

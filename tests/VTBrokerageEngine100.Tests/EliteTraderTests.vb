@@ -97,7 +97,7 @@ Public Class EliteTraderTests
                                 End SyncLock
                             End Function))
 
-        ' A filled buy goes out with its position, which 032 marks open with the exit date 1/1/1970: the server keeps it open.
+        ' A filled buy goes out with its position, which VTBrokerageEngine100 marks open with the exit date 1/1/1970: the server keeps it open.
         oDetails.nOrderType = IOrder.enuOrderType.enuMarket
         Assert.True(moBrokerManager.DefaultBroker.PlaceOrder(oDetails, sToken))
         Assert.True(WaitFor(Function()

@@ -23,7 +23,7 @@ Public Class PlugInTests
     Public Sub MoneyZoneCreatedByProgIdGivesItsBandsAsTheLanguageAsksForThem()
         modMain.gdelCreatePlottable = AddressOf CreatePlottable
 
-        ' As 001's MZ_Upper/MZ_Lower: {fSize, nUnit, nLookbackEOD, nLookbackRT, 1}.
+        ' As VTLanguage100's MZ_Upper/MZ_Lower: {fSize, nUnit, nLookbackEOD, nLookbackRT, 1}.
         Dim afParam() As Single = {1, enuMoneyZoneUnit.enuMoneyZoneUnitPointsPerIncrement, 2, 2, 1}
         Dim oIndicator As CIndicatorBase = modMain.gdelCreatePlottable("VTMoneyZone100.CMoneyZone")
         Assert.Equal(afParam.Length, oIndicator.NumParameters)

@@ -22,7 +22,7 @@ Public Class ConfluenceTests
         oDP.SetBars({#1/2/2024#, #1/3/2024#, #1/4/2024#, #1/5/2024#, #1/8/2024#, #1/9/2024#}, afClose,
                     {10.8F, 10.9F, 14.8F, 12.4F, 14.9F, 13.2F}, {10.2F, 10.1F, 14.2F, 11.6F, 14.1F, 12.8F}, afClose, {100, 100, 100, 100, 100, 100})
 
-        ' As 001's VL_Conf_*: Size, Unit, Lookback EOD, Lookback RT, Boundary, ATR Periods,
+        ' As VTLanguage100's VL_Conf_*: Size, Unit, Lookback EOD, Lookback RT, Boundary, ATR Periods,
         ' Confluence Lookback, Confluence Buffer, Min Confluence, Level Duration.
         Dim afParam() As Single = {1, enuMoneyZoneUnit.enuMoneyZoneUnitPointsPerIncrement, 1, 1, enuMoneyZoneBoundaries.enuDefault, 1, 3, 1, 2, 1}
         Dim oIndicator As New CValueLineConfluence

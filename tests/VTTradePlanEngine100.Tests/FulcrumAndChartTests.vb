@@ -5,8 +5,8 @@ Imports VTTradePlanEngine100
 
 ''' <summary>
 ''' Fulcrums and the trade plan overlay of the charts as the program's start joins them: the broker
-''' manager (032) with its paper broker, trade plan manager and fulcrum manager, the main window with
-''' a chart of the symbol (033), over the data manager, analysis manager and utility object.
+''' manager (VTBrokerageEngine100) with its paper broker, trade plan manager and fulcrum manager, the main window with
+''' a chart of the symbol (VTCore100), over the data manager, analysis manager and utility object.
 ''' </summary>
 Public Class FulcrumAndChartTests
     Inherits ProgramTest

@@ -4,8 +4,8 @@ Imports DravoNo
 Imports VTTradePlanEngine100
 
 ''' <summary>
-''' The option finder and the option tools as the program joins them: the broker manager (032) with
-''' its paper broker and trade plan manager, over the data manager and the option data (028) that the
+''' The option finder and the option tools as the program joins them: the broker manager (VTBrokerageEngine100) with
+''' its paper broker and trade plan manager, over the data manager and the option data (MivoLor) that the
 ''' vendor stand-in makes from the feed's bars. The option data starts behind its entitlement
 ''' (goGlobals.EntitledForOptions); the licence broker refuses every licence.
 ''' </summary>

@@ -7,7 +7,7 @@ Imports VTTradePlanEngine100
 ''' <summary>
 ''' What the trade plan engine's tests start from, as the program's start joins it: ten trading days
 ''' of IBM on the data feed, the data manager, analysis manager and utility object, and the broker
-''' manager (032) with its paper broker and trade plan manager (StartBrokerage); the user's answer
+''' manager (VTBrokerageEngine100) with its paper broker and trade plan manager (StartBrokerage); the user's answer
 ''' to the message boxes (AnswerMessageBoxes).
 ''' </summary>
 Public MustInherit Class ProgramTest

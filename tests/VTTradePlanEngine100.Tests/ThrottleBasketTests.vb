@@ -3,7 +3,7 @@ Imports DravoNo
 Imports VTTradePlanEngine100
 
 ''' <summary>
-''' The Trade Throttle and the Trade Basket as the program joins them: the broker manager (032) with
+''' The Trade Throttle and the Trade Basket as the program joins them: the broker manager (VTBrokerageEngine100) with
 ''' its paper broker and trade plan manager, the analysis manager's signals, the map's user interface
 ''' settings and the main window.
 ''' </summary>

@@ -3,7 +3,7 @@ Imports DravoNo
 Imports VTTradePlanEngine100
 
 ''' <summary>
-''' The trade plan engine as the program's start joins it: the broker manager (032) with its paper
+''' The trade plan engine as the program's start joins it: the broker manager (VTBrokerageEngine100) with its paper
 ''' broker and trade plan manager, over the data manager, analysis manager and utility object.
 ''' </summary>
 Public Class TradePlanEngineTests

@@ -5,7 +5,7 @@ Imports VTTradePlanEngine100
 
 ''' <summary>
 ''' The trade plan engine's windows as the program reaches them: the Quick Trade window, the
-''' positions window and the engine's dialogs, over the broker manager (032) with its paper broker.
+''' positions window and the engine's dialogs, over the broker manager (VTBrokerageEngine100) with its paper broker.
 ''' </summary>
 Public Class TradeWindowTests
     Inherits ProgramTest
