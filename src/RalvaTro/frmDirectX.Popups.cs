@@ -76,7 +76,7 @@ namespace RalvaTro
         /// <summary>The ID of the alert whose line is selected; null when none is.</summary>
         public int? SelectedAlertID
         {
-            get { return AlertsList.SelectedItems.Count == 0 ? (int?)null : (int)AlertsList.SelectedItems[0].Tag; }
+            get { return AlertsList.SelectedItems.Count == 0 ? null : (int)AlertsList.SelectedItems[0].Tag; }
         }
 
         private void AlertsList_MouseUp(object sender, MouseEventArgs e)

@@ -60,7 +60,7 @@ namespace TordeRex
 			// m_ConnectionPoint is assigned. The field then stays null, so the next add tries the
 			// lookup again.
 			this.m_ConnectionPointContainer.FindConnectionPoint(ref gUID, out pConnectionPoint);
-			this.m_ConnectionPoint = (System.Runtime.InteropServices.ComTypes.IConnectionPoint)pConnectionPoint;
+			this.m_ConnectionPoint = pConnectionPoint;
 			// Each newly obtained connection point starts with an empty list.
 			this.m_aEventSinkHelpers = new System.Collections.ArrayList();
 		}

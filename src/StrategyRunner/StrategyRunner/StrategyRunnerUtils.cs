@@ -102,7 +102,7 @@ namespace StrategyRunner
                     {
                         //crc >> 1
                         crc = ((crc & 0xFFFFFFFE) / 2) & 0x7FFFFFFF;
-                        crc = ((long)crc ^ (long)polynomial);
+                        crc = (crc ^ polynomial);
                     }
                     else
                     {
