@@ -150,7 +150,7 @@ Partial Public Class frmEditMapProperties
         Try
             mbDirty = True
 
-            goUserInterface.DisplayWorldGrid = CType(Me.chkShowGrid.Checked, Boolean)
+            goUserInterface.DisplayWorldGrid = Me.chkShowGrid.Checked
             goUserInterface.Render()
 
         Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), gsSTACK_TRACE)
@@ -164,7 +164,7 @@ Partial Public Class frmEditMapProperties
 
             mbDirty = True
 
-            goUserInterface.TextVisible = CType(Me.chkGroupNames.Checked, Boolean)
+            goUserInterface.TextVisible = Me.chkGroupNames.Checked
             goUserInterface.Render()
 
         Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), gsSTACK_TRACE)
@@ -178,7 +178,7 @@ Partial Public Class frmEditMapProperties
 
             mbDirty = True
 
-            goUserInterface.MouseInfoEnabled = CType(Me.chkDisplaySymbolInfo.Checked, Boolean)
+            goUserInterface.MouseInfoEnabled = Me.chkDisplaySymbolInfo.Checked
             goUserInterface.Render()
 
         Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), gsSTACK_TRACE)
@@ -190,7 +190,7 @@ Partial Public Class frmEditMapProperties
 
         Try
 
-            goUserInterface.AutoSortPlateCylinders = CType(Not Me.chkAutoSortPlateCylinders.Checked, Boolean)
+            goUserInterface.AutoSortPlateCylinders = Not Me.chkAutoSortPlateCylinders.Checked
             If Me.chkAutoSortPlateCylinders.Checked = False Then
 
                 mbDirty = True
@@ -210,7 +210,7 @@ Partial Public Class frmEditMapProperties
 
             mbDirty = True
 
-            goUserInterface.DisplayTooltips = CType(Me.chkDisplayTooltips.Checked, Boolean)
+            goUserInterface.DisplayTooltips = Me.chkDisplayTooltips.Checked
             goUserInterface.Render()
 
 
@@ -227,7 +227,7 @@ Partial Public Class frmEditMapProperties
 
             mbDirty = True
 
-            goUserInterface.DisplayExitSignals = CType(Me.chkDisplayExitSignals.Checked, Boolean)
+            goUserInterface.DisplayExitSignals = Me.chkDisplayExitSignals.Checked
             goUserInterface.Render()
 
 
@@ -242,7 +242,7 @@ Partial Public Class frmEditMapProperties
 
             mbDirty = True
 
-            goUserInterface.DisplayInTradeSignals = CType(Me.chkDisplayInTradeSignals.Checked, Boolean)
+            goUserInterface.DisplayInTradeSignals = Me.chkDisplayInTradeSignals.Checked
             goUserInterface.Render()
 
 
@@ -257,7 +257,7 @@ Partial Public Class frmEditMapProperties
 
             mbDirty = True
 
-            goUserInterface.DisplayNewSignals = CType(Me.chkDisplayNewSignals.Checked, Boolean)
+            goUserInterface.DisplayNewSignals = Me.chkDisplayNewSignals.Checked
             goUserInterface.Render()
 
         Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), gsSTACK_TRACE)
@@ -271,7 +271,7 @@ Partial Public Class frmEditMapProperties
 
             mbDirty = True
 
-            goUserInterface.DisplayReinforcedSignals = CType(Me.chkDisplayReinforcedSignals.Checked, Boolean)
+            goUserInterface.DisplayReinforcedSignals = Me.chkDisplayReinforcedSignals.Checked
             goUserInterface.Render()
 
         Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), gsSTACK_TRACE)
