@@ -152,7 +152,7 @@ Partial Public Module _modIndicators
     ''' <summary>
     ''' Provides the upper boundary for a pair of average price bands.
     ''' </summary>
-    <Editor.CProperty("BOL_UPPER", "VTIndi100.CBollingerBands", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.Highs), Editor.COTLanguageFunctions()> Public Function BollingerBandUpper(ByVal nPeriods As Integer, ByVal fDeviations As Single) As Single()
+    <Editor.CProperty("BOL_UPPER", "VTIndi100.CBollingerBands", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.Longs), Editor.COTLanguageFunctions()> Public Function BollingerBandUpper(ByVal nPeriods As Integer, ByVal fDeviations As Single) As Single()
         Dim sNAMessage As String = String.Empty
         Try
             ' Reads the current symbol's closes, as the "C" series in the attribute names.
@@ -165,7 +165,7 @@ Partial Public Module _modIndicators
     ''' <summary>
     ''' Provides the upper boundary for a pair of average price bands.
     ''' </summary>
-    <Editor.CProperty("BOL_UPPER", "VTIndi100.CBollingerBands", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.Highs), Editor.COTLanguageFunctions()> Public Function BollingerBandUpper(ByVal afData() As Single, ByVal nPeriods As Integer, ByVal fDeviations As Single) As Single()
+    <Editor.CProperty("BOL_UPPER", "VTIndi100.CBollingerBands", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.Longs), Editor.COTLanguageFunctions()> Public Function BollingerBandUpper(ByVal afData() As Single, ByVal nPeriods As Integer, ByVal fDeviations As Single) As Single()
         Dim sNAMessage As String = String.Empty
         Try
             Const nStartIndex As Integer = 0

@@ -18,7 +18,7 @@ Partial Public Module _modIndicators
     'Added December 9th, 2004
     '
     'Williams Percent R
-    <CProperty("WILR", "VTIndi100.CWILLR", "Indicator", "", "", "H,L,C", CProperty.enuLongsShorts.enuBoth), COTLanguageFunctions()> Public Function WilliamsPercentR(ByVal nPeriods As Integer) As Single()
+    <CProperty("WILR", "VTIndi100.CWILLR", "Indicator", "", "", "H,L,C", CProperty.enuLongsShorts.Both), COTLanguageFunctions()> Public Function WilliamsPercentR(ByVal nPeriods As Integer) As Single()
         ' Starts empty so LogError still receives a string if the filter leaves it unchanged.
         Dim strStack As String = String.Empty
 
@@ -42,7 +42,7 @@ Partial Public Module _modIndicators
 
     End Function
 
-    <CProperty("WILR", "VTIndi100.CWILLR", "Indicator", "", "", "H,L,C", CProperty.enuLongsShorts.enuBoth), COTLanguageFunctions()> Public Function WilliamsPercentR(ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, _
+    <CProperty("WILR", "VTIndi100.CWILLR", "Indicator", "", "", "H,L,C", CProperty.enuLongsShorts.Both), COTLanguageFunctions()> Public Function WilliamsPercentR(ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, _
                                                                                                                                ByVal nPeriods As Integer) As Single()
         Dim strStack As String = String.Empty
 
@@ -78,7 +78,7 @@ Partial Public Module _modIndicators
 
 
     'Maximum
-    <CProperty("MAX", "", "Indicator", "250", "", "H", CProperty.enuLongsShorts.enuBoth), COTLanguageFunctions()> Public Function Maximum(ByVal nDaysBack As Integer) As Single()
+    <CProperty("MAX", "", "Indicator", "250", "", "H", CProperty.enuLongsShorts.Both), COTLanguageFunctions()> Public Function Maximum(ByVal nDaysBack As Integer) As Single()
         Dim strStack As String = String.Empty
 
         Try
@@ -96,7 +96,7 @@ Partial Public Module _modIndicators
         End Try
     End Function
 
-    <CProperty("MAX", "", "Indicator", "250", "", "H", CProperty.enuLongsShorts.enuBoth), COTLanguageFunctions()> Public Function Maximum(ByVal afData() As Single, ByVal nDaysBack As Integer) As Single()
+    <CProperty("MAX", "", "Indicator", "250", "", "H", CProperty.enuLongsShorts.Both), COTLanguageFunctions()> Public Function Maximum(ByVal afData() As Single, ByVal nDaysBack As Integer) As Single()
         Dim strStack As String = String.Empty
 
         Try
@@ -124,7 +124,7 @@ Partial Public Module _modIndicators
     End Function
 
     'Minimum
-    <CProperty("MIN", "", "Indicator", "250", "", "L", CProperty.enuLongsShorts.enuBoth), COTLanguageFunctions()> Public Function Minimum(ByVal nDaysBack As Integer) As Single()
+    <CProperty("MIN", "", "Indicator", "250", "", "L", CProperty.enuLongsShorts.Both), COTLanguageFunctions()> Public Function Minimum(ByVal nDaysBack As Integer) As Single()
         Dim strStack As String = String.Empty
 
         Try
@@ -142,7 +142,7 @@ Partial Public Module _modIndicators
         End Try
     End Function
 
-    <CProperty("MIN", "", "Indicator", "250", "", "L", CProperty.enuLongsShorts.enuBoth), COTLanguageFunctions()> Public Function Minimum(ByVal afData() As Single, ByVal nDaysBack As Integer) As Single()
+    <CProperty("MIN", "", "Indicator", "250", "", "L", CProperty.enuLongsShorts.Both), COTLanguageFunctions()> Public Function Minimum(ByVal afData() As Single, ByVal nDaysBack As Integer) As Single()
         Dim strStack As String = String.Empty
 
         Try
@@ -171,7 +171,7 @@ Partial Public Module _modIndicators
     End Function
 
     'Average
-    <CProperty("AVG", "VTIndi100.CSimpleMovAvg", "Indicator", "", "", "C", CProperty.enuLongsShorts.enuNone), COTLanguageFunctions()> Public Function Average(ByVal nDaysBack As Integer) As Single()
+    <CProperty("AVG", "VTIndi100.CSimpleMovAvg", "Indicator", "", "", "C", CProperty.enuLongsShorts.Both), COTLanguageFunctions()> Public Function Average(ByVal nDaysBack As Integer) As Single()
         Dim strStack As String = String.Empty
 
         Try
@@ -187,7 +187,7 @@ Partial Public Module _modIndicators
         End Try
     End Function
 
-    <CProperty("AVG", "VTIndi100.CSimpleMovAvg", "Indicator", "", "", "C", CProperty.enuLongsShorts.enuNone), COTLanguageFunctions()> Public Function Average(ByVal afData() As Single, ByVal nDaysBack As Integer) As Single()
+    <CProperty("AVG", "VTIndi100.CSimpleMovAvg", "Indicator", "", "", "C", CProperty.enuLongsShorts.Both), COTLanguageFunctions()> Public Function Average(ByVal afData() As Single, ByVal nDaysBack As Integer) As Single()
         Dim strStack As String = String.Empty
 
         Try
@@ -204,7 +204,7 @@ Partial Public Module _modIndicators
         End Try
     End Function
 
-    <CProperty("SEAFUT", "VTIndi100.CSeasonalityIndicator", "Indicator", "", "", "", CProperty.enuLongsShorts.enuBoth), COTLanguageFunctions()> Public Function SeasonalityFutures() As Single()
+    <CProperty("SEAFUT", "VTIndi100.CSeasonalityIndicator", "Indicator", "", "", "", CProperty.enuLongsShorts.Both), COTLanguageFunctions()> Public Function SeasonalityFutures() As Single()
         Dim strStack As String = String.Empty
 
         Try
@@ -239,7 +239,7 @@ Partial Public Module _modIndicators
     '
     '******** Added July 27th, 2005
     '
-    <CProperty("COT_INDEX", "VTIndi100.CCOTIndex", "Indicator", "", "", "", CProperty.enuLongsShorts.enuBoth), COTLanguageFunctions()> _
+    <CProperty("COT_INDEX", "VTIndi100.CCOTIndex", "Indicator", "", "", "", CProperty.enuLongsShorts.Both), COTLanguageFunctions()> _
     Public Function COTIndex(ByVal nPeriods As Integer) As Single()
         Dim strStack As String = String.Empty
 
@@ -272,7 +272,7 @@ Partial Public Module _modIndicators
     '
     '******** Added June 26th, 2005
     '
-    <CProperty("COT_NET", "VTIndi100.CCOTNetLongs", "Indicator", "", "", "", CProperty.enuLongsShorts.enuBoth), COTLanguageFunctions()> _
+    <CProperty("COT_NET", "VTIndi100.CCOTNetLongs", "Indicator", "", "", "", CProperty.enuLongsShorts.Both), COTLanguageFunctions()> _
     Public Function COTNetLongs() As Single()
         Dim strStack As String = String.Empty
 
@@ -301,7 +301,7 @@ Partial Public Module _modIndicators
     '
     '
     'Market Breadth A/D 
-    <CProperty("MB_AD", "VTIndi100.CMarketBreadthAD", "Market Breadth", "", "", "", CProperty.enuLongsShorts.enuBoth), COTLanguageFunctions()> _
+    <CProperty("MB_AD", "VTIndi100.CMarketBreadthAD", "Market Breadth", "", "", "", CProperty.enuLongsShorts.Both), COTLanguageFunctions()> _
     Public Function MB_AdvanceDeclineLine(ByVal nExchange As DravoNo.CIndicatorLibBase.enuMarketBreadthExchange) As Single()
         Dim strStack As String = String.Empty
 
@@ -336,7 +336,7 @@ Partial Public Module _modIndicators
     End Function
 
     'Market Breadth > 50 DMA
-    <CProperty("MB_50MA", "VTIndi100.CMarketBreadth50", "Market Breadth", "", "", "", CProperty.enuLongsShorts.enuBoth), COTLanguageFunctions()> _
+    <CProperty("MB_50MA", "VTIndi100.CMarketBreadth50", "Market Breadth", "", "", "", CProperty.enuLongsShorts.Both), COTLanguageFunctions()> _
     Public Function MB_Above50MA(ByVal nExchange As DravoNo.CIndicatorLibBase.enuMarketBreadthExchange) As Single()
         Dim strStack As String = String.Empty
 
@@ -364,7 +364,7 @@ Partial Public Module _modIndicators
     End Function
 
     'Market Breadth > 150 DMA
-    <CProperty("MB_150MA", "VTIndi100.CMarketBreadth150", "Market Breadth", "", "", "", CProperty.enuLongsShorts.enuBoth), COTLanguageFunctions()> _
+    <CProperty("MB_150MA", "VTIndi100.CMarketBreadth150", "Market Breadth", "", "", "", CProperty.enuLongsShorts.Both), COTLanguageFunctions()> _
     Public Function MB_Above150MA(ByVal nExchange As DravoNo.CIndicatorLibBase.enuMarketBreadthExchange) As Single()
         Dim strStack As String = String.Empty
 
@@ -396,7 +396,7 @@ Partial Public Module _modIndicators
 
 
     'Market Breadth > 200 DMA
-    <CProperty("MB_200MA", "VTIndi100.CMarketBreadth200", "Market Breadth", "", "", "", CProperty.enuLongsShorts.enuBoth), COTLanguageFunctions()> _
+    <CProperty("MB_200MA", "VTIndi100.CMarketBreadth200", "Market Breadth", "", "", "", CProperty.enuLongsShorts.Both), COTLanguageFunctions()> _
     Public Function MB_Above200MA(ByVal nExchange As DravoNo.CIndicatorLibBase.enuMarketBreadthExchange) As Single()
         Dim strStack As String = String.Empty
 
@@ -425,7 +425,7 @@ Partial Public Module _modIndicators
     End Function
 
     'Market Breadth High Low Ratio 2 Week
-    <CProperty("MB_HL2WK", "VTIndi100.CMarketBreadth2W", "Market Breadth", "", "", "", CProperty.enuLongsShorts.enuBoth), COTLanguageFunctions()> _
+    <CProperty("MB_HL2WK", "VTIndi100.CMarketBreadth2W", "Market Breadth", "", "", "", CProperty.enuLongsShorts.Both), COTLanguageFunctions()> _
     Public Function MB_HighLowRatio2Week(ByVal nExchange As DravoNo.CIndicatorLibBase.enuMarketBreadthExchange) As Single()
         Dim strStack As String = String.Empty
 
@@ -456,7 +456,7 @@ Partial Public Module _modIndicators
     End Function
 
     'Market Breadth High Low Ratio 4 Week
-    <CProperty("MB_HL4WK", "VTIndi100.CMarketBreadth4W", "Market Breadth", "", "", "", CProperty.enuLongsShorts.enuBoth), COTLanguageFunctions()> _
+    <CProperty("MB_HL4WK", "VTIndi100.CMarketBreadth4W", "Market Breadth", "", "", "", CProperty.enuLongsShorts.Both), COTLanguageFunctions()> _
     Public Function MB_HighLowRatio4Week(ByVal nExchange As DravoNo.CIndicatorLibBase.enuMarketBreadthExchange) As Single()
         Dim strStack As String = String.Empty
 
@@ -488,7 +488,7 @@ Partial Public Module _modIndicators
     End Function
 
     'Market Breadth Trader's Index (TRIN)
-    <CProperty("MB_TRIN", "VTIndi100.CMarketBreadthARMS", "Market Breadth", "", "", "", CProperty.enuLongsShorts.enuBoth), COTLanguageFunctions()> _
+    <CProperty("MB_TRIN", "VTIndi100.CMarketBreadthARMS", "Market Breadth", "", "", "", CProperty.enuLongsShorts.Both), COTLanguageFunctions()> _
     Public Function MB_TradersIndex(ByVal nExchange As DravoNo.CIndicatorLibBase.enuMarketBreadthExchange, ByVal nPeriods As Integer) As Single()
         Dim strStack As String = String.Empty
 
@@ -526,7 +526,7 @@ Partial Public Module _modIndicators
     End Function
 
     'Market Breadth BPI
-    <CProperty("MB_BPI", "VTIndi100.CMarketBreadthBPI", "Market Breadth", "", "", "", CProperty.enuLongsShorts.enuBoth), COTLanguageFunctions()> _
+    <CProperty("MB_BPI", "VTIndi100.CMarketBreadthBPI", "Market Breadth", "", "", "", CProperty.enuLongsShorts.Both), COTLanguageFunctions()> _
     Public Function MB_BullishPercentIndex(ByVal nExchange As DravoNo.CIndicatorLibBase.enuMarketBreadthExchange) As Single()
         Dim strStack As String = String.Empty
 

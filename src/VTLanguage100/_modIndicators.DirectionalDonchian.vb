@@ -192,7 +192,7 @@ Partial Public Module _modIndicators
 
 
     <Editor.CProperty("DC_UPPER", "VTIndi100.CDonchianChannels", "Indicator", "", "", _
-        "H,L", Editor.CProperty.enuLongsShorts.Short)> _
+        "H,L", Editor.CProperty.enuLongsShorts.Shorts)> _
     <Editor.COTLanguageFunctions()> _
     Public Function DonchianChannelUpper(ByVal nPeriods As Integer, ByVal nOffset As Integer) As Single()
 
@@ -207,7 +207,7 @@ Partial Public Module _modIndicators
     End Function
 
     <Editor.CProperty("DC_UPPER", "VTIndi100.CDonchianChannels", "Indicator", "", "", _
-        "H,L", Editor.CProperty.enuLongsShorts.Short)> _
+        "H,L", Editor.CProperty.enuLongsShorts.Shorts)> _
     <Editor.COTLanguageFunctions()> _
     Public Function DonchianChannelUpper(ByVal afHigh() As Single, _
             ByVal afLow() As Single, ByVal nPeriods As Integer, ByVal nOffset As Integer) As Single()
@@ -238,7 +238,7 @@ Partial Public Module _modIndicators
 
 
     <Editor.CProperty("DC_LOWER", "VTIndi100.CDonchianChannels", "Indicator", "", "", _
-        "H,L", Editor.CProperty.enuLongsShorts.Long)> _
+        "H,L", Editor.CProperty.enuLongsShorts.Longs)> _
     <Editor.COTLanguageFunctions()> _
     Public Function DonchianChannelLower(ByVal nPeriods As Integer, ByVal nOffset As Integer) As Single()
 
@@ -253,7 +253,7 @@ Partial Public Module _modIndicators
     End Function
 
     <Editor.CProperty("DC_LOWER", "VTIndi100.CDonchianChannels", "Indicator", "", "", _
-            "H,L", Editor.CProperty.enuLongsShorts.Long)> _
+            "H,L", Editor.CProperty.enuLongsShorts.Longs)> _
     <Editor.COTLanguageFunctions()> _
     Public Function DonchianChannelLower(ByVal afHigh() As Single, _
             ByVal afLow() As Single, ByVal nPeriods As Integer, ByVal nOffset As Integer) As Single()
@@ -411,7 +411,7 @@ Partial Public Module _modIndicators
     End Function
 
     <Editor.CProperty("FOSC_TRIGGER", "VTIndi100.CForecastOscillator", "Indicator", "", "", _
-        "C", Editor.CProperty.enuLongsShorts.None)> _
+        "C", Editor.CProperty.enuLongsShorts.Both)> _
  <Editor.COTLanguageFunctions()> _
     Public Function ForecastOscillatorTrigger(ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer) As Single()
 
@@ -426,7 +426,7 @@ Partial Public Module _modIndicators
     End Function
 
     <Editor.CProperty("FOSC_TRIGGER", "VTIndi100.CForecastOscillator", "Indicator", "", "", _
-           "C", Editor.CProperty.enuLongsShorts.None)> _
+           "C", Editor.CProperty.enuLongsShorts.Both)> _
     <Editor.COTLanguageFunctions()> _
     Public Function ForecastOscillatorTrigger(ByVal afData() As Single, ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer) As Single()
 

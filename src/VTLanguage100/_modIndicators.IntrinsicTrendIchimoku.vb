@@ -213,7 +213,7 @@ Partial Public Module _modIndicators
 
     End Function
 
-    <CProperty("IT_LOWER", "VTIntrinsicTrend100.CIntrinsicTrendIndLine", "Plugins", "", "", "", CProperty.enuLongsShorts.Short), COTLanguageFunctions()>
+    <CProperty("IT_LOWER", "VTIntrinsicTrend100.CIntrinsicTrendIndLine", "Plugins", "", "", "", CProperty.enuLongsShorts.Shorts), COTLanguageFunctions()>
     Function IntrinsicTrendLower(ByVal fMajorPivotSense As Single,
                                  ByVal fBandwidth As Single) As Single()
 
@@ -232,7 +232,7 @@ Partial Public Module _modIndicators
 
     End Function
 
-    <CProperty("IT_UPPER", "VTIntrinsicTrend100.CIntrinsicTrendIndLine", "Plugins", "", "", "", CProperty.enuLongsShorts.Long), COTLanguageFunctions()>
+    <CProperty("IT_UPPER", "VTIntrinsicTrend100.CIntrinsicTrendIndLine", "Plugins", "", "", "", CProperty.enuLongsShorts.Longs), COTLanguageFunctions()>
     Function IntrinsicTrendUpper(fMajorPivotSense As Single,
                                  ByVal fBandwidth As Single) As Single()
 
@@ -383,7 +383,7 @@ Partial Public Module _modIndicators
     ''' They differ only in the flag (True here, False there) and the long/short setting in the
     ''' attribute. Both must keep the order conversion, base, span B, lead shift.
     ''' </summary>
-    <CProperty("IC_LSA", "VTIchiCloud100.CIchiCloud", "Plugins", "", "", "", CProperty.enuLongsShorts.Long), COTLanguageFunctions()>
+    <CProperty("IC_LSA", "VTIchiCloud100.CIchiCloud", "Plugins", "", "", "", CProperty.enuLongsShorts.Longs), COTLanguageFunctions()>
     Function LeadingSpanA(ByVal nConversionPeriods As Integer, ByVal nBasePeriods As Integer, ByVal nSpanBPeriods As Integer, ByVal nLeadShift As Integer) As Single()
 
         Dim strErrorPointer As String = String.Empty
@@ -400,7 +400,7 @@ Partial Public Module _modIndicators
 
     End Function
 
-    <CProperty("IC_LSB", "VTIchiCloud100.CIchiCloud", "Plugins", "", "", "", CProperty.enuLongsShorts.Short), COTLanguageFunctions()>
+    <CProperty("IC_LSB", "VTIchiCloud100.CIchiCloud", "Plugins", "", "", "", CProperty.enuLongsShorts.Shorts), COTLanguageFunctions()>
     Function LeadingSpanB(ByVal nConversionPeriods As Integer, ByVal nBasePeriods As Integer, ByVal nSpanBPeriods As Integer, ByVal nLeadShift As Integer) As Single()
 
         Dim strErrorPointer As String = String.Empty

@@ -38,7 +38,7 @@ Partial Public Module _modIndicators
     ''' <item>ATR Periods - specifies the number of periods used to calculate the Average True Range.</item> 
     ''' </list></para>
     ''' </remarks>
-    <CProperty("GAP_DOWN", "", "Indicator", "50,2,3,14", "", "O,H,L,C", CProperty.enuLongsShorts.NumberOfPeriods)> <COTLanguageFunctions()> Public Function GapCounterDown(ByVal nPeriods As Integer, ByVal fValue As Single, ByVal enuUnits As enuPriceUnit, ByVal nATRPeriods As Integer) As Single()
+    <CProperty("GAP_DOWN", "", "Indicator", "50,2,3,14", "", "O,H,L,C", CProperty.enuLongsShorts.Both)> <COTLanguageFunctions()> Public Function GapCounterDown(ByVal nPeriods As Integer, ByVal fValue As Single, ByVal enuUnits As enuPriceUnit, ByVal nATRPeriods As Integer) As Single()
         ' This is declared outside the Try because locals declared inside a Try block are out of
         ' scope in its Catch filter and handler, and both use this string.
         Dim sCallStack As String = String.Empty
@@ -90,7 +90,7 @@ Partial Public Module _modIndicators
     ''' <item>ATR Periods - specifies the number of periods used to calculate the Average True Range.</item> 
     ''' </list></para>
     ''' </remarks>
-    <COTLanguageFunctions(), CProperty("GAP_DOWN", "", "Indicator", "50,2,3,14", "", "O,H,L,C", CProperty.enuLongsShorts.NumberOfPeriods)> Public Function GapCounterDown(ByVal afOpen() As Single, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, _
+    <COTLanguageFunctions(), CProperty("GAP_DOWN", "", "Indicator", "50,2,3,14", "", "O,H,L,C", CProperty.enuLongsShorts.Both)> Public Function GapCounterDown(ByVal afOpen() As Single, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, _
                                                                        ByVal nPeriods As Integer, ByVal fValue As Single, ByVal enuUnits As enuPriceUnit, ByVal nATRPeriods As Integer) As Single()
 
         Dim sCallStack As String = String.Empty
@@ -167,7 +167,7 @@ Partial Public Module _modIndicators
     ''' <item>ATR Periods - specifies the number of periods used to calculate the Average True Range.</item> 
     ''' </list></para>
     ''' </remarks>
-    <CProperty("GAP_UP", "", "Indicator", "50,2,3,14", "", "O,H,L,C", CProperty.enuLongsShorts.NumberOfPeriods), COTLanguageFunctions()> Public Function GapCounterUp(ByVal nPeriods As Integer, ByVal fValue As Single, ByVal enuUnits As enuPriceUnit, ByVal nATRPeriods As Integer) As Single()
+    <CProperty("GAP_UP", "", "Indicator", "50,2,3,14", "", "O,H,L,C", CProperty.enuLongsShorts.Both), COTLanguageFunctions()> Public Function GapCounterUp(ByVal nPeriods As Integer, ByVal fValue As Single, ByVal enuUnits As enuPriceUnit, ByVal nATRPeriods As Integer) As Single()
         Dim sCallStack As String = String.Empty
         Try
             ' Fetching the current symbol's price arrays happens inside this Try, so a fault there
@@ -214,7 +214,7 @@ Partial Public Module _modIndicators
     ''' <item>ATR Periods - specifies the number of periods used to calculate the Average True Range.</item> 
     ''' </list></para>
     ''' </remarks>
-    <CProperty("GAP_UP", "", "Indicator", "50,2,3,14", "", "O,H,L,C", CProperty.enuLongsShorts.NumberOfPeriods), COTLanguageFunctions()> Public Function GapCounterUp(ByVal afOpen() As Single, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, _
+    <CProperty("GAP_UP", "", "Indicator", "50,2,3,14", "", "O,H,L,C", CProperty.enuLongsShorts.Both), COTLanguageFunctions()> Public Function GapCounterUp(ByVal afOpen() As Single, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, _
                                                                      ByVal nPeriods As Integer, ByVal fValue As Single, ByVal enuUnits As enuPriceUnit, ByVal nATRPeriods As Integer) As Single()
         Dim sCallStack As String = String.Empty
         Try
@@ -265,7 +265,7 @@ Partial Public Module _modIndicators
     ''' </list>
     ''' </para>
     ''' </remarks>
-    <CProperty("HHV", "VTIndi100.CHighestHigh", "Indicator", "", "", "H", CProperty.enuLongsShorts.NumberOfPeriods), COTLanguageFunctions()> Public Function HighestHigh(ByVal nPeriods As Integer) As Single()
+    <CProperty("HHV", "VTIndi100.CHighestHigh", "Indicator", "", "", "H", CProperty.enuLongsShorts.Both), COTLanguageFunctions()> Public Function HighestHigh(ByVal nPeriods As Integer) As Single()
         Dim sCallStack As String = String.Empty
         Try
             ' Only the high prices of the current symbol are used.
@@ -293,7 +293,7 @@ Partial Public Module _modIndicators
     ''' </list>
     ''' </para>
     ''' </remarks>
-    <CProperty("HHV", "VTIndi100.CHighestHigh", "Indicator", "", "", "H", CProperty.enuLongsShorts.NumberOfPeriods), COTLanguageFunctions()> Public Function HighestHigh(ByVal afData() As Single, ByVal nPeriods As Integer) As Single()
+    <CProperty("HHV", "VTIndi100.CHighestHigh", "Indicator", "", "", "H", CProperty.enuLongsShorts.Both), COTLanguageFunctions()> Public Function HighestHigh(ByVal afData() As Single, ByVal nPeriods As Integer) As Single()
         Dim sCallStack As String = String.Empty
         Try
             Dim nStartIndex As Integer
@@ -354,7 +354,7 @@ Partial Public Module _modIndicators
     ''' </list>
     ''' </para>
     ''' </remarks>
-    <CProperty("INERTIA", "VTIndi100.CInertia", "Indicator", "", "", "H,L", CProperty.enuLongsShorts.NumberOfPeriods), COTLanguageFunctions()> Public Function Inertia(ByVal nRVIPeriods As Integer, ByVal nStdDevs As Integer, ByVal nMovAvgPeriods As Integer) As Single()
+    <CProperty("INERTIA", "VTIndi100.CInertia", "Indicator", "", "", "H,L", CProperty.enuLongsShorts.Both), COTLanguageFunctions()> Public Function Inertia(ByVal nRVIPeriods As Integer, ByVal nStdDevs As Integer, ByVal nMovAvgPeriods As Integer) As Single()
         Dim sCallStack As String = String.Empty
         Try
             ' The current symbol's highs and lows are passed; Inertia takes no close or volume.
@@ -393,7 +393,7 @@ Partial Public Module _modIndicators
     ''' </list>
     ''' </para>
     ''' </remarks>
-    <CProperty("INERTIA", "VTIndi100.CInertia", "Indicator", "", "", "H,L", CProperty.enuLongsShorts.NumberOfPeriods), COTLanguageFunctions()> Public Function Inertia(ByVal afHigh() As Single, ByVal afLow() As Single, ByVal nRVIPeriods As Integer, ByVal nStdDevs As Integer, ByVal nMovAvgPeriods As Integer) As Single()
+    <CProperty("INERTIA", "VTIndi100.CInertia", "Indicator", "", "", "H,L", CProperty.enuLongsShorts.Both), COTLanguageFunctions()> Public Function Inertia(ByVal afHigh() As Single, ByVal afLow() As Single, ByVal nRVIPeriods As Integer, ByVal nStdDevs As Integer, ByVal nMovAvgPeriods As Integer) As Single()
         Dim sCallStack As String = String.Empty
         Try
             Dim nStartIndex As Integer
@@ -446,7 +446,7 @@ Partial Public Module _modIndicators
     ''' </list>
     ''' </para>
     ''' </remarks>
-    <CProperty("KLT_LOWER", "VTIndi100.CKeltnerChannel", "Indicator", "", "", "H,L,C", CProperty.enuLongsShorts.Percent1), COTLanguageFunctions()> Public Function KeltnerChannelLower(ByVal nPeriods As Integer) As Single()
+    <CProperty("KLT_LOWER", "VTIndi100.CKeltnerChannel", "Indicator", "", "", "H,L,C", CProperty.enuLongsShorts.Shorts), COTLanguageFunctions()> Public Function KeltnerChannelLower(ByVal nPeriods As Integer) As Single()
         Dim sCallStack As String = String.Empty
         Try
             ' The current symbol's high, low and close arrays are all passed even though only the
@@ -478,7 +478,7 @@ Partial Public Module _modIndicators
     ''' </list>
     ''' </para>
     ''' </remarks>
-    <CProperty("KLT_LOWER", "VTIndi100.CKeltnerChannel", "Indicator", "", "", "H,L,C", CProperty.enuLongsShorts.Percent1), COTLanguageFunctions()> Public Function KeltnerChannelLower(ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nPeriods As Integer) As Single()
+    <CProperty("KLT_LOWER", "VTIndi100.CKeltnerChannel", "Indicator", "", "", "H,L,C", CProperty.enuLongsShorts.Shorts), COTLanguageFunctions()> Public Function KeltnerChannelLower(ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nPeriods As Integer) As Single()
         Dim sCallStack As String = String.Empty
         Try
             Dim nStartIndex As Integer
@@ -527,7 +527,7 @@ Partial Public Module _modIndicators
     ''' </list>
     ''' </para>
     ''' </remarks>
-    <COTLanguageFunctions(), CProperty("KLT_UPPER", "VTIndi100.CKeltnerChannel", "Indicator", "", "", "H,L,C", CProperty.enuLongsShorts.Price)> Public Function KeltnerChannelUpper(ByVal nPeriods As Integer) As Single()
+    <COTLanguageFunctions(), CProperty("KLT_UPPER", "VTIndi100.CKeltnerChannel", "Indicator", "", "", "H,L,C", CProperty.enuLongsShorts.Longs)> Public Function KeltnerChannelUpper(ByVal nPeriods As Integer) As Single()
         Dim sCallStack As String = String.Empty
         Try
             ' This is the same source data as KeltnerChannelLower; the two differ only in which
@@ -558,7 +558,7 @@ Partial Public Module _modIndicators
     ''' </list>
     ''' </para>
     ''' </remarks>
-    <CProperty("KLT_UPPER", "VTIndi100.CKeltnerChannel", "Indicator", "", "", "H,L,C", CProperty.enuLongsShorts.Price), COTLanguageFunctions()> Public Function KeltnerChannelUpper(ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nPeriods As Integer) As Single()
+    <CProperty("KLT_UPPER", "VTIndi100.CKeltnerChannel", "Indicator", "", "", "H,L,C", CProperty.enuLongsShorts.Longs), COTLanguageFunctions()> Public Function KeltnerChannelUpper(ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nPeriods As Integer) As Single()
         Dim sCallStack As String = String.Empty
         Try
             Dim nStartIndex As Integer
@@ -610,7 +610,7 @@ Partial Public Module _modIndicators
     ''' </list>
     ''' </para>
     ''' </remarks>
-    <CProperty("KVO", "VTIndi100.CKlingerOscillator", "Indicator", "", "", "H,L,C,V", CProperty.enuLongsShorts.NumberOfPeriods), COTLanguageFunctions()> Public Function KlingerOscillator(ByVal nPeriods As Integer) As Single()
+    <CProperty("KVO", "VTIndi100.CKlingerOscillator", "Indicator", "", "", "H,L,C,V", CProperty.enuLongsShorts.Both), COTLanguageFunctions()> Public Function KlingerOscillator(ByVal nPeriods As Integer) As Single()
         Dim sCallStack As String = String.Empty
         Try
             ' Volume is passed alongside high, low and close; the oscillator cannot be computed
@@ -643,7 +643,7 @@ Partial Public Module _modIndicators
     ''' </list>
     ''' </para>
     ''' </remarks>
-    <CProperty("KVO", "VTIndi100.CKlingerOscillator", "Indicator", "", "", "H,L,C,V", CProperty.enuLongsShorts.NumberOfPeriods), COTLanguageFunctions()> Public Function KlingerOscillator(ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal afVolume() As Single, _
+    <CProperty("KVO", "VTIndi100.CKlingerOscillator", "Indicator", "", "", "H,L,C,V", CProperty.enuLongsShorts.Both), COTLanguageFunctions()> Public Function KlingerOscillator(ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal afVolume() As Single, _
                                     ByVal nPeriods As Integer) As Single()
         Dim sCallStack As String = String.Empty
         Try
@@ -698,7 +698,7 @@ Partial Public Module _modIndicators
     ''' </list>
     ''' </para>
     ''' </remarks>
-    <CProperty("KVO_TRIGGER", "VTIndi100.CKlingerOscillator", "Indicator", "", "", "H,L,C,V", CProperty.enuLongsShorts.Trigger), COTLanguageFunctions()> Public Function KlingerOscillatorTrigger(ByVal nPeriods As Integer) As Single()
+    <CProperty("KVO_TRIGGER", "VTIndi100.CKlingerOscillator", "Indicator", "", "", "H,L,C,V", CProperty.enuLongsShorts.Both), COTLanguageFunctions()> Public Function KlingerOscillatorTrigger(ByVal nPeriods As Integer) As Single()
         Dim sCallStack As String = String.Empty
         Try
             ' This reads the same four arrays as KlingerOscillator; only the returned series
@@ -731,7 +731,7 @@ Partial Public Module _modIndicators
     ''' </list>
     ''' </para>
     ''' </remarks>
-    <CProperty("KVO_TRIGGER", "VTIndi100.CKlingerOscillator", "Indicator", "", "", "H,L,C,V", CProperty.enuLongsShorts.Trigger), COTLanguageFunctions()> Public Function KlingerOscillatorTrigger(ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal afVolume() As Single, _
+    <CProperty("KVO_TRIGGER", "VTIndi100.CKlingerOscillator", "Indicator", "", "", "H,L,C,V", CProperty.enuLongsShorts.Both), COTLanguageFunctions()> Public Function KlingerOscillatorTrigger(ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal afVolume() As Single, _
                                                                            ByVal nPeriods As Integer) As Single()
         Dim sCallStack As String = String.Empty
         Try
@@ -788,7 +788,7 @@ Partial Public Module _modIndicators
     ''' </list>
     ''' </para>
     ''' </remarks>
-    <CProperty("LNREG", "VTIndi100.CLinearRegressionCurve", "Indicator", "", "", "C", CProperty.enuLongsShorts.NumberOfPeriods), COTLanguageFunctions()> Public Function LinearRegressionCurve(ByVal nPeriods As Integer) As Single()
+    <CProperty("LNREG", "VTIndi100.CLinearRegressionCurve", "Indicator", "", "", "C", CProperty.enuLongsShorts.Both), COTLanguageFunctions()> Public Function LinearRegressionCurve(ByVal nPeriods As Integer) As Single()
         Dim sCallStack As String = String.Empty
         Try
             ' Only closing prices of the current symbol feed the curve.
@@ -819,7 +819,7 @@ Partial Public Module _modIndicators
     ''' </list>
     ''' </para>
     ''' </remarks>
-    <CProperty("LNREG", "VTIndi100.CLinearRegressionCurve", "Indicator", "", "", "C", CProperty.enuLongsShorts.NumberOfPeriods), COTLanguageFunctions()> Public Function LinearRegressionCurve(ByVal afData() As Single, ByVal nPeriods As Integer) As Single()
+    <CProperty("LNREG", "VTIndi100.CLinearRegressionCurve", "Indicator", "", "", "C", CProperty.enuLongsShorts.Both), COTLanguageFunctions()> Public Function LinearRegressionCurve(ByVal afData() As Single, ByVal nPeriods As Integer) As Single()
         Dim sCallStack As String = String.Empty
         Try
             Dim nStartIndex As Integer
@@ -868,7 +868,7 @@ Partial Public Module _modIndicators
     ''' </list>
     ''' </para>
     ''' </remarks>
-    <CProperty("LNREG_LINE", "VTIndi100.CLinearRegressionLine", "Indicator", "", "", "C", CProperty.enuLongsShorts.NumberOfPeriods), COTLanguageFunctions()> Public Function LinearRegressionLine(ByVal nPeriods As Integer) As Single()
+    <CProperty("LNREG_LINE", "VTIndi100.CLinearRegressionLine", "Indicator", "", "", "C", CProperty.enuLongsShorts.Both), COTLanguageFunctions()> Public Function LinearRegressionLine(ByVal nPeriods As Integer) As Single()
         Dim sCallStack As String = String.Empty
         Try
             ' This is built from closes only, the same as the curve.
@@ -896,7 +896,7 @@ Partial Public Module _modIndicators
     ''' </list>
     ''' </para>
     ''' </remarks>
-    <CProperty("LNREG_LINE", "VTIndi100.CLinearRegressionLine", "Indicator", "", "", "C", CProperty.enuLongsShorts.NumberOfPeriods), COTLanguageFunctions()> Public Function LinearRegressionLine(ByVal afData() As Single, ByVal nPeriods As Integer) As Single()
+    <CProperty("LNREG_LINE", "VTIndi100.CLinearRegressionLine", "Indicator", "", "", "C", CProperty.enuLongsShorts.Both), COTLanguageFunctions()> Public Function LinearRegressionLine(ByVal afData() As Single, ByVal nPeriods As Integer) As Single()
         Dim sCallStack As String = String.Empty
         Try
             Dim nStartIndex As Integer
@@ -945,7 +945,7 @@ Partial Public Module _modIndicators
     ''' </list>
     ''' </para>
     ''' </remarks>
-    <CProperty("LNREG_SLOPE", "VTIndi100.CLinearRegressionSlope", "Indicator", "", "", "C", CProperty.enuLongsShorts.NumberOfPeriods), COTLanguageFunctions()> Public Function LinearRegressionSlope(ByVal nPeriods As Integer) As Single()
+    <CProperty("LNREG_SLOPE", "VTIndi100.CLinearRegressionSlope", "Indicator", "", "", "C", CProperty.enuLongsShorts.Both), COTLanguageFunctions()> Public Function LinearRegressionSlope(ByVal nPeriods As Integer) As Single()
         Dim sCallStack As String = String.Empty
         Try
             ' Only closing prices of the current symbol are passed to the array overload.

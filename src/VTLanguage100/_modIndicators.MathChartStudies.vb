@@ -475,7 +475,7 @@ Partial Public Module _modIndicators
     ''' Upper and lower use the same plug-in name and class. Only the Boolean passed to PluginData
     ''' differs, True here. The attribute marks this one as Long only.
     ''' </summary>
-    <Editor.CProperty("GMMAD_Upper", "VTGMMA100.CGMMADInd", "Plugins", "", "", "", Editor.CProperty.enuLongsShorts.Long)> _
+    <Editor.CProperty("GMMAD_Upper", "VTGMMA100.CGMMADInd", "Plugins", "", "", "", Editor.CProperty.enuLongsShorts.Longs)> _
     <Editor.COTLanguageFunctions()> _
     Public Function GMMADivergence_Upper() As Single()
         Dim strNativeStack As String = String.Empty
@@ -489,7 +489,7 @@ Partial Public Module _modIndicators
     ''' <summary>
     ''' The lower series is marked Short only and passes False to the same plug-in.
     ''' </summary>
-    <Editor.COTLanguageFunctions, Editor.CProperty("GMMAD_Lower", "VTGMMA100.CGMMADInd", "Plugins", "", "", "", Editor.CProperty.enuLongsShorts.Short)> _
+    <Editor.COTLanguageFunctions, Editor.CProperty("GMMAD_Lower", "VTGMMA100.CGMMADInd", "Plugins", "", "", "", Editor.CProperty.enuLongsShorts.Shorts)> _
     Public Function GMMADivergence_Lower() As Single()
         Dim strNativeStack As String = String.Empty
         Try

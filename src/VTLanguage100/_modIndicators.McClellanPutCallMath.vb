@@ -21,7 +21,7 @@ Partial Public Module _modIndicators
     ''' </summary>
     <Editor.COTLanguageFunctions(), _
         Editor.CProperty("MB_MCO", "VTIndi100.CMarketBreadthMCO", "Market Breadth", _
-        Editor.CProperty.enuLongsShorts.AllData)> _
+        Editor.CProperty.enuLongsShorts.Both)> _
     Public Function MB_McClellanOscillator(ByVal nExchange As CIndicatorLibBase.enuMarketBreadthExchange) As Single()
         ' Declared outside the Try so the exception filter can fill it with native details and the
         ' Catch block can still read them.
@@ -67,7 +67,7 @@ Partial Public Module _modIndicators
     ''' </summary>
     <Editor.COTLanguageFunctions(), _
     Editor.CProperty("MB_MSI", "VTIndi100.CMarketBreadthMSI", "Market Breadth", _
-    Editor.CProperty.enuLongsShorts.AllData)> _
+    Editor.CProperty.enuLongsShorts.Both)> _
    Public Function MB_McClellanSummationIndex(ByVal nExchange As CIndicatorLibBase.enuMarketBreadthExchange) As Single()
         Dim sNative As String = String.Empty
         Try
@@ -98,7 +98,7 @@ Partial Public Module _modIndicators
     ''' </summary>
     <Editor.COTLanguageFunctions(), _
     Editor.CProperty("MB_PCRE", "VTIndi100.CMarketBreadthPCRE", "Market Breadth", _
-    Editor.CProperty.enuLongsShorts.AllData)> _
+    Editor.CProperty.enuLongsShorts.Both)> _
    Public Function MB_PutCallRatioEquities(ByVal nPeriods As Integer) As Single()
         Dim sNative As String = String.Empty
         Try
@@ -142,7 +142,7 @@ Partial Public Module _modIndicators
     ''' </summary>
     <Editor.COTLanguageFunctions(), _
     Editor.CProperty("MB_PCRI", "VTIndi100.CMarketBreadthPCRI", "Market Breadth", _
-    Editor.CProperty.enuLongsShorts.AllData)> _
+    Editor.CProperty.enuLongsShorts.Both)> _
    Public Function MB_PutCallRatioIndexes(ByVal nPeriods As Integer) As Single()
         Dim sNative As String = String.Empty
         Try
@@ -179,7 +179,7 @@ Partial Public Module _modIndicators
     ''' </summary>
     <Editor.COTLanguageFunctions(), _
     Editor.CProperty("MB_PCRT", "VTIndi100.CMarketBreadthPCRT", "Market Breadth", _
-    Editor.CProperty.enuLongsShorts.AllData)> _
+    Editor.CProperty.enuLongsShorts.Both)> _
    Public Function MB_PutCallRatioTotal(ByVal nPeriods As Integer) As Single()
         Dim sNative As String = String.Empty
         Try
@@ -217,7 +217,7 @@ Partial Public Module _modIndicators
     ''' </summary>
     <Editor.COTLanguageFunctions(), _
     Editor.CProperty("MB_VIX", "VTIndi100.CMarketBreadthVIX", "Market Breadth", _
-    Editor.CProperty.enuLongsShorts.AllData)> _
+    Editor.CProperty.enuLongsShorts.Both)> _
    Public Function MB_VolatilityIndex() As Single()
         Dim sNative As String = String.Empty
         Try
@@ -252,7 +252,7 @@ Partial Public Module _modIndicators
     ''' failure it returns zeros of the input's length with the failure flag set.
     ''' </summary>
     <Editor.COTLanguageFunctions(), _
-    Editor.CProperty("ABS", "", "Math", Editor.CProperty.enuLongsShorts.AllData)> _
+    Editor.CProperty("ABS", "", "Math", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function Absolute(ByVal afData() As Single) As Single()
         Dim sNative As String = String.Empty
         Try
@@ -285,7 +285,7 @@ Partial Public Module _modIndicators
     End Function
 
     <Editor.COTLanguageFunctions(), _
-     Editor.CProperty("ACOS", "", "Math", Editor.CProperty.enuLongsShorts.AllData)> _
+     Editor.CProperty("ACOS", "", "Math", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function Acosine(ByVal afData() As Single) As Single()
         Dim sNative As String = String.Empty
         Try
@@ -312,7 +312,7 @@ Partial Public Module _modIndicators
     End Function
 
     <Editor.COTLanguageFunctions(), _
-    Editor.CProperty("ASIN", "", "Math", Editor.CProperty.enuLongsShorts.AllData)> _
+    Editor.CProperty("ASIN", "", "Math", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function Asine(ByVal afData() As Single) As Single()
         Dim sNative As String = String.Empty
         Try
@@ -339,7 +339,7 @@ Partial Public Module _modIndicators
     End Function
 
     <Editor.COTLanguageFunctions(), _
-     Editor.CProperty("ATAN", "", "Math", Editor.CProperty.enuLongsShorts.AllData)> _
+     Editor.CProperty("ATAN", "", "Math", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function Atangent(ByVal afData() As Single) As Single()
         Dim sNative As String = String.Empty
         Try
@@ -370,7 +370,7 @@ Partial Public Module _modIndicators
     ''' Element-wise two-argument arctangent of afData1 and afData2.
     ''' </summary>
     <Editor.COTLanguageFunctions(), _
-     Editor.CProperty("ATAN2", "", "Math", Editor.CProperty.enuLongsShorts.AllData)> _
+     Editor.CProperty("ATAN2", "", "Math", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function Atangent2(ByVal afData1() As Single, ByVal afData2() As Single) As Single()
         Dim sNative As String = String.Empty
         Try
@@ -399,7 +399,7 @@ Partial Public Module _modIndicators
     End Function
 
     <Editor.COTLanguageFunctions(), _
-    Editor.CProperty("COS", "", "Math", Editor.CProperty.enuLongsShorts.AllData)> _
+    Editor.CProperty("COS", "", "Math", Editor.CProperty.enuLongsShorts.Both)> _
    Public Function CoSine(ByVal afData() As Single) As Single()
         Dim sNative As String = String.Empty
         Try
@@ -425,7 +425,7 @@ Partial Public Module _modIndicators
     End Function
 
     <Editor.COTLanguageFunctions(), _
-     Editor.CProperty("COSH", "", "Math", Editor.CProperty.enuLongsShorts.AllData)> _
+     Editor.CProperty("COSH", "", "Math", Editor.CProperty.enuLongsShorts.Both)> _
    Public Function CoSineH(ByVal afData() As Single) As Single()
         Dim sNative As String = String.Empty
         Try
@@ -454,7 +454,7 @@ Partial Public Module _modIndicators
     ''' Parameterless form that runs the cumulative sum over SymbolData's close prices.
     ''' </summary>
     <Editor.COTLanguageFunctions(), _
-    Editor.CProperty("CUMSUM", "", "Math", Editor.CProperty.enuLongsShorts.AllData)> _
+    Editor.CProperty("CUMSUM", "", "Math", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function CumulativeSum() As Single()
         ' * Uses SymbolData.ArrClose
         Dim sNative As String = String.Empty
@@ -473,7 +473,7 @@ Partial Public Module _modIndicators
     ''' Running total of afData, with the same fallback as the other math functions.
     ''' </summary>
     <Editor.COTLanguageFunctions(), _
-    Editor.CProperty("CUMSUM", "", "Math", Editor.CProperty.enuLongsShorts.AllData)> _
+    Editor.CProperty("CUMSUM", "", "Math", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function CumulativeSum(ByVal afData() As Single) As Single()
         Dim sNative As String = String.Empty
         Try
@@ -500,7 +500,7 @@ Partial Public Module _modIndicators
     End Function
 
     <Editor.COTLanguageFunctions(), _
-    Editor.CProperty("EXP", "", "Math", Editor.CProperty.enuLongsShorts.AllData)> _
+    Editor.CProperty("EXP", "", "Math", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function Exponential(ByVal afData() As Single) As Single()
         Dim sNative As String = String.Empty
         Try
@@ -527,7 +527,7 @@ Partial Public Module _modIndicators
     End Function
 
     <Editor.COTLanguageFunctions(), _
-     Editor.CProperty("FRAC", "", "Math", Editor.CProperty.enuLongsShorts.AllData)> _
+     Editor.CProperty("FRAC", "", "Math", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function Fraction(ByVal afData() As Single) As Single()
         Dim sNative As String = String.Empty
         Try
@@ -558,7 +558,7 @@ Partial Public Module _modIndicators
     ''' the other math functions use.
     ''' </summary>
     <Editor.COTLanguageFunctions(), _
-    Editor.CProperty("INT", "", "Math", Editor.CProperty.enuLongsShorts.AllData)> _
+    Editor.CProperty("INT", "", "Math", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function GetInt(ByVal afData() As Single) As Integer()
         Dim sNative As String = String.Empty
         Try
@@ -584,7 +584,7 @@ Partial Public Module _modIndicators
     End Function
 
     <Editor.COTLanguageFunctions(), _
-    Editor.CProperty("LOG", "", "Math", Editor.CProperty.enuLongsShorts.AllData)> _
+    Editor.CProperty("LOG", "", "Math", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function Logarithm(ByVal afData() As Single) As Single()
         Dim sNative As String = String.Empty
         Try
@@ -610,7 +610,7 @@ Partial Public Module _modIndicators
     End Function
 
     <Editor.COTLanguageFunctions(), _
-    Editor.CProperty("LOG10", "", "Math", Editor.CProperty.enuLongsShorts.AllData)> _
+    Editor.CProperty("LOG10", "", "Math", Editor.CProperty.enuLongsShorts.Both)> _
    Public Function Logarithm10(ByVal afData() As Single) As Single()
         Dim sNative As String = String.Empty
         Try

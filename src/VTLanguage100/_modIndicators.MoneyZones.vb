@@ -13,7 +13,7 @@ Partial Public Module _modIndicators
     ''' The attribute's class path names the plugin, but the data call looks the indicator up by the
     ''' display-name key "Seasonal Correlation 2" in the registry.
     ''' </summary>
-    <COTLanguageFunctions(), CProperty("SEACOR2", "VTSeasonalityModuleTwo100.CSeasonalCorrelationTwo", "Plugins", "", "Seasonal Correlation Indicator 2", "", CProperty.enuLongsShorts.i_Both)> _
+    <COTLanguageFunctions(), CProperty("SEACOR2", "VTSeasonalityModuleTwo100.CSeasonalCorrelationTwo", "Plugins", "", "Seasonal Correlation Indicator 2", "", CProperty.enuLongsShorts.Both)> _
     Public Function SeasonalityCorrelationTwo(ByVal nSeasonality As enuSeasonalityFloatingPeriod, ByVal nSeasonalLookback As Integer, ByVal nCorrelationPeriods As Integer) As Single()
         Dim ret() As Single
         Dim sNativeStack As String = String.Empty
@@ -115,7 +115,7 @@ Partial Public Module _modIndicators
     ''' The Boolean passed to PluginData is True for single-line and Upper functions and False for
     ''' Lower functions. Within each Upper/Lower pair it is the only difference in the call.
     ''' </summary>
-    <CProperty("DVL", "VTMoneyZone100.CDevelopingValueLine", "Plugins", "", "Developing Value Line Indicator", "", CProperty.enuLongsShorts.i_Both)> _
+    <CProperty("DVL", "VTMoneyZone100.CDevelopingValueLine", "Plugins", "", "Developing Value Line Indicator", "", CProperty.enuLongsShorts.Both)> _
     <COTLanguageFunctions()> _
     Public Function DevelopingValueLine(ByVal fSize As Single, ByVal nUnit As enuMoneyZoneUnit, ByVal nLookbackEOD As Integer, ByVal nLookbackRT As Integer) As Single()
         Dim ret() As Single
@@ -133,7 +133,7 @@ Partial Public Module _modIndicators
 
 #End Region
 
-    <COTLanguageFunctions(), CProperty("VL", "VTMoneyZone100.CValueLine", "Plugins", "", "Value Line", "", CProperty.enuLongsShorts.i_Both)> _
+    <COTLanguageFunctions(), CProperty("VL", "VTMoneyZone100.CValueLine", "Plugins", "", "Value Line", "", CProperty.enuLongsShorts.Both)> _
     Public Function ValueLine(ByVal fSize As Single, ByVal nUnit As enuMoneyZoneUnit, ByVal nLookbackEOD As Integer, ByVal nLookbackRT As Integer) As Single()
         Dim ret() As Single
         Dim sNativeStack As String = String.Empty
@@ -154,7 +154,7 @@ Partial Public Module _modIndicators
     ''' In the attribute, i_Longs marks Upper and i_Shorts marks Lower. This matches the True/False
     ''' flag each one passes below.
     ''' </summary>
-    <COTLanguageFunctions(), CProperty("DMZ_Upper", "VTMoneyZone100.CDevelopingMoneyZone", "Plugins", "", "Developing Money Zone", "", CProperty.enuLongsShorts.i_Longs)> _
+    <COTLanguageFunctions(), CProperty("DMZ_Upper", "VTMoneyZone100.CDevelopingMoneyZone", "Plugins", "", "Developing Money Zone", "", CProperty.enuLongsShorts.Longs)> _
     Public Function DevelopingMoneyZone_Upper(ByVal fSize As Single, ByVal nUnit As enuMoneyZoneUnit, ByVal nLookbackEOD As Integer, ByVal nLookbackRT As Integer) As Single()
         Dim ret() As Single
         Dim sNativeStack As String = String.Empty
@@ -167,7 +167,7 @@ Partial Public Module _modIndicators
         Return ret
     End Function
 
-    <COTLanguageFunctions(), CProperty("DMZ_Lower", "VTMoneyZone100.CDevelopingMoneyZone", "Plugins", "", "Developing Money Zone", "", CProperty.enuLongsShorts.i_Shorts)> _
+    <COTLanguageFunctions(), CProperty("DMZ_Lower", "VTMoneyZone100.CDevelopingMoneyZone", "Plugins", "", "Developing Money Zone", "", CProperty.enuLongsShorts.Shorts)> _
     Public Function DevelopingMoneyZone_Lower(ByVal fSize As Single, ByVal nUnit As enuMoneyZoneUnit, ByVal nLookbackEOD As Integer, ByVal nLookbackRT As Integer) As Single()
         Dim ret() As Single
         Dim sNativeStack As String = String.Empty
@@ -186,7 +186,7 @@ Partial Public Module _modIndicators
 
 #Region "Money Zone"
 
-    <COTLanguageFunctions(), CProperty("MZ_Upper", "VTMoneyZone100.CMoneyZone", "Plugins", "", "Money Zone", "", CProperty.enuLongsShorts.i_Longs)> _
+    <COTLanguageFunctions(), CProperty("MZ_Upper", "VTMoneyZone100.CMoneyZone", "Plugins", "", "Money Zone", "", CProperty.enuLongsShorts.Longs)> _
     Public Function MoneyZone_Upper(ByVal fSize As Single, ByVal nUnit As enuMoneyZoneUnit, ByVal nLookbackEOD As Integer, ByVal nLookbackRT As Integer) As Single()
         Dim ret() As Single
         Dim sNativeStack As String = String.Empty
@@ -199,7 +199,7 @@ Partial Public Module _modIndicators
         Return ret
     End Function
 
-    <COTLanguageFunctions(), CProperty("MZ_Lower", "VTMoneyZone100.CMoneyZone", "Plugins", "", "Money Zone", "", CProperty.enuLongsShorts.i_Shorts)> _
+    <COTLanguageFunctions(), CProperty("MZ_Lower", "VTMoneyZone100.CMoneyZone", "Plugins", "", "Money Zone", "", CProperty.enuLongsShorts.Shorts)> _
     Public Function MoneyZone_Lower(ByVal fSize As Single, ByVal nUnit As enuMoneyZoneUnit, ByVal nLookbackEOD As Integer, ByVal nLookbackRT As Integer) As Single()
         Dim ret() As Single
         Dim sNativeStack As String = String.Empty
@@ -216,7 +216,7 @@ Partial Public Module _modIndicators
 
 #Region "Developing Volume At Price"
 
-    <COTLanguageFunctions(), CProperty("DVAP", "VTMoneyZone100.CDevelopingVolumeAtPrice", "Plugins", "", "Developing Volume At Price", "", CProperty.enuLongsShorts.i_Both)> _
+    <COTLanguageFunctions(), CProperty("DVAP", "VTMoneyZone100.CDevelopingVolumeAtPrice", "Plugins", "", "Developing Volume At Price", "", CProperty.enuLongsShorts.Both)> _
     Public Function DevelopingVolumeAtPrice(ByVal fSize As Single, ByVal nUnit As enuMoneyZoneUnit, ByVal nLookbackEOD As Integer, ByVal nLookbackRT As Integer) As Single()
         Dim ret() As Single
         Dim sNativeStack As String = String.Empty
@@ -231,7 +231,7 @@ Partial Public Module _modIndicators
 
 #End Region
 
-    <COTLanguageFunctions(), CProperty("VAP", "VTMoneyZone100.CVolumeAtPrice", "Plugins", "", "Volume At Price", "", CProperty.enuLongsShorts.i_Both)> _
+    <COTLanguageFunctions(), CProperty("VAP", "VTMoneyZone100.CVolumeAtPrice", "Plugins", "", "Volume At Price", "", CProperty.enuLongsShorts.Both)> _
     Public Function VolumeAtPrice(ByVal fSize As Single, ByVal nUnit As enuMoneyZoneUnit, ByVal nLookbackEOD As Integer, ByVal nLookbackRT As Integer) As Single()
         Dim ret() As Single
         Dim sNativeStack As String = String.Empty
@@ -244,7 +244,7 @@ Partial Public Module _modIndicators
         Return ret
     End Function
 
-    <CProperty("DVL2", "VTMoneyZoneTwo100.CDevelopingValueLine", "Plugins", "", "Developing Value Line Indicator", "", CProperty.enuLongsShorts.i_Both)> _
+    <CProperty("DVL2", "VTMoneyZoneTwo100.CDevelopingValueLine", "Plugins", "", "Developing Value Line Indicator", "", CProperty.enuLongsShorts.Both)> _
     <COTLanguageFunctions()> _
     Public Function DevelopingValueLine2(ByVal fSize As Single, ByVal nUnit As enuMoneyZoneUnit, ByVal nLookbackEOD As Integer, ByVal nLookbackRT As Integer) As Single()
         Dim ret() As Single
@@ -258,7 +258,7 @@ Partial Public Module _modIndicators
         Return ret
     End Function
 
-    <COTLanguageFunctions(), CProperty("VL2", "VTMoneyZoneTwo100.CValueLine", "Plugins", "", "Value Line 2", "", CProperty.enuLongsShorts.i_Both)> _
+    <COTLanguageFunctions(), CProperty("VL2", "VTMoneyZoneTwo100.CValueLine", "Plugins", "", "Value Line 2", "", CProperty.enuLongsShorts.Both)> _
     Public Function ValueLine2(ByVal fSize As Single, ByVal nUnit As enuMoneyZoneUnit, ByVal nLookbackEOD As Integer, ByVal nLookbackRT As Integer, ByVal nBoundary As enuMoneyZoneBoundaries) As Single()
         Dim ret() As Single
         Dim sNativeStack As String = String.Empty
@@ -275,7 +275,7 @@ Partial Public Module _modIndicators
 
 #Region "Developing Money Zone"
 
-    <CProperty("DMZ_Upper2", "VTMoneyZoneTwo100.CDevelopingMoneyZone", "Plugins", "", "Developing Money Zone 2", "", CProperty.enuLongsShorts.i_Longs)> _
+    <CProperty("DMZ_Upper2", "VTMoneyZoneTwo100.CDevelopingMoneyZone", "Plugins", "", "Developing Money Zone 2", "", CProperty.enuLongsShorts.Longs)> _
     <COTLanguageFunctions()> _
     Public Function DevelopingMoneyZone_Upper2(ByVal fSize As Single, ByVal nUnit As enuMoneyZoneUnit, ByVal nLookbackEOD As Integer, ByVal nLookbackRT As Integer) As Single()
         Dim ret() As Single
@@ -289,7 +289,7 @@ Partial Public Module _modIndicators
         Return ret
     End Function
 
-    <COTLanguageFunctions(), CProperty("DMZ_Lower2", "VTMoneyZoneTwo100.CDevelopingMoneyZone", "Plugins", "", "Developing Money Zone 2", "", CProperty.enuLongsShorts.i_Shorts)> _
+    <COTLanguageFunctions(), CProperty("DMZ_Lower2", "VTMoneyZoneTwo100.CDevelopingMoneyZone", "Plugins", "", "Developing Money Zone 2", "", CProperty.enuLongsShorts.Shorts)> _
     Public Function DevelopingMoneyZone_Lower2(ByVal fSize As Single, ByVal nUnit As enuMoneyZoneUnit, ByVal nLookbackEOD As Integer, ByVal nLookbackRT As Integer) As Single()
         Dim ret() As Single
         Dim sNativeStack As String = String.Empty
@@ -304,7 +304,7 @@ Partial Public Module _modIndicators
 
 #End Region
 
-    <CProperty("MZ_Upper2", "VTMoneyZoneTwo100.CMoneyZone", "Plugins", "", "Money Zone 2", "", CProperty.enuLongsShorts.i_Longs)> _
+    <CProperty("MZ_Upper2", "VTMoneyZoneTwo100.CMoneyZone", "Plugins", "", "Money Zone 2", "", CProperty.enuLongsShorts.Longs)> _
     <COTLanguageFunctions()> _
     Public Function MoneyZone_Upper2(ByVal fSize As Single, ByVal nUnit As enuMoneyZoneUnit, ByVal nLookbackEOD As Integer, ByVal nLookbackRT As Integer, ByVal nBoundary As enuMoneyZoneBoundaries) As Single()
         Dim ret() As Single
@@ -319,7 +319,7 @@ Partial Public Module _modIndicators
         Return ret
     End Function
 
-    <COTLanguageFunctions(), CProperty("MZ_Lower2", "VTMoneyZoneTwo100.CMoneyZone", "Plugins", "", "Money Zone 2", "", CProperty.enuLongsShorts.i_Shorts)> _
+    <COTLanguageFunctions(), CProperty("MZ_Lower2", "VTMoneyZoneTwo100.CMoneyZone", "Plugins", "", "Money Zone 2", "", CProperty.enuLongsShorts.Shorts)> _
     Public Function MoneyZone_Lower2(ByVal fSize As Single, ByVal nUnit As enuMoneyZoneUnit, ByVal nLookbackEOD As Integer, ByVal nLookbackRT As Integer, ByVal nBoundary As enuMoneyZoneBoundaries) As Single()
         Dim ret() As Single
         Dim sNativeStack As String = String.Empty
@@ -334,7 +334,7 @@ Partial Public Module _modIndicators
 
 #Region "Developing Volume At Price"
 
-    <COTLanguageFunctions(), CProperty("DVAP2", "VTMoneyZoneTwo100.CDevelopingVolumeAtPrice", "Plugins", "", "Developing Volume At Price 2", "", CProperty.enuLongsShorts.i_Both)> _
+    <COTLanguageFunctions(), CProperty("DVAP2", "VTMoneyZoneTwo100.CDevelopingVolumeAtPrice", "Plugins", "", "Developing Volume At Price 2", "", CProperty.enuLongsShorts.Both)> _
     Public Function DevelopingVolumeAtPrice2(ByVal fSize As Single, ByVal nUnit As enuMoneyZoneUnit, ByVal nLookbackEOD As Integer, ByVal nLookbackRT As Integer) As Single()
         Dim ret() As Single
         Dim sNativeStack As String = String.Empty
@@ -349,7 +349,7 @@ Partial Public Module _modIndicators
 
 #End Region
 
-    <COTLanguageFunctions(), CProperty("VAP2", "VTMoneyZoneTwo100.CVolumeAtPrice", "Plugins", "", "Volume At Price 2", "", CProperty.enuLongsShorts.i_Both)> _
+    <COTLanguageFunctions(), CProperty("VAP2", "VTMoneyZoneTwo100.CVolumeAtPrice", "Plugins", "", "Volume At Price 2", "", CProperty.enuLongsShorts.Both)> _
     Public Function VolumeAtPrice2(ByVal fSize As Single, ByVal nUnit As enuMoneyZoneUnit, ByVal nLookbackEOD As Integer, ByVal nLookbackRT As Integer, ByVal nBoundary As enuMoneyZoneBoundaries) As Single()
         Dim ret() As Single
         Dim sNativeStack As String = String.Empty
@@ -365,7 +365,7 @@ Partial Public Module _modIndicators
     ''' <summary>
     ''' All ten settings pass in signature order and map one-to-one onto the plugin's parameters.
     ''' </summary>
-    <CProperty("VL_Conf_Upper", "VTMoneyZoneThree100.CValueLineConfluence", "Plugins", "", "Value Line Confluence", "", CProperty.enuLongsShorts.i_Longs)> _
+    <CProperty("VL_Conf_Upper", "VTMoneyZoneThree100.CValueLineConfluence", "Plugins", "", "Value Line Confluence", "", CProperty.enuLongsShorts.Longs)> _
     <COTLanguageFunctions()> _
     Public Function ValueLine_Conf_Upper(ByVal fSize As Single, ByVal nUnit As enuMoneyZoneUnit, ByVal nLookbackEOD As Integer, ByVal nLookbackRT As Integer, ByVal nBoundary As enuMoneyZoneBoundaries, ByVal nATRPeriods As Integer, ByVal nConfluenceLookback As Integer, ByVal fConfluenceBuffer As Single, ByVal nMinConfluence As Integer, ByVal nLevelDuration As Integer) As Single()
         Dim ret() As Single

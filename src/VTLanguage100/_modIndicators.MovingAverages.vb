@@ -20,7 +20,7 @@ Partial Public Module _modIndicators
     ''' attributes, so a change to one belongs in the other too.
     ''' </summary>
     <COTLanguageFunctions()> _
-    <CProperty("MFI", "VTIndi100.CMoneyFlowIndex", "Indicator", "", "", "H,L,C,V", CProperty.enuLongsShorts.LimitLong)> _
+    <CProperty("MFI", "VTIndi100.CMoneyFlowIndex", "Indicator", "", "", "H,L,C,V", CProperty.enuLongsShorts.Both)> _
     Public Function MoneyFlowIndex(ByVal nPeriods As Integer) As Single()
 
 
@@ -59,7 +59,7 @@ Partial Public Module _modIndicators
     ''' zeros.
     ''' </summary>
     <COTLanguageFunctions()> _
-    <CProperty("MFI", "VTIndi100.CMoneyFlowIndex", "Indicator", "", "", "H,L,C,V", CProperty.enuLongsShorts.LimitLong)> _
+    <CProperty("MFI", "VTIndi100.CMoneyFlowIndex", "Indicator", "", "", "H,L,C,V", CProperty.enuLongsShorts.Both)> _
     Public Function MoneyFlowIndex(ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal afVolume() As Single, ByVal nPeriods As Integer) As Single()
 
 
@@ -110,7 +110,7 @@ Partial Public Module _modIndicators
     ''' Select Case in the array form.
     ''' </summary>
     <COTLanguageFunctions()> _
-    <CProperty("MOV", "VTIndi100.CSimpleMovAvg", "Indicator", """S""", "", "C", CProperty.enuLongsShorts.LimitShort)> _
+    <CProperty("MOV", "VTIndi100.CSimpleMovAvg", "Indicator", """S""", "", "C", CProperty.enuLongsShorts.Both)> _
     Public Function MovingAverage(ByVal nPeriods As Integer, ByVal sType As String) As Single()
 
 
@@ -135,7 +135,7 @@ Partial Public Module _modIndicators
 #Region "Must input data"
 
     <COTLanguageFunctions()> _
-    <CProperty("MOV", "VTIndi100.CSimpleMovAvg", "Indicator", """S""", "", "C", CProperty.enuLongsShorts.LimitShort)> _
+    <CProperty("MOV", "VTIndi100.CSimpleMovAvg", "Indicator", """S""", "", "C", CProperty.enuLongsShorts.Both)> _
     Public Function MovingAverage(ByVal afData() As Single, ByVal nPeriods As Integer, ByVal sType As String) As Single()
 
 
@@ -186,7 +186,7 @@ Partial Public Module _modIndicators
     ''' parameters.
     ''' </summary>
     <COTLanguageFunctions()> _
-    <CProperty("AMA", "", "Indicator", "14, 14, 14", "", "C", CProperty.enuLongsShorts.LimitLong)> _
+    <CProperty("AMA", "", "Indicator", "14, 14, 14", "", "C", CProperty.enuLongsShorts.Both)> _
     Public Function MovingAverageAdaptive(ByVal nEffPeriods As Integer, ByVal nFastPeriods As Integer, ByVal nSlowPeriods As Integer) As Single()
 
 
@@ -216,7 +216,7 @@ Partial Public Module _modIndicators
     ''' the order passed to the native call below.
     ''' </summary>
     <COTLanguageFunctions()> _
-    <CProperty("AMA", "", "Indicator", "14, 14, 14", "", "C", CProperty.enuLongsShorts.LimitLong)> _
+    <CProperty("AMA", "", "Indicator", "14, 14, 14", "", "C", CProperty.enuLongsShorts.Both)> _
     Public Function MovingAverageAdaptive(ByVal afData() As Single, ByVal nEffPeriods As Integer, ByVal nFastPeriods As Integer, ByVal nSlowPeriods As Integer) As Single()
 
 
@@ -263,7 +263,7 @@ Partial Public Module _modIndicators
     ''' values, one for each of them.
     ''' </summary>
     <COTLanguageFunctions()> _
-    <CProperty("ENV_LOWER", "", "Indicator", "9,1,1,0", "", "H,L", CProperty.enuLongsShorts.Ignore)> _
+    <CProperty("ENV_LOWER", "", "Indicator", "9,1,1,0", "", "H,L", CProperty.enuLongsShorts.Shorts)> _
     Public Function MovingAverageEnvelopeLower( _
      ByVal nPeriods As Integer, _
      ByVal nOffset As Integer, ByVal fPctAbove As Single, ByVal fPctBelow As Single) _
@@ -297,7 +297,7 @@ Partial Public Module _modIndicators
     ''' length.
     ''' </summary>
     <COTLanguageFunctions()> _
-    <CProperty("ENV_LOWER", "", "Indicator", "9,1,1,0", "", "H,L", CProperty.enuLongsShorts.Ignore)> _
+    <CProperty("ENV_LOWER", "", "Indicator", "9,1,1,0", "", "H,L", CProperty.enuLongsShorts.Shorts)> _
     Public Function MovingAverageEnvelopeLower( _
      ByVal afHigh() As Single, ByVal afLow() As Single, _
      ByVal nPeriods As Integer, _
@@ -435,7 +435,7 @@ Partial Public Module _modIndicators
 #Region "Access using acurrent symbol's data"
 
     <COTLanguageFunctions()> _
-    <CProperty("EMA", "VTIndi100.CExpMovAvg", "Indicator", "", "", "C", CProperty.enuLongsShorts.LimitLong)> _
+    <CProperty("EMA", "VTIndi100.CExpMovAvg", "Indicator", "", "", "C", CProperty.enuLongsShorts.Both)> _
     Public Function MovingAverageExponential(ByVal nPeriods As Integer) As Single()
 
 
@@ -463,7 +463,7 @@ Partial Public Module _modIndicators
     ''' array form of MoneyFlowIndex.
     ''' </summary>
     <COTLanguageFunctions()> _
-    <CProperty("EMA", "VTIndi100.CExpMovAvg", "Indicator", "", "", "C", CProperty.enuLongsShorts.LimitLong)> _
+    <CProperty("EMA", "VTIndi100.CExpMovAvg", "Indicator", "", "", "C", CProperty.enuLongsShorts.Both)> _
     Public Function MovingAverageExponential(ByVal afData() As Single, ByVal nPeriods As Integer) As Single()
 
 
@@ -502,7 +502,7 @@ Partial Public Module _modIndicators
 #Region "Access using acurrent symbol's data"
 
     <COTLanguageFunctions()> _
-    <CProperty("SMA", "VTIndi100.CSimpleMovAvg", "Indicator", "", "", "C", CProperty.enuLongsShorts.LimitLong)> _
+    <CProperty("SMA", "VTIndi100.CSimpleMovAvg", "Indicator", "", "", "C", CProperty.enuLongsShorts.Both)> _
     Public Function MovingAverageSimple(ByVal nPeriods As Integer) As Single()
 
 
@@ -530,7 +530,7 @@ Partial Public Module _modIndicators
     ''' forms.
     ''' </summary>
     <COTLanguageFunctions()> _
-    <CProperty("SMA", "VTIndi100.CSimpleMovAvg", "Indicator", "", "", "C", CProperty.enuLongsShorts.LimitLong)> _
+    <CProperty("SMA", "VTIndi100.CSimpleMovAvg", "Indicator", "", "", "C", CProperty.enuLongsShorts.Both)> _
     Public Function MovingAverageSimple(ByVal afData() As Single, ByVal nPeriods As Integer) As Single()
 
 
@@ -569,7 +569,7 @@ Partial Public Module _modIndicators
 #Region "Access using acurrent symbol's data"
 
     <COTLanguageFunctions()> _
-    <CProperty("TMA", "VTIndi100.CTriangularMovingAverage", "Indicator", "", "", "C", CProperty.enuLongsShorts.LimitLong)> _
+    <CProperty("TMA", "VTIndi100.CTriangularMovingAverage", "Indicator", "", "", "C", CProperty.enuLongsShorts.Both)> _
     Public Function MovingAverageTriangular(ByVal nPeriods As Integer) As Single()
 
 
@@ -597,7 +597,7 @@ Partial Public Module _modIndicators
     ''' array forms.
     ''' </summary>
     <COTLanguageFunctions()> _
-    <CProperty("TMA", "VTIndi100.CTriangularMovingAverage", "Indicator", "", "", "C", CProperty.enuLongsShorts.LimitLong)> _
+    <CProperty("TMA", "VTIndi100.CTriangularMovingAverage", "Indicator", "", "", "C", CProperty.enuLongsShorts.Both)> _
     Public Function MovingAverageTriangular(ByVal afData() As Single, ByVal nPeriods As Integer) As Single()
 
 
@@ -637,7 +637,7 @@ Partial Public Module _modIndicators
 #Region "Access using acurrent symbol's data"
 
     <COTLanguageFunctions()> _
-    <CProperty("WMA", "VTIndi100.CWeightedMovAvg", "Indicator", "", "", "C", CProperty.enuLongsShorts.LimitLong)> _
+    <CProperty("WMA", "VTIndi100.CWeightedMovAvg", "Indicator", "", "", "C", CProperty.enuLongsShorts.Both)> _
     Public Function MovingAverageWeighted(ByVal nPeriods As Integer) As Single()
 
 
@@ -665,7 +665,7 @@ Partial Public Module _modIndicators
     ''' array forms.
     ''' </summary>
     <COTLanguageFunctions()> _
-    <CProperty("WMA", "VTIndi100.CWeightedMovAvg", "Indicator", "", "", "C", CProperty.enuLongsShorts.LimitLong)> _
+    <CProperty("WMA", "VTIndi100.CWeightedMovAvg", "Indicator", "", "", "C", CProperty.enuLongsShorts.Both)> _
     Public Function MovingAverageWeighted(ByVal afData() As Single, ByVal nPeriods As Integer) As Single()
 
 
@@ -704,7 +704,7 @@ Partial Public Module _modIndicators
 #Region "Access using acurrent symbol's data"
 
     <COTLanguageFunctions()> _
-    <CProperty("ZMA", "VTIndi100.CZeroLagExpMovAvg", "Indicator", "", "", "C", CProperty.enuLongsShorts.LimitLong)> _
+    <CProperty("ZMA", "VTIndi100.CZeroLagExpMovAvg", "Indicator", "", "", "C", CProperty.enuLongsShorts.Both)> _
     Public Function MovingAverageZeroLagExponential(ByVal nPeriods As Integer) As Single()
 
 
@@ -732,7 +732,7 @@ Partial Public Module _modIndicators
     ''' the other array forms.
     ''' </summary>
     <COTLanguageFunctions()> _
-    <CProperty("ZMA", "VTIndi100.CZeroLagExpMovAvg", "Indicator", "", "", "C", CProperty.enuLongsShorts.LimitLong)> _
+    <CProperty("ZMA", "VTIndi100.CZeroLagExpMovAvg", "Indicator", "", "", "C", CProperty.enuLongsShorts.Both)> _
     Public Function MovingAverageZeroLagExponential(ByVal afData() As Single, ByVal nPeriods As Integer) As Single()
 
 
@@ -774,7 +774,7 @@ Partial Public Module _modIndicators
     ''' Takes no periods; it uses the symbol's close and volume, matching "C,V" in the attribute.
     ''' </summary>
     <COTLanguageFunctions()> _
-    <CProperty("NVI", "VTIndi100.CNegVolIndex", "Indicator", "", "", "C,V", CProperty.enuLongsShorts.LimitLong)> _
+    <CProperty("NVI", "VTIndi100.CNegVolIndex", "Indicator", "", "", "C,V", CProperty.enuLongsShorts.Both)> _
     Public Function NegativeVolumeIndex() As Single()
 
 

@@ -14,7 +14,7 @@ Partial Public Module _modIndicators
 #Region "Indicators - Oscillators"
 #Region "Smoothed Oscillator"
 #Region "SmoothD"
-    <CProperty("SmoothD", "VTAdvancedCycleTraderTwo100.CSmoothD", "Plugins", "", "", "", CProperty.enuLongsShorts.enuLongsShortsSame), COTLanguageFunctions()> _
+    <CProperty("SmoothD", "VTAdvancedCycleTraderTwo100.CSmoothD", "Plugins", "", "", "", CProperty.enuLongsShorts.Both), COTLanguageFunctions()> _
     Public Function SmoothD(ByVal nShortPeriods As Integer, ByVal nMaxPeriods As Integer, ByVal nTriggerPeriods As Integer) As Single()
         Dim sMSG As String = String.Empty
 
@@ -36,7 +36,7 @@ Partial Public Module _modIndicators
 
 #Region "RS1 Smooth Strength"
 #Region "4.3.13 RSS"
-    <COTLanguageFunctions(), CProperty("RSS", "VTRS1100.CRS1SmoothStrength", "Plugins", "", "", "", CProperty.enuLongsShorts.enuLongsShortsSame)> _
+    <COTLanguageFunctions(), CProperty("RSS", "VTRS1100.CRS1SmoothStrength", "Plugins", "", "", "", CProperty.enuLongsShorts.Both)> _
     Public Function RSS(ByVal nPeriods As Integer, ByVal nSmoothingPeriods As Integer, ByVal nUnits As Integer, ByVal sRefSymbol As String) As Single()
         Dim sMSG As String = String.Empty
 
@@ -93,7 +93,7 @@ Partial Public Module _modIndicators
 
 #Region "Indicators - Volume"
 #Region "Money Flow"
-    <COTLanguageFunctions(), CProperty("MF", "VTIndi100.CIndMoneyFlow", "Indicator", "", "", "", CProperty.enuLongsShorts.enuLongsShortsSame)> _
+    <COTLanguageFunctions(), CProperty("MF", "VTIndi100.CIndMoneyFlow", "Indicator", "", "", "", CProperty.enuLongsShorts.Both)> _
     Public Function MF(ByVal nPeriods As Integer) As Single()
         Dim sMSG As String = String.Empty
 
@@ -114,7 +114,7 @@ Partial Public Module _modIndicators
 #Region "Indicators - Trend"
 #Region "Trend Strength"
 #Region "Relative Momentum"
-    <COTLanguageFunctions(), CProperty("RelMom", "VTIndi100.CIndRelativeMomentum", "Indicator", "", "", "", CProperty.enuLongsShorts.enuLongsShortsSame)> _
+    <COTLanguageFunctions(), CProperty("RelMom", "VTIndi100.CIndRelativeMomentum", "Indicator", "", "", "", CProperty.enuLongsShorts.Both)> _
     Public Function RelMom(ByVal nPeriods As Integer, ByVal sRefSymbol As String) As Single()
         Dim sMSG As String = String.Empty
 
@@ -165,7 +165,7 @@ Partial Public Module _modIndicators
 #End Region
 
 #Region "TradeScope Bias"
-    <CProperty("TSB", "VTTradeScope100.CTradeScopeBias", "Plugins", "", "", "", CProperty.enuLongsShorts.enuLongsShortsSame), COTLanguageFunctions()> _
+    <CProperty("TSB", "VTTradeScope100.CTradeScopeBias", "Plugins", "", "", "", CProperty.enuLongsShorts.Both), COTLanguageFunctions()> _
     Public Function TSB(ByVal bSymbol As Boolean, ByVal sTradeScopeName As String) As Single()
         Dim sMSG As String = String.Empty
 
@@ -182,7 +182,7 @@ Partial Public Module _modIndicators
 #End Region
 
 #Region "TradeScope Probability"
-    <CProperty("TSP_Upper", "VTTradeScope100.CTradeScopeProbability", "Plugins", "", "", "", CProperty.enuLongsShorts.enuLongsShortsLong), COTLanguageFunctions()> _
+    <CProperty("TSP_Upper", "VTTradeScope100.CTradeScopeProbability", "Plugins", "", "", "", CProperty.enuLongsShorts.Longs), COTLanguageFunctions()> _
     Public Function TSP_Upper(ByVal bSymbol As Boolean, ByVal nSegment As Integer, ByVal sTradeScopeName As String) As Single()
         Dim sMSG As String = String.Empty
 
@@ -196,7 +196,7 @@ Partial Public Module _modIndicators
         End Try
     End Function
 
-    <COTLanguageFunctions(), CProperty("TSP_Lower", "VTTradeScope100.CTradeScopeProbability", "Plugins", "", "", "", CProperty.enuLongsShorts.enuLongsShortsShort)> _
+    <COTLanguageFunctions(), CProperty("TSP_Lower", "VTTradeScope100.CTradeScopeProbability", "Plugins", "", "", "", CProperty.enuLongsShorts.Shorts)> _
     Public Function TSP_Lower(ByVal bSymbol As Boolean, ByVal nSegment As Integer, ByVal sTradeScopeName As String) As Single()
         Dim sMSG As String = String.Empty
 
@@ -408,7 +408,7 @@ Partial Public Module _modIndicators
 #Region "Time"
 #Region "Time Functions"
 #Region "AfterTime"
-    <CProperty("AfterTime", "", "Time", "9, 30", "", "", CProperty.enuLongsShorts.enuLongsShortsSame), COTLanguageFunctions()> _
+    <CProperty("AfterTime", "", "Time", "9, 30", "", "", CProperty.enuLongsShorts.Both), COTLanguageFunctions()> _
     Public Function AfterTime(ByVal nHour As Integer, ByVal nMinutes As Integer) As Single()
         Dim sMSG As String = String.Empty
 
@@ -444,7 +444,7 @@ Partial Public Module _modIndicators
 #End Region
 
 #Region "BeforeTime"
-    <COTLanguageFunctions(), CProperty("BeforeTime", "", "Time", "9, 30", "", "", CProperty.enuLongsShorts.enuLongsShortsSame)> _
+    <COTLanguageFunctions(), CProperty("BeforeTime", "", "Time", "9, 30", "", "", CProperty.enuLongsShorts.Both)> _
     Public Function BeforeTime(ByVal nHour As Integer, ByVal nMinutes As Integer) As Single()
         Dim sMSG As String = String.Empty
 
@@ -475,7 +475,7 @@ Partial Public Module _modIndicators
 #End Region
 
 #Region "AfterSessionOpen"
-    <CProperty("AfterSessionOpen", "", "Time", "0, 30", "", "", CProperty.enuLongsShorts.enuLongsShortsSame), COTLanguageFunctions()> _
+    <CProperty("AfterSessionOpen", "", "Time", "0, 30", "", "", CProperty.enuLongsShorts.Both), COTLanguageFunctions()> _
     Public Function AfterSessionOpen(ByVal nHourAfter As Integer, ByVal nMinutesAfter As Integer) As Single()
         Dim sMSG As String = String.Empty
 
@@ -514,7 +514,7 @@ Partial Public Module _modIndicators
 #End Region
 
 #Region "BeforeSessionClose"
-    <COTLanguageFunctions(), CProperty("BeforeSessionClose", "", "Time", "0, 30", "", "", CProperty.enuLongsShorts.enuLongsShortsSame)> _
+    <COTLanguageFunctions(), CProperty("BeforeSessionClose", "", "Time", "0, 30", "", "", CProperty.enuLongsShorts.Both)> _
     Public Function BeforeSessionClose(ByVal nHourPrior As Integer, ByVal nMinutePrior As Integer) As Single()
         Dim sMSG As String = String.Empty
 
@@ -554,7 +554,7 @@ Partial Public Module _modIndicators
 #Region "Indicators - Time"
 #Region "BarSchedule"
 #Region "BarYear"
-    <COTLanguageFunctions(), CProperty("BarYear", "", "Time", "", "", "", CProperty.enuLongsShorts.enuLongsShortsSame)> _
+    <COTLanguageFunctions(), CProperty("BarYear", "", "Time", "", "", "", CProperty.enuLongsShorts.Both)> _
     Public Function BarYear() As Single()
         Dim sMSG As String = String.Empty
 
@@ -583,7 +583,7 @@ Partial Public Module _modIndicators
 #End Region
 
 #Region "BarMonth"
-    <COTLanguageFunctions(), CProperty("BarMonth", "", "Time", "", "", "", CProperty.enuLongsShorts.enuLongsShortsSame)> _
+    <COTLanguageFunctions(), CProperty("BarMonth", "", "Time", "", "", "", CProperty.enuLongsShorts.Both)> _
     Public Function BarMonth() As Single()
         Dim sMSG As String = String.Empty
 

@@ -26,7 +26,7 @@ Partial Public Module _modIndicators
     ''' <remarks></remarks>
     ''' <variantlist>VTLanguage
     ''' <variant target="C:\OneTick ScriptLang\OTScript\indicators.cpp">x_IND_RSI_Internal</variant></variantlist>
-    <Editor.CProperty("RSI", "VTIndi100.CRelStrengthIndex", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.Long)> _
+    <Editor.CProperty("RSI", "VTIndi100.CRelStrengthIndex", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.Longs)> _
     <Editor.COTLanguageFunctions> _
     Public Function RelativeStrengthIndex(ByVal afData As System.Single(), ByVal nPeriods As Integer) As Single()
 #If Not VTTOA_INDI_ONLY Then
@@ -102,7 +102,7 @@ Partial Public Module _modIndicators
     ''' <variant>x_Ind_RXSI</variant>
     ''' </variantlist>
     <Editor.COTLanguageFunctions> _
-    <Editor.CProperty("RVI", "VTIndi100.CRelativeVolatilityIndex", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.Long)> _
+    <Editor.CProperty("RVI", "VTIndi100.CRelativeVolatilityIndex", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.Longs)> _
     Public Function RelativeVolatilityIndex(ByVal nPeriods As Integer, ByVal lStdDevPeriods As Integer) As Single()
 #If Not VTTOA_INDI_ONLY Then
         Dim sStackTrace As String = String.Empty
@@ -142,7 +142,7 @@ Partial Public Module _modIndicators
     ''' <variant>x_Ind_RXSI</variant>
     ''' </variantlist>
     <Editor.COTLanguageFunctions> _
-    <Editor.CProperty("RVI", "VTIndi100.CRelativeVolatilityIndex", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.Long)> _
+    <Editor.CProperty("RVI", "VTIndi100.CRelativeVolatilityIndex", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.Longs)> _
     Public Function RelativeVolatilityIndex(ByVal afData As System.Single(), ByVal nPeriods As Integer, ByVal lStdDevPeriods As Integer) As Single()
 #If Not VTTOA_INDI_ONLY Then
         Dim sStackTrace As String = String.Empty
@@ -200,7 +200,7 @@ Partial Public Module _modIndicators
     ''' <variant>x_Ind_RAP</variant>
     ''' </variantlist>
     <Editor.COTLanguageFunctions> _
-    <Editor.CProperty("RAP", "VTIndi100.CRunningAveragePrice", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.Long)> _
+    <Editor.CProperty("RAP", "VTIndi100.CRunningAveragePrice", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.Longs)> _
     Public Function RunningAveragePrice() As Single()
 #If Not VTTOA_INDI_ONLY Then
         Dim sStackTrace As String = String.Empty
@@ -230,7 +230,7 @@ Partial Public Module _modIndicators
     ''' <variantlist name="RunningAveragePrice">VTLanguage
     ''' <variant>x_Ind_RAP</variant>
     ''' </variantlist>
-    <Editor.CProperty("RAP", "VTIndi100.CRunningAveragePrice", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.Long)> _
+    <Editor.CProperty("RAP", "VTIndi100.CRunningAveragePrice", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.Longs)> _
     <Editor.COTLanguageFunctions> _
     Public Function RunningAveragePrice(ByVal afData As System.Single()) As Single()
 #If Not VTTOA_INDI_ONLY Then
@@ -296,7 +296,7 @@ Partial Public Module _modIndicators
     ''' <variant target="C:\OneTick ScriptLang\OTScript\indicators.cpp">x_IND_CORRNORM_Internal</variant>
     ''' <variant>x_Ind_CORRNORM</variant>
     ''' <variant>x_Ind_CORRNORMSI</variant></variantlist>
-    <Editor.CProperty("CORRNORM", "VTIndi100.CCorrelationNormalized", "Indicator", "", "", "", Editor.CProperty.enuLongsShorts.Long)> _
+    <Editor.CProperty("CORRNORM", "VTIndi100.CCorrelationNormalized", "Indicator", "", "", "", Editor.CProperty.enuLongsShorts.Longs)> _
     <Editor.COTLanguageFunctions> _
     Public Function CorrelationNormalized(ByVal nPeriods As Integer, ByVal sSymbol As String) As Single()
 #If Not VTTOA_INDI_ONLY Then
@@ -340,7 +340,7 @@ Partial Public Module _modIndicators
     ''' <variant target="C:\OneTick ScriptLang\OTScript\indicators.cpp">x_IND_CORRNORM_Internal</variant>
     ''' <variant>x_Ind_CORRNORM</variant>
     ''' </variantlist>
-    <Editor.CProperty("CORRNORM", "VTIndi100.CCorrelationNormalized", "Indicator", "", "", "", Editor.CProperty.enuLongsShorts.Long)> _
+    <Editor.CProperty("CORRNORM", "VTIndi100.CCorrelationNormalized", "Indicator", "", "", "", Editor.CProperty.enuLongsShorts.Longs)> _
     <Editor.COTLanguageFunctions> _
     Public Function CorrelationNormalized(ByVal afData1 As System.Single(), ByVal afData2 As System.Single(), ByVal nPeriods As Integer) As Single()
 #If Not VTTOA_INDI_ONLY Then
@@ -411,7 +411,7 @@ Partial Public Module _modIndicators
     ''' <variantlist>VTLanguage
     ''' <variant>x_Ind_CORR</variant></variantlist>
     '''<variant index="2" target="C:\ONETICK\SBTOneTickServer.chm">CORR</variant>
-    <Editor.CProperty("CORR", "", "Indicator", "C, GetClose(""$SPX""), 50", "", "", Editor.CProperty.enuLongsShorts.Long)> _
+    <Editor.CProperty("CORR", "", "Indicator", "C, GetClose(""$SPX""), 50", "", "", Editor.CProperty.enuLongsShorts.Longs)> _
     <Editor.COTLanguageFunctions> _
     Public Function Correlation(ByVal afData1 As System.Single(), ByVal afData2 As System.Single(), ByVal nPeriods As Integer) As Single()
 #If Not VTTOA_INDI_ONLY Then
@@ -472,7 +472,7 @@ Partial Public Module _modIndicators
     ''' <remarks></remarks>
     ''' <variantlist name="CoVariance">VTLanguage
     ''' <variant>x_Ind_COV</variant></variantlist>
-    <Editor.CProperty("COV", "", "Indicator", "C, C, 50", "", "", Editor.CProperty.enuLongsShorts.Long)> _
+    <Editor.CProperty("COV", "", "Indicator", "C, C, 50", "", "", Editor.CProperty.enuLongsShorts.Longs)> _
     <Editor.COTLanguageFunctions> _
     Public Function CoVariance(ByVal afData1 As System.Single(), ByVal afData2 As System.Single(), ByVal nPeriods As Integer) As Single()
 #If Not VTTOA_INDI_ONLY Then
@@ -539,7 +539,7 @@ Partial Public Module _modIndicators
     ''' <variant target="C:\OneTick ScriptLang\OTScript\indicators.cpp">x_IND_STDDEV_Internal</variant>
     ''' <variant>x_Ind_STD</variant>
     ''' </variantlist>
-    <Editor.CProperty("STD", "VTIndi100.CStandardDev", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.Long)> _
+    <Editor.CProperty("STD", "VTIndi100.CStandardDev", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.Longs)> _
     <Editor.COTLanguageFunctions> _
     Public Function StandardDeviation(ByVal nPeriods As Integer) As Single()
 #If Not VTTOA_INDI_ONLY Then
@@ -584,7 +584,7 @@ Partial Public Module _modIndicators
     ''' <variant target="C:\OneTick ScriptLang\OTScript\indicators.cpp">x_IND_STDDEV_Internal</variant>
     ''' <variant>x_Ind_STD</variant>
     ''' </variantlist>
-    <Editor.CProperty("STD", "VTIndi100.CStandardDev", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.Long)> _
+    <Editor.CProperty("STD", "VTIndi100.CStandardDev", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.Longs)> _
     <Editor.COTLanguageFunctions> _
     Public Function StandardDeviation(ByVal afData As System.Single(), ByVal nPeriods As Integer) As Single()
 #If Not VTTOA_INDI_ONLY Then
@@ -649,7 +649,7 @@ Partial Public Module _modIndicators
     ''' <variant index="3">x_Ind_SEB_MIDDLESI</variant>
     ''' <variant index="4">x_Ind_SEB_UPPERSI</variant>
     ''' <variant index="5">x_Ind_SEB_LOWERSI</variant></variantlist>
-    <Editor.CProperty("SEB_LOWER", "", "Indicator", "14, 14, 0", "", "C", Editor.CProperty.enuLongsShorts.Medium)> _
+    <Editor.CProperty("SEB_LOWER", "", "Indicator", "14, 14, 0", "", "C", Editor.CProperty.enuLongsShorts.Shorts)> _
     <Editor.COTLanguageFunctions> _
     Public Function StandardErrorBandLower(ByVal nLRPeriods As Integer, ByVal nSmoothingPeriods As Integer, ByVal nOffset As Integer) As Single()
 #If Not VTTOA_INDI_ONLY Then
@@ -692,7 +692,7 @@ Partial Public Module _modIndicators
     ''' <variant index="3">x_Ind_SEB_MIDDLESI</variant>
     ''' <variant index="4">x_Ind_SEB_UPPERSI</variant>
     ''' <variant index="5">x_Ind_SEB_LOWERSI</variant></variantlist>
-    <Editor.CProperty("SEB_LOWER", "", "Indicator", "14, 14, 0", "", "C", Editor.CProperty.enuLongsShorts.Medium)> _
+    <Editor.CProperty("SEB_LOWER", "", "Indicator", "14, 14, 0", "", "C", Editor.CProperty.enuLongsShorts.Shorts)> _
     <Editor.COTLanguageFunctions> _
     Public Function StandardErrorBandLower(ByVal afData As System.Single(), ByVal nLRPeriods As Integer, ByVal nSmoothingPeriods As Integer, ByVal nOffset As Integer) As Single()
 #If Not VTTOA_INDI_ONLY Then
@@ -782,7 +782,7 @@ Partial Public Module _modIndicators
     ''' <variant index="3">x_Ind_SEB_MIDDLESI</variant>
     ''' <variant index="4">x_Ind_SEB_UPPERSI</variant>
     ''' <variant index="5">x_Ind_SEB_LOWERSI</variant></variantlist>
-    <Editor.CProperty("SEB_MIDDLE", "", "Indicator", "14, 14, 0", "", "C", Editor.CProperty.enuLongsShorts.Long)> _
+    <Editor.CProperty("SEB_MIDDLE", "", "Indicator", "14, 14, 0", "", "C", Editor.CProperty.enuLongsShorts.Longs)> _
     <Editor.COTLanguageFunctions> _
     Public Function StandardErrorBandMid(ByVal nLRPeriods As Integer, ByVal nSmoothingPeriods As Integer, ByVal nOffset As Integer) As Single()
 #If Not VTTOA_INDI_ONLY Then
@@ -838,7 +838,7 @@ Partial Public Module _modIndicators
     ''' <variant index="3">x_Ind_SEB_MIDDLESI</variant>
     ''' <variant index="4">x_Ind_SEB_UPPERSI</variant>
     ''' <variant index="5">x_Ind_SEB_LOWERSI</variant></variantlist>
-    <Editor.CProperty("SEB_MIDDLE", "", "Indicator", "14, 14, 0", "", "C", Editor.CProperty.enuLongsShorts.Long)> _
+    <Editor.CProperty("SEB_MIDDLE", "", "Indicator", "14, 14, 0", "", "C", Editor.CProperty.enuLongsShorts.Longs)> _
     <Editor.COTLanguageFunctions> _
     Public Function StandardErrorBandMid(ByVal afData As System.Single(), ByVal nLRPeriods As Integer, ByVal nSmoothingPeriods As Integer, ByVal nOffset As Integer) As Single()
 #If Not VTTOA_INDI_ONLY Then
@@ -910,7 +910,7 @@ Partial Public Module _modIndicators
     ''' <variant index="3">x_Ind_SEB_MIDDLESI</variant>
     ''' <variant index="4">x_Ind_SEB_UPPERSI</variant>
     ''' <variant index="5">x_Ind_SEB_LOWERSI</variant></variantlist>
-    <Editor.CProperty("SEB_UPPER", "", "Indicator", "14, 14, 0", "", "C", Editor.CProperty.enuLongsShorts.Short)> _
+    <Editor.CProperty("SEB_UPPER", "", "Indicator", "14, 14, 0", "", "C", Editor.CProperty.enuLongsShorts.Shorts)> _
     <Editor.COTLanguageFunctions> _
     Public Function StandardErrorBandUpper(ByVal nLRPeriods As Integer, ByVal nSmoothingPeriods As Integer, ByVal nOffset As Integer) As Single()
 #If Not VTTOA_INDI_ONLY Then
@@ -952,7 +952,7 @@ Partial Public Module _modIndicators
     ''' <variant index="3">x_Ind_SEB_MIDDLESI</variant>
     ''' <variant index="4">x_Ind_SEB_UPPERSI</variant>
     ''' <variant index="5">x_Ind_SEB_LOWERSI</variant></variantlist>
-    <Editor.CProperty("SEB_UPPER", "", "Indicator", "14, 14, 0", "", "C", Editor.CProperty.enuLongsShorts.Short)> _
+    <Editor.CProperty("SEB_UPPER", "", "Indicator", "14, 14, 0", "", "C", Editor.CProperty.enuLongsShorts.Shorts)> _
     <Editor.COTLanguageFunctions> _
     Public Function StandardErrorBandUpper(ByVal afData As System.Single(), ByVal nLRPeriods As Integer, ByVal nSmoothingPeriods As Integer, ByVal nOffset As Integer) As Single()
 #If Not VTTOA_INDI_ONLY Then
@@ -1027,7 +1027,7 @@ Partial Public Module _modIndicators
     ''' <variant target="C:\OneTick ScriptLang\OTScript\indicators.cpp">x_IND_STOD_Internal</variant>
     ''' <variant>x_Ind_STO</variant>
     ''' </variantlist>
-    <Editor.CProperty("STO", "VTIndi100.CStochastics", "Indicator", "", "", "H,L,C", Editor.CProperty.enuLongsShorts.Long)> _
+    <Editor.CProperty("STO", "VTIndi100.CStochastics", "Indicator", "", "", "H,L,C", Editor.CProperty.enuLongsShorts.Longs)> _
     <Editor.COTLanguageFunctions> _
     Public Function Stochastics(ByVal nPeriodK As Integer, ByVal nPeriodKslow As Integer, ByVal nPeriodD As Integer) As Single()
 #If Not VTTOA_INDI_ONLY Then
@@ -1082,7 +1082,7 @@ Partial Public Module _modIndicators
     ''' <variant target="C:\OneTick ScriptLang\OTScript\indicators.cpp">x_IND_STOD_Internal</variant>
     ''' <variant>x_Ind_STO</variant>
     ''' </variantlist>
-    <Editor.CProperty("STO", "VTIndi100.CStochastics", "Indicator", "", "", "H,L,C", Editor.CProperty.enuLongsShorts.Long)> _
+    <Editor.CProperty("STO", "VTIndi100.CStochastics", "Indicator", "", "", "H,L,C", Editor.CProperty.enuLongsShorts.Longs)> _
     <Editor.COTLanguageFunctions> _
     Public Function Stochastics(ByVal afHigh As System.Single(), ByVal afLow As System.Single(), ByVal afClose As System.Single(), ByVal nPeriodK As Integer, ByVal nPeriodKslow As Integer, ByVal nPeriodD As Integer) As Single()
 #If Not VTTOA_INDI_ONLY Then
@@ -1155,7 +1155,7 @@ Partial Public Module _modIndicators
     ''' <example>Format: X = StochasticDPerc(intPeriodK, intPeriodKslow, intPeriodD)<br />
     ''' X = StochasticDPerc(14, 3, 3)</example>
     <Editor.COTLanguageFunctions()> _
-    <Editor.CProperty("STO_D", "VTIndi100.CStochastics", "Indicator", "", "", "H,L,C", Editor.CProperty.enuLongsShorts.Long)> _
+    <Editor.CProperty("STO_D", "VTIndi100.CStochastics", "Indicator", "", "", "H,L,C", Editor.CProperty.enuLongsShorts.Longs)> _
     Public Function StochasticDPerc(ByVal lPeriodK As Integer, ByVal lPeriodKslow As Integer, ByVal lPeriodD As Integer) As Single()
 #If Not VTTOA_INDI_ONLY Then
         Dim sStackTrace As String = String.Empty
@@ -1210,7 +1210,7 @@ Partial Public Module _modIndicators
     ''' <variant target="C:\OneTick ScriptLang\OTScript\indicators.cpp">x_IND_STO_D_Internal</variant>
     ''' <variant>x_Ind_STO_D</variant>
     ''' </variantlist>
-    <Editor.CProperty("STO_D", "VTIndi100.CStochastics", "Indicator", "", "", "H,L,C", Editor.CProperty.enuLongsShorts.Long)> _
+    <Editor.CProperty("STO_D", "VTIndi100.CStochastics", "Indicator", "", "", "H,L,C", Editor.CProperty.enuLongsShorts.Longs)> _
     <Editor.COTLanguageFunctions> _
     Public Function StochasticDPerc(ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal lPeriodK As Integer, ByVal lPeriodKslow As Integer, ByVal lPeriodD As Integer) As Single()
 #If Not VTTOA_INDI_ONLY Then
@@ -1266,7 +1266,7 @@ Partial Public Module _modIndicators
     ''' <example></example>
     ''' <variantlist name="TimeSeriesForecast">VTLanguage
     ''' <variant>x_Ind_TSF</variant></variantlist>
-    <Editor.CProperty("TSF", "VTIndi100.CTimeSeriesForecast", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.Long)> _
+    <Editor.CProperty("TSF", "VTIndi100.CTimeSeriesForecast", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.Longs)> _
     <Editor.COTLanguageFunctions()> _
     Public Function TimeSeriesForecast(ByVal nPeriods As Integer) As Single()
 #If Not VTTOA_INDI_ONLY Then

@@ -5,7 +5,7 @@ Partial Public Module _modIndicators
 #Region " Functions "
 
     ''' <summary>This function returns the Negative Volume Index's values.</summary>
-    <Editor.COTLanguageFunctions(), Editor.CProperty("NVI", "VTIndi100.CNegVolIndex", "Indicator", "", "", "C,V", Editor.CProperty.enuLongsShorts.BOTHvalue)> _
+    <Editor.COTLanguageFunctions(), Editor.CProperty("NVI", "VTIndi100.CNegVolIndex", "Indicator", "", "", "C,V", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function NegativeVolumeIndex(ByVal afClose() As Single, ByVal afVolume() As Single) As Single()
         ' Stays empty unless the exception filter below fills it. When filled, it is appended to
         ' the logged stack trace under the native-exception heading.
@@ -51,7 +51,7 @@ Partial Public Module _modIndicators
     End Function
 
     ''' <summary>This function returns the On Balance Volume values.</summary>
-    <Editor.COTLanguageFunctions(), Editor.CProperty("OBV", "VTIndi100.COnBalanceVolume", "Indicator", "", "", "C,V", Editor.CProperty.enuLongsShorts.BOTHvalue)> _
+    <Editor.COTLanguageFunctions(), Editor.CProperty("OBV", "VTIndi100.COnBalanceVolume", "Indicator", "", "", "C,V", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function OnBalanceVolume() As Single()
         Dim sStackInfo As String = String.Empty
         Dim afData() As Single
@@ -66,7 +66,7 @@ Partial Public Module _modIndicators
     End Function
 
     ''' <summary>This function returns the On Balance Volume values.</summary>
-    <Editor.COTLanguageFunctions(), Editor.CProperty("OBV", "VTIndi100.COnBalanceVolume", "Indicator", "", "", "C,V", Editor.CProperty.enuLongsShorts.BOTHvalue)> _
+    <Editor.COTLanguageFunctions(), Editor.CProperty("OBV", "VTIndi100.COnBalanceVolume", "Indicator", "", "", "C,V", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function OnBalanceVolume(ByVal afClose() As Single, ByVal afVolume() As Single) As Single()
         Dim sStackInfo As String = String.Empty
         Dim afReturn() As Single
@@ -95,7 +95,7 @@ Partial Public Module _modIndicators
     End Function
 
     ''' <summary>This function returns the Parabolic SAR's values.</summary>
-    <Editor.COTLanguageFunctions(), Editor.CProperty("SAR", "VTIndi100.CParabolicSAR", "Indicator", "", "", "H,L,C", Editor.CProperty.enuLongsShorts.BOTHvalue)> _
+    <Editor.COTLanguageFunctions(), Editor.CProperty("SAR", "VTIndi100.CParabolicSAR", "Indicator", "", "", "H,L,C", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function ParabolicSAR(ByVal fSARStep As Single, ByVal fSARMax As Single) As Single()
         Dim sStackInfo As String = String.Empty
         Dim afData() As Single
@@ -110,7 +110,7 @@ Partial Public Module _modIndicators
     End Function
 
     ''' <summary>This function returns the Parabolic SAR's values.</summary>
-    <Editor.COTLanguageFunctions(), Editor.CProperty("SAR", "VTIndi100.CParabolicSAR", "Indicator", "", "", "H,L,C", Editor.CProperty.enuLongsShorts.BOTHvalue)> _
+    <Editor.COTLanguageFunctions(), Editor.CProperty("SAR", "VTIndi100.CParabolicSAR", "Indicator", "", "", "H,L,C", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function ParabolicSAR(ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal fSARStep As Single, ByVal fSARMax As Single) As Single()
         Dim sStackInfo As String = String.Empty
         Dim afReturn() As Single
@@ -139,7 +139,7 @@ Partial Public Module _modIndicators
     End Function
 
     ''' <summary>This function returns the Percentage Volume Oscillator's values.</summary>
-    <Editor.COTLanguageFunctions(), Editor.CProperty("PCTVOL", "VTIndi100.CPercVolOscillator", "Indicator", "", "", "V", Editor.CProperty.enuLongsShorts.BOTHvalue)> _
+    <Editor.COTLanguageFunctions(), Editor.CProperty("PCTVOL", "VTIndi100.CPercVolOscillator", "Indicator", "", "", "V", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function PercentageVolumeOscillator(ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer) As Single()
         Dim sStackInfo As String = String.Empty
         Dim afData() As Single
@@ -154,7 +154,7 @@ Partial Public Module _modIndicators
     End Function
 
     ''' <summary>This function returns the Percentage Volume Oscillator's values.</summary>
-    <Editor.CProperty("PCTVOL", "VTIndi100.CPercVolOscillator", "Indicator", "", "", "V", Editor.CProperty.enuLongsShorts.BOTHvalue), _
+    <Editor.CProperty("PCTVOL", "VTIndi100.CPercVolOscillator", "Indicator", "", "", "V", Editor.CProperty.enuLongsShorts.Both), _
         Editor.COTLanguageFunctions()> _
     Public Function PercentageVolumeOscillator(ByVal afVolume() As Single, ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer) As Single()
         Dim sStackInfo As String = String.Empty
@@ -181,7 +181,7 @@ Partial Public Module _modIndicators
     End Function
 
     ''' <summary>This function returns the Positive Volume Index's values.</summary>
-    <Editor.COTLanguageFunctions(), Editor.CProperty("PVI", "VTIndi100.CPosVolIndex", "Indicator", "", "", "C,V", Editor.CProperty.enuLongsShorts.BOTHvalue)> _
+    <Editor.COTLanguageFunctions(), Editor.CProperty("PVI", "VTIndi100.CPosVolIndex", "Indicator", "", "", "C,V", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function PositiveVolumeIndex() As Single()
         Dim sStackInfo As String = String.Empty
         Dim afData() As Single
@@ -196,7 +196,7 @@ Partial Public Module _modIndicators
     End Function
 
     ''' <summary>This function returns the Positive Volume Index's values.</summary>
-    <Editor.CProperty("PVI", "VTIndi100.CPosVolIndex", "Indicator", "", "", "C,V", Editor.CProperty.enuLongsShorts.BOTHvalue), _
+    <Editor.CProperty("PVI", "VTIndi100.CPosVolIndex", "Indicator", "", "", "C,V", Editor.CProperty.enuLongsShorts.Both), _
         Editor.COTLanguageFunctions()> _
     Public Function PositiveVolumeIndex(ByVal afClose() As Single, ByVal afVolume() As Single) As Single()
         Dim sStackInfo As String = String.Empty
@@ -224,7 +224,7 @@ Partial Public Module _modIndicators
     End Function
 
     ''' <summary>This function returns the PriceOscillator's values.</summary>
-    <Editor.CProperty("PRO", "VTIndi100.CPriceOscillator", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.BOTHvalue), _
+    <Editor.CProperty("PRO", "VTIndi100.CPriceOscillator", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.Both), _
      Editor.COTLanguageFunctions()> _
    Public Function PriceOscillator(ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer) As Single()
         Dim sStackInfo As String = String.Empty
@@ -240,7 +240,7 @@ Partial Public Module _modIndicators
     End Function
 
     ''' <summary>This function returns the PriceOscillator's values.</summary>
-    <Editor.COTLanguageFunctions(), Editor.CProperty("PRO", "VTIndi100.CPriceOscillator", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.BOTHvalue)> _
+    <Editor.COTLanguageFunctions(), Editor.CProperty("PRO", "VTIndi100.CPriceOscillator", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function PriceOscillator(ByVal afData() As Single, ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer) As Single()
         Dim sStackInfo As String = String.Empty
         Dim afReturn() As Single
@@ -268,7 +268,7 @@ Partial Public Module _modIndicators
     End Function
 
     ''' <summary>This function returns the Price Rate of Change's values.</summary>
-    <Editor.COTLanguageFunctions(), Editor.CProperty("ROC", "VTIndi100.CPriceRateChange", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.BOTHvalue)> _
+    <Editor.COTLanguageFunctions(), Editor.CProperty("ROC", "VTIndi100.CPriceRateChange", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.Both)> _
         Public Function PriceRateOfChange(ByVal nPeriods As Integer) As Single()
         Dim sStackInfo As String = String.Empty
         Dim afData() As Single
@@ -281,7 +281,7 @@ Partial Public Module _modIndicators
     End Function
 
     ''' <summary>This function returns the Price Rate of Change's values.</summary>
-    <Editor.COTLanguageFunctions(), Editor.CProperty("ROC", "VTIndi100.CPriceRateChange", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.BOTHvalue)> _
+    <Editor.COTLanguageFunctions(), Editor.CProperty("ROC", "VTIndi100.CPriceRateChange", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.Both)> _
         Public Function PriceRateOfChange(ByVal afData() As Single, ByVal nPeriods As Integer) As Single()
         Dim sStackInfo As String = String.Empty
         Dim afReturn() As Single
@@ -310,7 +310,7 @@ Partial Public Module _modIndicators
     ''' <summary>This function returns the Random Walk High values.</summary>
     <Editor.COTLanguageFunctions(), Editor.CProperty("RWI_HIGH", "VTIndi100.CRandomWalk", "Indicator", _
     "", "", "H,L,C", _
-    Editor.CProperty.enuLongsShorts.LONGsvalue)> Public Function RandomWalkHigh(ByVal nLBMin As Integer, ByVal nLBMax As Integer) As Single()
+    Editor.CProperty.enuLongsShorts.Longs)> Public Function RandomWalkHigh(ByVal nLBMin As Integer, ByVal nLBMax As Integer) As Single()
         Dim sStackInfo As String = String.Empty
         Dim afData() As Single
         Try
@@ -326,7 +326,7 @@ Partial Public Module _modIndicators
     ''' <summary>This function returns the Random Walk High values.</summary>
     <Editor.COTLanguageFunctions(), Editor.CProperty("RWI_HIGH", "VTIndi100.CRandomWalk", "Indicator", _
        "", "", "H,L,C", _
-       Editor.CProperty.enuLongsShorts.LONGsvalue)> _
+       Editor.CProperty.enuLongsShorts.Longs)> _
         Public Function RandomWalkHigh(ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nLBMin As Integer, ByVal nLBMax As Integer) As Single()
         Dim sStackInfo As String = String.Empty
         Dim afRWHigh() As Single
@@ -360,7 +360,7 @@ Partial Public Module _modIndicators
     ''' <summary>This function returns the Random Walk Low values.</summary>
     <Editor.COTLanguageFunctions(), Editor.CProperty("RWI_LOW", "VTIndi100.CRandomWalk", "Indicator", _
     "", "", "H,L,C", _
-    Editor.CProperty.enuLongsShorts.SHORTsvalue)> Public Function RandomWalkLow(ByVal nLBMin As Integer, ByVal nLBMax As Integer) As Single()
+    Editor.CProperty.enuLongsShorts.Shorts)> Public Function RandomWalkLow(ByVal nLBMin As Integer, ByVal nLBMax As Integer) As Single()
         Dim sStackInfo As String = String.Empty
         Dim afData() As Single
         Try
@@ -373,7 +373,7 @@ Partial Public Module _modIndicators
     End Function
 
     ''' <summary>This function returns the Random Walk Low values.</summary>
-     <Editor.CProperty("RWI_LOW", "VTIndi100.CRandomWalk", "Indicator", "", "", "H,L,C", Editor.CProperty.enuLongsShorts.SHORTsvalue), _
+     <Editor.CProperty("RWI_LOW", "VTIndi100.CRandomWalk", "Indicator", "", "", "H,L,C", Editor.CProperty.enuLongsShorts.Shorts), _
         Editor.COTLanguageFunctions()> _
     Public Function RandomWalkLow(ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nLBMin As Integer, ByVal nLBMax As Integer) As Single()
         Dim sStackInfo As String = String.Empty
@@ -406,7 +406,7 @@ Partial Public Module _modIndicators
     End Function
 
     ''' <summary>This function returns the Relative Strength's values.</summary>
-    <Editor.COTLanguageFunctions(), Editor.CProperty("RS", "VTIndi100.CRelativeStrength", "Indicator", "", "", "", Editor.CProperty.enuLongsShorts.BOTHvalue)> _
+    <Editor.COTLanguageFunctions(), Editor.CProperty("RS", "VTIndi100.CRelativeStrength", "Indicator", "", "", "", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function RelativeStrength(ByVal nPeriods As Integer, ByVal sRefSymbol As String) As Single()
         Dim sStackInfo As String = String.Empty
         Dim afData() As Single
@@ -420,7 +420,7 @@ Partial Public Module _modIndicators
     End Function
 
     ''' <summary>This function returns the Relative Strength's values.</summary>
-    <Editor.COTLanguageFunctions(), Editor.CProperty("RS", "VTIndi100.CRelativeStrength", "Indicator", "", "", "", Editor.CProperty.enuLongsShorts.BOTHvalue)> _
+    <Editor.COTLanguageFunctions(), Editor.CProperty("RS", "VTIndi100.CRelativeStrength", "Indicator", "", "", "", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function RelativeStrength(ByVal afData() As Single, ByVal nPeriods As Integer, ByVal sRefSymbol As String) As Single()
         Dim sStackInfo As String = String.Empty
         Dim afReturn() As Single
@@ -451,7 +451,7 @@ Partial Public Module _modIndicators
 
     ''' <summary>This function returns the Relative Strength's values.</summary>
     <Editor.COTLanguageFunctions(), Editor.CProperty("RS", "VTIndi100.CRelativeStrength", "Indicator", _
-        """$SPX""", "", "", Editor.CProperty.enuLongsShorts.BOTHvalue)> _
+        """$SPX""", "", "", Editor.CProperty.enuLongsShorts.Both)> _
     Public Function RelativeStrength(ByVal nPeriods As Integer, ByVal sRefSymbol As String, ByVal nUnit As DravoNo.enuUnitType) As Single()
         Dim sStackInfo As String = String.Empty
         Dim afData() As Single
@@ -467,7 +467,7 @@ Partial Public Module _modIndicators
 
     ''' <summary>This function returns the Relative Strength's values.</summary>
     <Editor.CProperty("RS", "VTIndi100.CRelativeStrength", "Indicator", _
-        """$SPX""", "", "", Editor.CProperty.enuLongsShorts.BOTHvalue), _
+        """$SPX""", "", "", Editor.CProperty.enuLongsShorts.Both), _
         Editor.COTLanguageFunctions()> _
     Public Function RelativeStrength(ByVal afData() As Single, ByVal nPeriods As Integer, ByVal sRefSymbol As String, ByVal nUnit As DravoNo.enuUnitType) As Single()
         Dim sStackInfo As String = String.Empty
@@ -496,7 +496,7 @@ Partial Public Module _modIndicators
     End Function
 
     ''' <summary>This function returns the Relative Strength Index's values.</summary>
-    <Editor.CProperty("RSI", "VTIndi100.CRelStrengthIndex", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.BOTHvalue), _
+    <Editor.CProperty("RSI", "VTIndi100.CRelStrengthIndex", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.Both), _
         Editor.COTLanguageFunctions()> _
     Public Function RelativeStrengthIndex(ByVal nPeriods As Integer) As Single()
         Dim sStackInfo As String = String.Empty

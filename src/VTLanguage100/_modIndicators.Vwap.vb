@@ -8,7 +8,7 @@ Partial Public Module _modIndicators
     '- Begin Function Group -
     '*
 
-	<Editor.COTLanguageFunctions(), Editor.CProperty("VL_Conf_Lower", "VTMoneyZoneThree100.CValueLineConfluence", "Plugins", "", "Value Line Confluence", "", Editor.CProperty.enuLongsShorts.ShortsOnly)> _
+	<Editor.COTLanguageFunctions(), Editor.CProperty("VL_Conf_Lower", "VTMoneyZoneThree100.CValueLineConfluence", "Plugins", "", "Value Line Confluence", "", Editor.CProperty.enuLongsShorts.Shorts)> _
 	Public Function ValueLine_Conf_Lower(ByVal fSize As Single, ByVal nUnit As DravoNo.enuMoneyZoneUnit, ByVal nLookbackEOD As Integer, ByVal nLookbackRT As Integer, ByVal nBoundary As DravoNo.enuMoneyZoneBoundaries, ByVal nATRPeriods As Integer, ByVal nConfluenceLookback As Integer, ByVal fConfluenceBuffer As Single, ByVal nMinConfluence As Integer, ByVal nLevelDuration As Integer) As Single()
 		' sNativeInfo is declared before the Try so that the same variable is passed to the
 		' exception filter and then read in the Catch. It starts empty, so the log text can still
@@ -36,7 +36,7 @@ Partial Public Module _modIndicators
 	''' The attribute's LongsOnly matches the True flag passed below, and ShortsOnly goes with False
 	''' in the Lower variants. The same pairing is used by the Hurst and Higher Low functions.
 	''' </summary>
-	<Editor.COTLanguageFunctions(), Editor.CProperty("VAP_Conf_Upper", "VTMoneyZoneThree100.CVolumeAtPriceConfluence", "Plugins", "", "Volume At Price Confluence", "", Editor.CProperty.enuLongsShorts.LongsOnly)> _
+	<Editor.COTLanguageFunctions(), Editor.CProperty("VAP_Conf_Upper", "VTMoneyZoneThree100.CVolumeAtPriceConfluence", "Plugins", "", "Volume At Price Confluence", "", Editor.CProperty.enuLongsShorts.Longs)> _
 	Public Function VolumeAtPrice_Conf_Upper(ByVal fSize As Single, ByVal nUnit As DravoNo.enuMoneyZoneUnit, ByVal nLookbackEOD As Integer, ByVal nLookbackRT As Integer, ByVal nBoundary As DravoNo.enuMoneyZoneBoundaries, ByVal nATRPeriods As Integer, ByVal nConfluenceLookback As Integer, ByVal fConfluenceBuffer As Single, ByVal nMinConfluence As Integer, ByVal nLevelDuration As Integer) As Single()
 		Dim sNativeInfo As String = String.Empty
 		Try
@@ -46,7 +46,7 @@ Partial Public Module _modIndicators
 		End Try
 	End Function
 
-	<Editor.COTLanguageFunctions(), Editor.CProperty("VAP_Conf_Lower", "VTMoneyZoneThree100.CVolumeAtPriceConfluence", "Plugins", "", "Volume At Price Confluence", "", Editor.CProperty.enuLongsShorts.ShortsOnly)> _
+	<Editor.COTLanguageFunctions(), Editor.CProperty("VAP_Conf_Lower", "VTMoneyZoneThree100.CVolumeAtPriceConfluence", "Plugins", "", "Volume At Price Confluence", "", Editor.CProperty.enuLongsShorts.Shorts)> _
 	Public Function VolumeAtPrice_Conf_Lower(ByVal fSize As Single, ByVal nUnit As DravoNo.enuMoneyZoneUnit, ByVal nLookbackEOD As Integer, ByVal nLookbackRT As Integer, ByVal nBoundary As DravoNo.enuMoneyZoneBoundaries, ByVal nATRPeriods As Integer, ByVal nConfluenceLookback As Integer, ByVal fConfluenceBuffer As Single, ByVal nMinConfluence As Integer, ByVal nLevelDuration As Integer) As Single()
 		Dim sNativeInfo As String = String.Empty
 		Try
@@ -205,7 +205,7 @@ Partial Public Module _modIndicators
 		End Try
 	End Function
 
-	<Editor.COTLanguageFunctions(), Editor.CProperty("HSMA_Upper", "VTHurstCycleTrader100.CShiftedMA", "Plugins", "", "", "", Editor.CProperty.enuLongsShorts.LongsOnly)> _
+	<Editor.COTLanguageFunctions(), Editor.CProperty("HSMA_Upper", "VTHurstCycleTrader100.CShiftedMA", "Plugins", "", "", "", Editor.CProperty.enuLongsShorts.Longs)> _
 	Public Function HurstShiftedMA_Upper(ByVal nPeriods As Integer, ByVal fShift As Single, ByVal fOffset As Single, ByVal nInterpolationBars As Integer, ByVal nType As Integer) As Single()
 		Dim sNativeInfo As String = String.Empty
 		Try
@@ -217,7 +217,7 @@ Partial Public Module _modIndicators
 		End Try
 	End Function
 
-	<Editor.COTLanguageFunctions(), Editor.CProperty("HSMA_Lower", "VTHurstCycleTrader100.CShiftedMA", "Plugins", "", "", "", Editor.CProperty.enuLongsShorts.ShortsOnly)> _
+	<Editor.COTLanguageFunctions(), Editor.CProperty("HSMA_Lower", "VTHurstCycleTrader100.CShiftedMA", "Plugins", "", "", "", Editor.CProperty.enuLongsShorts.Shorts)> _
 	Public Function HurstShiftedMA_Lower(ByVal nPeriods As Integer, ByVal fShift As Single, ByVal fOffset As Single, ByVal nInterpolationBars As Integer, ByVal nType As Integer) As Single()
 		Dim sNativeInfo As String = String.Empty
 		Try
@@ -239,7 +239,7 @@ Partial Public Module _modIndicators
 		End Try
 	End Function
 
-	<Editor.COTLanguageFunctions(), Editor.CProperty("HLLH_Long", "VTARMSupport100.CHigherLow", "Plugins", "", "", "", Editor.CProperty.enuLongsShorts.LongsOnly)> _
+	<Editor.COTLanguageFunctions(), Editor.CProperty("HLLH_Long", "VTARMSupport100.CHigherLow", "Plugins", "", "", "", Editor.CProperty.enuLongsShorts.Longs)> _
 	Public Function HigherLow_Long(ByVal fSensitivity As Single, ByVal nATRPeriods As Integer, ByVal fAnchor As Single, ByVal nLookback As Integer, ByVal fMinimumHump As Single) As Single()
 		Dim sNativeInfo As String = String.Empty
 		Try
@@ -251,7 +251,7 @@ Partial Public Module _modIndicators
 		End Try
 	End Function
 
-	<Editor.COTLanguageFunctions(), Editor.CProperty("HLLH_Short", "VTARMSupport100.CHigherLow", "Plugins", "", "", "", Editor.CProperty.enuLongsShorts.ShortsOnly)> _
+	<Editor.COTLanguageFunctions(), Editor.CProperty("HLLH_Short", "VTARMSupport100.CHigherLow", "Plugins", "", "", "", Editor.CProperty.enuLongsShorts.Shorts)> _
 	Public Function HigherLow_Short(ByVal fSensitivity As Single, ByVal nATRPeriods As Integer, ByVal fAnchor As Single, ByVal nLookback As Integer, ByVal fMinimumHump As Single) As Single()
 		Dim sNativeInfo As String = String.Empty
 		Try

@@ -430,7 +430,7 @@ Partial Public Module _modIndicators
     ''' </code>
     ''' </example>
     <CProperty("ADX_R", "VTIndi100.CADX", "Indicator", _
-      "", "", "H,L,C", CProperty.enuLongsShorts.Index)> _
+      "", "", "H,L,C", CProperty.enuLongsShorts.Both)> _
     <COTLanguageFunctions()> _
     Public Function AverageDirectionalMovementRating(ByVal nPeriods As Integer) As Single()
         Dim sTrace As String = String.Empty
@@ -472,7 +472,7 @@ Partial Public Module _modIndicators
     ''' </code>
     ''' </example>
     <CProperty("ADX_R", "VTIndi100.CADX", "Indicator", _
-        "", "", "H,L,C", CProperty.enuLongsShorts.Index)> _
+        "", "", "H,L,C", CProperty.enuLongsShorts.Both)> _
     <COTLanguageFunctions()> _
     Public Function AverageDirectionalMovementRating(ByVal afHigh() As Single, ByVal afLow() As Single, _
             ByVal afClose() As Single, ByVal nPeriods As Integer) As Single()

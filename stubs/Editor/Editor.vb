@@ -13,42 +13,11 @@ Namespace Global.Editor
     ''' <summary>Holds the enumeration that tells which side of a trade a script function's series serves.</summary>
     Public Class CProperty
 
-        ''' <summary>
-        ''' Which series a function returns: the same for long and short, the long (upper) side,
-        ''' the short (lower) side, or another line. Each part of the language library names these
-        ''' in its own way; every name it uses is listed.
-        ''' </summary>
+        ''' <summary>Which series a function returns: the same for long and short, the long (upper) side, or the short (lower) side.</summary>
         Public Enum enuLongsShorts
             Both = 0
             Longs = 1
             Shorts = 2
-            None = 3
-            AllData = 4
-            BOTHvalue = 5
-            Highs = 6
-            Ignore = 7
-            Index = 8
-            LONGsvalue = 9
-            LimitLong = 10
-            LimitShort = 11
-            [Long] = 12
-            LongsOnly = 13
-            Medium = 14
-            NumberOfPeriods = 15
-            Percent1 = 16
-            Price = 17
-            SHORTsvalue = 18
-            [Short] = 19
-            ShortsOnly = 20
-            Trigger = 21
-            enuBoth = 22
-            enuLongsShortsLong = 23
-            enuLongsShortsSame = 24
-            enuLongsShortsShort = 25
-            enuNone = 26
-            i_Both = 27
-            i_Longs = 28
-            i_Shorts = 29
         End Enum
 
     End Class
