@@ -155,9 +155,6 @@ namespace StrategyRunner
             {
                 AbortConnection();
 
-                // stop thread to send heart beats
-                StopKeepAliveThread();
-
                 moEventTerminate = null;
             }
             catch (Exception ex)
