@@ -265,7 +265,7 @@ Partial Public Module _modIndicators
         Try
             ' nBoundary sits before the fixed trailing 1, so index 4 carries the boundary and
             ' index 5 the 1, six values in all.
-            ret = PluginData("Value Line", True, New Single() {fSize, nUnit, nLookbackEOD, nLookbackRT, nBoundary, 1})
+            ret = PluginData("Value Line 2", True, New Single() {fSize, nUnit, nLookbackEOD, nLookbackRT, nBoundary, 1})
         Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStack, False)
         End Try
@@ -311,7 +311,7 @@ Partial Public Module _modIndicators
         Dim sNativeStack As String = String.Empty
         Try
             ' This uses the same six-value layout as ValueLine2, with nBoundary at index 4.
-            ret = PluginData("Money Zone", True, New Single() {fSize, nUnit, nLookbackEOD, nLookbackRT, nBoundary, 1})
+            ret = PluginData("Money Zone 2", True, New Single() {fSize, nUnit, nLookbackEOD, nLookbackRT, nBoundary, 1})
         Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStack, False)
         End Try
@@ -324,7 +324,7 @@ Partial Public Module _modIndicators
         Dim ret() As Single
         Dim sNativeStack As String = String.Empty
         Try
-            ret = PluginData("Money Zone", False, New Single() {fSize, nUnit, nLookbackEOD, nLookbackRT, nBoundary, 1})
+            ret = PluginData("Money Zone 2", False, New Single() {fSize, nUnit, nLookbackEOD, nLookbackRT, nBoundary, 1})
         Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStack, False)
         End Try
@@ -354,7 +354,7 @@ Partial Public Module _modIndicators
         Dim ret() As Single
         Dim sNativeStack As String = String.Empty
         Try
-            ret = PluginData("Volume At Price", True, New Single() {fSize, nUnit, nLookbackEOD, nLookbackRT, nBoundary, 1})
+            ret = PluginData("Volume At Price 2", True, New Single() {fSize, nUnit, nLookbackEOD, nLookbackRT, nBoundary, 1})
         Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStack, False)
         End Try
