@@ -130,15 +130,15 @@ Partial Public Module _modIndicators
             Dim afUpper() As Single, afMiddle() As Single, afBandWidth() As Single, afLower() As Single
 
             If moIndicators.indBollingerBands(nStartIndex, nEndIndex, afData, nPeriods, fDeviations, afUpper, afMiddle, afBandWidth, afLower) = True Then
-                If CIndicatorLib.CleanData(afBandWidth) = False Then
+                If CIndicatorLib.CleanData(afMiddle) = False Then
                     _SetVBAFailure(True)
                 End If
             Else
                 _SetVBAFailure(True)
-                ReDim afBandWidth(afData.Length - 1)
+                ReDim afMiddle(afData.Length - 1)
             End If
 
-            Return (afBandWidth)
+            Return (afMiddle)
 
         Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNAMessage)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNAMessage, False)
