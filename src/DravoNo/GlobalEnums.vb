@@ -527,7 +527,7 @@ Public Enum enumVBAScriptType
         enuTextFormatBottom = enuTextFormatLeftBottom
         enuTextFormatHCenter = &H1
         enuTextFormatVCenter = &H4
-        enuTextFormatCenter = enuTextFormatHCenter And enuTextFormatVCenter
+        enuTextFormatCenter = enuTextFormatHCenter Or enuTextFormatVCenter
         enuTextFormatWordBreak = &H10
         enuTextFormatSingleLine = &H20
         enuTextFormatExpandTabs = &H40
