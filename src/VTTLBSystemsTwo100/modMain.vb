@@ -22,7 +22,7 @@ Module modMain
     Friend Const CPatternCandleClassId As String = "E17DD0E0-D7C0-4ECF-B49B-367E7486F269"
     Friend Const CPatternCandleInterfaceId As String = "B34F9C0B-69DC-4315-ADCC-1E376E111B66"
     Friend Const CPatternFibonacciClassId As String = "D3276063-D827-4038-A0DE-84E5C10031D4"
-    Friend Const CPatternFibonacciInterfaceId As String = "{5C87DA58-7CC7-428D-9290-6EF5B57A3FD1"
+    Friend Const CPatternFibonacciInterfaceId As String = "5C87DA58-7CC7-428D-9290-6EF5B57A3FD1"
     Friend Const CPatternGapClassId As String = "DB8A816A-D924-449D-B819-27ACEDBCF72A"
     Friend Const CPatternGapInterfaceId As String = "8A42526E-F5DD-4652-93C4-EC7D703941F4"
     Friend Const CPatternSaucerClassId As String = "3F8BA86C-D7D7-46DB-BF76-89871CAD91D3"
