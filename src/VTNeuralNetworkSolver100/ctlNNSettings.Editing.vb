@@ -419,7 +419,7 @@ Partial Public Class ctlNNSettings
         Try
             txtBarsPriorTo.Enabled = optCustomDate.Checked
             ' The last date is editable only with a custom date and while mdelAddParam is Nothing.
-            txtLastDate.Enabled = optCustomDate.Checked And (Not mdelAddParam Is Nothing)
+            txtLastDate.Enabled = optCustomDate.Checked And (mdelAddParam Is Nothing)
             mbDirty = True
 
         Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
