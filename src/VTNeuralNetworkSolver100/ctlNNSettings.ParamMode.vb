@@ -66,7 +66,7 @@ Partial Public Class ctlNNSettings
                 ' In strategy-finder mode the selection is put back from the stored ExtraLayer
                 ' flag. The click then only registers a parameter (see lstExtraLayer_MouseUp) and
                 ' mbDirty is left unchanged.
-                If lstExtraLayer.SelectedIndex = 0 Then
+                If mbShowLong Then
                     ' ExtraLayer True maps to index 0 and False to index 1.
                     lstExtraLayer.SelectedIndex = CInt(IIf(moLongNN.ExtraLayer, 0, 1))
                 Else
