@@ -86,7 +86,7 @@ Public Class COptionsDataManager
                 End If
             Else
                 osqlDB = goDBCD.GetSymbolsDatabase("US", enuSymbolType.enuOptions) 'Not used other than to catch version conflicts. Any options enabled country db (here is US) will do.
-                If osqlDB.DatabaseVersion < moDbVersionRequired Then
+                If osqlDB IsNot Nothing AndAlso osqlDB.DatabaseVersion < moDbVersionRequired Then
                     ' Deprecated Options data in Signalwatch 3.5
                     modOTError.Log("Incorrent version for options database: installed={0}, required={1}", osqlDB.DatabaseVersion.ToString, moDbVersionRequired.ToString)
                 End If
@@ -187,6 +187,8 @@ Public Class COptionsDataManager
                 oOptionable.SupportsOptions = (oOptionable.HasChain OrElse (oOptionable.HistoryStartDate <> Nothing))
             End If
             SyncLock (maoOptionData)
+                Dim oExisting As COptionable = Nothing
+                If maoOptionData.TryGetValue(sSymbol, oExisting) Then Return oExisting
                 maoOptionData.Add(sSymbol, oOptionable)
             End SyncLock
 
@@ -442,7 +444,7 @@ Public Class COptionsDataManager
 
             SyncLock moQueuedRequests
                 'First get a unique key
-                sKey = Key(sSymbol, sCountry, sExchange, nSymbolType)
+                sKey = Key(sSymbol, sCountry, sExchange, nSymbolType) & ";" & CStr(bChain) & ";" & CStr(bModeledData)
 
                 'Second is there an existing request for the same update parameters (symbol, SymbolType, b/h, etc.)?
                 If Not moQueuedRequests.TryGetValue(sKey, oRequestInfo) Then
@@ -504,12 +506,14 @@ Public Class COptionsDataManager
         Dim bModeledData As Boolean = DirectCast(oParms(6), Boolean)
         Dim bForce As Boolean = DirectCast(oParms(7), Boolean)
         Dim sKey As String
+        Dim bAcquired As Boolean
 
         Try
             Try
                 ' Waits at most 30000 ms (30 seconds) for a worker slot. On timeout the exception
                 ' is stored on every waiting result, and the callbacks still run below.
-                If Not (moThreadSemaphore.WaitOne(30000, True)) Then
+                bAcquired = moThreadSemaphore.WaitOne(30000, True)
+                If Not bAcquired Then
                     Throw New ApplicationException(sSymbol & ": failed to update the optionable data: Timeout.")
                 End If
                 If Not UpdateOptionableInternal(sSymbol, sCountry, sExchange, nSymbolType, bChain, bModeledData, bForce) Then
@@ -525,7 +529,7 @@ Public Class COptionsDataManager
                     Next
                 End SyncLock
             Finally
-                moThreadSemaphore.Release()
+                If bAcquired Then moThreadSemaphore.Release()
             End Try
 
             ' The key is removed before the callbacks are signalled. Both steps take the
@@ -533,7 +537,7 @@ Public Class COptionsDataManager
             ' and the list below no longer changes. A later request for the same key starts a new
             ' download instead.
             SyncLock (moQueuedRequests)
-                sKey = Key(sSymbol, sCountry, sExchange, nSymbolType)
+                sKey = Key(sSymbol, sCountry, sExchange, nSymbolType) & ";" & CStr(bChain) & ";" & CStr(bModeledData)
                 If moQueuedRequests.ContainsKey(sKey) Then moQueuedRequests.Remove(sKey)
             End SyncLock
 
@@ -669,8 +673,8 @@ Public Class COptionsDataManager
         Dim tSymbol As TypeSymbol
         Dim tOptionHist As TypeOptionableHistoryRecord
 
-        ' History is always read under the ImplVol type, whatever the entitlement.
-        tSymbol = New TypeSymbol(oOptionable.Symbol, oOptionable.Country, oOptionable.Exchange, enuSymbolType.enuImplVol)
+        ' History is read under the ImplVol type with Options Module 2, else under the modeled type.
+        tSymbol = New TypeSymbol(oOptionable.Symbol, oOptionable.Country, oOptionable.Exchange, DirectCast(IIf(goSecurity.AuthorizedOptionsModule2(), enuSymbolType.enuImplVol, enuSymbolType.enuOptionsModeled), enuSymbolType))
 
 
         ' When no history is found, the function returns False and the optionable is left
