@@ -1167,7 +1167,7 @@ Partial Public Class CSymbolList
         End Get
         Set(newValue As String)
             ' Text that is not numeric is ignored and the count is left as it was.
-            If IsNumeric(newValue) Then mnPassedCount = Convert.ToInt32(newValue)
+            If IsNumeric(newValue) Then mnPassedCount = CInt(newValue)
         End Set
     End Property
 
@@ -1440,6 +1440,9 @@ Partial Public Class CSymbolList
                     Dim nNumSymbolsInGroup As Integer
                     Dim atTSymbols() As tSymbol
 
+                    ReDim atSymbols(100)
+                    nNumSymbols = 0
+
                     ' The characters after the first three of ListID are parsed as the integer
                     ' passed to goOmniVestManager, and a non-numeric remainder throws. The three
                     ' sources are appended in a fixed order, each tagged with its own sSubGroup,
@@ -1546,7 +1549,7 @@ Partial Public Class CSymbolList
                 Dim atTSymbolsFromOmniVest() As tSymbol
                 Dim abIsSymbolOpen() As Boolean
 
-                ' Unlike GetSymbols, this branch allocates the array and resets the count itself
+                ' As in GetSymbols, this branch allocates the array and resets the count itself
                 ' before appending the three sources.
                 ReDim atTSymbols(100)
                 nNumSymbols = 0
@@ -2417,6 +2420,7 @@ Partial Public Class CSymbolList
 
         If oRecordset.EOF Then
 
+            oRecordset.Close()
             Return 0
 
         Else
@@ -2424,7 +2428,9 @@ Partial Public Class CSymbolList
             ' A DAO dynaset reports in RecordCount only the rows visited so far. MoveLast is
             ' needed to get the full count.
             oRecordset.MoveLast()
-            Return oRecordset.RecordCount
+            Dim nRecordCount As Integer = oRecordset.RecordCount
+            oRecordset.Close()
+            Return nRecordCount
 
         End If
     End Function
@@ -2647,7 +2653,7 @@ Partial Public Class CSymbolList
                 If oChildList.ListID = sListID AndAlso oChildList.ListName = sListName Then Return oChildList
 
                 ' Look for a deeper sublist if is not in the next heirarchical level.
-                oFindList = oChildList.FindListByID(sListID)
+                oFindList = oChildList.FindListByIDForImport(sListID, sListName)
                 If oFindList IsNot Nothing Then Return oFindList
             Next
 
