@@ -28,7 +28,7 @@ Module modMain
     ' Fibonacci
 
     Friend Const CPatternFibonacciClassId = "D3276063-D827-4038-A0DE-84E5C10031D4"
-    Friend Const CPatternFibonacciInterfaceId = "{5C87DA58-7CC7-428D-9290-6EF5B57A3FD1"
+    Friend Const CPatternFibonacciInterfaceId = "5C87DA58-7CC7-428D-9290-6EF5B57A3FD1"
 
     ' Gap Patterns
 
