@@ -21,7 +21,7 @@ Module modMain
 
 
     Friend Const CPatternFibonacciClassId As String = "D3276063-D827-4038-A0DE-84E5C10031D4"
-    Friend Const CPatternFibonacciInterfaceId As String = "{5C87DA58-7CC7-428D-9290-6EF5B57A3FD1"
+    Friend Const CPatternFibonacciInterfaceId As String = "5C87DA58-7CC7-428D-9290-6EF5B57A3FD1"
 
     ''' <summary>
     ''' Same pairing rule: the class id comes first and the interface id follows.
