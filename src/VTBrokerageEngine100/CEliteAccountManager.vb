@@ -23,23 +23,29 @@ Friend Class CEliteAccountManager
             ' return the cached object, so database changes made elsewhere are not seen.
             If Not colAccountMap.ContainsKey(sAccountName) Then
                 Dim i As CIni = New CIni(BrokerageDBPath(), INITableName())
-                Dim ea As New EliteAccount()
-                ' Missing keys give the defaults: sending off, empty name, id -1.
-                ea.bSendTrades = i.LoadData("TradeProcessor_" & sBroker, sAccountName, False)
-                ea.sEliteAccount = i.LoadData("TradeProcessor_" & sBroker, sAccountName & "_EliteAccount", "")
-                ea.nAccountID = i.LoadData("TradeProcessor_" & sBroker, sAccountName & "_EliteAccountID", -1)
-                colAccountMap.Add(sAccountName, ea)
-                i.Dispose()
+                Try
+                    Dim ea As New EliteAccount()
+                    ' Missing keys give the defaults: sending off, empty name, id -1.
+                    ea.bSendTrades = i.LoadData("TradeProcessor_" & sBroker, sAccountName, False)
+                    ea.sEliteAccount = i.LoadData("TradeProcessor_" & sBroker, sAccountName & "_EliteAccount", "")
+                    ea.nAccountID = i.LoadData("TradeProcessor_" & sBroker, sAccountName & "_EliteAccountID", -1)
+                    colAccountMap.Add(sAccountName, ea)
+                Finally
+                    i.Dispose()
+                End Try
             End If
             Return colAccountMap(sAccountName)
         End Get
         Set(ByVal value As EliteAccount)
             sBroker = "EliteTrader_" + sBroker
             Dim i As CIni = New CIni(BrokerageDBPath(), INITableName())
-            i.SaveData("TradeProcessor_" & sBroker, sAccountName, value.bSendTrades)
-            i.SaveData("TradeProcessor_" & sBroker, sAccountName & "_EliteAccount", value.sEliteAccount)
-            i.SaveData("TradeProcessor_" & sBroker, sAccountName & "_EliteAccountID", value.nAccountID)
-            i.Dispose()
+            Try
+                i.SaveData("TradeProcessor_" & sBroker, sAccountName, value.bSendTrades)
+                i.SaveData("TradeProcessor_" & sBroker, sAccountName & "_EliteAccount", value.sEliteAccount)
+                i.SaveData("TradeProcessor_" & sBroker, sAccountName & "_EliteAccountID", value.nAccountID)
+            Finally
+                i.Dispose()
+            End Try
             If Not mcolSend.ContainsKey(sBroker) Then
                 mcolSend.Add(sBroker, New SortedList(Of String, EliteAccount)(StringComparer.CurrentCultureIgnoreCase))
             End If
