@@ -253,7 +253,9 @@ Friend Class CEliteTraderManager
     Public Function PublishSystemStarted(ByVal nSystemId As Integer, ByRef sErrors As String) As Boolean
 
         Try
-            msOmniVestErrors = String.Empty
+            moOmniVestErrorsLock.EnterWriteLock()
+            Try : msOmniVestErrors = String.Empty
+            Finally : moOmniVestErrorsLock.ExitWriteLock() : End Try
             If Not ValidateConnection(sErrors) Then Return False
             moStrategyRunnerAPI.PublishSystemStarted(nSystemId)
             Return True
@@ -274,7 +276,9 @@ Friend Class CEliteTraderManager
         Dim sPublishError As String
 
         Try
-            sServerErrors = msOmniVestErrors
+            moOmniVestErrorsLock.EnterReadLock()
+            Try : sServerErrors = msOmniVestErrors
+            Finally : moOmniVestErrorsLock.ExitReadLock() : End Try
             If Not ValidateConnection(sError) Then
                 moOmniVestErrorsLock.EnterWriteLock()
                 Try : sServerErrors = sServerErrors & vbNewLine & sError & vbNewLine
@@ -286,7 +290,11 @@ Friend Class CEliteTraderManager
             If Not sPublishError = String.Empty Then sServerErrors = sServerErrors & vbNewLine & sPublishError
             ' In Visual Basic, comparing a Nothing string to String.Empty with = is True, so a
             ' null sClientErrors counts as no errors.
-            Return Not bCleanupFailed AndAlso msOmniVestErrors = String.Empty AndAlso sClientErrors = String.Empty
+            Dim bNoErrors As Boolean
+            moOmniVestErrorsLock.EnterReadLock()
+            Try : bNoErrors = msOmniVestErrors = String.Empty
+            Finally : moOmniVestErrorsLock.ExitReadLock() : End Try
+            Return Not bCleanupFailed AndAlso bNoErrors AndAlso sClientErrors = String.Empty
         Catch ex As Exception
             modOTError.LogError(ex, Err.Number, Err.Description, True)
             moOmniVestErrorsLock.EnterWriteLock()
@@ -341,7 +349,7 @@ Friend Class CEliteTraderManager
                     oOmniVestOrder = CreateOmniVestOrderFromOTOrder(oOrder, sBroker, nStrategyID, oAccount.CurrentEquity)
                     oMsg = New CEliteThreadMessage(sBroker, .AccountName, nStrategyID, oOmniVestOrder, bOpenPosition, oAccount.CurrentEquity, bHistorical)
                     If bExecuteImediatelly Then
-                        ExecuteEliteMethod(oMsg, bHistorical, Not bHistorical)
+                        If Not ExecuteEliteMethod(oMsg, bHistorical, Not bHistorical) Then AddToEliteQueue(oMsg)
                     Else
                         AddToEliteQueue(oMsg)
                     End If
@@ -372,7 +380,7 @@ Friend Class CEliteTraderManager
                     oOmniVestPosition = CreateOmniVestPositionFromOTPosition(oPosition, sBroker, .AccountName, nStrategyID, oAccount.CurrentEquity)
                     oMsg = New CEliteThreadMessage(sBroker, .AccountName, nStrategyID, oOmniVestPosition, oAccount.CurrentEquity, bHistorical)
                     If bExecuteImediatelly Then
-                        ExecuteEliteMethod(oMsg, bHistorical, Not bHistorical)
+                        If Not ExecuteEliteMethod(oMsg, bHistorical, Not bHistorical) Then AddToEliteQueue(oMsg)
                     Else
                         AddToEliteQueue(oMsg)
                     End If
@@ -404,7 +412,7 @@ Friend Class CEliteTraderManager
                     oOmniVestPosition = CreateOmniVestPositionFromOTPosition(oPosition, sBroker, .AccountName, nStrategyID, oAccount.CurrentEquity)
                     oMsg = New CEliteThreadMessage(sBroker, .AccountName, nStrategyID, oOmniVestOrder, oOmniVestPosition, oAccount.CurrentEquity, bHistorical)
                     If bExecuteImediatelly Then
-                        ExecuteEliteMethod(oMsg, bHistorical, Not bHistorical)
+                        If Not ExecuteEliteMethod(oMsg, bHistorical, Not bHistorical) Then AddToEliteQueue(oMsg)
                     Else
                         AddToEliteQueue(oMsg)
                     End If
@@ -685,7 +693,7 @@ Friend Class CEliteTraderManager
                     End If
 
                     ' Returning False here keeps a queued order for retry. On the immediate
-                    ' path the order is neither sent nor queued.
+                    ' path the caller then queues the order.
                     If Not moStrategyRunnerAPI.Connected Then
                         Return False
                     End If
