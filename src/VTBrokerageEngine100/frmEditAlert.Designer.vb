@@ -484,6 +484,7 @@ Partial Class frmEditAlert
         '
         Me.chkSignalReinforced.ImageAlign = System.Drawing.ContentAlignment.MiddleRight
         Me.chkSignalReinforced.ImageKey = "tlongControlBg.bmp"
+        Me.chkSignalReinforced.ImageList = Me.ImageListLong
         Me.chkSignalReinforced.Location = New System.Drawing.Point(6, 77)
         Me.chkSignalReinforced.Name = "chkSignalReinforced"
         Me.chkSignalReinforced.Size = New System.Drawing.Size(104, 25)
@@ -510,6 +511,7 @@ Partial Class frmEditAlert
         '
         Me.chkSignalEntry.ImageAlign = System.Drawing.ContentAlignment.MiddleRight
         Me.chkSignalEntry.ImageKey = "longControlBg.bmp"
+        Me.chkSignalEntry.ImageList = Me.ImageListLong
         Me.chkSignalEntry.Location = New System.Drawing.Point(6, 46)
         Me.chkSignalEntry.Name = "chkSignalEntry"
         Me.chkSignalEntry.Size = New System.Drawing.Size(73, 25)
@@ -523,7 +525,7 @@ Partial Class frmEditAlert
         Me.chkSignalPending.ForeColor = System.Drawing.SystemColors.ControlText
         Me.chkSignalPending.ImageAlign = System.Drawing.ContentAlignment.MiddleRight
         Me.chkSignalPending.ImageKey = "PendingLongControlBg.bmp"
-        Me.chkSignalPending.ImageList = Me.ImageListShort
+        Me.chkSignalPending.ImageList = Me.ImageListLong
         Me.chkSignalPending.Location = New System.Drawing.Point(6, 19)
         Me.chkSignalPending.Name = "chkSignalPending"
         Me.chkSignalPending.Size = New System.Drawing.Size(85, 21)
