@@ -602,6 +602,7 @@ Public Class CFulcrumManager
       ' opens.
       If Not CalculateFulcrumLevels(oFulcrum, oDP, dLastDate, nLastRec) Then
          moOTUtility.DeleteGraph(oSymbol.Symbol, oSymbol.Country, oSymbol.Exchange, oSymbol.SymbolType, oDP.Periodicity, oDP.Compression, oGraph)
+         DravoNo.modMain.goMouse.Done()
          Exit Sub
       End If
 
@@ -681,6 +682,7 @@ Public Class CFulcrumManager
       If Not bEditing Then
          nFulcrumID = CInt(oGraph.GetTag())
          If Not mcolFulcrums.Contains(nFulcrumID) Then
+            DravoNo.modMain.goMouse.Done()
             Return False
          End If
          oFulcrum = CType(mcolFulcrums(nFulcrumID), IFulcrum)
@@ -845,6 +847,18 @@ Public Class CFulcrumManager
       ' Only stored fulcrums under this broker's name are removed. Both caches and the list are
       ' emptied completely.
       If moClient Is Nothing Then Return False
+
+      Dim colFulcrumIDs As ArrayList
+      Dim oFulcrum As IFulcrum
+
+      For Each colFulcrumIDs In mcolFulcrumTracker.Values
+         If colFulcrumIDs IsNot Nothing AndAlso colFulcrumIDs.Count > 0 Then
+            oFulcrum = CType(mcolFulcrums(CInt(colFulcrumIDs(0))), IFulcrum)
+            If oFulcrum IsNot Nothing Then
+               moDataManager.UnNotify(oFulcrum.Symbol, oFulcrum.Country, oFulcrum.Exchange, oFulcrum.SymbolType, Me)
+            End If
+         End If
+      Next
 
       mcolFulcrumTracker.Clear()
       mcolFulcrums.Clear()
