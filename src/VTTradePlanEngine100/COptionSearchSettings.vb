@@ -212,8 +212,8 @@ Public Class COptionSearchSettings
       ' here.
       mlistEquivalencies.AddRange(listEquivalencies)
     End If
-    ' This assignment also clears a dirty flag that was set earlier if the lists already match.
-    mbDirty = nResult <> 0
+    ' This assignment keeps a dirty flag that was set earlier if the lists already match.
+    mbDirty = nResult <> 0 OrElse mbDirty
   End Sub
 
   Private Sub UpdateDistances(ByVal listDistances As List(Of IOptionSearchDistance)) Implements IOptionSearchSettings.UpdateDistances
@@ -230,7 +230,7 @@ Public Class COptionSearchSettings
       mlistDistances.Clear()
       mlistDistances.AddRange(listDistances)
     End If
-    mbDirty = nResult <> 0
+    mbDirty = nResult <> 0 OrElse mbDirty
   End Sub
 
   Public ReadOnly Property Dirty() As Boolean Implements IOptionSearchSettings.Dirty
