@@ -279,7 +279,7 @@ Public Class CTradeCondition
         ' the open, since entry happened inside that bar. Example: a long stop-loss at 100 on a
         ' bar that opens at 98 becomes 98. A long profit stop at 110 on a bar that opens at 112
         ' becomes 112.
-        If mbConditionMet And dCurrentStopLevel > 0 Then
+        If mbConditionMet And dCurrentStopLevel > 0 And Not moStop Is Nothing Then
             If Not moStop.PositionBased Then
                 If nEntryRec = nExitRec Then
                     dOpen = dRecentOrderLevel
