@@ -598,6 +598,7 @@ Partial Public Class CTradePlanManager
             End If
             moTradeManager.WindowState = Windows.Forms.FormWindowState.Normal
             moTradeManager.BringToFront()
+            Return True
         Else
             ' Any other open manager session is closed before a new one is built.
             moTradeManager_SessionClosed()
