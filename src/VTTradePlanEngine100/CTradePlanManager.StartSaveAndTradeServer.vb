@@ -145,16 +145,19 @@ Partial Public Class CTradePlanManager
                         Nothing _
                         )
                     Dim oINI As New CIni(CDBUtils.ProfileDBPath(sProfile), CDBUtils.INITableName)
-                    Dim oTradeSize As New CTradeSize(oSymbol, oDP.Date(nLastRec), dLastClose, CInt(nOrderType), moClient.OrderSupport, sProfile, False)
-                    ' Sizing always uses the client's default account, even when sAccount named a
-                    ' different one for the plan.
-                    oTradeSize.UpdateAccount(moClient.DefaultAccount.AccountName)
-                    Dim params As CTradeSize.TypeTradeSizeParameters = oTradeSize.LoadParameters(oINI, _
-                            "AllocationControl", oDP)
-                    ' The quantity is computed from the last bar's date and close, using the
-                    ' AllocationControl parameters in the profile INI.
-                    oTradePlan.InitialQuantity = CSng(oTradeSize.VTGetMethodQuantity(oDP, params, True))
-                    oINI.Dispose()
+                    Try
+                        Dim oTradeSize As New CTradeSize(oSymbol, oDP.Date(nLastRec), dLastClose, CInt(nOrderType), moClient.OrderSupport, sProfile, False)
+                        ' Sizing always uses the client's default account, even when sAccount named a
+                        ' different one for the plan.
+                        oTradeSize.UpdateAccount(moClient.DefaultAccount.AccountName)
+                        Dim params As CTradeSize.TypeTradeSizeParameters = oTradeSize.LoadParameters(oINI, _
+                                "AllocationControl", oDP)
+                        ' The quantity is computed from the last bar's date and close, using the
+                        ' AllocationControl parameters in the profile INI.
+                        oTradePlan.InitialQuantity = CSng(oTradeSize.VTGetMethodQuantity(oDP, params, True))
+                    Finally
+                        oINI.Dispose()
+                    End Try
                 End If
             End If
         End If
@@ -381,8 +384,8 @@ Partial Public Class CTradePlanManager
     End Sub
 
     Private Sub DeleteTradePlan(ByVal oTradePlan As ITradePlan, ByVal sBroker As String)
-        ' This match has no AccountName term, so it removes the rows for every account on this
-        ' broker, symbol and chart.
+        ' This match includes the AccountName term, so it removes only this account's row for
+        ' this broker, symbol and chart.
         Dim sSQL As String = "Delete From [TradePlans] Where " & _
             "[Brokerage] = '" & VTLoadSave100.modGeneral.SQLFixup(sBroker) & "' AND " & _
             "      [Symbol] = '" & _
@@ -396,7 +399,9 @@ Partial Public Class CTradePlanManager
             "      [Periodicity] = " & _
             CInt(oTradePlan.Periodicity) & " AND " & _
             "      [Compression] = " & _
-            CInt(oTradePlan.Compression)
+            CInt(oTradePlan.Compression) & " AND " & _
+            "      [AccountName] = '" & _
+            VTLoadSave100.modGeneral.SQLFixup(oTradePlan.AccountName) & "'"
 
         moBrokerageDB.Execute(sSQL)
     End Sub
