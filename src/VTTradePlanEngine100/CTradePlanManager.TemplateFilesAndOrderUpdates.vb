@@ -175,7 +175,7 @@ Partial Public Class CTradePlanManager
     Private Function LoadTemplate(ByVal sTemplateName As String) As ITradePlanTemplate
         Dim oDatabase As dao.Database
         Dim sSQL As String
-        Dim oRecordset As dao.Recordset
+        Dim oRecordset As dao.Recordset = Nothing
         Dim oReader As BinaryReader = Nothing
         Dim oTemplate As ITradePlanTemplate = Nothing
         Dim oInfo As FileInfo
@@ -187,6 +187,7 @@ Partial Public Class CTradePlanManager
         End If
 
         oDatabase = goDBEngine.OpenDatabase(CTradePlanUtils.TemplatePath & sTemplateName & CTradePlanUtils.TemplateExtension)
+        Try
 
         ' Upgrade the smartTRADE Template DB, as needed.
         ' This code must execute before more recent schema changes can be read.
@@ -215,9 +216,12 @@ Partial Public Class CTradePlanManager
             oTemplate.TemplateName = sTemplateName
         End If
 
-        ' Clean up
-        oRecordset.Close()
-        oDatabase.Close()
+        Finally
+            ' Clean up
+            If oReader IsNot Nothing Then oReader.Close()
+            If oRecordset IsNot Nothing Then oRecordset.Close()
+            oDatabase.Close()
+        End Try
 
         Return oTemplate
     End Function
@@ -613,7 +617,7 @@ Partial Public Class CTradePlanManager
 
             oDP = moDataManager.GetDP(oTradePlan.Symbol, oTradePlan.Country, oTradePlan.Exchange, oTradePlan.SymbolType, oTradePlan.Periodicity, oTradePlan.Compression)
             ' Without data the completion time falls back to the local clock.
-            If Not (oDP Is Nothing) AndAlso (oDP.NumRec >= 0) Then
+            If Not (oDP Is Nothing) AndAlso (oDP.NumRec > 0) Then
                 moDataManager.GetLastBarInfo(oDP, False, nLastBar, dTime, dLastPrice)
             Else
                 dTime = Now
