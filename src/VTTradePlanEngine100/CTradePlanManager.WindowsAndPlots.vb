@@ -207,7 +207,7 @@ Partial Public Class CTradePlanManager
 
             ' The broker check must come before HasActiveTradePlan, because that call reads
             ' moClient.DefaultAccount.
-            If moClient IsNot Nothing Then
+            If moClient IsNot Nothing AndAlso moClient.DefaultAccount IsNot Nothing Then
                 Dim oOS As IOrderSupport = moClient.OrderSupport
                 If oOS.SymbolTypeSupported(enuSymbolType.stOption) = False Then
                     moOTUtility.DeleteGraph(oDP.Symbol, oDP.Country, oDP.Exchange, oDP.SymbolType, oDP.Periodicity, oDP.Compression, oGraph)
