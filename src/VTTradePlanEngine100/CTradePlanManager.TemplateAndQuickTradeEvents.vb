@@ -262,6 +262,7 @@ Partial Public Class CTradePlanManager
 
 1570:	        moTemplateEditor.AddTemplate(oTemplate)   'notify the form that a template has been added
 	    End If
+1600:	    oForm.Dispose()
 
 
 1700:	Exit Sub
