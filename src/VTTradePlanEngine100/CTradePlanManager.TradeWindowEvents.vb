@@ -398,9 +398,11 @@ Partial Public Class CTradePlanManager
 
         Try
             goMouse.Busy()
+            Try
             oExistingPlan = moTradePlanRemote.TradePlan
 
             oTemplate = TradePlanTemplate(sTemplate) 'This loads the template file to class level var
+            If oTemplate Is Nothing Then Exit Sub
 
             If bLong Then
                 oNewPlan = oTemplate.LongPlan
@@ -426,7 +428,9 @@ Partial Public Class CTradePlanManager
             'Necessary because TYPEDATACHANGED event is not fired last bar tickdata changes
             moOTUtility.RefreshChart(oNewPlan.Symbol, oNewPlan.Country, oNewPlan.Exchange, oNewPlan.SymbolType)
 
-            goMouse.Done()
+            Finally
+                goMouse.Done()
+            End Try
 
         Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sMsg)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sMsg, True)
@@ -533,10 +537,10 @@ Partial Public Class CTradePlanManager
                             If oTradePlanTemplate Is Nothing Then
                                 oTradePlanTemplate = TradePlanTemplate(msDefaultTemplate)
                             End If
-                            sTradeplanName = oTradePlanTemplate.TemplateName
+                            sTradeplanName = If(oTradePlanTemplate Is Nothing, msDefaultTemplate, oTradePlanTemplate.TemplateName)
                         Else    'Trade plan from template combo box
                             oTradePlanTemplate = TradePlanTemplate(moTradeThrottle.cmbTradeplan.SelectedItem.ToString)
-                            sTradeplanName = oTradePlanTemplate.TemplateName
+                            sTradeplanName = If(oTradePlanTemplate Is Nothing, moTradeThrottle.cmbTradeplan.SelectedItem.ToString, oTradePlanTemplate.TemplateName)
                         End If
 
                         ' The trade is passed to AddThrottleTrade under sKey before its plan is
