@@ -343,7 +343,7 @@ Partial Public Class CTradePlanManager
                 oTemplate = TradePlanTemplate(moTradeThrottle.cmbTradeplan.SelectedItem.ToString)
             End If
 
-            If oTemplate.Target = ITradePlanTemplate.enuTemplateTarget.eOption Then
+            If oTemplate IsNot Nothing AndAlso oTemplate.Target = ITradePlanTemplate.enuTemplateTarget.eOption Then
                 If oDP.SupportsOptions = False Then Return 0
 
                 If Not moOTUtility.GetSymbolInfo(oDP.Symbol, oDP.Country, oSymbolInfo) Then Return 0
