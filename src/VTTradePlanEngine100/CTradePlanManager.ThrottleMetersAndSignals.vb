@@ -201,7 +201,7 @@ Partial Public Class CTradePlanManager
         ' lblMaxMargin is a percent, so the ratio is scaled against it. 20,000 in positions of
         ' 100,000 BP with a 40 percent maximum fills half the meter, putting the top at 0.5 of the
         ' height.
-        nTop = CInt(nMeterHeight * (1 - (dMarginRatio / CType(moTradeThrottle.lblMaxMargin.Text, Single) * 100)))
+        nTop = CInt(Math.Max(0, nMeterHeight * (1 - (dMarginRatio / CType(moTradeThrottle.lblMaxMargin.Text, Single) * 100))))
         moTradeThrottle.ctlMargin.Value1Top = nTop
         moTradeThrottle.ctlMargin.Value1Height = nMeterHeight - nTop
 
