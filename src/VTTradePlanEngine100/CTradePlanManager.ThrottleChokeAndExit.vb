@@ -39,6 +39,7 @@ Partial Public Class CTradePlanManager
             Dim sChokeTime As String
             Dim sChokeValue As String
             Dim tThrottleTrade As TypeThrottleTrade
+            Dim dPrevStop As Double
 
             ' These strings only describe the settings in the log.
             sChokeTime = IIf(moTradeThrottle.mbTickChoke, "Ticks", "Bar Close")
@@ -66,10 +67,13 @@ Partial Public Class CTradePlanManager
                         ' Zeroing the stop gets past the same-bar check in SetChokeStop. It
                         ' also makes ApplyChokeStop accept the new value even for a trailing
                         ' stop that would otherwise only ratchet.
+                        dPrevStop = tThrottleTrade.dChokeStop
                         .dChokeStop = 0                        '### Force an update
 
                         oDP = moDataManager.GetDP(.oSymbol.sSymbol, .oSymbol.sCountry, .oSymbol.sExchange, .oSymbol.nSymbolType, .nPeriodicity, .nCompression)
                         SetChokeStop(oDP, tThrottleTrade)
+                        ' A stop that could not be recalculated keeps its previous value.
+                        If tThrottleTrade.dChokeStop = 0 Then tThrottleTrade.dChokeStop = dPrevStop
 
                         sKey = CreateKey(tThrottleTrade)
                         ' Only an existing entry is replaced; the write-back never adds a
@@ -340,7 +344,7 @@ Partial Public Class CTradePlanManager
                                     If moTradeThrottle.mbTrailingChoke OrElse tCurTrade.dChokeStop = 0 Then nCheckType = 1
                                 End If
                             End If
-                            tCurTrade.dLastPrice = dLast
+                            If dLast > 0 Then tCurTrade.dLastPrice = dLast
                         End If
 
                         If nCheckType = 1 Then SetChokeStop(oDP, tCurTrade)
@@ -394,10 +398,10 @@ Partial Public Class CTradePlanManager
                 'check for choke stop violation on real or sim
                 If moOTUtility.SimMode Then
 
-                    ' Sim mode rereads the price from the bar data of the default account's
+                    ' Sim mode rereads the price from the bar data of the trade account's
                     ' position. Otherwise the last price stored on the trade is tested.
-                    If moClient.OpenPositionCollection.ContainsPosition(moClient.DefaultAccount.AccountName, tCurTrade.oSymbol.sSymbol, tCurTrade.oSymbol.sCountry, tCurTrade.oSymbol.sExchange, tCurTrade.oSymbol.nSymbolType) Then
-                        oPositionMgr = moClient.OpenPositionCollection.Position(moClient.DefaultAccount.AccountName, tCurTrade.oSymbol.sSymbol, tCurTrade.oSymbol.sCountry, tCurTrade.oSymbol.sExchange, tCurTrade.oSymbol.nSymbolType)
+                    If moClient.OpenPositionCollection.ContainsPosition(tCurTrade.sAccount, tCurTrade.oSymbol.sSymbol, tCurTrade.oSymbol.sCountry, tCurTrade.oSymbol.sExchange, tCurTrade.oSymbol.nSymbolType) Then
+                        oPositionMgr = moClient.OpenPositionCollection.Position(tCurTrade.sAccount, tCurTrade.oSymbol.sSymbol, tCurTrade.oSymbol.sCountry, tCurTrade.oSymbol.sExchange, tCurTrade.oSymbol.nSymbolType)
                         If Not IsNothing(oPositionMgr) Then
                             oPosition = oPositionMgr.Position(sSymbol, nSymbolType)
                             If Not IsNothing(oPosition) Then
@@ -424,14 +428,14 @@ Partial Public Class CTradePlanManager
                 End If
 
                 'end choke take place regardless of real or sim
-                If IIf(tCurTrade.bLong, dLast <= tCurTrade.dChokeStop, dLast >= tCurTrade.dChokeStop) Then
+                If tCurTrade.dChokeStop <> 0 AndAlso IIf(tCurTrade.bLong, dLast <= tCurTrade.dChokeStop, dLast >= tCurTrade.dChokeStop) Then
                     ' A long is closed when the price is at or below its stop, a short when it
                     ' is at or above. The trade leaves the throttle right after the close
                     ' request, so a later notification does not send another close.
-                    moClient.CloseEntirePosition(moClient.DefaultAccount.AccountName, tCurTrade.oSymbol.sSymbol, tCurTrade.oSymbol.sCountry, tCurTrade.oSymbol.sExchange, tCurTrade.oSymbol.nSymbolType, False, sOrderKey)
+                    moClient.CloseEntirePosition(tCurTrade.sAccount, tCurTrade.oSymbol.sSymbol, tCurTrade.oSymbol.sCountry, tCurTrade.oSymbol.sExchange, tCurTrade.oSymbol.nSymbolType, False, sOrderKey)
                     mcolThrottleTrades.Remove(sThrottleKey)
                     LogTradeThrottle(String.Format("{0}, {1}: Position closed by choke violation; Broker: {2}, Account{3}, Choke Stop: {4}; Last: {5}, Quantity: {6}.", _
-                                                tCurTrade.oSymbol.sSymbol, tCurTrade.oSymbol.sExchange, moClient.Broker, moClient.DefaultAccount.AccountName, tCurTrade.dChokeStop, tCurTrade.dLastPrice, tCurTrade.nQuantity), False, TRADE_THROTTLE_LOG)
+                                                tCurTrade.oSymbol.sSymbol, tCurTrade.oSymbol.sExchange, moClient.Broker, tCurTrade.sAccount, tCurTrade.dChokeStop, tCurTrade.dLastPrice, tCurTrade.nQuantity), False, TRADE_THROTTLE_LOG)
 
                     'update the trade throttle UI
                     UpdateThrottleStatus()
