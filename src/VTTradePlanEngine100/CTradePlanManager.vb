@@ -236,10 +236,12 @@ Partial Public Class CTradePlanManager
 
         msDefaultTemplate = oIni.LoadData(INI_SECTION_TRADEPLANS, INI_ITEM_DEFAULT_PLAN, "")
         ' If the saved default template has no file, the first name from TemplateNames is used
-        ' instead. This assumes at least one template exists.
+        ' instead when at least one template exists.
         If Not File.Exists(CTradePlanUtils.TemplatePath & msDefaultTemplate & CTradePlanUtils.TemplateExtension) Then
             colNames = TemplateNames()
-            msDefaultTemplate = colNames(0)
+            If colNames.Count > 0 Then
+                msDefaultTemplate = colNames(0)
+            End If
         End If
 
         ' A missing setting reads as False, so stop requirements stay enforced.
