@@ -1012,6 +1012,13 @@ Public Class CTradePlanPlotManager
 
         oState = moTradePlanManager.TradePlanState(CType(moDP, CNSDPBase), mtState.fOrderLevel)
 
+        ' InitializeChevrons keeps only slots 0 and 1, so the buffers of later slots are freed first.
+        If matTradingChevron IsNot Nothing Then
+            For nState = 2 To matTradingChevron.Length - 1
+                If matTradingChevron(nState).nBuffer <> 0 Then moPicture.DestroyBuffer(matTradingChevron(nState).nBuffer)
+            Next
+        End If
+
         Call InitializeChevrons(oState)
 
         For Each oChevron In matTradingChevron
@@ -1045,6 +1052,7 @@ Public Class CTradePlanPlotManager
 
         mnMaxHeightTop = 0
         mnMaxHeightBottom = 0
+        mnNonPriceConditions = 0
 
         ChevronAreaWidth = nMaxColumnWidth
 
@@ -2301,7 +2309,11 @@ Public Class CTradePlanPlotManager
         Next
 
         ' Non-price boxes are drawn only when CalcNonPriceConditions counted at least one.
-        If mnNonPriceConditions > 0 Then Call DrawNonPriceStops(nList)
+        If mnNonPriceConditions > 0 AndAlso nList IsNot Nothing Then
+            Call DrawNonPriceStops(nList)
+        Else
+            mnNonPriceConditions = 0
+        End If
 
     End Sub
 
@@ -2654,7 +2666,7 @@ Public Class CTradePlanPlotManager
 
         nNumNonPrice = 0
 
-        If mnColorBackground Or enuColors.genuBlack Then
+        If (mnColorBackground Or enuColors.genuBlack) <> enuColors.genuBlack Then
             nNewColor = 0
         Else
             nNewColor = &HFFFF62
@@ -2734,7 +2746,7 @@ Public Class CTradePlanPlotManager
         If moPicture Is Nothing Then Exit Sub
         If Not matTradingChevron(nChevron).bAvailable Then Exit Sub
 
-        If mnColorBackground Or enuColors.genuBlack Then
+        If (mnColorBackground Or enuColors.genuBlack) <> enuColors.genuBlack Then
             nBorderColor = enuColors.genuBlack
         Else
             nBorderColor = enuColors.genuWhite
@@ -2790,6 +2802,7 @@ Public Class CTradePlanPlotManager
         If matTradingChevron(nChevron).nType = enuChevronTypes.enuChevron Or _
         matTradingChevron(nChevron).nType = enuChevronTypes.enuInitial Or _
         matTradingChevron(nChevron).nType = enuChevronTypes.enuOrder Then
+            Call CreateShadow(nChevron, afTempX, afTempY)
             moPicture.Line(enuLineStyle.genuLineInset, afTempX(0) + (1 * mfOnePixelSizeX), afTempY(0), afTempX(1) + (1 * mfOnePixelSizeY), afTempY(1), nBorderColor)
             moPicture.Line(enuLineStyle.genuLineInset, afTempX(0) + (1 * mfOnePixelSizeX), afTempY(0), afTempX(4) + (1 * mfOnePixelSizeY), afTempY(4), nBorderColor)
         End If
@@ -2931,7 +2944,7 @@ Public Class CTradePlanPlotManager
 
         moPicture.EnableBuffer(matTradingChevron(nType).nBuffer, True, 0)
 
-        moPicture.Line(enuLineStyle.genuLineRaised, matTradingChevron(nType).afX(1) - nClipPrice, matTradingChevron(nType).afY(3) - (fHeight * mfOnePixelSizeY), matTradingChevron(nType).afX(1) - nClipPrice + fWidth, matTradingChevron(nType).afY(3), IIf((mnColorBackground And &HFFFFFF) = 268435455, &HFFD0D0D0, -1))
+        moPicture.Line(enuLineStyle.genuLineRaised, matTradingChevron(nType).afX(1) - nClipPrice, matTradingChevron(nType).afY(3) - (fHeight * mfOnePixelSizeY), matTradingChevron(nType).afX(1) - nClipPrice + fWidth, matTradingChevron(nType).afY(3), IIf((mnColorBackground And &HFFFFFF) = &HFFFFFF, &HFFD0D0D0, -1))
         moPicture.Text(sPriceTip, matTradingChevron(nType).afX(1) - nClipPrice, matTradingChevron(nType).afY(3) - (fHeight * mfOnePixelSizeY), fWidth, fHeight, nBrdrColor, moTemplate.ChevronFont, enuTextFormat.genuTextBottom + enuTextFormat.genuTextHCenter)
 
     End Sub
@@ -3853,7 +3866,7 @@ Public Class CTradePlanPlotManager
         End With
 
         For nPos = 0 To colPositions.Count - 1
-            If (Not bIsOptionOrSpread AndAlso (colPositions(nPos).SymbolType <> enuSymbolType.enuOption)) Then bIsOptionOrSpread = True
+            If (Not bIsOptionOrSpread AndAlso (colPositions(nPos).SymbolType = enuSymbolType.enuOption)) Then bIsOptionOrSpread = True
         Next
         If Not bIsOptionOrSpread Then Return False
 
