@@ -254,6 +254,7 @@ Partial Public Class ctlOptionFinder
             Dim ret As System.Windows.Forms.DialogResult
             Dim iniDb As New VTUtility100.CIni(BrokerageDBPath, INITableName)
             Dim ProfileIni As New VTUtility100.CIni(ProfileDBPath(moOTUtility.ProfileName), INITableName)
+            Try
 
             ' Exit when no data is loaded, because there is nothing to size.
             If moDP Is Nothing OrElse moDP.NumRec = 0 Then Exit Sub
@@ -276,8 +277,10 @@ Partial Public Class ctlOptionFinder
             ' settings, whether or not OK was chosen.
             Me.mtTradeSizeParams = Me.moTradeSize.LoadParameters(ProfileIni, "OptionAllocationControl", Me.moDP)
 
+            Finally
             iniDb.Dispose()
             ProfileIni.Dispose()
+            End Try
 
         Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeErrInfo)
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeErrInfo, True)
