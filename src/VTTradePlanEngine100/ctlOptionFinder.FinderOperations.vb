@@ -141,7 +141,10 @@ Partial Public Class ctlOptionFinder
 			' shifted, so index 2 is a different page here than it is for a new plan.
 			If goSecurity.AuthorizedOptionsModule3 Then
 				InitVolatilityViewer()
-			ElseIf tabOptionAreas.TabPages.Count > 2 Then
+			ElseIf moTradePlan.Started AndAlso tabOptionAreas.TabPages.Count > 1 Then
+				'remove the volality tab
+				tabOptionAreas.TabPages.RemoveAt(1)
+			ElseIf Not moTradePlan.Started AndAlso tabOptionAreas.TabPages.Count > 2 Then
 				'remove the volality tab
 				tabOptionAreas.TabPages.RemoveAt(2)
 			End If
@@ -534,6 +537,7 @@ Partial Public Class ctlOptionFinder
 							oOrder.OptionRoll = 0
 							oOrder.OptionExpiration = nExpiration
 							oOrder.OptionOffsetAmount = CSng(nOffset)
+							oOrder.UseWeeklyOptions = bUseWeeklyOptions
                         End If
                     End If
 					' A quantity of zero falls through to Sell.
@@ -585,7 +589,7 @@ Partial Public Class ctlOptionFinder
                         End If
                         oOrder.OptionContract = oPosition.Contract
 					Else 'For a Share Sale/Purchase we enter a quantity percent:
-						oOrder.QuantityPercent = Fix(oPosition.Quantity / oTradePlan.InitialQuantity) * 100
+						oOrder.QuantityPercent = Fix(oPosition.Quantity / oTradePlan.InitialQuantity * 100)
 					End If
 					oCondition.Orders.Add(oOrder)
 				Next
