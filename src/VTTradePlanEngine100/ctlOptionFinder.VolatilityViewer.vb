@@ -61,6 +61,8 @@ Partial Public Class ctlOptionFinder
     c1cVolatility3D.ChartGroups(0).Contour.NumLevels = 40
 
     CalculateBaseStrikeAndIncrement(sAtTheMoneyPrice, optCall.Checked, True, sAtTheMoneyPriceRelative, sStrikeIncrement)
+    ' Keep the lowest strike above zero so the log-moneyness stays defined.
+    If sStrikeIncrement > 0 Then nMoneynessSegs = Math.Max(0, Math.Min(nMoneynessSegs, CInt(Math.Ceiling(sAtTheMoneyPriceRelative / sStrikeIncrement)) - 1))
     ' Column 0 of the grid sits nMoneynessSegs increments below the at-the-money strike, matching
     ' nX = 0 in the loop below, so this is the grid's X origin.
     sStartStrike = sAtTheMoneyPriceRelative - nMoneynessSegs * sStrikeIncrement
@@ -122,7 +124,6 @@ Partial Public Class ctlOptionFinder
 
     Try
 
-      If ValidateVolatilityViewer() = False Then Exit Sub
       ' The same button toggles between starting and stopping the replay.
       If mbAnimationPlaying = True Then
         cmdAnimateVolatility.Text = "Animate"
@@ -130,6 +131,8 @@ Partial Public Class ctlOptionFinder
         Timer1.Stop()
         Exit Sub
       End If
+
+      If ValidateVolatilityViewer() = False Then Exit Sub
 
       cmdAnimateVolatility.Text = "Stop"
       Timer1.Start()
