@@ -311,10 +311,10 @@ Partial Public Class ctlOptionFinder
                     dNetDelta = dNetDelta + (oorder.Quantity * TIIf(oorder.Quantity > 0, dAsk, dBid)) / 100
                     ' dBidExtended accumulates theta.
                     dBidExtended = dBidExtended + (oorder.Quantity * dTheta) / 100
-                    ' dGammaExtended accumulates delta. Its sign comes from the quantity alone,
-                    ' since Math.Abs drops the delta's own sign. For example, quantity 100 with
-                    ' delta -0.40 adds +0.40.
-                    dGammaExtended = dGammaExtended + (TIIf(oorder.Quantity > 0, 1, -1) * Math.Abs(oorder.Quantity * dDelta)) / 100
+                    ' dGammaExtended accumulates delta. Option legs keep the delta's own sign, so
+                    ' quantity 100 with delta -0.40 adds -0.40. Stock legs count one delta per
+                    ' share, signed by the quantity.
+                    dGammaExtended = dGammaExtended + (oorder.Quantity * TIIf(oorder.SymbolType = enuSymbolType.Option, dDelta, 1)) / 100
                     dGammaNet = dGammaNet + (oorder.Quantity * dGamma) / 100
                     dVegaNet = dVegaNet + (oorder.Quantity * dVega) / 100
                     oorder = Nothing
