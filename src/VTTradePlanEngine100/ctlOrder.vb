@@ -132,6 +132,7 @@ Public Class ctlOrder
 
             ' With no order types there is nothing to index into the type list.
             If cmbOrderTypes.Items.Count <= 0 Then
+                dlg.Dispose()
                 Exit Sub
             End If
 
@@ -166,10 +167,10 @@ Public Class ctlOrder
 
             If eResult = Windows.Forms.DialogResult.OK Then
                 dlg.GetValues(msOrderRoute, mbAllOrNone, mbTimeTrigger, mdTriggerTime)
-                dlg.Dispose()
 
                 RaiseEvent OrderDataChanged(mnOrderIndex)
             End If
+            dlg.Dispose()
         Catch ex As System.Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sStack)
             LogError(ex, Err.Number, Err.Description, (ex.StackTrace & vbNewLine & _
                 vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStack), True)
@@ -528,7 +529,7 @@ Public Class ctlOrder
             If nLegID >= 0 Then
 
                 ' Use leg option\class properties from the selected leg
-                Dim oFirstOrder As ITradePlanOrder = moTradePlan.LegOrders(nLegID, True, False, False)(0)
+                Dim oFirstOrder As ITradePlanOrder = moTradePlan.FirstOrder(nLegID)
                 oTPOrder.LegID = oFirstOrder.LegID
                 oTPOrder.OrderClass = oFirstOrder.OrderClass
                 oTPOrder.OptionRoll = oFirstOrder.OptionRoll
@@ -949,11 +950,11 @@ Public Class ctlOrder
         chkUseWeeklyOptions.Checked = oTPOrder.UseWeeklyOptions
 
         ' If the control is locked down then don't allow any adjustments
-        txtOptionRoll.Enabled = mdelAddParam Is Nothing
-        cmbOptionExpiration.Enabled = mdelAddParam Is Nothing
-        cmbOptionITM.Enabled = mdelAddParam Is Nothing
-        cmbOptionOffset.Enabled = mdelAddParam Is Nothing
-        chkUseWeeklyOptions.Enabled = mdelAddParam Is Nothing
+        txtOptionRoll.Enabled = mbPutCallVisible AndAlso Not mbLocked AndAlso mdelAddParam Is Nothing
+        cmbOptionExpiration.Enabled = txtOptionRoll.Enabled
+        cmbOptionITM.Enabled = txtOptionRoll.Enabled
+        cmbOptionOffset.Enabled = txtOptionRoll.Enabled
+        chkUseWeeklyOptions.Enabled = txtOptionRoll.Enabled
 
 
     End Sub
@@ -1000,10 +1001,10 @@ Public Class ctlOrder
         End If
 
         ' Set contorl state to match the interface locked state.
-        txtStopLevel.Enabled = mbStopVisible AndAlso oTPOrder.StopOffsetUnit <> IOrder.enuOffsetUnit.Percent
-        cmbStopUnits.Enabled = mbStopVisible AndAlso mdelAddParam Is Nothing
-        cmbStopOffsets.Enabled = mbStopVisible AndAlso oTPOrder.StopOffsetUnit <> IOrder.enuOffsetUnit.None AndAlso oTPOrder.StopOffsetUnit <> IOrder.enuOffsetUnit.Percent AndAlso mdelAddParam Is Nothing
-        txtStopATRPeriods.Enabled = mbStopVisible AndAlso mdelAddParam Is Nothing AndAlso oTPOrder.StopOffsetUnit = DravoNo.IOrder.enuOffsetUnit.ATRMultiplier
+        txtStopLevel.Enabled = mbStopVisible AndAlso Not oTPOrder.OrderFilled AndAlso oTPOrder.StopOffsetUnit <> IOrder.enuOffsetUnit.Percent
+        cmbStopUnits.Enabled = mbStopVisible AndAlso Not oTPOrder.OrderFilled AndAlso mdelAddParam Is Nothing
+        cmbStopOffsets.Enabled = mbStopVisible AndAlso Not oTPOrder.OrderFilled AndAlso oTPOrder.StopOffsetUnit <> IOrder.enuOffsetUnit.None AndAlso oTPOrder.StopOffsetUnit <> IOrder.enuOffsetUnit.Percent AndAlso mdelAddParam Is Nothing
+        txtStopATRPeriods.Enabled = mbStopVisible AndAlso Not oTPOrder.OrderFilled AndAlso mdelAddParam Is Nothing AndAlso oTPOrder.StopOffsetUnit = DravoNo.IOrder.enuOffsetUnit.ATRMultiplier
 
         ' Set the values of the stop controls.
         txtStopLevel.Text = oTPOrder.StopOffset.ToString
@@ -1067,14 +1068,14 @@ Public Class ctlOrder
         End If
 
         ' Set contorl state to match the interface locked state.
-        txtLimitLevel.Enabled = mbLimitVisible AndAlso oTPOrder.LimitOffsetUnit <> IOrder.enuOffsetUnit.Percent
-        cmbLimitUnits.Enabled = mbLimitVisible AndAlso mdelAddParam Is Nothing
-        cmbLimitOffsets.Enabled = mbLimitVisible AndAlso oTPOrder.LimitOffsetUnit <> IOrder.enuOffsetUnit.None AndAlso oTPOrder.LimitOffsetUnit <> IOrder.enuOffsetUnit.Percent AndAlso mdelAddParam Is Nothing
+        txtLimitLevel.Enabled = mbLimitVisible AndAlso Not oTPOrder.OrderFilled AndAlso oTPOrder.LimitOffsetUnit <> IOrder.enuOffsetUnit.Percent
+        cmbLimitUnits.Enabled = mbLimitVisible AndAlso Not oTPOrder.OrderFilled AndAlso mdelAddParam Is Nothing
+        cmbLimitOffsets.Enabled = mbLimitVisible AndAlso Not oTPOrder.OrderFilled AndAlso oTPOrder.LimitOffsetUnit <> IOrder.enuOffsetUnit.None AndAlso oTPOrder.LimitOffsetUnit <> IOrder.enuOffsetUnit.Percent AndAlso mdelAddParam Is Nothing
         ' Limit ATR periods are also editable for TrailingPercent orders whose stop unit is
         ' ATRMultiplier.
-        txtLimitATRPeriods.Enabled = mbLimitVisible AndAlso (oTPOrder.LimitOffsetUnit = DravoNo.IOrder.enuOffsetUnit.ATRMultiplier OrElse (oTPOrder.OrderType = DravoNo.IOrder.enuOrderType.TrailingPercent AndAlso oTPOrder.StopOffsetUnit = DravoNo.IOrder.enuOffsetUnit.ATRMultiplier)) AndAlso mdelAddParam Is Nothing
+        txtLimitATRPeriods.Enabled = mbLimitVisible AndAlso Not oTPOrder.OrderFilled AndAlso (oTPOrder.LimitOffsetUnit = DravoNo.IOrder.enuOffsetUnit.ATRMultiplier OrElse (oTPOrder.OrderType = DravoNo.IOrder.enuOrderType.TrailingPercent AndAlso oTPOrder.StopOffsetUnit = DravoNo.IOrder.enuOffsetUnit.ATRMultiplier)) AndAlso mdelAddParam Is Nothing
         ' Time limits on the limit row need brokerage time-trigger support.
-        txtLimitTimeLimit.Enabled = mbLimitVisible AndAlso moOrderSupport.IsTimeTriggerSupported(moTradePlan.SymbolType, oTPOrder.OrderType) AndAlso mdelAddParam Is Nothing
+        txtLimitTimeLimit.Enabled = mbLimitVisible AndAlso Not oTPOrder.OrderFilled AndAlso moOrderSupport.IsTimeTriggerSupported(moTradePlan.SymbolType, oTPOrder.OrderType) AndAlso mdelAddParam Is Nothing
 
         ' Set the values of the limit controls.
         txtLimitLevel.Text = oTPOrder.LimitOffset.ToString
@@ -1114,6 +1115,12 @@ Public Class ctlOrder
         Dim oInfo As DravoNo.IOrderClassInfo
 
         'Get the index of the chosen order class
+        For nIndex = 0 To mlistOrderClasses.Count - 1
+            oInfo = mlistOrderClasses(nIndex)
+            If oInfo.IsLeg = True AndAlso oInfo.LegID = oTPOrder.LegID Then
+                Return nIndex
+            End If
+        Next
         For nIndex = 0 To mlistOrderClasses.Count - 1
             oInfo = mlistOrderClasses(nIndex)
             If oInfo.OrderClass = oTPOrder.OrderClass Then
