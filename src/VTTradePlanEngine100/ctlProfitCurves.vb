@@ -165,10 +165,10 @@ Friend Class ctlProfitCurves
         For nX = 0 To 100
 
             '-> Calculate price
-            mafPrice(nX) = fMinStrike + (((fMaxStrike - fMinStrike) * 1 * nX / 101))
-            ' The grid step is a 101st of the range, so point 100 would land one step short of the
-            ' top. It is pinned to the top instead, which makes the last gap two steps wide. With
-            ' 75 to 125 the step is about 0.495, so point 99 sits at about 124.01.
+            mafPrice(nX) = fMinStrike + (((fMaxStrike - fMinStrike) * 1 * nX / 100))
+            ' The grid step is a 100th of the range, so point 100 lands on the top. It is also
+            ' assigned directly to avoid rounding, which keeps every gap one step wide. With
+            ' 75 to 125 the step is 0.5, so point 99 sits at 124.5.
             If nX = 100 Then mafPrice(nX) = fMaxStrike  'If last point, assign it directly
 
             '-> Calculate value of the strategy at expiration
@@ -221,10 +221,10 @@ Friend Class ctlProfitCurves
 
         '-> Set up "devices" scaling rectangle
         mtDevScale.fOriginX = (OFFSET + LEFTMARGIN)
-        ' nScalePriceMargin equals OFFSET, so the plot starts at y 0 and its height loses 2 *
+        ' nScalePriceMargin equals OFFSET, so the plot starts at y 2 * OFFSET and its height loses 2 *
         ' OFFSET twice. At 148 x 148 without the dollar scale, the plot is 88 wide starting at x 5
         ' and 128 high. The 50 px on the right hold the percent labels.
-        mtDevScale.fOriginY = OFFSET - nScalePriceMargin
+        mtDevScale.fOriginY = OFFSET + nScalePriceMargin
         mtDevScale.fWidth = Me.Width - (2 * OFFSET) - nScaleMargin - LEFTMARGIN
         mtDevScale.fHeight = Me.Height - (2 * OFFSET) - (2 * nScalePriceMargin)
 
