@@ -243,6 +243,7 @@ Partial Public Class ctlTrade
                 lStepIndex = ctlCurrentConditions.Step
                 oUI = ctlCurrentConditions
             End If
+            If oUI Is Nothing Then Exit Sub
             For Each oPosition As IPosition In oPositionManager.Positions
                 ' Flat positions are skipped, and only open ones receive a closing order.
                 If oPosition.AggregateQuantity <> 0 Then
