@@ -540,13 +540,14 @@ Partial Public Class ctlTrade
                 ctlTradeOrders.DeleteOrder(moTradePlan, maoPositions, moSymbol, moDP, moIndicatorLib, oArgs.OrderIndex)
             End If
 
-            ' Deleting at or before the selected order moves the selection down by one. Example:
+            ' Deleting at or before the selected order of the selected condition moves the
+            ' selection down by one. Example:
             ' deleting 0 while 2 is selected selects 1. Deleting the selected order 0 leaves no
             ' order selected.
-            If oArgs.OrderIndex <= nSelectedOrder Then
+            If oArgs.ConditionIndex = nSelectedCondition AndAlso oArgs.OrderIndex <= nSelectedOrder Then
                 nSelectedOrder -= 1
             End If
-            If nSelectedOrder >= 0 AndAlso nSelectedOrder < oCondition.Orders.Count Then
+            If nSelectedOrder >= 0 AndAlso nSelectedOrder < oStep.Conditions(nSelectedCondition).Orders.Count Then
                 ctlSender.SetSelections(nSelectedCondition, nSelectedOrder)
             Else
                 ctlSender.SetSelections(nSelectedCondition, -1)
