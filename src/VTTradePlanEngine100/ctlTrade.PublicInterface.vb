@@ -234,6 +234,9 @@ Partial Public Class ctlTrade
             'Display the current conditions
             Me.ctlCurrentConditions.DisplayConditions(Me.moTradePlan, Me.maoPositions, Me.moSymbol, Me.moDP, Me.moIndicatorLib, Me.moTradePlan.CurrentStep)
 
+            'Display the next conditions
+            Me.ctlNextConditions.DisplayConditions(Me.moTradePlan, Me.maoPositions, Me.moSymbol, Me.moDP, Me.moIndicatorLib, Me.moTradePlan.CurrentStep + 1)
+
             If (Me.ctlCurrentConditions.Step = nStepIndex) Then
                 Me.ctlCurrentConditions.SetSelections(nConditionIndex, -1)
             ElseIf (Me.ctlNextConditions.Step = nStepIndex) Then
@@ -441,7 +444,7 @@ Partial Public Class ctlTrade
                 ' one are price based. The exit is computed at the last record, and its price is
                 ' turned into the new stop's currency parameter and threshold.
                 Dim oStop As CStopBase = Me.moOTUtility.CreateStop(oStopInfo.ProgID)
-                If (oStop.PriceBased = True) AndAlso (oCondition.Stop Is Nothing = False) AndAlso (oCondition.Stop.PriceBased) Then
+                If (oStop Is Nothing = False) AndAlso (oStop.PriceBased = True) AndAlso (oCondition.Stop Is Nothing = False) AndAlso (oCondition.Stop.PriceBased) Then
                     Dim nLastRec As Integer = CTradePlanUtils.GetLastRec(Me.moDP)
                     Dim nStepRec As Integer = CTradePlanUtils.GetStepStartRec(oTradeStep, Me.moDP)
                     Dim dLevel As Double = Me.moTradePlan.GetRecentOrderLevel(Me.moTradePlan.UnderlyerLegID, Me.moDP, nLastRec)
