@@ -474,7 +474,7 @@ Partial Public Class ctlTrade
     If Me.fraQuickStops.Enabled Then
       ' When quick stops are enabled, the button sits below both quick stop frames. Otherwise it
       ' sits directly under ctlOrderQuick.
-      Me.cmdExpandCollapse.Top = Me.fraQuickStops.Top + Me.fraQuickStops.Height + Me.fraQuickStops.Margin.Bottom + Me.fraQuickStopsUnderlyer.Height + Me.fraQuickStopsUnderlyer.Margin.Bottom + Me.cmdExpandCollapse.Margin.Top
+      Me.cmdExpandCollapse.Top = Me.fraQuickStops.Top + Me.fraQuickStops.Height + Me.fraQuickStops.Margin.Bottom + Me.fraQuickStopsUnderlyer.Margin.Top + Me.fraQuickStopsUnderlyer.Height + Me.fraQuickStopsUnderlyer.Margin.Bottom + Me.cmdExpandCollapse.Margin.Top
     Else
       Me.cmdExpandCollapse.Top = Me.ctlOrderQuick.Top + Me.ctlOrderQuick.Height + Me.ctlOrderQuick.Margin.Bottom + Me.cmdExpandCollapse.Margin.Top
     End If
