@@ -175,6 +175,7 @@ Partial Class ctlTradePlanEditor
             If sResult = Windows.Forms.DialogResult.OK Then
                 sfrmSearchSpace.GetValues(moTradePlan.OptionSearchSettings)
             End If
+            sfrmSearchSpace.Dispose()
 
         Catch ex As Exception When vtBE.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), snNative) = True
             vtBE.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & snNative, True)
@@ -202,6 +203,7 @@ Partial Class ctlTradePlanEditor
                 sfrmSettings.GetValues(moTradePlan.OptionFinderSettings)
 
             End If
+            sfrmSettings.Dispose()
 
         Catch ex As Exception When vtBE.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), snNative) = True
             vtBE.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & snNative, True)
@@ -370,6 +372,8 @@ Partial Class ctlTradePlanEditor
                 If lnStep >= 0 And lnCondition >= 0 Then
                     ' A condition can only be removed when it has no submitted orders.
                     mnuRemoveCondition.Visible = (lbNewStep = False AndAlso moTradePlan.Steps(lnStep).Conditions(lnCondition).SubmittedOrders.Count <= 0)
+                Else
+                    mnuRemoveCondition.Visible = False
                 End If
                 ' The menu is never shown for a new step, or while mdelAddParam is set.
                 If lbNewStep = False AndAlso mdelAddParam Is Nothing Then
