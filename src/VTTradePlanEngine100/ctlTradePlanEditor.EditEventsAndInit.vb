@@ -127,7 +127,7 @@ Partial Public Class ctlTradePlanEditor
             If grd Is Nothing Then
                 Exit Sub
             End If
-            If grd.Bookmark <= 0 AndAlso grd.SelectedRows.Count = 0 Then
+            If grd.Bookmark < 0 AndAlso grd.SelectedRows.Count = 0 Then
                 Exit Sub
             End If
             If Not VTUtility100.CGrid.ValidateGridData(e, Type.GetType("System.Single"), grd.Columns(e.ColIndex).Text) Then
@@ -381,9 +381,10 @@ Partial Public Class ctlTradePlanEditor
     Private Sub mnuStopParamsExpandedView_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuStopParamsExpandedView.Click
         Dim sNativeInfo As String = String.Empty
         Try
-            Dim frm As New frmStopParameters()
-            frm.Initialize(mdvStopParams, AddressOf tdbStopParams_BeforeColUpdate, AddressOf tdbStopParams_AfterColUpdate, AddressOf tdbStopParams_MouseUp)
-            frm.ShowDialog(Me)
+            Using frm As New frmStopParameters()
+                frm.Initialize(mdvStopParams, AddressOf tdbStopParams_BeforeColUpdate, AddressOf tdbStopParams_AfterColUpdate, AddressOf tdbStopParams_MouseUp)
+                frm.ShowDialog(Me)
+            End Using
         Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeInfo)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
