@@ -467,7 +467,7 @@ Partial Public Class ctlTradePlanEditor
                 If nCondition.SubmittedOrders.Count > 0 Then
                     ' A condition with submitted orders takes its lock from HasAdjustableOrders.
                     ' With none, it is locked only through its step.
-                    bLocked = nCondition.HasAdjustableOrders
+                    bLocked = Not nCondition.HasAdjustableOrders
                 Else
                     bLocked = False
                 End If
