@@ -191,6 +191,7 @@ Partial Public Class ctlTradePlanEditor
             InitializeFormulaBuilder(frm)
             frm.ShowSymbolButton = False
             frm.ShowDialog()
+            frm.Dispose()
             frm = Nothing
         Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sExceptionInfo)
             DravoNo.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sExceptionInfo, True)
