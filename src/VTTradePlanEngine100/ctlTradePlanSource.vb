@@ -78,7 +78,7 @@ Partial Friend Class ctlTradePlanSource
             'check if our drop down box is offscreen.
 
             If (cmbTemplates.Left + cmbTemplates.Width) > (fraTPSource.Width - cmbTemplates.Margin.Right) Then
-                cmbTemplates.Width -= (cmbTemplates.Left + cmbTemplates.Margin.Right)
+                cmbTemplates.Width = fraTPSource.Width - cmbTemplates.Margin.Right - cmbTemplates.Left
             End If
 
         Catch ex As Exception When DravoNo.modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sExceptionInfo)
