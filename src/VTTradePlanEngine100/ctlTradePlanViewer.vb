@@ -528,9 +528,10 @@ Friend Class ctlTradePlanViewer
 
             drw = New DataView(mdtTradePlan)
             drw.RowFilter = "[StepNumber] = " & CStr(nStepIndex) & " AND [ConditionNumber] = " & CStr(nConditionIndex)
-            If (drw.Count > 0) Then Return CInt(drw.Item(0)("Next"))
+            Dim nNext As Integer = 0
+            If (drw.Count > 0) Then nNext = CInt(drw.Item(0)("Next"))
             drw.Dispose()
-            Return 0
+            Return nNext
         End Get
     End Property
 
