@@ -817,7 +817,7 @@ Public Class ctlTradeSummary
 
                     End If
 
-                    oDataRow("ExitDate") = .EntryDate
+                    oDataRow("ExitDate") = .ExitDate
                     oDataRow("EntryPrice") = .EntryPrice
                     oDataRow("ExitPrice") = .ExitPrice
                     oDataRow("RealizedPL") = EvveRen.COrderUtils.RoundPrice(.RealizedPL, 0.01)
