@@ -150,7 +150,6 @@ Friend Class ctlVolatilitySlider
 
     Private Sub DrawCurves(ByVal oGraphics As Graphics)
 
-        Dim path As New System.Drawing.Drawing2D.GraphicsPath()
         Dim pntMoney() As PointF, nPos As Integer
         Dim sName As String
         Dim oPen As Pen, oSize As SizeF
@@ -223,11 +222,13 @@ Friend Class ctlVolatilitySlider
         fX = mtDevScale.fOriginX + mtDevScale.fWidth + 4
         ' The triangle's tip points left at fX and it is 10 wide and 14 tall. MouseDown tests the
         ' same box, so change both together.
-        path.AddLine(fX, fYSlider, fX + 10, fYSlider + 7)
-        path.AddLine(fX + 10, fYSlider + 7, fX + 10, fYSlider - 7)
-        path.CloseFigure()
-        oGraphics.FillPath(Brushes.Beige, path)
-        oGraphics.DrawPath(Pens.Black, path)
+        Using path As New System.Drawing.Drawing2D.GraphicsPath()
+            path.AddLine(fX, fYSlider, fX + 10, fYSlider + 7)
+            path.AddLine(fX + 10, fYSlider + 7, fX + 10, fYSlider - 7)
+            path.CloseFigure()
+            oGraphics.FillPath(Brushes.Beige, path)
+            oGraphics.DrawPath(Pens.Black, path)
+        End Using
 
     End Sub
 
