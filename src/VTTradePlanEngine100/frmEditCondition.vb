@@ -109,9 +109,9 @@ Public Class frmEditCondition
 
             Dim oGrid As C1.Win.C1TrueDBGrid.C1TrueDBGrid = TryCast(sender, C1.Win.C1TrueDBGrid.C1TrueDBGrid)
             If (oGrid Is Nothing) Then Return
-            ' Validation is skipped when the grid reports no positive bookmark and no selected
+            ' Validation is skipped when the grid reports no valid bookmark and no selected
             ' rows.
-            If (oGrid.Bookmark <= 0) AndAlso (oGrid.SelectedRows.Count = 0) Then Return
+            If (oGrid.Bookmark < 0) AndAlso (oGrid.SelectedRows.Count = 0) Then Return
             ' The value column is Single, so input that does not validate as Single is replaced by
             ' the cell's previous value.
             If Not ValidateGridData(e, GetType(System.Single), oGrid.Columns(e.ColIndex).Text) Then oGrid.Columns(e.ColIndex).Text = CStr(e.OldValue)
@@ -180,6 +180,7 @@ Public Class frmEditCondition
             InitializeFormulaBuilder(oForm)
             oForm.ShowSymbolButton = False
             oForm.ShowDialog()
+            oForm.Dispose()
             oForm = Nothing
 
         Catch exc As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sSTACK)
