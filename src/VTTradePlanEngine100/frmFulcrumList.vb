@@ -503,6 +503,8 @@ Friend Class frmFulcrumList
         If mbLoaded Then
             Dim oINI As New VTUtility100.CIni(EvveRen.CDBUtils.BrokerageDBPath, EvveRen.CDBUtils.INITableName)
             oINI.SaveData("Settings", "Activate", Me.chkActivate.Checked)
+            oINI.SaveData(INI_SECTION_SETTINGS, INI_ITEM_ACTIVE_FULCRUMS_SORT, Me.mdvActiveFulcrums.Sort)
+            oINI.SaveData(INI_SECTION_SETTINGS, INI_ITEM_EXPIRED_FULCRUMS_SORT, Me.mdvExpiredFulcrums.Sort)
 
             VTUtility100.CGrid.SaveGrid(oINI, Me.tdbActiveFulcrums)
             VTUtility100.CGrid.SaveGrid(oINI, Me.tdbExpiredFulcrums)
