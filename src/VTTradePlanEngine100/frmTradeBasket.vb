@@ -40,6 +40,10 @@ Public Class frmTradeBasket
         Try
             ' This runs on every close path: Cancel, the close box, or after a submit.
             RaiseEvent OnTradeBasketFormClosing(Me)
+            If moTradeTimer IsNot Nothing Then
+                moTradeTimer.Stop()
+                moTradeTimer.Dispose()
+            End If
 
         Catch ex As Exception When modOTError.FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sNativeError)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeError, True)
@@ -225,10 +229,10 @@ Public Class frmTradeBasket
     End Sub
 
     Private Sub SaveValues()
-        goGlobals.goIni.SaveData("BasketTrading", "PercBPPerBasket", CSng(txtPercentPerBasket.Text))
-        goGlobals.goIni.SaveData("BasketTrading", "DollarPerBasket", CSng(txtDollarPerBasket.Text))
-        goGlobals.goIni.SaveData("BasketTrading", "DollarPerSymbol", CSng(txtDollarPerSymbol.Text))
-        goGlobals.goIni.SaveData("BasketTrading", "PercBPPerSymbol", CSng(txtPercentPerSymbol.Text))
+        If IsNumeric(txtPercentPerBasket.Text) Then goGlobals.goIni.SaveData("BasketTrading", "PercBPPerBasket", CSng(txtPercentPerBasket.Text))
+        If IsNumeric(txtDollarPerBasket.Text) Then goGlobals.goIni.SaveData("BasketTrading", "DollarPerBasket", CSng(txtDollarPerBasket.Text))
+        If IsNumeric(txtDollarPerSymbol.Text) Then goGlobals.goIni.SaveData("BasketTrading", "DollarPerSymbol", CSng(txtDollarPerSymbol.Text))
+        If IsNumeric(txtPercentPerSymbol.Text) Then goGlobals.goIni.SaveData("BasketTrading", "PercBPPerSymbol", CSng(txtPercentPerSymbol.Text))
 
         Dim nInvestmentMethod As ITradePlanManager.enuInvestmentMethod
         Select Case True
@@ -244,7 +248,7 @@ Public Class frmTradeBasket
         goGlobals.goIni.SaveData("BasketTrading", "AllocationMethod", nInvestmentMethod)
 
         goGlobals.goIni.SaveData("BasketTrading", "UseTradeInIncrements", chkRoundTo.Checked)
-        goGlobals.goIni.SaveData("BasketTrading", "TradeInIncrements", CInt(txtRoundTo.Text))
+        If IsNumeric(txtRoundTo.Text) Then goGlobals.goIni.SaveData("BasketTrading", "TradeInIncrements", CInt(txtRoundTo.Text))
         goGlobals.goIni.SaveData("BasketTrading", "TradePlan", cmbTradeplan.Text)
     End Sub
 
