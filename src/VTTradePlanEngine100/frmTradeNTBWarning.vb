@@ -33,13 +33,14 @@ Public Class frmTradeNTBWarning
             Dim oINI As VTUtility100.CIni
 
             oINI = New VTUtility100.CIni(EvveRen.CDBUtils.BrokerageDBPath, EvveRen.CDBUtils.INITableName)
-
-            'sets the MDI parent window
-            EvveRen.CFormUtils.SetParentWindow(mnActiveChartHandle, Me.Handle.ToInt32)
-            'restore form position
-            oINI.RestoreFormPosition(Me, Me.Location, Me.Size)
-
-            oINI.Dispose()
+            Try
+                'sets the MDI parent window
+                EvveRen.CFormUtils.SetParentWindow(mnActiveChartHandle, Me.Handle.ToInt32)
+                'restore form position
+                oINI.RestoreFormPosition(Me, Me.Location, Me.Size)
+            Finally
+                oINI.Dispose()
+            End Try
         Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, True)
         End Try
@@ -55,11 +56,12 @@ Public Class frmTradeNTBWarning
             Dim oINI As VTUtility100.CIni
 
             oINI = New VTUtility100.CIni(EvveRen.CDBUtils.BrokerageDBPath, EvveRen.CDBUtils.INITableName)
-
-            'save form position
-            oINI.SaveFormPosition(Me)
-
-            oINI.Dispose()
+            Try
+                'save form position
+                oINI.SaveFormPosition(Me)
+            Finally
+                oINI.Dispose()
+            End Try
         Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sStack, True)
         End Try
