@@ -247,6 +247,7 @@ Friend Class frmTradePlanSetupRemote
             End If
         End If
 
+        epValidator.SetError(Me.txtQuantity, String.Empty)
         Return True
     End Function
 End Class
