@@ -202,7 +202,7 @@ Public Class frmTradeQuick
                             oIni.Dispose()
 
                             If bShow Then
-                                Dim oTradeConfirmForm As New frmTradeConfirm
+                                Using oTradeConfirmForm As New frmTradeConfirm
 
                                 oTradeConfirmForm.Initialize(moTradePlan, GetPositionInfo(moTradePlan, moDP).ToArray, moDP, moOTUtility.IndicatorLib)
                                 ' Any result other than OK, including closing the dialog, cancels
@@ -220,6 +220,7 @@ Public Class frmTradeQuick
                                         oIni.Dispose()
                                     End If
                                 End If
+                                End Using
                             End If
 
                             CLogUtils.LogIt(String.Format("Quick Trade Submit click: {0}", moTradePlan.Symbol), CLogUtils.enuLogFrequency.Every)
@@ -367,6 +368,7 @@ Public Class frmTradeQuick
                 oIni.SaveData("Brokerage Options", "Default Order Type", CInt(nOrderType))
                 oIni.SaveData("Brokerage Options", "Use Trade Confirmation", bTradeConfirm)
             End If
+            oSettingsForm.Dispose()
             oIni.Dispose()
 
         Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, sProcID)
