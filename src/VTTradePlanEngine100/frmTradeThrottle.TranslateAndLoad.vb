@@ -113,18 +113,20 @@ Partial Friend Class frmTradeThrottle
         ' Declared outside the Try so the exception filter and the Catch block share the same
         ' variable for the log text.
         Dim lsSymbol As String = String.Empty
+        Dim loIni As VTUtility100.CIni = Nothing
 
         Try
 
-            ' Stays True while saved values are written into the controls. It is cleared only
-            ' after every setting is loaded and before validation and the status events run.
+            ' Stays True while saved values are written into the controls. It is cleared
+            ' after every setting is loaded and before validation and the status events run,
+            ' or when loading ends early.
             mbInitializing = True
 
             'Make sure that this object is unloaded when the g parent is, by making them "related"
             Owner = CType(Control.FromHandle(New IntPtr(goMainWindow.Handle)), Form)
             'Load symbols and update the UI.
 
-            Dim loIni As New VTUtility100.CIni(EvveRen.CDBUtils.BrokerageDBPath(), EvveRen.CDBUtils.INITableName)
+            loIni = New VTUtility100.CIni(EvveRen.CDBUtils.BrokerageDBPath(), EvveRen.CDBUtils.INITableName)
 
             ctlThrottleOrders.Initialize(loIni, goBrokerManager.DefaultBroker.Broker, _
                                       goBrokerManager.DefaultBroker.DefaultAccount.AccountName, moDataManager, _
@@ -226,6 +228,7 @@ Partial Friend Class frmTradeThrottle
             ' ctlThrottleOrders gets the same object at Initialize, and nothing after this point
             ' reads from loIni.
             loIni.Dispose()
+            loIni = Nothing
 
             mbInitializing = False
 
@@ -256,6 +259,9 @@ Partial Friend Class frmTradeThrottle
 
         Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers, lsSymbol)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace + vbCrLf + vbCrLf + "NATIVE EXCEPTION INFO/STACK:" + vbCrLf + lsSymbol, True)
+        Finally
+            If loIni IsNot Nothing Then loIni.Dispose()
+            mbInitializing = False
         End Try
     End Sub
 
