@@ -355,6 +355,7 @@ Partial Friend Class frmTradeThrottle
                     If Me.chkAny.Checked = False Then Me.chkAny.Checked = True
                     ' The slider value is still set even though "Any" leaves the slider disabled.
                     Me.trkLSRatio.Value = 0
+                    Me.mfLSRatio = 0
 
                 Case Keys.N 'Trade size min
                     Me.trkTotalAllocation.Value = 0
@@ -371,34 +372,34 @@ Partial Friend Class frmTradeThrottle
                 Case Keys.T 'Short heavy
                     ' mfLSRatio keeps the unrounded position, so fractional steps add up. With
                     ' Maximum 100 each press moves 2. With Maximum 25 each press adds 0.5, and
-                    ' CInt's banker's rounding decides when the slider visibly moves. Only the
-                    ' slider value is clamped; the accumulator is not.
-                    Me.mfLSRatio -= CSng(Me.trkLSRatio.Maximum / 50)
+                    ' CInt's banker's rounding decides when the slider visibly moves. The
+                    ' accumulator is clamped to the slider's range too.
+                    Me.mfLSRatio = Math.Max(Me.mfLSRatio - CSng(Me.trkLSRatio.Maximum / 50), CSng(Me.trkLSRatio.Minimum))
                     Me.trkLSRatio.Value = Math.Max(Math.Min(CInt(Me.mfLSRatio), Me.trkLSRatio.Maximum), Me.trkLSRatio.Minimum)
 
                 Case Keys.G 'Long heavy
                     ' In a single-line If, every colon-separated statement belongs to the Then
                     ' branch. So the accumulator restarts at 0 only when "Any" was on.
                     If Me.chkAny.Checked Then Me.chkAny.Checked = False : Me.mfLSRatio = 0
-                    Me.mfLSRatio += CSng(Me.trkLSRatio.Maximum / 50)
+                    Me.mfLSRatio = Math.Min(Me.mfLSRatio + CSng(Me.trkLSRatio.Maximum / 50), CSng(Me.trkLSRatio.Maximum))
                     Me.trkLSRatio.Value = Math.Max(Math.Min(CInt(Me.mfLSRatio), Me.trkLSRatio.Maximum), Me.trkLSRatio.Minimum)
 
                 Case Keys.Y 'Less trades
-                    Me.mfTotalAllocPct -= CSng(Me.trkTotalAllocation.Maximum / 50)
+                    Me.mfTotalAllocPct = Math.Max(Me.mfTotalAllocPct - CSng(Me.trkTotalAllocation.Maximum / 50), CSng(Me.trkTotalAllocation.Minimum))
                     Me.trkTotalAllocation.Value = Math.Max(Math.Min(CInt(Me.mfTotalAllocPct), Me.trkTotalAllocation.Maximum), Me.trkTotalAllocation.Minimum)
 
                 Case Keys.H 'More trades
-                    Me.mfTotalAllocPct += CSng(Me.trkTotalAllocation.Maximum / 50)
+                    Me.mfTotalAllocPct = Math.Min(Me.mfTotalAllocPct + CSng(Me.trkTotalAllocation.Maximum / 50), CSng(Me.trkTotalAllocation.Maximum))
                     Me.trkTotalAllocation.Value = Math.Max(Math.Min(CInt(Me.mfTotalAllocPct), Me.trkTotalAllocation.Maximum), Me.trkTotalAllocation.Minimum)
 
                 Case Keys.U 'Less fish
-                    Me.mfChokePct -= CSng(Me.trkChoke.Maximum / 50)
+                    Me.mfChokePct = Math.Max(Me.mfChokePct - CSng(Me.trkChoke.Maximum / 50), CSng(Me.trkChoke.Minimum))
                     Me.trkChoke.Value = Math.Max(Math.Min(CInt(Me.mfChokePct), Me.trkChoke.Maximum), Me.trkChoke.Minimum)
                     ' Keyboard moves have no mouse release, so the choke event is raised directly.
                     Call Me.trkChoke_MouseUp(Nothing, Nothing)
 
                 Case Keys.J 'More fish
-                    Me.mfChokePct += CSng(Me.trkChoke.Maximum / 50)
+                    Me.mfChokePct = Math.Min(Me.mfChokePct + CSng(Me.trkChoke.Maximum / 50), CSng(Me.trkChoke.Maximum))
                     Me.trkChoke.Value = Math.Max(Math.Min(CInt(Me.mfChokePct), Me.trkChoke.Maximum), Me.trkChoke.Minimum)
                     Call Me.trkChoke_MouseUp(Nothing, Nothing)
 
