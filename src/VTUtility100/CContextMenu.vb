@@ -56,6 +56,7 @@ Imports DravoNo.modOTError
 			' Show needs a Control: a zero-size control is placed inside the host window, and the
 			' menu opens on the host at the screen point nX, nY. Initialize must run first because
 			' moContextMenu is set only there.
+			If moDummyCtl Is Nothing Then moDummyCtl = New Control
 			Call modAppUtils.SetParent(moDummyCtl.Handle, hWnd)
 			
 			moDummyCtl.Size = New System.Drawing.Size(0, 0)
@@ -108,6 +109,11 @@ Imports DravoNo.modOTError
 			If Not moMenuItem Is Nothing Then
 				moMenuItem.Dispose()
 				moMenuItem = Nothing
+			End If
+			
+			If Not moDummyCtl Is Nothing Then
+				moDummyCtl.Dispose()
+				moDummyCtl = Nothing
 			End If
 		Catch ex As Exception When FilterNativeException(DravoNo.modOTError.GetExceptionPointers(), sNativeException)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeException, False)
