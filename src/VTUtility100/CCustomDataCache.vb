@@ -227,7 +227,7 @@ Public Class CCustomDataCache
                     End If
                 End SyncLock
 
-                ' The load runs outside the lock, which covers only the lookups and inserts.
+                ' The load runs outside the lock; the lookups, inserts and the store below take it.
                 oDPTemp = .GetDPExEx(sSymbol, sCountry, sExchange, nSymbolType, .Periodicity, .Compression, True)
 
                 If Not oDPTemp Is Nothing AndAlso oDPTemp.NumRec <> 0 Then
@@ -267,7 +267,9 @@ Public Class CCustomDataCache
 
                 ' Even zero arrays are stored. The 1900 stamp never equals a real source
                 ' LastUpdated value.
-                oDA.SetDataArray(nField, afData, If(oDPTemp Is Nothing, #1/1/1900#, oDPTemp.LastUpdated))
+                SyncLock mcolDataArrays
+                    oDA.SetDataArray(nField, afData, If(oDPTemp Is Nothing, #1/1/1900#, oDPTemp.LastUpdated))
+                End SyncLock
             End With
 
             Return afData
