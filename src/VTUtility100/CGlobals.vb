@@ -1232,7 +1232,7 @@ Public Class CGlobals
     End Property
 
     ''' <summary>
-    ''' Setting this moves the starting point of the one-minute gate in ResetAnalyzeStats.
+    ''' Setting this moves the starting point of the frequency gate in ResetAnalyzeStats.
     ''' </summary>
     Public Property StatisticsResetTime() As TimeSpan
         Get
@@ -1250,18 +1250,23 @@ Public Class CGlobals
 
     ''' <summary>
     ''' Clears the Signals, Patterns and Analysis counts and total times, then stamps the reset
-    ''' time. An nMinutesFrequency of zero or less resets unconditionally. Any positive value only
-    ''' switches on the gate below, which tests a fixed one-minute gap.
+    ''' time. An nMinutesFrequency of zero or less resets unconditionally. Any positive value
+    ''' switches on the gate below, which requires more than that many minutes since the last reset.
     ''' </summary>
     Public Sub ResetAnalyzeStats(ByVal nMinutesFrequency As Integer)
         Dim sNativeStack As String = String.Empty
         Try
             If nMinutesFrequency > 0 Then
                 ' Elapsed time is measured against modUtilityMain.goGlobals.StatisticsResetTime,
-                ' not this instance's field. For example, a last reset at 10:00:00 and a call at
-                ' 10:00:50 give 0.83 minutes, so the call exits. A call at 10:01:05 gives 1.08
-                ' minutes and resets. Only time of day is compared; the date is ignored.
-                If Not DateTime.Now.TimeOfDay.Subtract(modUtilityMain.goGlobals.StatisticsResetTime).TotalMinutes > 1 Then
+                ' not this instance's field. For example, with a frequency of 30, a last reset at
+                ' 10:00:00 and a call at 10:20:00 give 20 minutes, so the call exits. A call at
+                ' 10:31:00 gives 31 minutes and resets. Only time of day is compared; a negative
+                ' difference is treated as a pass through midnight and a full day is added.
+                Dim dElapsedMinutes As Double = DateTime.Now.TimeOfDay.Subtract(modUtilityMain.goGlobals.StatisticsResetTime).TotalMinutes
+                If dElapsedMinutes < 0 Then
+                    dElapsedMinutes += TimeSpan.FromDays(1).TotalMinutes
+                End If
+                If Not dElapsedMinutes > nMinutesFrequency Then
                     Exit Sub
                 End If
             End If
