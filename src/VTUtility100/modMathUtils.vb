@@ -232,8 +232,10 @@ Public Module modMathUtils
         Try
             ' Shifts one decimal place per pass until the value is whole within 1E-8, stopping at
             ' 8. For example, 1.25 becomes 12.5 and then 125, giving 2. Negatives work because the
-            ' distance to the floor is still the fractional part.
-            Do While i < 8 And Math.Abs(fNumber - CSng(Math.Floor(fNumber))) > 0.00000001
+            ' distance to the nearest whole number is the same on either side of zero. A value
+            ' that is exactly a Single is first taken at its decimal form.
+            If fNumber = CSng(fNumber) AndAlso Math.Abs(fNumber) < Decimal.MaxValue Then fNumber = CDbl(CDec(CSng(fNumber)))
+            Do While i < 8 And Math.Abs(fNumber - Math.Round(fNumber)) > 0.00000001
                 fNumber = fNumber * 10
                 i = i + 1
             Loop
