@@ -39,6 +39,8 @@ Friend Class ctlBlockARM2R3Probe
             Me.lblArm2R3.Text = "No signal."
         ElseIf nVotedSignal <> 0 And nSig = 0 Then
             Me.lblArm2R3.Text = "Unable to find a knowledgebase match."
+        Else
+            Me.lblArm2R3.Text = ""
         End If
 
         If nSig = enuSigSign.Long Then 'nSig = 1
@@ -46,17 +48,27 @@ Friend Class ctlBlockARM2R3Probe
             ' The name must match the embedded resource exactly, including the namespace prefix. A
             ' mismatch returns Nothing and FromStream then fails.
             oStream = oVTER.GetType().Assembly.GetManifestResourceStream("VTVotingEngineResource100.Long.ico")
-            Me.picARM2R3.Image = System.Drawing.Image.FromStream(oStream)
+            SetProbeImage(oStream)
         ElseIf nSig = enuSigSign.Short Then ' nSig = -1
             oVTER = New VTVotingEngineResource100.VotingEngineResource
             oStream = oVTER.GetType().Assembly.GetManifestResourceStream("VTVotingEngineResource100.Short.ico")
-            Me.picARM2R3.Image = System.Drawing.Image.FromStream(oStream)
+            SetProbeImage(oStream)
         ElseIf nVotedSignal <> enuSigSign.Neutral Then
             oVTER = New VTVotingEngineResource100.VotingEngineResource
             oStream = oVTER.GetType().Assembly.GetManifestResourceStream("VTVotingEngineResource100.X.ico")
-            Me.picARM2R3.Image = System.Drawing.Image.FromStream(oStream)
+            SetProbeImage(oStream)
         End If
 
+    End Sub
+
+    Private Sub SetProbeImage(ByVal oStream As IO.Stream)
+        Dim oOld As System.Drawing.Image = Me.picARM2R3.Image
+        Using oStream
+            Using oTemp As System.Drawing.Image = System.Drawing.Image.FromStream(oStream)
+                Me.picARM2R3.Image = New System.Drawing.Bitmap(oTemp)
+            End Using
+        End Using
+        If Not oOld Is Nothing Then oOld.Dispose()
     End Sub
 
 End Class
