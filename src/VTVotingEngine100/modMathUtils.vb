@@ -261,8 +261,8 @@ Public Module modMathUtils
 	End Function
 
 	''' <summary>
-	''' Multiplies by ten until no fraction remains, capped at 8. For example, 1.25 gives 2, and
-	''' values with no exact binary form may reach the cap.
+	''' Multiplies by ten until no fraction remains, capped at 8. For example, 1.25 gives 2. A value
+	''' that is exactly a Single is first taken at its decimal form.
 	''' </summary>
 	Public Function NumDecimals(ByVal fNumber As Double) As Integer
 
@@ -272,7 +272,8 @@ Public Module modMathUtils
 			Const MAX_PRECISSION As Integer = 8
 			Dim nDecimals As Integer
 
-			Do While nDecimals < MAX_PRECISSION And Math.Abs(fNumber - CSng(Math.Floor(fNumber))) > 0.00000001
+			If fNumber = CSng(fNumber) AndAlso Math.Abs(fNumber) < Decimal.MaxValue Then fNumber = CDbl(CDec(CSng(fNumber)))
+			Do While nDecimals < MAX_PRECISSION And Math.Abs(fNumber - Math.Round(fNumber)) > 0.00000001
 				fNumber = fNumber * 10
 				nDecimals = nDecimals + 1
 			Loop
