@@ -723,7 +723,7 @@ Partial Public Class ctlTradePlanEditor
         oDV.RowFilter = "[StepNumber] = " & nStepIndex & " AND [ConditionNumber] = " & nConditionIndex
         ' When no row matches, the function falls through and returns 0, the Integer default.
         If oDV.Count > 0 Then
-            Return CInt(oDV.Item(0)("Next"))
+            NextStep = CInt(oDV.Item(0)("Next"))
         End If
 
         oDV.Dispose()
