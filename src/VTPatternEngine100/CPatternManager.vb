@@ -42,7 +42,8 @@ Public Class CPatternManager
                 gcolPatterns = New SortedList(StringComparer.OrdinalIgnoreCase)
                 For Each sProgId As String In masPatternProgIds
                     Try
-                        gcolPatterns.Add(sProgId, CType(DravoNo.modMain.gdelCreatePlottable(sProgId), DravoNo.CPatternBase))
+                        Dim oPattern As DravoNo.CPatternBase = CType(DravoNo.modMain.gdelCreatePlottable(sProgId), DravoNo.CPatternBase)
+                        If oPattern IsNot Nothing Then gcolPatterns.Add(sProgId, oPattern)
                     Catch ex As Exception
                         DravoNo.modOTError.LogException(ex, False)
                     End Try
