@@ -80,6 +80,8 @@ Public Class OptionsDataManagerTests
         Assert.IsType(Of ApplicationException)(DirectCast(oFailed, CNSAsyncResult).Exception)
         Dim oOptionable As IOptionable = oManager.LoadOptionable("MSFT", "US", "", enuSymbolType.enuSecurity)
         Assert.True(oOptionable.HasChain)
+        ' The modeled history asked for was saved and read back (older options module: modeled type).
+        Assert.NotEqual(Date.MinValue, oOptionable.HistoryStartDate)
         ' The chain's surface is flat at the closes' volatility (returns of +-4%: about 65% a year).
         Assert.InRange(oOptionable.ImpliedVolatility(Today, True, 90, Today.AddDays(30), 98), 0.6F, 0.7F)
     End Sub

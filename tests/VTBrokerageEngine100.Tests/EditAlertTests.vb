@@ -79,4 +79,31 @@ Public Class EditAlertTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub DefaultsSavedWithRepeatUntickedComeBackUnticked()
+        Dim sDB As String = EvveRen.CDBUtils.BrokerageDBPath().Replace("\"c, IO.Path.DirectorySeparatorChar)
+        IO.File.Delete(sDB)
+        Dim colSeen As New List(Of String)
+        Using oForm As New frmEditAlert, oTimer As Timer = AnswerMessages(colSeen)
+            oForm.Initialize("", "", {enuPeriodicity.enuPeriodDaily}, {1S}, Nothing)
+            oForm.Show()
+            oForm.optPattern.Checked = True
+            CType(oForm.tdbPatterns.DataSource, DataView)(0)("Enabled") = True
+            oForm.chkRepeat.Checked = False
+            oForm.txtRepeatTimes.Text = ""
+            oForm.chkAutoClose.Checked = False
+            oForm.txtTimeout.Text = ""
+            oForm.chkShowChart.Checked = True
+            oForm.cmdSetDefaults.PerformClick()
+        End Using
+        Using oForm As New frmEditAlert
+            oForm.Initialize("", "", {enuPeriodicity.enuPeriodDaily}, {1S}, Nothing)
+            ' The defaults were saved (to the last one) and one play leaves Repeat unticked.
+            Assert.True(oForm.chkShowChart.Checked)
+            Assert.False(oForm.chkRepeat.Checked)
+            Assert.Equal("1", oForm.txtRepeatTimes.Text)
+        End Using
+        IO.File.Delete(sDB)
+    End Sub
+
 End Class

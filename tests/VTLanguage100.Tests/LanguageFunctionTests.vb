@@ -40,6 +40,15 @@ Public Class LanguageFunctionTests
     End Sub
 
     <Fact>
+    Public Sub BollingerBandMiddle_IsTheLibraryMiddleBand()
+        UseSymbol()
+        Dim afUpper() As Single = Nothing, afMiddle() As Single = Nothing, afBandWidth() As Single = Nothing, afLower() As Single = Nothing
+        Assert.True(New CIndicatorLib().indBollingerBands(0, 5, mafClose, 3, 2, afUpper, afMiddle, afBandWidth, afLower))
+        Assert.Equal(afMiddle, _modIndicators.BollingerBandMiddle(3, 2))
+        Assert.Equal(afMiddle, _modIndicators.BollingerBandMiddle(mafClose, 3, 2))
+    End Sub
+
+    <Fact>
     Public Sub ASeriesShorterThanThePeriod_GivesZerosAndRaisesTheFailureFlag()
         UseSymbol()
         Assert.Equal(New Single() {0, 0, 0, 0, 0}, _modIndicators.MovingAverage(mafClose, 6, "S"))
@@ -61,6 +70,22 @@ Public Class LanguageFunctionTests
                                               End Function
         Assert.Equal(LibraryWillR(3), _modIndicators.TrendBreak(3))
         Assert.Equal("VTIndi100.CWILLR", sCreated)
+
+        ' The second-version money zone functions run the second-version plug-ins.
+        colIndicators.Add("Value Line", "VTMoneyZone100.CValueLine")
+        colIndicators.Add("Value Line 2", "VTMoneyZoneTwo100.CValueLine")
+        colIndicators.Add("Money Zone", "VTMoneyZone100.CMoneyZone")
+        colIndicators.Add("Money Zone 2", "VTMoneyZoneTwo100.CMoneyZone")
+        colIndicators.Add("Volume At Price", "VTMoneyZone100.CVolumeAtPrice")
+        colIndicators.Add("Volume At Price 2", "VTMoneyZoneTwo100.CVolumeAtPrice")
+        _modIndicators.ValueLine2(1, enuMoneyZoneUnit.enuMoneyZoneUnitIncrements, 5, 5, enuMoneyZoneBoundaries.enuWeekly)
+        Assert.Equal("VTMoneyZoneTwo100.CValueLine", sCreated)
+        _modIndicators.MoneyZone_Upper2(1, enuMoneyZoneUnit.enuMoneyZoneUnitIncrements, 5, 5, enuMoneyZoneBoundaries.enuWeekly)
+        Assert.Equal("VTMoneyZoneTwo100.CMoneyZone", sCreated)
+        _modIndicators.MoneyZone_Lower2(1, enuMoneyZoneUnit.enuMoneyZoneUnitIncrements, 5, 5, enuMoneyZoneBoundaries.enuWeekly)
+        Assert.Equal("VTMoneyZoneTwo100.CMoneyZone", sCreated)
+        _modIndicators.VolumeAtPrice2(1, enuMoneyZoneUnit.enuMoneyZoneUnitIncrements, 5, 5, enuMoneyZoneBoundaries.enuWeekly)
+        Assert.Equal("VTMoneyZoneTwo100.CVolumeAtPrice", sCreated)
     End Sub
 
 End Class

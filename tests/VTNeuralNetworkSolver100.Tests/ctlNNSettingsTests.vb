@@ -123,4 +123,23 @@ Public Class ctlNNSettingsTests
         Assert.Equal(New String() {"Iterations", "Long Hidden Neurons"}, asNames.ToArray())
     End Sub
 
+    <Fact>
+    Public Sub ParameterModeShowsTheExtraLayerOfTheShownNetwork()
+        Dim delAdd As DravoNo.CStrategyBlockBase.DelegateAddStrategyFinderParameter = _
+            Sub(vName, nFieldType, bBoolean, fStart, fEnd, fStep)
+            End Sub
+        Dim oLong = NewNetwork(4)
+        oLong.ExtraLayer = True
+        oLong.HiddenNeuronsTwo = 4
+        Dim ctl = Host(oLong, NewNetwork(4), delAdd)
+        Dim lstShowSettings = DirectCast(GetType(ctlNNSettings).GetProperty("lstShowSettings", _
+            Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(ctl), ComboBox)
+
+        ' Index 0 is "Yes" and 1 "No". The short network has no extra layer, so choosing "Yes"
+        ' in its view is put back to "No".
+        lstShowSettings.SelectedIndex = 1
+        ctl.lstExtraLayer.SelectedIndex = 0
+        Assert.Equal(1, ctl.lstExtraLayer.SelectedIndex)
+    End Sub
+
 End Class

@@ -173,6 +173,16 @@ Public Class OptionFinderTests
     End Sub
 
     <Fact>
+    Public Sub TheOptionFinderIsRefusedWithAMessageWhenTheBrokerHasNoAccount()
+        Dim sError As String = String.Empty
+        Assert.True(Broker.DeleteAllAccounts(sError), sError)
+        Assert.Null(Broker.DefaultAccount)
+
+        Assert.False(moManager.ShowOptionFinder(moDP, Nothing))
+        Assert.True(WaitFor(Function() mcolMessages.Count = 1))
+    End Sub
+
+    <Fact>
     Public Sub ALetterTypedIntoTheMaxRiskIsRefused()
         Using oFinder As New ctlOptionFinder
             Dim oLetter As New KeyPressEventArgs("a"c)
@@ -193,6 +203,33 @@ Public Class OptionFinderTests
 
         Assert.Equal("2500", OpenFinder().txtMaxMargin.Text)
         Assert.Empty(mcolMessages)
+    End Sub
+
+    <Fact>
+    Public Sub TheNetPositionOfALongPutHasTheNegativeDeltaOfItsLeg()
+        Dim sError As String = String.Empty
+        Assert.True(moManager.SaveTemplate(OptionTemplate("Long Put", False), sError), sError)
+        Dim oFinder As ctlOptionFinder = OpenFinder()
+        oFinder.RunFinder(False, IOptionFinderSettings.enuOptionFinderDirection.enuBullish)
+        Assert.Equal("Long Put", CStr(oFinder.tdbPlans(0, "Template")))
+
+        ' The put's row shows its own (negative) delta, and the net position sums it with its sign.
+        Dim nNet As Integer = oFinder.tdbPrices.RowCount - 1
+        Assert.Equal("Net Position", CStr(oFinder.tdbPrices(nNet, "Symbol")))
+        Assert.True(CSng(oFinder.tdbPrices(0, "Delta")) < 0)
+        Assert.Equal(CSng(oFinder.tdbPrices(0, "Delta")), CSng(oFinder.tdbPrices(nNet, "Delta")), 4)
+    End Sub
+
+    <Fact>
+    Public Sub WithoutTheThirdOptionsLicenceAStartedPlansFinderHasNoVolatilityViewer()
+        Dim oPlan As ITradePlan = CTradePlanUtils.CreateEmptyPlan("IBM", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, enuPeriodicity.enuPeriodDaily, 1)
+        oPlan.Started = True
+        Dim oForm As New Form With {.ClientSize = New Drawing.Size(700, 740)}
+        Dim oFinder As New ctlOptionFinder With {.Dock = DockStyle.Fill}
+        oForm.Controls.Add(oFinder)
+        oFinder.Initialize(moManager, moCoreLib, moDP, Nothing, "", 100, oPlan, moBrokerManager.DefaultBroker.OrderSupport)
+        ' The custom strategy tab goes for a started plan, the volatility viewer for want of the licence.
+        Assert.Equal({oFinder.tpOtionGrid}, oFinder.tabOptionAreas.TabPages.Cast(Of TabPage).ToArray)
     End Sub
 
 End Class

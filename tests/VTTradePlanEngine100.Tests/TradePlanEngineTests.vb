@@ -134,6 +134,24 @@ Public Class TradePlanEngineTests
     End Sub
 
     <Fact>
+    Public Sub UnapplyingOneAccountsPlanLeavesTheOtherAccountsPlanOnTheSymbolForTheNextStart()
+        Dim sError As String = String.Empty
+        Dim oManager As ITradePlanManager = StartBrokerage()
+        Assert.True(Broker.AddAccount("Second", Nothing, 100000, Nothing, 1, False, sError), sError)
+        Assert.True(StartBreakoutPlan(oManager))
+        Dim oDP As CNSDPBase = VTProcess100.modMain.goDPMgr.GetDP("IBM", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, enuPeriodicity.enuPeriodDaily, 1)
+        Assert.True(oManager.CreateTradePlanAuto(oDP, oDP.NumRec - 1, oDP.Close(oDP.NumRec - 1), "Default", "Breakout", "Second", IOrder.enuOrderAction.enuBuy, 100, False, sError), sError)
+
+        Assert.True(oManager.UnapplyTradePlan(ACCOUNT, "IBM", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, sError), sError)
+        Assert.False(oManager.HasActiveTradePlan(ACCOUNT, "IBM", "US", "NYSE", enuSymbolType.enuSymbolTypeStock))
+
+        ' the other account's plan (its entry still waits at the broker) is restored by the next start
+        oManager = RestartBrokerage()
+        Assert.NotNull(oManager.ActiveTradePlan("Second", "IBM", "US", "NYSE", enuSymbolType.enuSymbolTypeStock))
+        Assert.Null(oManager.ActiveTradePlan(ACCOUNT, "IBM", "US", "NYSE", enuSymbolType.enuSymbolTypeStock))
+    End Sub
+
+    <Fact>
     Public Sub ATemplateIsWrittenToItsFileAndReadBackByTheNextStart()
         Dim sError As String = String.Empty
         Dim oTemplate As ITradePlanTemplate = BreakoutTemplate()
@@ -153,6 +171,19 @@ Public Class TradePlanEngineTests
         Assert.Equal(2.0, oExit.StopOffset)
         ' the short side is the long one turned over
         Assert.Equal(IOrder.enuOrderAction.enuSellShort, oRead.ShortPlan.Steps(0).Conditions(0).Orders()(0).OrderAction)
+    End Sub
+
+    <Fact>
+    Public Sub WithNoTemplateFileAtAllTheStartStillSetsUpTheTradePlanManager()
+        Dim sDefault As String = Path.Combine(VTUtility100.modAppUtils.AppPath, "TradePlans", "Default.ott")
+        File.Move(sDefault, sDefault & ".aside")
+        Try
+            Dim oManager As ITradePlanManager = StartBrokerage()
+            Assert.Empty(oManager.TemplateNames())
+            Assert.False(oManager.HasActiveTradePlan(ACCOUNT, "IBM", "US", "NYSE", enuSymbolType.enuSymbolTypeStock))
+        Finally
+            File.Move(sDefault & ".aside", sDefault)
+        End Try
     End Sub
 
     <Fact>
@@ -179,6 +210,15 @@ Public Class TradePlanEngineTests
 
         StartBrokerage()
         Assert.False(CSWLiveTradeServerAPI.Trades.ContainsKey(oStale.TradeID))
+    End Sub
+
+    <Fact>
+    Public Sub AConditionAlreadyMetWithNoStopKeepsItsFlagAndItsStopLevel()
+        Dim oCondition As ITradeCondition = New CTradeCondition
+        Dim nExitRec As Integer = 5, dLevel As Double = 101.5, dNext As Double, bActive As Boolean, fThreshold As Single, nExitCode As Integer, bDirection As Boolean
+        oCondition.ConditionMet = True
+        Assert.True(oCondition.TestStop(Nothing, Nothing, True, 0, 100, Nothing, Nothing, Nothing, nExitRec, dLevel, dNext, bActive, fThreshold, nExitCode, bDirection))
+        Assert.Equal(101.5, dLevel)
     End Sub
 
 End Class

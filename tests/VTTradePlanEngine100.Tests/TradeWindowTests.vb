@@ -135,6 +135,24 @@ Public Class TradeWindowTests
     End Sub
 
     <Fact>
+    Public Sub AClosedPositionIsListedWithTheDateItWasClosed()
+        VTProcess100.modMain.goDataServer.Connect()
+        QuickOrder("IBM", True, "100", "Limit", "txtOrderLimitPrice", "105")
+        AppendTicks("2024-01-12 15:00:00,104.5,100")
+        Assert.True(WaitFor(Function() HasPosition()))
+        QuickOrder("IBM", False, "100", "Limit", "txtOrderLimitPrice", "110")
+        AppendTicks("2024-01-15 15:00:00,111,100")
+        Assert.True(WaitFor(Function() Not HasPosition()))
+
+        CType(moManager, CTradePlanManager).ShowPositions()
+
+        Dim oForm As frmTradeSummary = OpenForm(Of frmTradeSummary)()
+        Dim tdbClosed As C1.Win.C1TrueDBGrid.C1TrueDBGrid = Find(Of C1.Win.C1TrueDBGrid.C1TrueDBGrid)(oForm, "tdbSummaryClosedPositions")
+        Assert.Equal(1, tdbClosed.RowCount)
+        Assert.Equal(#1/15/2024 3:00:00 PM#, CDate(tdbClosed(0, "ExitDate")))
+    End Sub
+
+    <Fact>
     Public Sub TheCloseDialogsAnswerDecidesWhetherThePlanClosesItsPosition()
         Dim sError As String = String.Empty
         EnterDefaultPlan()
@@ -159,6 +177,9 @@ Public Class TradeWindowTests
         Dim ctlTrade As ctlTrade = Find(Of ctlTrade)(oForm, "ctlTrade")
         Assert.True(ctlTrade.Visible)
         Assert.Equal("IBM - IBM", Find(Of Label)(ctlTrade, "lblSymbol").Text)
+        ' the panel under the current step's conditions shows the next step's
+        Assert.Equal(1, ctlTrade.ctlNextConditions.Step)
+        Assert.NotEmpty(ctlTrade.ctlNextConditions.tlpConditions.Controls)
         TypeInto(Find(Of TextBox)(ctlTrade, "txtOrderQuantity"), "100")
         AnswerDialog(Of frmDataNotCurrent)("cmdSubmit")
         Find(Of Button)(ctlTrade, "cmdSubmit").PerformClick()

@@ -72,6 +72,22 @@ Public Class GlobalsTests
         oGlobals.NumUpdatesFL = 4
         oGlobals.ResetAnalyzeStats(0)
         Assert.Equal({0.0, 0.0, 0.0, 4.0}, {CDbl(oGlobals.NumRunsSignals), oGlobals.TotalTimePatterns, CDbl(oGlobals.NumAnalysis), CDbl(oGlobals.NumUpdatesFL)})
+
+        ' A positive frequency resets only when more than that many minutes have passed since
+        ' the last reset, also when that was before midnight (the gate reads goGlobals).
+        Dim oSavedGlobals As CGlobals = modUtilityMain.goGlobals
+        Try
+            modUtilityMain.goGlobals = oGlobals
+            oGlobals.NumAnalysis = 2
+            oGlobals.StatisticsResetTime = Now.TimeOfDay.Subtract(TimeSpan.FromMinutes(5))
+            oGlobals.ResetAnalyzeStats(30)
+            Assert.Equal(2, oGlobals.NumAnalysis)
+            oGlobals.StatisticsResetTime = Now.TimeOfDay.Add(TimeSpan.FromMinutes(10))
+            oGlobals.ResetAnalyzeStats(30)
+            Assert.Equal(0, oGlobals.NumAnalysis)
+        Finally
+            modUtilityMain.goGlobals = oSavedGlobals
+        End Try
     End Sub
 
 End Class

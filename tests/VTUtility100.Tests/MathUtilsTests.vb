@@ -17,6 +17,8 @@ Public Class MathUtilsTests
         Assert.Equal(1, ComparePrices(10.02F, 10.0F))
         Assert.Equal(0, CompareSinglesPct(100.0F, 105.5F, 0.05F))
         Assert.Equal(2, NumDecimals(1.25))
+        Assert.Equal(1, NumDecimals(1.1F))
+        Assert.Equal(2, NumDecimals(1.15))
     End Sub
 
 End Class

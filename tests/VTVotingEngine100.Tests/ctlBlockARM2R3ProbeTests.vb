@@ -39,6 +39,12 @@ Public Class ctlBlockARM2R3ProbeTests
 
         Assert.Equal("Trend up, volume confirms.", ctl.lblArm2R3.Text)
         Assert.NotNull(ctl.picARM2R3.Image)
+
+        ' The same signal without knowledge-base text leaves no placeholder or earlier text.
+        ctl.SetupVoteProbe(New DailyDP, Signals(), 5, Nothing, enuSigSign.Long)
+
+        Assert.Equal("", ctl.lblArm2R3.Text)
+        Assert.NotNull(ctl.picARM2R3.Image)
     End Sub
 
     <Fact>
