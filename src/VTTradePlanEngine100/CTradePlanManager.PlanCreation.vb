@@ -18,9 +18,9 @@ Partial Public Class CTradePlanManager
     Implements DravoNo.IOTDataNotifyTicks
     Implements DravoNo.INSAnalyzeNotify
 
-    Private g As Boolean
-    Private h As Boolean
-    Private i As Boolean
+    Private mbCreatingTradePlan As Boolean
+    Private mbCreatingTradePlanFromChart As Boolean
+    Private mbCreatingTradePlanAuto As Boolean
     Private n As Boolean
     Private r As Boolean
 
@@ -154,7 +154,7 @@ Partial Public Class CTradePlanManager
         Dim nInterface As enuTradeInterface
         Dim oCIni As CIni
 
-        g = True
+        mbCreatingTradePlan = True
 
         Try
 
@@ -175,7 +175,7 @@ Partial Public Class CTradePlanManager
 
             Return CreateTradePlanInternal(oDP, nEntryRec, dEntryPrice, nOrderAction, sProfile, bDragging, nInterface, bAllowAutoTrade, sError)
         Finally
-            g = False
+            mbCreatingTradePlan = False
         End Try
 
     End Function
@@ -350,12 +350,12 @@ Partial Public Class CTradePlanManager
 
         ' A second call made while one is still running is refused with a busy message.
         ' Finally clears the flag on every exit, including the early returns.
-        If h = True Then
+        If mbCreatingTradePlanFromChart = True Then
             sError = TL("Processing requests, please try again later.")
             Return False
         End If
 
-        h = True
+        mbCreatingTradePlanFromChart = True
 
         Try
 
@@ -393,7 +393,7 @@ Partial Public Class CTradePlanManager
                 Return False
             End If
         Finally
-            h = False
+            mbCreatingTradePlanFromChart = False
         End Try
 
         Return True
@@ -415,12 +415,12 @@ Partial Public Class CTradePlanManager
                                  , ByVal bApplyToPosition As Boolean _
                                  , ByRef sError As String) As Boolean Implements DravoNo.ITradePlanManager.CreateTradePlanAuto
 
-        If i = True Then
+        If mbCreatingTradePlanAuto = True Then
             sError = TL("Processing requests, please try again later.")
             Return False
         End If
 
-        i = True
+        mbCreatingTradePlanAuto = True
 
         Try
 
@@ -462,7 +462,7 @@ Partial Public Class CTradePlanManager
                 Return False
             End If
         Finally
-            i = False
+            mbCreatingTradePlanAuto = False
         End Try
 
         Return True
