@@ -14,9 +14,7 @@ Partial Public Class CTradePlanManager
 
     Private Const INI_ITEM_AUTO_ENTER As String = "Auto Enter Trade"
 
-    Private mbStateFlag1 As Boolean
     Private mbInCreateTradePlan As Boolean
-    Private mbStateFlag2 As Boolean
 
     Public Sub NotifyChange(ByVal oRTData As IOTRTData, ByVal nMessage As enuDataChangedType,
                             ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) Implements IOTDataNotify.NotifyChange

@@ -21,8 +21,6 @@ Partial Public Class CTradePlanManager
     Private mbCreatingTradePlan As Boolean
     Private mbCreatingTradePlanFromChart As Boolean
     Private mbCreatingTradePlanAuto As Boolean
-    Private n As Boolean
-    Private r As Boolean
 
     ''' <summary>
     ''' Loads this brokerage's active plans from the TradePlans table. Plans that fail
