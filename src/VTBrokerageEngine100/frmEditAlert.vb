@@ -1034,9 +1034,9 @@ Friend Class frmEditAlert
         oINI.SaveData(INI_SECT_ALERTS, INI_ITEM_WAV_FILE, CStr(lstWAVFile.Items(lstWAVFile.SelectedIndex)))
         ' An unticked Play saves 1 play. An unticked auto-close saves a timeout of 0, which
         ' SetDataOnForm reads back as unticked.
-        oINI.SaveData(INI_SECT_ALERTS, INI_ITEM_PLAY_TIMES, CInt(If(chkRepeat.Checked, CInt(txtRepeatTimes.Text), 1)))
+        oINI.SaveData(INI_SECT_ALERTS, INI_ITEM_PLAY_TIMES, If(chkRepeat.Checked, CInt(txtRepeatTimes.Text), 1))
         oINI.SaveData(INI_SECT_ALERTS, INI_ITEM_GTC, optGTC.Checked)
-        oINI.SaveData(INI_SECT_ALERTS, INI_ITEM_TIMEOUT, CInt(If(chkAutoClose.Checked, CInt(txtTimeout.Text), 0)))
+        oINI.SaveData(INI_SECT_ALERTS, INI_ITEM_TIMEOUT, If(chkAutoClose.Checked, CInt(txtTimeout.Text), 0))
         oINI.SaveData(INI_SECT_ALERTS, INI_ITEM_SHOW_CHART, chkShowChart.Checked)
         oINI.SaveData(INI_SECT_ALERTS, INI_ITEM_LONG_INDICATOR, txtLongIndicator.Text)
         oINI.SaveData(INI_SECT_ALERTS, INI_ITEM_SHORT_INDICATOR, txtShortIndicator.Text)
