@@ -36,9 +36,9 @@ Public Class ThrottleBasketTests
         moMain.Dispose()
     End Sub
 
-    ''' <summary>Today's logs of the throttle and the basket, and the template a test adds.</summary>
+    ''' <summary>Today's logs of the throttle and the basket.</summary>
     Protected Overrides Function ProgramFiles() As IEnumerable(Of String)
-        Return {LogFile("TradeThrottle"), LogFile("TradeBasket"), LogFile("ThrottleChoke"), Path.Combine(VTUtility100.modAppUtils.AppPath, "TradePlans", "Short.ott")}
+        Return {LogFile("TradeThrottle"), LogFile("TradeBasket"), LogFile("ThrottleChoke")}
     End Function
 
     Private Shared Function LogFile(ByVal sLog As String) As String
@@ -120,41 +120,13 @@ Public Class ThrottleBasketTests
         Assert.Empty(mcolMessages)
     End Sub
 
-    ''' <summary>A template whose short plan sells short at the market and then waits (its long plan buys).</summary>
-    Private Function ShortTemplate() As ITradePlanTemplate
-        Dim oTemplate As ITradePlanTemplate = New CTradePlanTemplate
-        For Each bLong As Boolean In {True, False}
-            Dim oPlan As ITradePlan = New CTradePlan
-            Dim oStep As ITradeStep = New CTradeStep
-            Dim oCondition As ITradeCondition = New CTradeCondition
-            Dim oOrder As ITradePlanOrder = New CTradePlanOrder
-            oOrder.OrderAction = If(bLong, IOrder.enuOrderAction.enuBuy, IOrder.enuOrderAction.enuSellShort)
-            oOrder.OrderType = IOrder.enuOrderType.enuMarket
-            oOrder.OrderTIF = IOrder.enuTimeInForce.enuGTC
-            oOrder.QuantityPercent = 100
-            oCondition.ConditionType = ITradeCondition.enuConditionType.enuOrder
-            oCondition.VirtualType = ITradeCondition.enuVirtualType.enuNone
-            oCondition.NextStep = 1
-            oCondition.Orders().Add(oOrder)
-            oStep.Conditions.Add(oCondition)
-            oPlan.Steps.Add(oStep)
-            oPlan.Steps.Add(New CTradeStep)
-            oPlan.LongSide = bLong
-            oPlan.IdentifyLegs()
-            If bLong Then oTemplate.LongPlan = oPlan Else oTemplate.ShortPlan = oPlan
-        Next
-        oTemplate.Target = ITradePlanTemplate.enuTemplateTarget.enuAll
-        oTemplate.TemplateName = "Short"
-        Return oTemplate
-    End Function
-
     <Fact>
     Public Sub AShortThrottleTradeWithNoChokeStopStaysOpenOnTheNextTick()
         Dim sError As String = String.Empty
         Dim oManager As ITradePlanManager = StartBrokerage()
-        Assert.True(oManager.SaveTemplate(ShortTemplate(), sError), sError)
         Dim oDP As CNSDPBase = Daily("IBM")
-        Assert.True(oManager.CreateTradePlanAuto(oDP, oDP.NumRec - 1, oDP.Close(oDP.NumRec - 1), "Default", "Short", ACCOUNT, IOrder.enuOrderAction.enuSellShort, 10, False, sError), sError)
+        Dim oOrder As New CTypePlaceOrderDetails With {.sAccountName = ACCOUNT, .nOrderAction = IOrder.enuOrderAction.enuSellShort, .nOrderType = IOrder.enuOrderType.enuMarket, .nOrderTIF = IOrder.enuTimeInForce.enuGTC, .fQuantity = 10}
+        Assert.True(oManager.CreateTradePlanFromChart(oDP, oDP.NumRec - 1, oDP.Close(oDP.NumRec - 1), "Default", oOrder, sError), sError)
         Assert.Equal(-10.0F, Position("IBM"))
         ' the short position is a throttle trade's, found by its grouping; a stock gets no choke stop
         Broker.OpenPositionCollection.Position(ACCOUNT, "IBM", "US", "NYSE", enuSymbolType.enuSymbolTypeStock).Grouping = "THROTTLE:T1"
