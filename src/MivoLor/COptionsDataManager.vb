@@ -444,7 +444,7 @@ Public Class COptionsDataManager
 
             SyncLock moQueuedRequests
                 'First get a unique key
-                sKey = Key(sSymbol, sCountry, sExchange, nSymbolType) & ";" & CStr(bChain) & ";" & CStr(bModeledData)
+                sKey = Key(sSymbol, sCountry, sExchange, nSymbolType, bChain, bModeledData)
 
                 'Second is there an existing request for the same update parameters (symbol, SymbolType, b/h, etc.)?
                 If Not moQueuedRequests.TryGetValue(sKey, oRequestInfo) Then
@@ -537,7 +537,7 @@ Public Class COptionsDataManager
             ' and the list below no longer changes. A later request for the same key starts a new
             ' download instead.
             SyncLock (moQueuedRequests)
-                sKey = Key(sSymbol, sCountry, sExchange, nSymbolType) & ";" & CStr(bChain) & ";" & CStr(bModeledData)
+                sKey = Key(sSymbol, sCountry, sExchange, nSymbolType, bChain, bModeledData)
                 If moQueuedRequests.ContainsKey(sKey) Then moQueuedRequests.Remove(sKey)
             End SyncLock
 
@@ -872,10 +872,10 @@ Public Class COptionsDataManager
 
 #End Region
 
-    Private Function Key(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As DravoNo.enuSymbolType) As String
-        ' CStr of an enum gives its number, so symbol "ABC", country "US", exchange "X" and type
-        ' value 3 give "ABC;US;X;3".
-        Return sSymbol & ";" & sCountry & ";" & sExchange & ";" & CStr(nSymbolType)
+    Private Function Key(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As DravoNo.enuSymbolType, ByVal bChain As Boolean, ByVal bModeledData As Boolean) As String
+        ' CStr of an enum gives its number, so symbol "ABC", country "US", exchange "X", type
+        ' value 3, a chain and no modeled data give "ABC;US;X;3;True;False".
+        Return sSymbol & ";" & sCountry & ";" & sExchange & ";" & CStr(nSymbolType) & ";" & CStr(bChain) & ";" & CStr(bModeledData)
     End Function
 
     Private Function IsValidOptionableV2DB(ByVal oDB As CClientDatabase) As Boolean
