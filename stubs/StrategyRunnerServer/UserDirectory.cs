@@ -5,6 +5,7 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using System.ServiceModel;
+using System.ServiceModel.Channels;
 using System.Xml;
 using StrategyRunner;
 using TELDAREL;
@@ -122,7 +123,8 @@ namespace StrategyRunnerServer
         }
 
         /// <summary>
-        /// Opens a duplex net.tcp service (no security, room for big messages) on its address.
+        /// Opens a duplex net.tcp service (no security, room for big messages, one message sent at a
+        /// time) on its address.
         /// </summary>
         public static ServiceHost OpenService(Type service, Type contract, string sAddress)
         {
@@ -130,8 +132,10 @@ namespace StrategyRunnerServer
             binding.MaxReceivedMessageSize = 16 * 1024 * 1024;
             binding.ReaderQuotas.MaxArrayLength = 16 * 1024 * 1024;
             binding.ReaderQuotas.MaxStringContentLength = 16 * 1024 * 1024;
+            CustomBinding oneSendAtATime = new CustomBinding(binding);
+            oneSendAtATime.Elements.Insert(0, new OneSendAtATimeBindingElement());
             ServiceHost host = new ServiceHost(service);
-            host.AddServiceEndpoint(contract, binding, sAddress);
+            host.AddServiceEndpoint(contract, oneSendAtATime, sAddress);
             host.Open();
             // Mono's ServiceHost.Open leaves an ambient transaction on the calling thread, which
             // the caller's database connections would then enlist in.
