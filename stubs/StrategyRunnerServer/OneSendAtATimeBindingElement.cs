@@ -4,6 +4,8 @@
 // read. This binding element, put over the transport, makes the server's channels send one message
 // at a time.
 using System;
+using System.Collections;
+using System.Reflection;
 using System.ServiceModel;
 using System.ServiceModel.Channels;
 
@@ -30,13 +32,29 @@ namespace StrategyRunnerServer
         private class Listener : ChannelListenerBase<IDuplexSessionChannel>
         {
             private readonly IChannelListener<IDuplexSessionChannel> moInner;
+            /// <summary>
+            /// Mono's TCP listener's own list of the channels it accepted. It checks each new client
+            /// against every channel in it and drops the client unserved when one of those has lost
+            /// its socket meanwhile; the channels are the wrappers' to close, so it is emptied at
+            /// each accept.
+            /// </summary>
+            private readonly IList moAccepted;
 
-            public Listener(IChannelListener<IDuplexSessionChannel> inner) { moInner = inner; }
+            public Listener(IChannelListener<IDuplexSessionChannel> inner)
+            {
+                moInner = inner;
+                FieldInfo accepted = inner.GetType().GetField("accepted_channels", BindingFlags.NonPublic | BindingFlags.Instance);
+                if (accepted != null) moAccepted = accepted.GetValue(inner) as IList;
+            }
 
             public override Uri Uri { get { return moInner.Uri; } }
             public override T GetProperty<T>() { return moInner.GetProperty<T>(); }
 
-            private IDuplexSessionChannel Wrap(IDuplexSessionChannel channel) { return channel == null ? null : new Channel(this, channel); }
+            private IDuplexSessionChannel Wrap(IDuplexSessionChannel channel)
+            {
+                if (moAccepted != null) moAccepted.Clear();
+                return channel == null ? null : new Channel(this, channel);
+            }
 
             protected override IDuplexSessionChannel OnAcceptChannel(TimeSpan timeout) { return Wrap(moInner.AcceptChannel(timeout)); }
             protected override IAsyncResult OnBeginAcceptChannel(TimeSpan timeout, AsyncCallback callback, object state) { return moInner.BeginAcceptChannel(timeout, callback, state); }
@@ -54,11 +72,12 @@ namespace StrategyRunnerServer
             /// <summary>
             /// Closes the TCP listener rather than aborting it: an aborted one is still open while
             /// its socket stops, and its pending accept then starts another on the stopped socket,
-            /// which throws on a pool thread and ends the process.
+            /// which throws on a pool thread and ends the process. It refuses when its socket is
+            /// stopped already, as when the dispatcher's loop closes it at the same time.
             /// </summary>
             protected override void OnAbort()
             {
-                try { moInner.Close(TimeSpan.Zero); } catch (Exception) { moInner.Abort(); }
+                try { moInner.Close(TimeSpan.Zero); } catch (InvalidOperationException) { }
             }
         }
 

@@ -133,7 +133,7 @@ namespace StrategyRunnerServer
             binding.ReaderQuotas.MaxArrayLength = 16 * 1024 * 1024;
             binding.ReaderQuotas.MaxStringContentLength = 16 * 1024 * 1024;
             CustomBinding oneSendAtATime = new CustomBinding(binding);
-            oneSendAtATime.Elements.Insert(0, new OneSendAtATimeBindingElement());
+            oneSendAtATime.Elements.Insert(oneSendAtATime.Elements.Count - 1, new OneSendAtATimeBindingElement());
             ServiceHost host = new ServiceHost(service);
             host.AddServiceEndpoint(contract, oneSendAtATime, sAddress);
             host.Open();
