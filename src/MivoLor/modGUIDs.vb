@@ -49,7 +49,7 @@ Public Module modGUIDs
 	Friend Const COS_SymbolListClassId As String = "8921ECBA-7D6B-4928-9AF0-A639BD7D6BCC"
 	Friend Const COS_SymbolListInterfaceId As String = "6A2F9BB2-D4B0-4196-B9CA-EEC0F64C65B8"
 	Friend Const COS_SymbolListEventID As String = "44A8F5F2-600D-4330-9BB8-2BC194C7D535"
-	Friend Const COS_SymbolListFolderClassId As String = "44A8F5F2-600D-4330-9BB8-2BC194C7D535"
+	Friend Const COS_SymbolListFolderClassId As String = "82B20276-5436-4A78-ADD2-1F645ADBB309"
 	Friend Const COS_SymbolListFolderInterfaceId As String = "78D3893B-53EA-4CD2-8DFB-E4D0D3F338C9"
 	Friend Const COS_SymbolListFolderEventID As String = "7C2F729A-8B52-4D5E-A73B-0D67B7A70D3B"
 	Friend Const COS_SymbolListFolderCollClassId As String = "8DAB81EB-7FCC-42C0-8851-79B0758910DC"

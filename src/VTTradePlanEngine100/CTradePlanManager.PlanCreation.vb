@@ -735,7 +735,7 @@ Partial Public Class CTradePlanManager
 
             'as we are using add order to trade plan we need to set the run-time information!
             oTP.AccountName = sAccountName
-            oTP.InitialQuantity = fQuantity
+            If fQuantity <> 0.0F Then oTP.InitialQuantity = Math.Abs(fQuantity)
             oTP.Symbol = oDP.Symbol
             oTP.Country = oDP.Country
             oTP.Exchange = oDP.Exchange

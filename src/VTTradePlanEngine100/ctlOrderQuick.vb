@@ -871,6 +871,7 @@ Public Class ctlOrderQuick
         UpdateActionColor()
 
         ' Save indexes
+        mnAdvisor = nAdvisor
         mnStep = nStep
         mnCondition = nCondition
         mnOrder = nOrder

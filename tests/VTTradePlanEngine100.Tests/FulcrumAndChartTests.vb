@@ -116,6 +116,14 @@ Public Class FulcrumAndChartTests
     End Sub
 
     <Fact>
+    Public Sub AFulcrumOfMinus100SharesFiresIntoAPlanFor100()
+        Dim sError As String = String.Empty
+        Dim oManager As ITradePlanManager = StartBrokerage()
+        Assert.True(oManager.CreateTradePlanFromFulcrum(IBM(), IBM().NumRec - 1, 111, "Default", "Default", ACCOUNT, IOrder.enuOrderAction.enuBuy, -100, False, sError), sError)
+        Assert.Equal(100.0F, oManager.ActiveTradePlan(ACCOUNT, "IBM", "US", "", enuSymbolType.enuSymbolTypeStock).InitialQuantity)
+    End Sub
+
+    <Fact>
     Public Sub AFulcrumIsKeptInTheBrokerageAndTheNextStartRestoresItAsLastEdited()
         Dim oStarted As ITradePlanManager = StartBrokerage()
         Dim nID As Integer = DrawFulcrum(oStarted, 111)
