@@ -42,11 +42,11 @@ Public MustInherit Class CDrawBase
 
     ''' <summary>
     ''' The value last set under nPropID; Nothing for a property never set. The option finder's
-    ''' target (enuTargetPoints, TargetArea, TradeDirection) is the drawing's TargetPoints.
+    ''' target (enuTargetPoints, TargetArea) is the drawing's TargetPoints.
     ''' </summary>
     Public Overrides Function GetProperties(ByVal nPropID As Short) As Object
         Dim oValue As Object = Nothing
-        If nPropID = enuIOTGraphProperty.enuTargetPoints OrElse nPropID = IOTGraph.enuGraphUtilityType.TargetArea OrElse nPropID = enuOPProperties.TradeDirection Then
+        If nPropID = enuIOTGraphProperty.enuTargetPoints OrElse nPropID = IOTGraph.enuGraphUtilityType.TargetArea Then
             If IsEmpty OrElse Not TypeOf moDP Is IOTDP Then Return Nothing
             Return TargetPoints()
         End If

@@ -1,8 +1,8 @@
 ''' <summary>
 ''' The property numbers that the drawing objects take in SetProperties/GetProperties: the
 ''' corners (Date1/Value1, Date2/Value2, and the outside range's further levels Value3/Value4),
-''' the line style (AllowChanged), whether the drawing is kept for the exchange (bForExchange),
-''' and TradeDirection. They lie apart from DravoNo's graph property numbers.
+''' the line style (AllowChanged) and whether the drawing is kept for the exchange (bForExchange).
+''' They lie apart from DravoNo's graph property numbers.
 ''' </summary>
 Public Enum enuOPProperties
     Date1 = 100
@@ -13,7 +13,6 @@ Public Enum enuOPProperties
     Value4 = 105
     AllowChanged = 106
     bForExchange = 107
-    TradeDirection = 108
 End Enum
 
 ''' <summary>The property numbers of a drawing's outline: BorderWidth draws the rectangle's border.</summary>

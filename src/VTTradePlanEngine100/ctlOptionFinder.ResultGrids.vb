@@ -186,7 +186,7 @@ Partial Public Class ctlOptionFinder
         If Not moGraph Is Nothing Then
             ' The points come from the graph when one exists; with no graph, Nothing is passed and
             ' GetTargetPoints works from the settings alone.
-            aTargetPoints = CType(moGraph.GetProperties(enuOPProperties.TradeDirection), PointF())
+            aTargetPoints = CType(moGraph.GetProperties(CShort(enuOTGraphProperty.enuTargetPoints)), PointF())
         End If
 
         Dim nDirection As IOptionFinderSettings.enuOptionFinderDirection

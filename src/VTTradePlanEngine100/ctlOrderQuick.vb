@@ -786,8 +786,9 @@ Public Class ctlOrderQuick
           Else
             nOptionType = DravoNo.enuSymbolType.OptionContract
             ' Every class that is not one of the four equity classes is treated as an option here.
-            ' The symbol box shows the short contract description.
-            txtOrderSymbol.Text = OptionContractDescriptionShort(oOption.Symbol, False)
+            ' The symbol box shows the short contract description, or a placeholder when no
+            ' contract can be resolved at the last record.
+            txtOrderSymbol.Text = If(oOption Is Nothing, "UKN OPT", OptionContractDescriptionShort(oOption.Symbol, False))
           End If
 
           ' Range validation for fields

@@ -95,11 +95,11 @@ Public Class OptionFinderTests
     ''' The Option Finder for the symbol, as the Trade Manager's Option Finder tab holds it (the tab
     ''' is the options module's, which the licence refuses: the test starts behind that check).
     ''' </summary>
-    Private Function OpenFinder() As ctlOptionFinder
+    Private Function OpenFinder(Optional ByVal oGraph As IOTGraph = Nothing) As ctlOptionFinder
         Dim oForm As New Form With {.ClientSize = New Drawing.Size(700, 740)}
         Dim oFinder As New ctlOptionFinder With {.Dock = DockStyle.Fill}
         oForm.Controls.Add(oFinder)
-        oFinder.Initialize(moManager, moCoreLib, moDP, Nothing, "", 100, CTradePlanUtils.CreateEmptyPlan("IBM", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, enuPeriodicity.enuPeriodDaily, 1), _
+        oFinder.Initialize(moManager, moCoreLib, moDP, oGraph, "", 100, CTradePlanUtils.CreateEmptyPlan("IBM", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, enuPeriodicity.enuPeriodDaily, 1), _
                            moBrokerManager.DefaultBroker.OrderSupport)
         oForm.Show()
         Return oFinder
@@ -230,6 +230,24 @@ Public Class OptionFinderTests
         oFinder.Initialize(moManager, moCoreLib, moDP, Nothing, "", 100, oPlan, moBrokerManager.DefaultBroker.OrderSupport)
         ' The custom strategy tab goes for a started plan, the volatility viewer for want of the licence.
         Assert.Equal({oFinder.tpOtionGrid}, oFinder.tabOptionAreas.TabPages.Cast(Of TabPage).ToArray)
+    End Sub
+
+    <Fact>
+    Public Sub TheFinderOpenedOnARangeDrawnOnTheChartTakesTheRangesLossLevels()
+        ' The saved target is a point; the user drew a range above the close, two weeks on, and opens the finder on it.
+        Dim nLast As Integer = moDP.NumRec - 1
+        Dim oRange As New VTGraphs100.CDrawRectangle
+        oRange.Initialize(Nothing, Nothing, CType(moDP, COTDPBase))
+        oRange.SetProperties(VTGraphs100.enuOPProperties.Date1, moDP.Date(nLast).AddDays(14))
+        oRange.SetProperties(VTGraphs100.enuOPProperties.Value1, moDP.Close(nLast) + 10)
+        oRange.SetProperties(VTGraphs100.enuOPProperties.Date2, moDP.Date(nLast).AddDays(21))
+        oRange.SetProperties(VTGraphs100.enuOPProperties.Value2, moDP.Close(nLast) + 20)
+
+        Dim oFinder As ctlOptionFinder = OpenFinder(oRange)
+        Dim oSettings As COptionFinderSettings = CType(GetType(ctlOptionFinder).GetField("moSettings", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(oFinder), COptionFinderSettings)
+        Assert.True(oFinder.optRange.Checked)
+        ' The range's second loss level is worked out, not left at the saved loss amount.
+        Assert.NotEqual(oSettings.LossAmount, oSettings.AdjustedLossAmount2)
     End Sub
 
 End Class

@@ -248,4 +248,32 @@ Public Class TradeWindowTests
         Assert.Empty(mcolMessages)
     End Sub
 
+    <Fact>
+    Public Sub AnOptionOrderWhoseContractIsNotFoundShowsInTheQuickOrderInContracts()
+        ' A plan that buys calls for 500 shares of IBM, whose option chain is not to be had.
+        Dim oDP As CNSDPBase = VTProcess100.modMain.goDPMgr.GetDP("IBM", "US", "", enuSymbolType.enuSymbolTypeStock, enuPeriodicity.enuPeriodDaily, 1)
+        Dim oSymbol As INSSymbol = Nothing
+        Assert.True(moCoreLib.GetSymbolInfo("IBM", "US", oSymbol))
+        Dim oPlan As ITradePlan = CTradePlanUtils.CreateEmptyPlan("IBM", "US", "", enuSymbolType.enuSymbolTypeStock, enuPeriodicity.enuPeriodDaily, 1)
+        Dim oStep As ITradeStep = New CTradeStep
+        Dim oCondition As ITradeCondition = New CTradeCondition
+        Dim oOrder As ITradePlanOrder = New CTradePlanOrder
+        oOrder.OrderClass = IOrder.enuOrderClass.enuCall
+        oOrder.OrderAction = IOrder.enuOrderAction.enuBuy
+        oOrder.QuantityPercent = 100
+        oCondition.Orders().Add(oOrder)
+        oStep.Conditions.Add(oCondition)
+        oPlan.Steps.Add(oStep)
+        oPlan.InitialQuantity = 500
+        oPlan.IdentifyLegs()
+
+        Using ctl As New ctlOrderQuick
+            ctl.Initialize(moCoreLib, Broker.OrderSupport, "IBM", enuSymbolType.enuSymbolTypeStock, True)
+            ctl.SetOrder(oPlan, oSymbol, oDP, 0, 0, 0, 0)
+            Assert.Equal("UKN OPT", ctl.txtOrderSymbol.Text)
+            Assert.Equal("5", ctl.txtOrderQuantity.Text)
+        End Using
+        Assert.Empty(mcolMessages)
+    End Sub
+
 End Class
