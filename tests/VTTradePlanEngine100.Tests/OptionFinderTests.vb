@@ -69,28 +69,6 @@ Public Class OptionFinderTests
         Return oTemplate
     End Function
 
-    Private Shared Function BuyOption(ByVal bCall As Boolean) As ITradePlan
-        Dim oPlan As ITradePlan = New CTradePlan
-        Dim oStep As ITradeStep = New CTradeStep
-        Dim oCondition As ITradeCondition = New CTradeCondition
-        Dim oOrder As ITradePlanOrder = New CTradePlanOrder
-        oOrder.OrderClass = If(bCall, IOrder.enuOrderClass.enuCall, IOrder.enuOrderClass.enuPut)
-        oOrder.OrderAction = IOrder.enuOrderAction.enuBuy
-        oOrder.OrderType = IOrder.enuOrderType.enuMarket
-        oOrder.OrderTIF = IOrder.enuTimeInForce.enuGTC
-        oOrder.QuantityPercent = 100
-        oCondition.ConditionType = ITradeCondition.enuConditionType.enuOrder
-        oCondition.VirtualType = ITradeCondition.enuVirtualType.enuNone
-        oCondition.NextStep = 1
-        oCondition.Orders().Add(oOrder)
-        oStep.Conditions.Add(oCondition)
-        oPlan.Steps.Add(oStep)
-        oPlan.Steps.Add(New CTradeStep)
-        oPlan.LongSide = True
-        oPlan.IdentifyLegs()
-        Return oPlan
-    End Function
-
     ''' <summary>
     ''' The Option Finder for the symbol, as the Trade Manager's Option Finder tab holds it (the tab
     ''' is the options module's, which the licence refuses: the test starts behind that check).

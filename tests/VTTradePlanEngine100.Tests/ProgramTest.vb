@@ -94,6 +94,29 @@ Public MustInherit Class ProgramTest
         File.AppendAllText(Path.Combine(msFolder, "IBM.ticks"), String.Join(vbLf, asTicks) & vbLf)
     End Sub
 
+    ''' <summary>A plan whose first step buys a call (or a put) for all of the plan's quantity at the market, and whose second step is empty.</summary>
+    Protected Shared Function BuyOption(ByVal bCall As Boolean) As ITradePlan
+        Dim oPlan As ITradePlan = New CTradePlan
+        Dim oStep As ITradeStep = New CTradeStep
+        Dim oCondition As ITradeCondition = New CTradeCondition
+        Dim oOrder As ITradePlanOrder = New CTradePlanOrder
+        oOrder.OrderClass = If(bCall, IOrder.enuOrderClass.enuCall, IOrder.enuOrderClass.enuPut)
+        oOrder.OrderAction = IOrder.enuOrderAction.enuBuy
+        oOrder.OrderType = IOrder.enuOrderType.enuMarket
+        oOrder.OrderTIF = IOrder.enuTimeInForce.enuGTC
+        oOrder.QuantityPercent = 100
+        oCondition.ConditionType = ITradeCondition.enuConditionType.enuOrder
+        oCondition.VirtualType = ITradeCondition.enuVirtualType.enuNone
+        oCondition.NextStep = 1
+        oCondition.Orders().Add(oOrder)
+        oStep.Conditions.Add(oCondition)
+        oPlan.Steps.Add(oStep)
+        oPlan.Steps.Add(New CTradeStep)
+        oPlan.LongSide = True
+        oPlan.IdentifyLegs()
+        Return oPlan
+    End Function
+
     ''' <summary>Waits for the feed's trades, which come on this thread's message loop (the manager's windows made it the program's window thread).</summary>
     Protected Shared Function WaitFor(ByVal fnDone As Func(Of Boolean)) As Boolean
         For i As Integer = 1 To 100

@@ -254,18 +254,8 @@ Public Class TradeWindowTests
         Dim oDP As CNSDPBase = VTProcess100.modMain.goDPMgr.GetDP("IBM", "US", "", enuSymbolType.enuSymbolTypeStock, enuPeriodicity.enuPeriodDaily, 1)
         Dim oSymbol As INSSymbol = Nothing
         Assert.True(moCoreLib.GetSymbolInfo("IBM", "US", oSymbol))
-        Dim oPlan As ITradePlan = CTradePlanUtils.CreateEmptyPlan("IBM", "US", "", enuSymbolType.enuSymbolTypeStock, enuPeriodicity.enuPeriodDaily, 1)
-        Dim oStep As ITradeStep = New CTradeStep
-        Dim oCondition As ITradeCondition = New CTradeCondition
-        Dim oOrder As ITradePlanOrder = New CTradePlanOrder
-        oOrder.OrderClass = IOrder.enuOrderClass.enuCall
-        oOrder.OrderAction = IOrder.enuOrderAction.enuBuy
-        oOrder.QuantityPercent = 100
-        oCondition.Orders().Add(oOrder)
-        oStep.Conditions.Add(oCondition)
-        oPlan.Steps.Add(oStep)
+        Dim oPlan As ITradePlan = BuyOption(True)
         oPlan.InitialQuantity = 500
-        oPlan.IdentifyLegs()
 
         Using ctl As New ctlOrderQuick
             ctl.Initialize(moCoreLib, Broker.OrderSupport, "IBM", enuSymbolType.enuSymbolTypeStock, True)
